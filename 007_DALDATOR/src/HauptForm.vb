@@ -1,0 +1,68 @@
+Public Class HauptForm
+    Inherits System.Windows.Forms.Form
+#Region "private member"
+    Friend _tool As Core.Classes.ToolFormRestoreData
+    Private _infra600Dir As String
+
+#End Region
+#Region "property"
+    Public Property Infra600Dir() As String
+        Get
+            Return _infra600Dir
+        End Get
+        Set(ByVal value As String)
+            _infra600Dir = value
+        End Set
+    End Property
+#End Region
+    Private Sub Form_DeviceParamUPP_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+        Me.DeviceControl1.Discover()
+    End Sub
+
+    Private Sub DeviceControl1__MeasurementStarted(ByVal sender As Object, ByVal e As System.EventArgs) Handles DeviceControl1._MeasurementStarted
+        DeviceControl1.MeasurementControl1._online.ShowBars = My.Settings.ShowBars
+        DeviceControl1.MeasurementControl1._online.PointMarked = True
+        DeviceControl1.MeasurementControl1._online.SetShowCursors(True)
+
+    End Sub
+
+    Private Sub DiscoverControl1__DiscoverCompleted(ByVal sender As Object, ByVal e As System.EventArgs) Handles DeviceControl1._MeasurementStopped, DeviceControl1._DiscoverCompleted
+        ' A close was put off until the running search or measurement stopped. The marker is
+        ' cleared first so this event closes the form only once.
+        If Me.Tag = "Close" Then
+            Me.Tag = Nothing
+            Me.Close()
+        End If
+        ' Keep the bar display option the user chose during the measurement.
+        If DeviceControl1.MeasurementControl1._online IsNot Nothing Then
+            My.Settings.ShowBars = DeviceControl1.MeasurementControl1._online.ShowBars
+        End If
+    End Sub
+
+    Private Sub Form_Discover_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles MyBase.FormClosing
+        ' Closing is refused while work runs, and the stop events finish the close through the Tag
+        ' marker. The settings below are saved on every attempt.
+        If DeviceControl1.DiscoverRunning OrElse DeviceControl1.MeasuringRunning Then
+            DeviceControl1.CancelDiscover()
+            DeviceControl1.MeasuringStop()
+            e.Cancel = True
+            Me.Text = "Closing pending.."
+            Me.Tag = "Close"
+        End If
+        My.Settings.ShowGridView = DeviceControl1.MeasurementControl1.ExplorerEx1.DataGridView.Visible
+        Core.Classes.FormEx.SaveToSettings(Me._tool, My.Settings.loc, My.Settings.size, My.Settings.winState)
+        My.Settings.userRanges.Clear()
+        For Each range In DeviceControl1.MeasurementControl1.UserRangeArrayF
+            ' Values are stored times ten, with Min and Max joined by "#": Min 1.5 and Max 2.5
+            ' give "15#25".
+            My.Settings.userRanges.Add(((range.Min * 10).ToString) & "#" & ((range.Max * 10).ToString))
+        Next
+        My.Settings.sensorRanges.Clear()
+        For Each range In DeviceControl1.MeasurementControl1.SensorRangeArrayF
+            My.Settings.sensorRanges.Add(((range.Min * 10).ToString) & "#" & ((range.Max * 10).ToString))
+        Next
+
+        My.Settings.fileSaveOpenDir = DeviceControl1.MeasurementControl1.FileOpenSaveDir
+        My.Settings.Save()
+    End Sub
+End Class

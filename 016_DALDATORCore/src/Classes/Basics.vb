@@ -1,0 +1,172 @@
+Imports DALDATOR.Core.Functions
+Imports DALDATOR.Core.Enums
+Imports DALDATOR.Core.Classes
+Imports System.Drawing
+Imports System.Drawing.Drawing2D
+Imports System.Drawing.Imaging
+Imports DALDATOR.HEBL
+Imports DALDATOR.Core.EventArgs
+Imports DALDATOR.Core.Interfaces
+Imports System.ComponentModel
+Imports System.Threading
+Imports Microsoft.Win32
+Namespace Classes
+<TypeConverter(GetType(ExpandableObjectConverter))>
+<DebuggerDisplay("{ToString}")>
+Partial Public Class Basics : Inherits DALDATOR.Core.Classes.Pyrometry.Basics
+
+#Region " COLORMAPS "
+
+    Public Shared GRAYSCALE(,) As Byte
+    Public Shared MIKROSCAN(,) As Byte
+    Public Shared SHINE(,) As Byte
+    Public Shared RAIN7200(,) As Byte
+    Public Shared RAIN(,) As Byte
+    Public Shared PRISM2(,) As Byte
+    Public Shared SATURN(,) As Byte
+    Public Shared BRIGHTNESS(,) As Byte
+    Public Shared FINE(,) As Byte
+    Public Shared HOTMETAL(,) As Byte
+    Public Shared HOTIRON(,) As Byte
+    Public Shared HOTIRON2(,) As Byte
+    Public Shared FIRE(,) As Byte
+    Public Shared RAINBOW(,) As Byte
+    Public Shared GREYRAI2(,) As Byte
+    Public Shared GREYRAI3(,) As Byte
+    Public Shared GREYRAI4(,) As Byte
+    Public Shared MEDICAL1(,) As Byte
+
+#End Region
+
+#Region "Declarations"
+    Private Const IDC_APPSTARTING As UInt32 = 32650
+    Private Const IDC_ARROW As UInt32 = 32512
+    Private Const IDC_HAND As UInt32 = 32649
+    Private Const IDC_CROSS As UInt32 = 32515
+    Private Const IDC_HELP As UInt32 = 32651
+    Private Const IDC_IBEAM As UInt32 = 32513
+    Private Const IDC_NO As UInt32 = 32648
+    Private Const IDC_SIZEALL As UInt32 = 32646
+    Private Const IDC_SIZENESW As UInt32 = 32643
+    Private Const IDC_SIZENS As UInt32 = 32645
+    Private Const IDC_SIZENWSE As UInt32 = 32642
+    Private Const IDC_SIZEWE As UInt32 = 32644
+    Private Const IDC_UP As UInt32 = 32516
+    Private Const IDC_WAIT As UInt32 = 32514
+
+#End Region
+
+    Private Shared SavedCursor_ICON As System.Drawing.Icon
+
+    Private Shared ListOfEvents As List(Of DALDATOREventDelegateArgs)
+    Private Declare Function GetCursor Lib "user32" () As Long
+    Private Declare Function SetSystemCursor Lib "user32.dll" (ByVal hCursor As IntPtr, ByVal id As Integer) As Boolean
+    Private Declare Function LoadCursorFromFile Lib "user32.dll" Alias "LoadCursorFromFileA" (ByVal lpFileName As String) As IntPtr
+
+    Public Shared Function Sleep(ByVal ms As Integer, ByVal vMode As SleepMode) As Long
+        Select Case vMode
+            Case SleepMode.ExactSleep
+                ' This spins for the exact duration. Thread.Sleep yields the thread but depends on
+                ' the system timer granularity.
+                Sleep(ms)
+            Case SleepMode.MicrosoftSleep
+                System.Threading.Thread.Sleep(ms)
+        End Select
+        ' Both modes return -1, and an unmatched mode returns without waiting.
+        Return -1
+    End Function
+
+    Public Shared Sub Sleepµs(ByVal µs As Integer)
+        Static microWatch As Stopwatch
+        Static microTicks As Long
+        Static lastMicroseconds As Integer
+        If µs <= 0 Then Return
+        If microWatch Is Nothing Then
+            microWatch = New Stopwatch()
+        End If
+
+        ' The tick count is recomputed only when the requested duration differs from the previous
+        ' call. The stopwatch and cache are shared by every caller.
+        If lastMicroseconds <> µs Then
+            lastMicroseconds = µs
+            ' Example: with a frequency of 10,000,000 ticks per second, 250 µs gives 2500 ticks.
+            microTicks = CLng(µs * Stopwatch.Frequency / 1000000.0)
+        End If
+
+        microWatch.Reset()
+        microWatch.Start()
+        ' This loop spins on the calling thread and keeps a CPU core busy for the whole wait
+        ' instead of yielding.
+        While microWatch.ElapsedTicks < microTicks
+        End While
+        microWatch.Stop()
+    End Sub
+
+    Public Shared Function Sleep(ByVal ms As Integer) As Long
+        Static milliWatch As Stopwatch
+        Static milliTicks As Long
+        Static lastMilliseconds As Integer
+        ' A zero or negative duration returns 0 without starting the stopwatch.
+        If ms <= 0 Then Return 0
+        If milliWatch Is Nothing Then
+            milliWatch = New Stopwatch()
+        End If
+
+        If lastMilliseconds <> ms Then
+            lastMilliseconds = ms
+            milliTicks = CLng(ms * Stopwatch.Frequency / 1000)
+        End If
+
+        milliWatch.Reset()
+        milliWatch.Start()
+        While milliWatch.ElapsedTicks < milliTicks
+        End While
+        milliWatch.Stop()
+
+        ' This returns the measured wait, which can be slightly longer than requested.
+        Return milliWatch.ElapsedMilliseconds
+    End Function
+    Public Shared Function GetStopwatchString(ByVal ns As Long) As String
+        Dim S_MUE As String
+        Dim S_MIL As String
+        Dim S_SEK As String
+        Dim S_NAN As String = CStr(ns)
+        ' Each field takes its three-digit group counted from the right and is zero-padded, so
+        ' short counts still give fixed-width fields.
+        S_MUE = Right(S_NAN, 3)
+        While S_MUE.Length < 3
+            S_MUE = "0" & S_MUE
+        End While
+        S_MIL = Right(S_NAN, 6)
+        While S_MIL.Length < 6
+            S_MIL = "0" & S_MIL
+        End While
+        S_MIL = Mid(S_MIL, 1, 3)
+        While S_MIL.Length < 3
+            S_MIL = "0" & S_MIL
+        End While
+        S_SEK = Right(S_NAN, 9)
+        While S_SEK.Length < 9
+            S_SEK = "0" & S_SEK
+        End While
+        S_SEK = Mid(S_SEK, 1, 3)
+        While S_SEK.Length < 3
+            S_SEK = "0" & S_SEK
+        End While
+
+        Dim S_MIN As String = Right(S_NAN, 12)
+        While S_MIN.Length < 12
+            S_MIN = "0" & S_MIN
+        End While
+        S_MIN = Mid(S_MIN, 1, 3)
+        While S_MIN.Length < 3
+            S_MIN = "0" & S_MIN
+        End While
+
+
+        ' Example: ns = 1234567890 gives "001 s : 234 ms : 567 µs : 890 ns". The seconds field
+        ' keeps only three digits, so counts of 1000 s or more lose their leading digits.
+        GetStopwatchString = S_MIN & " s : " & S_SEK & " ms : " & S_MIL & " µs : " & S_MUE & " ns"
+    End Function
+End Class
+End Namespace

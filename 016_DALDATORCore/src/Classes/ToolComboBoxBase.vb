@@ -1,0 +1,152 @@
+Namespace Classes
+
+  <System.Diagnostics.DebuggerDisplay("{ToString}")> _
+  <System.Drawing.ToolboxBitmap(GetType(System.Windows.Forms.Button))> _
+  Partial Public MustInherit Class ToolComboBoxBase
+    Inherits System.Windows.Forms.ComboBox
+    Implements INTERFACEs.ITool
+
+    ''' <summary>
+    ''' The combo box owns this timer. It is started in CreateInstance and stopped and disposed in
+    ''' Dispose.
+    ''' </summary>
+    Friend WithEvents _Timer As ToolTimer
+    Friend _ToolTip As System.Windows.Forms.ToolTip
+    Friend _ShortCutKeys As Keys
+    Friend _ToolTipText As String
+
+    Protected MustOverride Sub SelectedIndexChangedMethod(sender As Object, e As System.EventArgs)
+
+    Public Sub New()
+      MyBase.New()
+      CreateInstance(100)
+    End Sub
+    Public Sub New(vInterval As Integer)
+      MyBase.New()
+      CreateInstance(vInterval)
+    End Sub
+
+    ''' <summary>
+    ''' Same order rules as in ToolButtonBase: the tooltip must exist before SetToolTipText uses it,
+    ''' and SetState runs once before the first tick.
+    ''' </summary>
+    Friend Sub CreateInstance(vInterval As Integer)
+      _Timer = New ToolTimer(Me)
+      _Timer.Interval = vInterval
+      _Timer.Enabled = True
+
+      _ToolTip = Basics.InitToolTip(_ToolTip)
+
+      MyBase.Name = Me.GetType.Name
+      MyBase.Text = Me.GetType.Name
+      SetToolTipText(Me.GetType.Name)
+      SetShortCutKeys(Keys.None)
+
+      PerformLanguageChanged()
+      SetState()
+    End Sub
+
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+      ' A repeated Dispose call returns here, so the timer is disposed only once.
+      If IsDisposed Then Exit Sub
+      _Timer.Enabled = False
+      _Timer.Dispose()
+
+      MyBase.Dispose(disposing)
+    End Sub
+
+    Private Sub _Timer_Disposed(sender As Object, e As System.EventArgs) Handles _Timer.Disposed
+
+    End Sub
+
+    ''' <summary>
+    ''' Exceptions from SetState go to Basics.HandleException, and the timer stays enabled.
+    ''' </summary>
+    Private Sub _Timer_Tick(sender As Object, e As System.EventArgs) Handles _Timer.Tick
+      Try
+        SetState()
+      Catch ex As Exception
+        Basics.HandleException(Me, ex)
+      End Try
+    End Sub
+
+    ''' <summary>
+    ''' This also runs when SelectedIndex is changed from code, not only by the user. Exceptions
+    ''' from the subclass go to Basics.HandleException.
+    ''' </summary>
+    Private Sub ToolComboBoxBase_SelectedIndexChanged(sender As Object, e As System.EventArgs) Handles Me.SelectedIndexChanged
+      Try
+        SelectedIndexChangedMethod(sender, e)
+      Catch ex As Exception
+        Basics.HandleException(Me, ex)
+      End Try
+    End Sub
+
+    Public Sub SetShortCutKeys(value As Keys) Implements INTERFACEs.ITool.SetShortCutKeys
+      If _ShortCutKeys = value Then Exit Sub
+      _ShortCutKeys = value
+    End Sub
+
+    Public Sub SetToolTipText(value As String) Implements INTERFACEs.ITool.SetToolTipText
+      If _ToolTipText = value Then Exit Sub
+      _ToolTipText = value
+      _ToolTip.SetToolTip(Me, value)
+    End Sub
+
+    Public ReadOnly Property ShortCutKeys() As Keys Implements INTERFACEs.IToolStateFunction.ShortCutKeys
+      <DebuggerNonUserCode()> _
+      Get
+        Return _ShortCutKeys
+      End Get
+    End Property
+
+    Public ReadOnly Property ToolTipText() As String Implements INTERFACEs.IToolStateFunction.ToolTipText
+      Get
+        ' This is read back from the tooltip, not from _ToolTipText.
+        Return _ToolTip.GetToolTip(Me)
+      End Get
+    End Property
+
+#Region "LANGUAGE"
+
+    <DebuggerNonUserCode()> _
+    Public Sub PerformLanguageChanged() Implements INTERFACEs.ILanguageProperty.PerformLanguageChanged
+      OnLanguageChanged(New EventArgs.LanguageChangedEventArgs(Language))
+    End Sub
+
+    Public Sub SetLanguage(value As INTERFACEs.ILanguage) Implements INTERFACEs.ILanguageProperty.SetLanguage
+      ' Compared by reference, so passing the same instance again does nothing.
+      If _Language Is value Then Exit Sub
+      _Language = value
+
+      ' Items are updated before this control raises its own event, so LanguageChanged handlers
+      ' see items already switched. Items without ILanguageProperty are skipped.
+      For Each i In Items
+        If TypeOf i Is INTERFACEs.ILanguageProperty Then DirectCast(i, INTERFACEs.ILanguageProperty).SetLanguage(value)
+      Next
+
+      OnLanguageChanged(New EventArgs.LanguageChangedEventArgs(value))
+    End Sub
+
+    <DebuggerNonUserCode()> _
+    Protected Overridable Sub OnLanguageChanged(e As EventArgs.LanguageChangedEventArgs)
+      RaiseEvent _LanguageChanged(Me, e)
+    End Sub
+
+
+    Public Event _LanguageChanged As INTERFACEs.ILanguageProperty._LanguageChangedEventHandler Implements INTERFACEs.ILanguageProperty._LanguageChanged
+
+    Public ReadOnly Property Language() As INTERFACEs.ILanguage Implements INTERFACEs.ILanguageProperty.Language
+      <DebuggerNonUserCode()> _
+      Get
+        Return _Language
+      End Get
+    End Property
+    Private _Language As INTERFACEs.ILanguage
+
+#End Region
+
+
+  End Class
+
+End Namespace

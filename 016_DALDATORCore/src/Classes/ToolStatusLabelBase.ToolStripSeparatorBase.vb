@@ -1,0 +1,26 @@
+Imports System.Windows.Forms
+
+Namespace Classes
+
+    <DebuggerNonUserCode()> Public Class ToolStripSeparatorBase
+        Inherits ToolStripSeparator
+
+        ''' <summary>
+        ''' Base painting is not called. Both shapes sit at the clip rectangle: a line along its top
+        ''' and a band 23 wide at its left.
+        ''' </summary>
+        Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
+            Dim size As Size
+            Const backWidth As Integer = 23
+
+            size = Size.Round(e.Graphics.MeasureString(Text, Font))
+
+            Dim x1 As Integer = e.ClipRectangle.Left
+            Dim x2 As Integer = e.ClipRectangle.Right
+            Dim y As Integer = e.ClipRectangle.Top
+
+            e.Graphics.DrawLine(Pens.LightBlue, x1, y, x2, y)
+            e.Graphics.FillRectangle(Brushes.LightBlue, New Rectangle(x1, y, backWidth, e.ClipRectangle.Height))
+        End Sub
+    End Class
+End Namespace

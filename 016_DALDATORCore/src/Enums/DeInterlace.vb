@@ -1,0 +1,10 @@
+Namespace Enums
+Public Enum DeInterlace
+    ''' <summary>
+    ''' Off is 0, so deinterlacing is off by default.
+    ''' </summary>
+    Off
+    Even
+    Odd
+End Enum
+End Namespace

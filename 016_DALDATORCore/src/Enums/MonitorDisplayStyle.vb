@@ -1,0 +1,9 @@
+Namespace Enums
+Public Enum MonitorDisplayStyle
+    ''' <summary>
+    ''' FitContainerToBitmapSize is 0, the default style.
+    ''' </summary>
+    FitContainerToBitmapSize
+    FitBitmapSizeToContainer
+End Enum
+End Namespace

@@ -1,0 +1,13 @@
+Namespace Enums
+Public Enum OsiFlagParam
+    None = 0
+    Ellipse = 1 << 0
+    Text = 1 << 1
+    Image = 1 << 2
+
+    ''' <summary>
+    ''' All is 7, the Or of Ellipse, Text and Image (1 + 2 + 4).
+    ''' </summary>
+    All = 7
+End Enum
+End Namespace

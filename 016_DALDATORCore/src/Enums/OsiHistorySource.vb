@@ -1,0 +1,14 @@
+Namespace Enums
+''' <summary>
+''' The source Of The Data Trend Copy
+''' </summary>
+''' <remarks></remarks>
+Public Enum OsiHistorySource
+
+    ''' <summary>
+    ''' File is 0 and RAM is 1, the reverse of OsiHistoryStandardSource.
+    ''' </summary>
+    File
+    RAM
+End Enum
+End Namespace

@@ -1,0 +1,10 @@
+Namespace Enums
+Public Enum OsiHistoryStandardSource
+
+    ''' <summary>
+    ''' RAM is 0 here but 1 in OsiHistorySource, so convert by name.
+    ''' </summary>
+    RAM
+    Auto
+End Enum
+End Namespace

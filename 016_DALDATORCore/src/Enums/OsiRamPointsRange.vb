@@ -1,0 +1,9 @@
+Namespace Enums
+Public Enum OsiRamPointsRange
+    ''' <summary>
+    ''' AllPoints is -1 and ZoomedPoints is 0, so a zeroed value means ZoomedPoints.
+    ''' </summary>
+    AllPoints = -1
+    ZoomedPoints = 0
+End Enum
+End Namespace

@@ -1,0 +1,11 @@
+Namespace Enums
+Public Enum PointStreamTrendCopyClipTarget
+    ''' <summary>
+    ''' These are separate values, not flags: TrendAndTable is 2, while justTrend Or justTable gives
+    ''' 1.
+    ''' </summary>
+    [justTrend]
+    [justTable]
+    TrendAndTable
+End Enum
+End Namespace

@@ -1,0 +1,3 @@
+Namespace INTERFACEs
+
+End Namespace

@@ -1,0 +1,23 @@
+Namespace INTERFACEs
+    Public Interface IThermoFrame
+        Inherits IThermoFrameProperty, IThermoFrameEvent, IBaseClassEx
+
+        Sub SetFreezed(ByVal value As Boolean)
+
+        ''' <summary>
+        ''' Returns IThermoFrameProperty, the read-only view that IThermoFrame itself inherits, so
+        ''' results come back without SetFreezed.
+        ''' </summary>
+        Function CalThermoArray( _
+            ByVal vSpotTemperature As Double, _
+            ByVal vTemperatureSubRange As Range, _
+            ByVal vTemperatureRange As Range, _
+            ByVal vSpotBrightness As Byte, _
+            ByVal vPixelBrightnessRange As Range, _
+            ByVal vPaletteImpl As IPalette, _
+            ByVal vLUTsT As ILUTsT _
+        ) As IThermoFrameProperty
+
+        ReadOnly Property IsDisposed() As Boolean
+    End Interface
+End Namespace

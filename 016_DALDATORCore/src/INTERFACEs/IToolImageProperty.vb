@@ -1,0 +1,10 @@
+Namespace INTERFACEs
+
+    Public Interface IToolImageProperty
+        ''' <summary>
+        ''' Bitmap is IDisposable; this interface does not say who disposes the returned image.
+        ''' </summary>
+        ReadOnly Property Image() As Bitmap
+    End Interface
+
+End Namespace

@@ -1,0 +1,2 @@
+Namespace Obsolete.INTERFACEs
+End Namespace

@@ -1,0 +1,15 @@
+Imports DALDATOR.Core.EventArgs
+Imports DALDATOR.Core.Enums
+
+Namespace Obsolete.INTERFACEs
+    Public Interface ITerminal
+        Inherits INTERFACEs.IDisposableEx
+        Inherits System.ComponentModel.INotifyPropertyChanged
+
+        ''' <summary>
+        ''' The reader is read-only from outside; ITerminal itself is disposable and raises
+        ''' PropertyChanged.
+        ''' </summary>
+        ReadOnly Property TerminalReader() As ITerminalReader
+    End Interface
+End Namespace

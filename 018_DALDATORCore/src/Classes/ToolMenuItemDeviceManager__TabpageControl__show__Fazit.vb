@@ -1,0 +1,25 @@
+Imports DALDATOR.Core.INTERFACEs
+
+Namespace Classes
+''' <summary>
+''' Adds the summary tab to the shown windows; it never hides the tab.
+''' </summary>
+Public Class ToolMenuItemDeviceManager__TabpageControl__show__Fazit
+    Inherits ToolMenuItemDeviceManager__TabpageControl__show__core
+
+    Public Sub New(ByVal tabPageControl As DeviceManagerTabControl)
+        MyBase.New(tabPageControl)
+    End Sub
+
+    Public Overrides ReadOnly Property ItemText() As String
+        Get
+            Return "Summary"
+        End Get
+    End Property
+    Public Overrides ReadOnly Property ItemWindow() As DeviceManagerTabControl.Window
+        Get
+            Return DeviceManagerTabControl.Window.Fazit
+        End Get
+    End Property
+End Class
+End Namespace

@@ -1,0 +1,99 @@
+Namespace INTERFACEs
+    ''' <summary>
+    ''' Adds language handling on top of IT's notification and refresh members.
+    ''' </summary>
+    Public Interface IDeviceManager : Inherits IT, ILanguageProperty
+
+#Region "RESET/CLEANUP/...."
+
+        Sub Reboot()
+        Function Rescan() As DALDATOR.Core.Structures.ExeResponse
+        Function CleanUp() As DALDATOR.Core.Structures.ExeResponse
+
+        Sub ForceItemsRefreshByNextDeviceManagerRefresh()
+
+#End Region
+
+#Region "Form_ItemImage"
+#End Region
+
+#Region "Messages"
+
+        Sub ShowException(ByVal ex As Exception)
+        ''' <summary>
+        ''' Style uses VB's MsgBoxStyle, while buttons and default button use Windows Forms types.
+        ''' The answer comes back as a DialogResult.
+        ''' </summary>
+        Function ShowMessage(ByVal message As String, ByVal style As Microsoft.VisualBasic.MsgBoxStyle) As DialogResult
+        Function ForceShowMessage(ByVal message As String, ByVal style As Microsoft.VisualBasic.MsgBoxStyle) As DialogResult
+        Function ForceShowMessage(ByVal message As String, ByVal style As Microsoft.VisualBasic.MsgBoxStyle, ByVal buttons As MessageBoxButtons, ByVal defaultButton As MessageBoxDefaultButton) As DialogResult
+        Function ShowMessage(ByVal message As String, ByVal style As Microsoft.VisualBasic.MsgBoxStyle, ByVal buttons As MessageBoxButtons, ByVal defaultButton As MessageBoxDefaultButton) As DialogResult
+
+#End Region
+
+        ''' <summary>
+        ''' Exit is in brackets because Exit is a reserved word in VB.
+        ''' </summary>
+        Sub [Exit]()
+
+#Region "REFRESH"
+
+        Sub RefreshNewItems()
+
+        ''' <summary>
+        ''' Redeclares IT.Refresh with the same signature, so this declaration hides the inherited
+        ''' one when called through IDeviceManager.
+        ''' </summary>
+        Function Refresh() As Boolean
+
+#Region "Events"
+
+        Delegate Sub _RefreshedEventHandler(sender As Object, e As System.EventArgs)
+        Delegate Sub _RefreshBlockedChangedEventHandler(sender As Object, e As System.EventArgs)
+        Delegate Sub _OpModeChangedEventHandler(sender As Object, e As System.EventArgs)
+        Delegate Sub _StatusChangedEventHandler(sender As Object, e As System.EventArgs)
+
+#End Region
+
+
+        ''' <summary>
+        ''' Blocks further refreshes while it runs. RefreshIfNotBlocked does nothing when a refresh
+        ''' is already blocked.
+        ''' </summary>
+        Function RefreshByBlocking() As Boolean
+
+        ''' <summary>
+        ''' rescan chooses whether a device rescan comes before the refresh.
+        ''' </summary>
+        Overloads Sub RefreshAsyncByBlockingIfNotBlockedAndSecured(ByVal rescan As Boolean)
+
+        Function RefreshIfNotBlocked() As Boolean
+
+#End Region
+
+#Region "START/CLOSE"
+
+        Sub Start()
+
+        Function Close() As Boolean
+
+#End Region
+
+#Region "ExeWrapper_Events"
+
+#Region "Events"
+
+        Delegate Sub _ShowMessageRequiredEventHandler(sender As Object, e As EventArgs.ShowMessageRequiredEventArgs)
+        Delegate Sub _ProcessStartingEventHandler(sender As Object, e As EventArgs.ExeWrapperProcessStartingEventArgs)
+        Delegate Sub _ProcessCompletedEventHandler(sender As Object, e As EventArgs.ExeWrapperProcessCompletedEventArgs)
+        Delegate Sub _ExitRequiredEventHandler(sender As Object, e As System.EventArgs)
+        Delegate Sub _ClosedEventHandler(sender As Object, e As System.EventArgs)
+
+        Delegate Sub _MonitoredContentChangedEventHandler(sender As Object, e As System.EventArgs)
+
+#End Region
+
+#End Region
+
+    End Interface
+End Namespace

@@ -1,0 +1,26 @@
+Namespace INTERFACEs
+    ''' <summary>
+    ''' IComparable lets notifications be sorted.
+    ''' </summary>
+    Public Interface IUserNotify : Inherits IDisposableEx, IComparable
+
+#Region "NotifyEnabled"
+
+        Function NotifyEnabled(ByVal sender As Object) As Boolean
+
+#End Region
+
+#Region "Solution"
+
+        ' Allways Required by UserNotify Base Class
+
+        Sub FindSolution(ByVal sender As Object, ByVal e As EventArgs.NotifyFindSolutionEventArgs)
+
+#End Region
+
+        ''' <summary>
+        ''' Returns a separate IUserNotify object.
+        ''' </summary>
+        Function Copy() As IUserNotify
+    End Interface
+End Namespace

@@ -1,0 +1,93 @@
+Partial Public Module Enums
+    ''' <summary>
+    ''' Values are implicit and numbered from 0 in declaration order. Inserting or moving a
+    ''' member renumbers every later one, which matters wherever these are stored or compared as
+    ''' integers.
+    ''' </summary>
+    Public Enum EventName
+        ''' <summary>
+        ''' As value 0, this is also what an uninitialized EventName holds.
+        ''' </summary>
+        Unknown
+        UpdatePresentation
+        ParameterData
+        ParameterHeader
+        ReloadRequired
+        FileStreamLoadBegin
+        FileStreamLoading
+        FileSaveBegin
+        FileSaveCompleted
+        FileStreamSaveBegin
+        FileStreamSaving
+        FileSaveBeforeLoadingRequired
+        FileLoadBegin
+        FileLoadProgressed
+        FileLoadCompleted
+        DeviceCreated
+        DeviceCollectionCreated
+        RemoveAllBegin
+        RemoveAllProgressed
+        RemoveAllCompleted
+        Connected
+        DeviceFound
+        DiscoverBegin
+        DiscoverCompleted
+        DiscoverFound
+        DiscoverProgressed
+        EventModeChanged
+        EventQueued
+        EventRaising
+        MaskedChanged
+        ''' <summary>
+        ''' Value changed
+        ''' </summary>
+        ParameterValueChanged
+        PortOpened
+        PortClosing
+        PortClosed
+        PresentingData
+        SelectedDeviceNumberChanged
+        SelectedParameterChanged
+        SelectedSensorNumberChanged
+        SelectedSourceObjectChanged
+        SensorFound
+        Exception
+        DeviceAdded
+        DeviceRemoved
+        SensorAdded
+        SensorRemoved
+        ReadParameterCompleted
+        IsConnected
+        ConnectFailed
+        Disconnected
+        ConnectingProgressed
+        DeviceConnectingProgressed
+        SensorConnectingProgressed
+        DeviceConnectFailed
+        DeviceConnected
+        DeviceDisconnected
+        SensorConnectFailed
+        SensorConnected
+        SensorDisconnected
+        Disposed
+        Disposing
+        DeviceDisposing
+        SensorDisposing
+        DeviceDisposed
+        SensorDisposed
+        PortBlocked
+        PortReleased
+        LoadProgressed
+        LoadCompleted
+
+        SelectedParameterNumberChanged
+        SelectedParameterNumberChanging
+
+        ''' <summary>
+        ''' If there where more than one function it is possible, the the amount of <see cref="DALDATOR.API.Parameter.Parameter.RunFunction"/> is more than one. 
+        ''' </summary>
+        RunFunctionComplete
+        PyrSaveLoad
+        SelectedChanged
+    End Enum
+End Module

@@ -1,0 +1,119 @@
+Imports System.Windows.Forms
+
+Namespace DALDATOR.Devices.Forms
+''' <summary>
+''' Stellt eine ProgressBar für Fileoperationen der Klasse DeviceCollection dar.
+''' </summary>
+Public Class DeviceProgressBarFileLoad
+    Inherits DeviceProgressBarText
+
+    Private _running As Boolean
+
+    Private _file As String
+    Private _e As Framework.Core.FileLoadProgressedEventArgs
+
+    Private _tooltip As ToolTip
+
+    ''' <summary>
+    ''' The DeviceCollection events are subscribed on the type, not an instance. They must be
+    ''' removed in Dispose, or the handlers keep this control referenced.
+    ''' </summary>
+    Sub New()
+        _tooltip = New ToolTip
+        AddHandler DeviceCollection.FileLoadBegin, AddressOf Devices_FileLoadBegin
+        AddHandler DeviceCollection.FileLoadCompleted, AddressOf Devices_FileLoadCompleted
+        AddHandler DeviceCollection.FileLoadProgressed, AddressOf Devices_FileLoadProgressed
+
+        UpdatePresentation()
+    End Sub
+
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        MyBase.Dispose(disposing)
+
+        RemoveHandler DeviceCollection.FileLoadBegin, AddressOf Devices_FileLoadBegin
+        RemoveHandler DeviceCollection.FileLoadCompleted, AddressOf Devices_FileLoadCompleted
+        RemoveHandler DeviceCollection.FileLoadProgressed, AddressOf Devices_FileLoadProgressed
+
+        If _tooltip Is Nothing = False Then
+            _tooltip.Dispose()
+            _tooltip = Nothing
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' May be raised off the UI thread. The tooltip is set through Invoke, which needs the
+    ''' control's handle to exist.
+    ''' </summary>
+    Friend Sub Devices_FileLoadBegin(ByVal sender As Object, ByVal e As Framework.Core.FileLoadBeginEventArgs)
+        _e = Nothing
+        _running = True
+        _file = e.FullFileName
+
+        Invoke(New Threading.ThreadStart(AddressOf SetToolTip))
+
+        UpdatePresentation()
+    End Sub
+
+    Friend Sub SetToolTip()
+        _tooltip.SetToolTip(Me, _file)
+    End Sub
+
+    Friend Sub Devices_FileLoadCompleted(ByVal sender As Object, ByVal e As Framework.Core.FileLoadCompletedEventArgs)
+        ' The final progress values are applied while the bar is being hidden. Only then is the
+        ' progress data dropped.
+        _running = False
+        UpdatePresentation()
+        _e = Nothing
+    End Sub
+
+    Friend Sub Devices_FileLoadProgressed(ByVal sender As Object, ByVal e As Framework.Core.FileLoadProgressedEventArgs)
+        _e = e
+        UpdatePresentation()
+    End Sub
+
+    Friend Sub UpdatePresentation()
+        If InvokeRequired Then
+            Invoke(New Threading.ThreadStart(AddressOf UpdatePresentation))
+            Return
+        End If
+
+        If _e Is Nothing Then
+            If Minimum = 0 Then Minimum = 1
+            Value = Minimum
+        Else
+            ' ProgressBar throws if Value lies outside Minimum..Maximum. The event's value must
+            ' lie within the range it reports.
+            Maximum = _e.ProgressMaximum
+            Minimum = _e.ProgressMinimum
+            Value = _e.ProgressValue
+        End If
+
+        If Visible <> _running Then
+            Visible = _running
+        End If
+    End Sub
+
+    Protected Overrides Function ProgressText() As String
+        ' Shows Value itself as the percentage. For example, Value 50 with Maximum 200 reads
+        ' "50%".
+        Return String.Format("{0} {1}%", IO.Path.GetFileName(_file), Value)
+    End Function
+
+    Private Sub DeviceProgressBarFileLoad_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.VisibleChanged
+        ' Setting Visible here raises VisibleChanged again. The static flag stops that recursion.
+        ' Outside the designer, visibility always follows _running.
+        Static locked As Boolean = False
+        If locked = True Then Return
+        locked = True
+
+        If DesignModeEx Then
+            Visible = True
+        Else
+            Visible = _running
+        End If
+
+        locked = False
+    End Sub
+
+End Class
+End Namespace

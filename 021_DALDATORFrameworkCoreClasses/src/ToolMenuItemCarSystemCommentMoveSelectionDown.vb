@@ -1,0 +1,48 @@
+Imports System
+Imports System.Drawing
+Imports DALDATOR.Framework.Core.INTERFACEs
+
+Namespace DALDATOR.Framework.Core.Classes
+''' <summary>
+''' Moves the selected comments down by one step. It uses Ctrl+Down.
+''' </summary>
+Public Class ToolMenuItemCarSystemCommentMoveSelectionDown : Inherits ToolMenuItemCarSystemCommentMoveSelectioncore
+#Region "Construction"
+    Public Sub New()
+    End Sub
+    Public Sub New(ByVal carSystem As ICarSystem)
+        MyBase.New(carSystem)
+    End Sub
+    Public Sub New(ByVal explorer As IPointStreamViewerExplorer)
+        MyBase.New(explorer)
+    End Sub
+#End Region
+#Region "Methods"
+    Public Overrides ReadOnly Property ItemImage() As Bitmap
+        Get
+            Return My.Resources.Resources.Down_16
+        End Get
+    End Property
+    Public Overrides ReadOnly Property ItemShortCutKeys() As Keys
+        Get
+            Return Keys.Control Or Keys.Down
+        End Get
+    End Property
+    Public Overrides ReadOnly Property ItemText() As String
+        Get
+            Return "Move selection down"
+        End Get
+    End Property
+    Public Overrides ReadOnly Property ItemTranslate() As Enums.Translate
+        Get
+            Return Enums.Translate.ToolMenuItemCarSystemCommentMoveCommentSelectionDownText
+        End Get
+    End Property
+    Public Overrides Sub FunctionMethod()
+        ' The step is 1. The view is refreshed only when the viewer reports a move. The cast
+        ' requires ViewerComment to also implement IOsiControl.
+        If ViewerComment.MoveCommentSelectionDown(1) Then CType(ViewerComment, IOsiControl).Refresh()
+    End Sub
+#End Region
+End Class
+End Namespace

@@ -1,0 +1,48 @@
+Imports System
+Imports System.Drawing
+Imports DALDATOR.Framework.Core.INTERFACEs
+
+Namespace DALDATOR.Framework.Core.Classes
+''' <summary>
+''' Moves the selected comments right by one step. It uses Ctrl+Right.
+''' </summary>
+Public Class ToolMenuItemCarSystemCommentMoveSelectionRight : Inherits ToolMenuItemCarSystemCommentMoveSelectioncore
+#Region "Construction"
+    Public Sub New()
+    End Sub
+    Public Sub New(ByVal carSystem As ICarSystem)
+        MyBase.New(carSystem)
+    End Sub
+    Public Sub New(ByVal explorer As IPointStreamViewerExplorer)
+        MyBase.New(explorer)
+    End Sub
+#End Region
+#Region "Methods"
+    Public Overrides ReadOnly Property ItemImage() As Bitmap
+        Get
+            Return My.Resources.Resources.Forward_16
+        End Get
+    End Property
+    Public Overrides ReadOnly Property ItemShortCutKeys() As Keys
+        Get
+            Return Keys.Control Or Keys.Right
+        End Get
+    End Property
+    Public Overrides ReadOnly Property ItemText() As String
+        Get
+            Return "Move selection Right"
+        End Get
+    End Property
+    Public Overrides ReadOnly Property ItemTranslate() As Enums.Translate
+        Get
+            Return Enums.Translate.ToolMenuItemCarSystemCommentMoveCommentSelectionRightText
+        End Get
+    End Property
+    Public Overrides Sub FunctionMethod()
+        ' The step is 1. The view is refreshed only when the viewer reports a move. The cast
+        ' requires ViewerComment to also implement IOsiControl.
+        If ViewerComment.MoveCommentSelectionRight(1) Then CType(ViewerComment, IOsiControl).Refresh()
+    End Sub
+#End Region
+End Class
+End Namespace

@@ -1,0 +1,27 @@
+Namespace Classes
+
+  ''' <summary>
+  ''' this is base class for all toolstrip separators
+  ''' </summary>
+  <System.Diagnostics.DebuggerNonUserCodeAttribute()> _
+    Public Class ToolStripSeparatorBase
+    Inherits ToolStripSeparator
+
+    ''' <summary>
+    ''' MyBase.OnPaint is not called, so only this drawing shows: a line along the top of the clip
+    ''' rectangle and a 23-pixel-wide strip at its left edge.
+    ''' </summary>
+    Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
+      Dim vLeft As Integer = e.ClipRectangle.Left
+      Dim vTop As Integer = e.ClipRectangle.Top
+      Dim vRight As Integer = e.ClipRectangle.Right
+      Dim vBottom As Integer = vTop
+
+      e.Graphics.DrawLine(Pens.LightBlue, vLeft, vTop, vRight, vBottom)
+
+      e.Graphics.FillRectangle(Brushes.LightBlue, New Rectangle(vLeft, vTop, 23, e.ClipRectangle.Height))
+    End Sub
+
+  End Class
+
+End Namespace

@@ -1,0 +1,35 @@
+Imports System.ComponentModel
+
+Imports DALDATOR.Framework.Core.Classes
+Imports DALDATOR.Framework.Core.Enums
+Imports DALDATOR.Framework.Core.Structures
+Imports DALDATOR.Framework.Core.EventArgs
+Imports DALDATOR.Framework.Core.DataBinding
+
+Namespace INTERFACEs
+
+    <TypeConverter(GetType(System.ComponentModel.ExpandableObjectConverter))>
+    Public Interface IBaseForm : Inherits IBaseClassEx, IBaseUI
+
+#Region "Properties"
+
+        ReadOnly Property IsDisposed() As Boolean
+        Sub SetBaseForm(ByVal value As IBaseForm)
+        ReadOnly Property BaseForm() As IBaseForm
+
+#End Region
+
+#Region "Functions"
+
+        ''' <summary>
+        ''' Unlike NewDaldatorControl in IBaseUserControl, this takes no derived class and no
+        ''' delegate.
+        ''' </summary>
+        Sub NewDaldatorForm()
+
+#End Region 'Functions
+
+    End Interface
+
+
+End Namespace

@@ -1,0 +1,16 @@
+Namespace INTERFACEs
+
+    Public Interface Ist : Inherits IPARAM
+
+        ''' <summary>
+        ''' Same members as Isu, but the two are distinct types and cannot stand in for each other.
+        ''' </summary>
+        ReadOnly Property Value() As String
+        ReadOnly Property PlAvailable() As Boolean
+        ReadOnly Property xAvailable() As Boolean
+        ReadOnly Property yAvailable() As Boolean
+        ReadOnly Property zAvailable() As Boolean
+
+    End Interface
+
+End Namespace

@@ -1,0 +1,121 @@
+Imports DALDATOR.Core.Structures
+Imports DALDATOR.Core.Enums
+Imports DALDATOR.Core.INTERFACEs
+Imports System.Windows.Forms
+Imports System.IO.Ports
+Imports DALDATOR.Core.UPP
+Imports DALDATOR.Core.Classes
+Namespace Classes
+
+    ''' <summary>
+    ''' Sampling interval of the network adapter, in milliseconds. It is valid from 0 to 60000.
+    ''' </summary>
+    Public Class DaldatorParam_TcpPort_TI_SampleTime : Inherits DaldatorParam__commonUpLoad
+        Public Sub New(device As DaldatorDevice)
+            MyBase.New(device, New TIDataEt)
+            Me.ParamText = "Sampling time"
+        End Sub
+        Protected Overrides Sub Dispose(disposing As Boolean)
+            MyBase.Dispose(disposing)
+        End Sub
+
+#Region "Device param upload change collection"
+        Protected Overrides Sub OnDeviceParamUploaded(sender As Object, e As EventArgs.ParamLoadEventArgs)
+            MyBase.OnDeviceParamUploaded(sender, e)
+            ' ParamMaskEnabled depends on the stream mode value, so the mask state is refreshed
+            ' whenever that parameter is uploaded.
+            If e.Param Is Me.DaldatorDevice_Tcp.Param_StreamMode Then
+                RaisMaskSetSateRequired()
+            End If
+        End Sub
+#End Region
+
+        Protected Overrides Function doLoadParam(e As ParamLoadData) As PortResponse
+            Return doLoadParam(e, False)
+        End Function
+
+        Public Overrides Function doUploadParam(e As ParamUploadData) As PortResponse
+            Return MyBase.doUploadParam(e)
+
+        End Function
+
+        Protected Overrides Function GetValueMaskObject(value As Object) As Object
+            If Me.UppData Is Nothing Then Return 0
+            ' Without upp data the mask object is 0. Otherwise the text is parsed to whole
+            ' milliseconds. For example "250" gives 250.
+            Return CType(UppData, TIDataEt).doParse(CInt(Val(value)), UppData.sLength)
+        End Function
+        Protected Overrides Function GetValueDisplayText(value As Object) As String
+            Return GetValueMaskObject(value).ToString
+        End Function
+        Protected Overrides Function CreateParamMask() As Control
+            Return Me.CreateParamMask_InputTextBoxValue(0, True)
+        End Function
+
+        ''' <summary>
+        ''' Returnr range of valid values for this param. If ranges are not used for this param nothing is returned.
+        ''' </summary>
+        Public Overrides ReadOnly Property ParamRangeF As Structures.RangeF
+            Get
+                ' 60000 ms is one minute.
+                Return New Structures.RangeF(0, 60000)
+            End Get
+        End Property
+        Public Overrides ReadOnly Property ParamSupported As Boolean
+            Get
+                ' Any missing device or port, or a port of another kind, reports unsupported
+                ' instead of throwing.
+                If Me.Device Is Nothing OrElse Me.Device.PORT Is Nothing OrElse Me.Device.PORT.IsTCP_DALDATOR = False Then Return False
+                Return Me.Device.PORT.ToTCP_DALDATOR.BaudrateSupported
+            End Get
+        End Property
+        Public Overrides ReadOnly Property ParamValueIsReadOnly As Boolean
+            Get
+                Return False
+            End Get
+        End Property
+        Public Overrides ReadOnly Property ParamValueIsMeasurable As Boolean
+            Get
+                Return False
+            End Get
+        End Property
+        Public Overrides ReadOnly Property ParamUnit As String
+            Get
+                Return "ms"
+            End Get
+        End Property
+        Public Overrides ReadOnly Property ParamMaskEnabled As Boolean
+            Get
+                If DaldatorDevice_Tcp Is Nothing Then Return False
+                ' Sampling time can be edited only while the stream mode value is 0.
+                Return DaldatorDevice_Tcp.Param_StreamMode.ParamValueToInteger = 0
+            End Get
+        End Property
+
+
+        Public ReadOnly Property DaldatorDevice_Tcp As DaldatorTcpPortParamDevice
+            Get
+                ' This is an implicit conversion, so a Device of another type throws here instead
+                ' of returning Nothing.
+                Return Me.Device
+            End Get
+        End Property
+        Public ReadOnly Property uppData_TI As TIDataEt
+            Get
+                Return UppData
+            End Get
+        End Property
+
+        Property SampleTime As Integer
+            Get
+                Return ParamValueToObject()
+            End Get
+            Set(value As Integer)
+                ParamValueToObject = value
+            End Set
+        End Property
+
+
+    End Class
+
+End Namespace

@@ -1,0 +1,34 @@
+Namespace UPP
+    ''' <summary>
+    ''' Sets or clears the running-average-by-2 enable, bit 14 of the FR register.
+    ''' </summary>
+    Public Class FRUpp__RAVG2
+        Inherits FRUpp_core
+        Protected Friend Overrides Function doParse(answer As String, sLength As Integer) As Object
+            MyBase.doParse(answer, sLength)
+            Return RAVG2_x14
+        End Function
+
+        Public Overrides Function ToSend(newValue As Object) As String
+            ' Rebuilt from the last-read n, so FR must be read first. Only bit 14 changes.
+            Dim dw As Integer = n
+            Dim ndw As String
+
+            Dim bit As Integer = 14
+            If newValue Then
+                dw = dw Or (1 << bit)
+            Else
+                If (dw And (1 << bit)).Equals(1 << bit) Then
+                    dw = dw Xor (1 << bit)
+                Else
+                    dw = dw Or (0 << bit)
+                End If
+            End If
+
+            ' The register is written back as eight hex digits, the width the parser reads.
+            ndw = UIntegerToHex(dw, 8)
+
+            Return ndw
+        End Function
+    End Class
+End Namespace

@@ -1,0 +1,34 @@
+Namespace UPP
+    Public Class IXUpp__IEXC0_EN
+        Inherits IXUpp_core
+        Protected Friend Overrides Function doParse(answer As String, sLength As Integer) As Object
+            MyBase.doParse(answer, sLength)
+            ' Returns 0 or 64, because the parser keeps bit 6 in place.
+            Return IEXC0_EN
+        End Function
+
+        Public Overrides Function ToSend(newValue As Object) As String
+
+            Dim ndw As String
+            ' Only bit 6 of the last-read register changes; it is cleared only when it is set.
+            Dim dw As Integer = n
+
+            If newValue Then
+                dw = dw Or (1 << 6)
+            Else
+                If (dw And (1 << 6)).Equals(1 << 6) Then
+                    dw = dw Xor (1 << 6)
+                Else
+                    dw = dw Or (0 << 6)
+                End If
+            End If
+
+            ' CShort raises an OverflowException when the register value is above 32767.
+            ndw = ToHex(CShort(dw), 8)
+
+            Return ndw
+
+        End Function
+
+    End Class
+End Namespace

@@ -1,0 +1,13 @@
+Namespace UPP
+Public Class mbData
+    Inherits uppData_HexRange
+    ''' <summary>
+    ''' Only the command code is set; reply handling is inherited.
+    ''' </summary>
+    Public Overrides ReadOnly Property CMD As String
+        Get
+            Return "mb"
+        End Get
+    End Property
+End Class
+End Namespace
