@@ -3,6 +3,7 @@ Imports DALDATOR.Framework.Core.Classes.ApplicationEx
 Imports DALDATOR.Framework.Core.Helper
 Imports DALDATOR.Framework.Core.INTERFACEs
 Namespace Classes
+#If False Then ' DALDATOREmpytTestControl is built from 016_DALDATORCore/src/Classes/DALDATOREmpytTestControl.Designer.vb
 <ToolboxBitmap("C:\DALDATOR\FrameWork\Core\Control\Resources\LUMA16x16.png")> _
 Partial Public Class DALDATOREmpytTestControl
     Inherits DALDATORBaseUserControl
@@ -36,6 +37,7 @@ Partial Public Class DALDATOREmpytTestControl
 #End Region
 
 End Class
+#End If
 
 ''' <summary>
 ''' Generic Test Class

@@ -12,6 +12,7 @@ Imports System.Reflection
 Imports DALDATOR.Framework.Core.INTERFACEs
 
 Namespace Classes
+#If False Then ' DALDATORSwitchContactCollection is built from 016_DALDATORCore/src/Classes/DALDATORSwitchContactCollection.vb
     <System.Diagnostics.DebuggerDisplay("{ToString}")> _
     <System.ComponentModel.TypeConverter(GetType(System.ComponentModel.ExpandableObjectConverter))> _
     Public Class DALDATORSwitchContactCollection
@@ -181,6 +182,7 @@ Namespace Classes
 #End Region
 
     End Class
+#End If
 
     <System.Diagnostics.DebuggerDisplay("{ToString}")> _
     <System.ComponentModel.TypeConverter(GetType(System.ComponentModel.ExpandableObjectConverter))> _

@@ -2,6 +2,7 @@ Imports System.Drawing
 Imports System.Windows.Forms
 
 Namespace Classes
+#If False Then ' ListViewEx is built from 016_DALDATORCore/src/Classes/ListViewEx.vb
     <ToolboxBitmap(GetType(System.Windows.Forms.ListView))> Public Class ListViewEx
         Inherits ListView
         Sub New()
@@ -9,6 +10,7 @@ Namespace Classes
             DoubleBuffered = True
         End Sub
     End Class
+#End If
 
     Public Class ParamEventArgs
         Inherits System.EventArgs

@@ -17,6 +17,7 @@ Namespace Classes
  ''' Chart history taken either as a snapshot of a running chart's memory (RAM) or from a history
  ''' file (File).
  ''' </summary>
+#If False Then ' OsiHistoryData is built from 016_DALDATORCore/src/Classes/OsiHistoryData.vb
  <DebuggerNonUserCode>
  Public Class OsiHistoryData
   Inherits OsiOfflineData
@@ -190,5 +191,6 @@ Namespace Classes
 #End Region
 
  End Class
+#End If
 
 End Namespace

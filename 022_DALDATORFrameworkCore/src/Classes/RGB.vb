@@ -26,6 +26,7 @@ Namespace Classes
     ''' Lookup table indexed by R + G + B (0 to 765) that holds the rounded average. Index 100 holds
     ''' 33 and index 101 holds 34.
     ''' </summary>
+#If False Then ' RGBDivision is built from 016_DALDATORCore/src/Classes/MathOperators.vb
     <DebuggerNonUserCodeAttribute()> _
     Public Class RGBDivision
 
@@ -76,5 +77,6 @@ Namespace Classes
         End Sub
 
     End Class
+#End If
 
 End Namespace

@@ -20,6 +20,7 @@ Namespace Classes
 ''' Holds two values: the accepted one in _value and the typed, unconfirmed one in the base value
 ''' (BackgroundValue). Input is pending while the two differ, and pending input shows in bold.
 ''' </summary>
+#If False Then ' TextBoxInput is built from 016_DALDATORCore/src/Classes/TextBoxInput.vb
 <System.Drawing.ToolboxBitmap("C:\DALDATOR\FrameWork\Core\Control\Resources\InputField16x16.png")> _
 <System.ComponentModel.DefaultEvent("_EAccepting")> _
 Public Class TextBoxInput
@@ -319,6 +320,7 @@ Public Class TextBoxInput
         Return MyBase.ToString
     End Function
 End Class
+#End If
 
 ''' <summary>
 ''' Double-typed numeric box. It derives from TextBoxNum, not TextBoxInput, so it has no accept

@@ -11,6 +11,7 @@ Namespace Classes
     ''' Switch contacts kept in the base collection. Threshold, name and colour changes on any
     ''' contact attached through Add come out as one _ESwitchContactEditted event.
     ''' </summary>
+#If False Then ' DALDATORSwitchContactCollection is built from 016_DALDATORCore/src/Classes/DALDATORSwitchContactCollection.vb
     <System.ComponentModel.TypeConverter(GetType(System.ComponentModel.ExpandableObjectConverter))>
     <System.Diagnostics.DebuggerDisplay("{ToString}")>
     Public Class DALDATORSwitchContactCollection
@@ -177,6 +178,7 @@ Namespace Classes
 
 
     End Class
+#End If
 
 #End Region
 

@@ -18,6 +18,7 @@ Namespace Enums
     ''' Defines Access when Communication Interfaces aktive
     ''' </summary>
     ''' <remarks></remarks>
+#If False Then ' ACTIVITY is built from 016_DALDATORCore/src/Enums/ACTIVITY.vb
     Public Enum ACTIVITY
         ''' <summary>
         ''' The values are bits and can be combined, for example Reading Or Value = 18. The value 1
@@ -30,21 +31,25 @@ Namespace Enums
         Reading = 16
         Writing = 32
     End Enum
+#End If
 
     ''' <summary>
     ''' None is 0, so an unset coding reads as None.
     ''' </summary>
+#If False Then ' CODING is built from 016_DALDATORCore/src/Enums/CODING.vb
     Public Enum CODING
         None
         [String]
         Dec
         Hex
     End Enum
+#End If
 
     ''' <summary>
     ''' Describes the different Commands
     ''' </summary>
     ''' <remarks></remarks>
+#If False Then ' COMMAND is built from 016_DALDATORCore/src/Enums/COMMAND.vb
     Public Enum COMMAND
         ''' <summary>
         ''' The member names are kept as they stand, and ToString returns them, for example "v19".
@@ -61,10 +66,12 @@ Namespace Enums
         na
         [me]
     End Enum
+#End If
 
     ''' <summary>
     ''' The bracketed names are Visual Basic keywords or type names.
     ''' </summary>
+#If False Then ' DataType is built from 016_DALDATORCore/src/Enums/DataType.vb
     Public Enum DataType
         None
         [Boolean]
@@ -72,11 +79,13 @@ Namespace Enums
         [Enum]
         [String]
     End Enum
+#End If
 
     ''' <summary>
     ''' Boolean als Enum
     ''' </summary>
     ''' <remarks></remarks>
+#If False Then ' Boolean is built from 016_DALDATORCore/src/Enums/Boolean.vb
     Public Enum [Boolean]
         ''' <summary>
         ''' True is 1 here, but CInt of a Visual Basic Boolean True gives -1, which is no member.
@@ -85,11 +94,13 @@ Namespace Enums
         [False] = 0
         [True] = 1
     End Enum
+#End If
 
     ''' <summary>
     ''' Größen Einheiten in Byte
     ''' </summary>
     ''' <remarks></remarks>
+#If False Then ' ByteUnit is built from 016_DALDATORCore/src/Enums/ByteUnit.vb
     Public Enum ByteUnit
         ''' <summary>
         ''' Each unit is 1024 times the one before it. For example 3 * MByte = 3145728. 2 * GByte
@@ -100,6 +111,7 @@ Namespace Enums
         MByte = 1048576
         GByte = 1073741824
     End Enum
+#End If
 
 #End Region
 
@@ -111,6 +123,7 @@ Namespace Enums
     ''' Possible Device Types
     ''' </summary>
     ''' <remarks></remarks>
+#If False Then ' DeviceType is built from 016_DALDATORCore/src/Enums/DeviceSettings.vb
     Public Enum DeviceType
         ''' <summary>
         ''' None is 0, the default of an unset device type.
@@ -121,11 +134,13 @@ Namespace Enums
         PI6000
         IO
     End Enum
+#End If
 
     ''' <summary>
     ''' Device Kennungen
     ''' </summary>
     ''' <remarks></remarks>
+#If False Then ' DEVICE is built from 016_DALDATORCore/src/Enums/DEVICE.vb
     Public Enum DEVICE
         ''' <summary>
         ''' The numbers are set explicitly and are not contiguous. IN5_plus = 70 is listed last, but
@@ -143,11 +158,13 @@ Namespace Enums
         T_400 = 87
         IN5_plus = 70
     End Enum
+#End If
 
     ''' <summary>
     ''' Device Kennungen
     ''' </summary>
     ''' <remarks></remarks>
+#If False Then ' Devices is built from 016_DALDATORCore/src/Enums/Devices.vb
     Public Enum Devices
         ''' <summary>
         ''' There is no 0 member, so a default-valued variable has no name and ToString gives "0".
@@ -171,11 +188,13 @@ Namespace Enums
         T_400 = 87
         Pulsar4Simple = 88
     End Enum
+#End If
 
     ''' <summary>
     ''' Beschreibt mögliche Device Settings
     ''' </summary>
     ''' <remarks>Gehört in das Comm. und nicht hier her dann kann auch "Terminal" hurausgenommen werden</remarks>
+#If False Then ' DeviceSettings is built from 016_DALDATORCore/src/Enums/DeviceSettings.vb
     Public Enum DeviceSettings
         ''' <summary>
         ''' The implicit values give None 0, BaudRate 1 and Address 2. Terminal is set to 4, so the
@@ -186,11 +205,13 @@ Namespace Enums
         [Address]
         [Terminal] = 4
     End Enum
+#End If
 
     ''' <summary>
     ''' Possible Baud Rates
     ''' </summary>
     ''' <remarks>Can be set only</remarks>
+#If False Then ' Baudrate is built from 016_DALDATORCore/src/Enums/Baudrate.vb
     Public Enum Baudrate
         ''' <summary>
         ''' Each member's value is the rate itself, so CInt(Baudrate.Bd19200) = 19200, the same as
@@ -212,11 +233,13 @@ Namespace Enums
         Bd2250000 = 2250000
         Bd4500000 = 4500000
     End Enum
+#End If
 
     ''' <summary>
     ''' Possible Addresses  
     ''' </summary>
     ''' <remarks> Can be filled only by Code</remarks>
+#If False Then ' Address is built from 016_DALDATORCore/src/Enums/Address.vb
     Public Enum Address
         ''' <summary>
         ''' Add00 to Add99 take the values 0 to 99 in order, so the digits in the name equal the
@@ -323,6 +346,7 @@ Namespace Enums
         Add98
         Add99
     End Enum
+#End If
 
 #End Region
 
@@ -334,14 +358,17 @@ Namespace Enums
     ''' LutCalMode
     ''' </summary>
     ''' <remarks></remarks>
+#If False Then ' LutCalMode is built from 016_DALDATORCore/src/Enums/LutCalMode.vb
     Public Enum LutCalMode
         TDepS = 0
         SDepT = 1
     End Enum
+#End If
 
     ''' <summary>
     ''' The values are bits for combining, for example Unit Or Calibration = 129.
     ''' </summary>
+#If False Then ' LutCriticalParam is built from 016_DALDATORCore/src/Enums/LutCriticalParam.vb
     Public Enum LutCriticalParam
         None = 0
         Unit = 1
@@ -355,17 +382,21 @@ Namespace Enums
         Index = 256
         STpoint = 512
     End Enum
+#End If
 
+#If False Then ' LutLoadMode is built from 016_DALDATORCore/src/Enums/LutLoadMode.vb
     Public Enum LutLoadMode
         None
         FromFile
         FromABCD
     End Enum
+#End If
 
     ''' <summary>
     ''' Maximalwert des ADC je nach Bit Auflösung
     ''' </summary>
     ''' <remarks></remarks>
+#If False Then ' AdcBitType is built from 016_DALDATORCore/src/Enums/AdcBitType.vb
     Public Enum AdcBitType
         ''' <summary>
         ''' Each value is the largest count at that resolution, 2^n - 1. A 12-bit ADC gives 4095 and
@@ -374,11 +405,13 @@ Namespace Enums
         x12Bit = 4095
         x16Bit = 65535
     End Enum
+#End If
 
     ''' <summary>
     ''' Describes the possible Analog Outputs of any Device
     ''' </summary>
     ''' <remarks></remarks>
+#If False Then ' AnalogOutput is built from 016_DALDATORCore/src/Enums/AnalogOutput.vb
     Public Enum AnalogOutput
         ''' <summary>
         ''' None takes 0 here, so Ao_0_20 is 1 and Ao_4_20 is 2. In AnalogOutputRangeOption the same
@@ -388,25 +421,30 @@ Namespace Enums
         Ao_0_20
         Ao_4_20
     End Enum
+#End If
 
     ''' <summary>
     ''' für Devices die verschiedene Ao_Mode haben kann
     ''' </summary>
     ''' <remarks>Nur um die Code lesbarkeit zu erhöhen Casten oder so ...</remarks>
+#If False Then ' AnalogOutputRangeOption is built from 016_DALDATORCore/src/Enums/AnalogOutputRangeOption.vb
     Public Enum AnalogOutputRangeOption
         Ao_0_20
         Ao_4_20
     End Enum
+#End If
 
     ''' <summary>
     ''' Beschriebt die AO Mode Values auf 1 Output -> VALUE denen man einsetllen kann 
     ''' </summary>
     ''' <remarks>Für Devices wo nur einzelne Werte bekannt sind</remarks>
+#If False Then ' AnalogSingleValue is built from 016_DALDATORCore/src/Enums/AnalogSingleValue.vb
     Public Enum AnalogSingleValue
         Ao_00mA
         Ao_04mA
         Ao_20mA
     End Enum
+#End If
 
 #End Region
 
@@ -419,6 +457,7 @@ Namespace Enums
     ''' Each member is a single bit. The highest member, F31, is 2^30; 2^31 would need the Integer
     ''' sign bit.
     ''' </summary>
+#If False Then ' FLAGs is built from 016_DALDATORCore/src/Enums/FLAGs.vb
     Public Enum FLAGs
         None = 0
         F1 = 1
@@ -453,11 +492,13 @@ Namespace Enums
         F30 = 536870912
         F31 = 1073741824
     End Enum
+#End If
 
     ''' <summary>
     ''' Achsen Auswahl
     ''' </summary>
     ''' <remarks></remarks>
+#If False Then ' Axis is built from 016_DALDATORCore/src/Enums/Axis.vb
     Public Enum Axis
         ''' <summary>
         ''' XY is 2, not X Or Y (which would be 1), so Axis values cannot be combined as bits.
@@ -466,6 +507,7 @@ Namespace Enums
         Y = 1
         XY = 2
     End Enum
+#End If
 
 
 #End Region
@@ -477,6 +519,7 @@ Namespace Enums
     ''' Beschriebt ob ein Feld einen Enum, eine Bool oder Zahl beinhaltet
     ''' </summary>
     ''' <remarks></remarks>
+#If False Then ' AvgMode is built from 016_DALDATORCore/src/Enums/AvgMode.vb
     Public Enum AvgMode
 
         ''' <summary>
@@ -494,10 +537,12 @@ Namespace Enums
         Filter25nd = 25
         Filter30nd = 30
     End Enum
+#End If
 
     ''' <summary>
     ''' Um filter zu auzuwählen für die darstellung
     ''' </summary>
+#If False Then ' FilterOrdnung is built from 016_DALDATORCore/src/Enums/FilterOrdnung.vb
     Public Enum FilterOrdnung
         ''' <summary>
         ''' None is -1, so a default-valued variable of 0 has no name. Filter11Stnrd is listed first
@@ -518,6 +563,7 @@ Namespace Enums
         Filter25nd = 25
         Filter30nd = 30
     End Enum
+#End If
 
 #End Region
 
@@ -529,11 +575,13 @@ Namespace Enums
     ''' <summary>
     ''' The values are bits 1, 2 and 4, so operations can be combined with Or.
     ''' </summary>
+#If False Then ' FilecoreName is built from 016_DALDATORCore/src/Enums/FilecoreName.vb
     Friend Enum FilecoreName
         SAVE = 1
         SAVEAS = 2
         OPEN = 4
     End Enum
+#End If
 
 #End Region
 
@@ -551,6 +599,7 @@ Namespace Enums
     ''' Unknown is 0, the default of an unset format. The remaining values follow listing order, so
     ''' reordering renumbers them.
     ''' </summary>
+#If False Then ' FileFormat is built from 016_DALDATORCore/src/Enums/FileFormat.vb
     Public Enum FileFormat
 
         ''' <summary>
@@ -593,10 +642,12 @@ Namespace Enums
 
 
     End Enum
+#End If
 
     ''' <summary>
     ''' Unknown is 0 and All is 1. The rest follow listing order.
     ''' </summary>
+#If False Then ' FileExtention is built from 016_DALDATORCore/src/Enums/FileExtention.vb
     Public Enum FileExtention
         Unknown
         All
@@ -619,12 +670,14 @@ Namespace Enums
         ''' <remarks></remarks>
         i14
     End Enum
+#End If
 
 
     ''' <summary>
     ''' Übergibt die RequestResult von Funktionen die apr property einen Pfad mit FileName oder Fodler Zurückliefern.
     ''' </summary>
     ''' <remarks></remarks>
+#If False Then ' FileRequestResult is built from 016_DALDATORCore/src/Enums/FileRequestResult.vb
     Public Enum FileRequestResult
         ''' <summary>
         ''' Bedeutet daß der User keinen Pfad selektiert hat
@@ -638,6 +691,7 @@ Namespace Enums
         ''' <remarks></remarks>
         Ok = -1
     End Enum
+#End If
 
 #End Region
 
@@ -646,6 +700,7 @@ Namespace Enums
     ''' <summary>
     ''' Each name gives width x height, but the values are 0 to 4, not pixel counts.
     ''' </summary>
+#If False Then ' FrameSize is built from 016_DALDATORCore/src/Enums/FrameSize.vb
     Public Enum FrameSize
         f320x240
         f640x240
@@ -653,11 +708,13 @@ Namespace Enums
         f720x240
         f720x480
     End Enum
+#End If
 
     ''' <summary>
     ''' Grabber Mode for MatroxImageGrabber
     ''' </summary>
     ''' <remarks></remarks>
+#If False Then ' GrabberMode is built from 016_DALDATORCore/src/Enums/GrabberMode.vb
     Public Enum GrabberMode
         ''' <summary>
         ''' Sychronious Capture Mode
@@ -670,6 +727,7 @@ Namespace Enums
         ''' <remarks></remarks>
         Async
     End Enum
+#End If
 
     ''' <summary>
     ''' RGB Kamera Typen die behandelt werden könen bei Grabber Mode von Controls
@@ -723,6 +781,7 @@ Namespace Enums
     ''' <summary>
     ''' The values are bits, except None at 0, so several copy modes can be combined with Or.
     ''' </summary>
+#If False Then ' BitmapCopyMode is built from 016_DALDATORCore/src/Enums/BitmapCopyMode.vb
     Public Enum BitmapCopyMode
         None = 0
         Marshel = 1
@@ -752,6 +811,7 @@ Namespace Enums
         DrawFrame = 16
 
     End Enum
+#End If
 
 #End Region
 
@@ -761,6 +821,7 @@ Namespace Enums
     ''' Grabbing Files
     ''' </summary>
     ''' <remarks></remarks>
+#If False Then ' FrameRecordCodec is built from 016_DALDATORCore/src/Enums/FrameRecordCodec.vb
     Public Enum FrameRecordCodec
 
         ''' <summary>
@@ -810,6 +871,7 @@ Namespace Enums
         Avi_WMV2
         Thermo
     End Enum
+#End If
 
 #End Region
 
@@ -820,6 +882,7 @@ Namespace Enums
     ''' <summary>
     ''' Describes a Horizontal or Vertical Image used by ImageEx
     ''' </summary>
+#If False Then ' ImageDirection is built from 016_DALDATORCore/src/Enums/ImageDirection.vb
     Public Enum ImageDirection
         ''' <summary>
         ''' None is 0, the default when no direction is set.
@@ -828,6 +891,7 @@ Namespace Enums
         Vertical
         Horizontal
     End Enum
+#End If
 
 #End Region
 End Namespace

@@ -6,6 +6,7 @@ Namespace EventArgs
     ''' Wraps a palette. Every property except PaletteImpl tolerates a missing palette and returns a
     ''' default (False or Nothing), which is what makes Empty usable.
     ''' </summary>
+#If False Then ' PaletteChangedEventArgs is built from 016_DALDATORCore/src/EventArgs/PaletteChangedEventArgs.vb
     <Diagnostics.DebuggerNonUserCode()> _
     Public Class PaletteChangedEventArgs
         Inherits System.EventArgs
@@ -107,6 +108,7 @@ Namespace EventArgs
             End Get
         End Property
     End Class
+#End If
 
     ''' <summary>
     ''' Reads the frame on each access. Unlike PaletteChangedEventArgs, it has no null guard, so the

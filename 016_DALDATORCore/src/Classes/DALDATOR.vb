@@ -3,27 +3,35 @@ Imports System.Xml.Serialization
 
 
 Namespace Classes
+#If False Then ' IMPACPORTClass is built from 016_DALDATORCore/src/Classes/IMPACPORTClass.vb
     <TypeConverter(GetType(ExpandableObjectConverter)), _
     DebuggerDisplay("{ToString}")> _
     Friend Class IMPACPORTClass
     End Class
+#End If
+#If False Then ' IMPACPORTCollectionClass is built from 016_DALDATORCore/src/Classes/IMPACPORTCollectionClass.vb
     <TypeConverter(GetType(ExpandableObjectConverter)), _
     DebuggerDisplay("{ToString}")> _
     Friend Class IMPACPORTCollectionClass
 
     End Class
+#End If
 
 
+#If False Then ' DALDATORProtocolCollectionClass is built from 016_DALDATORCore/src/Classes/DALDATORProtocolCollectionClass.vb
     <TypeConverter(GetType(ExpandableObjectConverter)), _
     DebuggerDisplay("{ToString}")> _
     Friend Class DALDATORProtocolCollectionClass
 
     End Class
+#End If
 
+#If False Then ' TextBoxDec is built from 016_DALDATORCore/src/Classes/TextBoxDec.vb
     <TypeConverter(GetType(ExpandableObjectConverter)), _
    DebuggerDisplay("{ToString}")> _
     Friend Class TextBoxDec
     End Class
+#End If
 
     ''' <summary>
     ''' Selects all text on focus, and again on the first mouse click after entering, so that click
@@ -119,6 +127,7 @@ Namespace Classes
     ''' </history>
     ''' </summary>
     ''' <remarks></remarks>
+#If False Then ' Collection3Obj is built from 016_DALDATORCore/src/Classes/Collection3Obj.vb
     Public Class Collection3Obj
         Implements IDisposable
         ''' <summary>
@@ -162,6 +171,7 @@ Namespace Classes
         End Sub
 #End Region
     End Class
+#End If
     ''' <summary>
     ''' Classe que armazena 2 objetos cada coleção..
     ''' <history >
@@ -169,6 +179,7 @@ Namespace Classes
     ''' </history>
     ''' </summary>
     ''' <remarks></remarks>
+#If False Then ' Collection2Obj is built from 016_DALDATORCore/src/Classes/Collection2Obj.vb
     Public Class Collection2Obj
         Implements IDisposable
         ''' <summary>
@@ -210,6 +221,7 @@ Namespace Classes
         End Sub
 #End Region
     End Class
+#End If
 
 
 End Namespace

@@ -173,6 +173,7 @@ Namespace Structures
     ''' <summary>
     ''' The fields lie T then S in memory, while the constructor takes S first.
     ''' </summary>
+#If False Then ' STpoint is built from 016_DALDATORCore/src/Structures/STpoint.vb
     <StructLayout(LayoutKind.Sequential), DebuggerDisplay("S={S}; T={T}"), DebuggerNonUserCode()>
     Public Structure STpoint
 
@@ -206,7 +207,9 @@ Namespace Structures
         End Function
 
     End Structure
+#End If
 
+#If False Then ' STpointF is built from 016_DALDATORCore/src/Structures/STpoint.vb
     <StructLayout(LayoutKind.Sequential), DebuggerDisplay("Dbl: S={S}; T={T}"), DebuggerNonUserCode()>
     Public Structure STpointF
 
@@ -232,12 +235,14 @@ Namespace Structures
         End Function
 
     End Structure
+#End If
 
 
 #End Region
 
 #Region "PixelEx"
 
+#If False Then ' PixelEx is built from 016_DALDATORCore/src/Structures/PixelEx.vb
     <StructLayout(LayoutKind.Sequential), DebuggerDisplay("B={Brightness}")>
     Public Structure PixelEx
         Implements IPixelEx
@@ -358,10 +363,12 @@ Namespace Structures
         End Sub
 
     End Structure
+#End If
 
 #End Region
 
 #Region "OsiRamAndPointArraysData"
+#If False Then ' OsiRamAndPointArraysData is built from 016_DALDATORCore/src/Structures/OsiRamAndPointArraysData.vb
     <DebuggerNonUserCode()>
     Public Structure OsiRamAndPointArraysData
         Implements IDisposableEx
@@ -518,9 +525,11 @@ Namespace Structures
         End Sub
 
     End Structure
+#End If
 #End Region
 
 #Region "OsiRamData"
+#If False Then ' OsiRamData is built from 016_DALDATORCore/src/Structures/OsiRamData.vb
     <DebuggerNonUserCode()>
     Public Structure OsiRamData
 
@@ -720,6 +729,7 @@ Namespace Structures
         End Property
 
     End Structure
+#End If
 #End Region
 
 End Namespace

@@ -15,6 +15,7 @@ Namespace Obsolete.INTERFACEs
     ''' ClassDevice, ReadTimeOut and PORTImpl change only through the Set methods in IPORTFunction.
     ''' ReadWaittime is the only property writable here.
     ''' </summary>
+#If False Then ' IPORTProperty is built from 016_DALDATORCore/src/Obsolete/INTERFACEs/IPORTProperty.vb
     Public Interface IPORTProperty
 
         ReadOnly Property ClassDevice As Object
@@ -39,7 +40,9 @@ Namespace Obsolete.INTERFACEs
         ReadOnly Property Type As PORTtype
 
     End Interface
+#End If
 
+#If False Then ' IPORTFunction is built from 016_DALDATORCore/src/Obsolete/INTERFACEs/IPORTFunction.vb
     Public Interface IPORTFunction
 
 
@@ -60,9 +63,11 @@ Namespace Obsolete.INTERFACEs
         Sub SetClassDevice(ByVal value As Object)
 
     End Interface
+#End If
 
 #Region " _IPORTEthernet "
 
+#If False Then ' IPORTEthernet is built from 016_DALDATORCore/src/Obsolete/INTERFACEs/IPORT.vb
     <TypeConverter(GetType(ExpandableObjectConverter))>
     Public Interface IPORTEthernet
         Inherits IPORT
@@ -86,11 +91,13 @@ Namespace Obsolete.INTERFACEs
         Sub SetPortNumber(ByVal value As Int32)
 
     End Interface
+#End If
 
 #End Region
 
 #Region " _IPORTEthernetProperty "
 
+#If False Then ' IPORTEthernetProperty is built from 016_DALDATORCore/src/Obsolete/INTERFACEs/IPORT.vb
     Public Interface IPORTEthernetProperty
 
 #Region " Properties "
@@ -103,6 +110,7 @@ Namespace Obsolete.INTERFACEs
 
 
     End Interface
+#End If
 
 #End Region
 
@@ -112,6 +120,7 @@ Namespace Obsolete.INTERFACEs
     ''' Every event is paired with an On method taking its event data and a delegate matching that
     ''' method, so the raiser can be called through the delegate.
     ''' </summary>
+#If False Then ' IPORTEvents is built from 016_DALDATORCore/src/Obsolete/INTERFACEs/IPORTEvents.vb
     Public Interface IPORTEvents
         Inherits IErrorEvents
 
@@ -195,6 +204,7 @@ Namespace Obsolete.INTERFACEs
 
 #End Region
     End Interface
+#End If
 
 #End Region
 
@@ -205,6 +215,7 @@ Namespace Obsolete.INTERFACEs
     ''' <summary>
     ''' Collection-level events that carry PORTEventArgs, like the events of a single port.
     ''' </summary>
+#If False Then ' IPORTCollectionEvent is built from 016_DALDATORCore/src/Obsolete/INTERFACEs/IPORTCollectionEvent.vb
     Public Interface IPORTCollectionEvent
 #Region " _ESelectedPORTChanged / OnSelectedPORTChanged "
 
@@ -228,12 +239,14 @@ Namespace Obsolete.INTERFACEs
 
 #End Region
     End Interface
+#End If
 
 
 #End Region
 
 #Region "- Protocol -"
 
+#If False Then ' IProtocolProperty is built from 016_DALDATORCore/src/Obsolete/INTERFACEs/IProtocolProperty.vb
     <TypeConverter(GetType(ExpandableObjectConverter))>
     Public Interface IProtocolProperty
         ''' <summary>
@@ -242,7 +255,9 @@ Namespace Obsolete.INTERFACEs
         ReadOnly Property Duration() As Int64
 
     End Interface
+#End If
 
+#If False Then ' IProtocolFunction is built from 016_DALDATORCore/src/Obsolete/INTERFACEs/IProtocolFunction.vb
     <TypeConverter(GetType(ExpandableObjectConverter))>
     Public Interface IProtocolFunction
         Sub Reset()
@@ -258,6 +273,7 @@ Namespace Obsolete.INTERFACEs
 
 
     End Interface
+#End If
 
 #Region " _IProtocol "
 
@@ -265,6 +281,7 @@ Namespace Obsolete.INTERFACEs
     ''' Combines the send and received data, so one protocol instance holds both the request and its
     ''' answer.
     ''' </summary>
+#If False Then ' IProtocol is built from 016_DALDATORCore/src/Obsolete/INTERFACEs/IProtocol.vb
     <TypeConverter(GetType(ExpandableObjectConverter))>
     Public Interface IProtocol
         Inherits IBaseClassEx
@@ -279,11 +296,13 @@ Namespace Obsolete.INTERFACEs
         <Browsable(False)> ReadOnly Property ProtocolImpl() As IProtocol
 
     End Interface
+#End If
 
 #End Region
 
 #Region " _ISendData "
 
+#If False Then ' ISendDataProperty is built from 016_DALDATORCore/src/Obsolete/INTERFACEs/ISendDataProperty.2.vb
     <TypeConverter(GetType(ExpandableObjectConverter))>
     Public Interface ISendDataProperty
 
@@ -299,7 +318,9 @@ Namespace Obsolete.INTERFACEs
 #End Region
 
     End Interface
+#End If
 
+#If False Then ' ISendDataFunction is built from 016_DALDATORCore/src/Obsolete/INTERFACEs/ISendDataFunction.vb
     <TypeConverter(GetType(ExpandableObjectConverter))>
     Public Interface ISendDataFunction
 
@@ -329,6 +350,7 @@ Namespace Obsolete.INTERFACEs
 #End Region
 
     End Interface
+#End If
 
     <TypeConverter(GetType(ExpandableObjectConverter))>
     Public Interface ISendData
@@ -341,6 +363,7 @@ Namespace Obsolete.INTERFACEs
 
 #Region " _IRecievedData "
 
+#If False Then ' IRecievedDataProperty is built from 016_DALDATORCore/src/Obsolete/INTERFACEs/IRecievedDataProperty.vb
     <TypeConverter(GetType(ExpandableObjectConverter))>
     Public Interface IRecievedDataProperty
 
@@ -359,7 +382,9 @@ Namespace Obsolete.INTERFACEs
 #End Region
 
     End Interface
+#End If
 
+#If False Then ' IRecievedDataFunction is built from 016_DALDATORCore/src/Obsolete/INTERFACEs/IRecievedDataFunction.vb
     <TypeConverter(GetType(ExpandableObjectConverter))>
     Public Interface IRecievedDataFunction
 
@@ -384,6 +409,7 @@ Namespace Obsolete.INTERFACEs
 #End Region
 
     End Interface
+#End If
 
     <TypeConverter(GetType(ExpandableObjectConverter))>
     Public Interface IRecievedData
@@ -399,6 +425,7 @@ Namespace Obsolete.INTERFACEs
 
 #Region "- PROTOCOLCOLLECTION -"
 
+#If False Then ' IProtocolCollection is built from 016_DALDATORCore/src/Obsolete/INTERFACEs/IProtocolCollection.vb
     <TypeConverter(GetType(ExpandableObjectConverter))>
     Public Interface IProtocolCollection
         Inherits IBaseCollectionClass
@@ -418,6 +445,7 @@ Namespace Obsolete.INTERFACEs
 
 
     End Interface
+#End If
 
 #End Region
 
@@ -426,6 +454,7 @@ Namespace Obsolete.INTERFACEs
     ''' <summary>
     ''' A terminal raises per-port and port-collection events, plus the begin and end of a send.
     ''' </summary>
+#If False Then ' ITerminalEvent is built from 016_DALDATORCore/src/Obsolete/INTERFACEs/ITerminal.2.vb
     Public Interface ITerminalEvent
         Inherits IPORTCollectionEvent
         Inherits IPORTEvents
@@ -452,11 +481,13 @@ Namespace Obsolete.INTERFACEs
 #End Region
 
     End Interface
+#End If
 
 
 #Region " _ITerminal "
 
 
+#If False Then ' ITerminal is built from 016_DALDATORCore/src/Obsolete/INTERFACEs/ITerminal.2.vb
     <TypeConverter(GetType(ExpandableObjectConverter))>
     Public Interface ITerminal
         Inherits IBaseClassEx
@@ -528,11 +559,13 @@ Namespace Obsolete.INTERFACEs
         Property ReadWaittime() As Integer
 
     End Interface
+#End If
 
 
 #End Region
 #Region " _ITerminalControl "
 
+#If False Then ' ITerminalControl is built from 016_DALDATORCore/src/Obsolete/INTERFACEs/ITerminal.2.vb
     <TypeConverter(GetType(ExpandableObjectConverter))>
     Public Interface ITerminalControl
         Inherits ITerminal
@@ -547,6 +580,7 @@ Namespace Obsolete.INTERFACEs
         ReadOnly Property IsDisposed() As Boolean
 
     End Interface
+#End If
 
 #End Region
 

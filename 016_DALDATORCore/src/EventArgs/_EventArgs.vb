@@ -3,6 +3,7 @@ Namespace EventArgs
     ''' The fields are public, so a handler can replace either control even though the properties
     ''' are read-only.
     ''' </summary>
+#If False Then ' OsiHistoryCopiedEventArgs is built from 016_DALDATORCore/src/EventArgs/OsiChannelEventArgs.vb
     <System.Diagnostics.DebuggerNonUserCodeAttribute()>
     Public Class OsiHistoryCopiedEventArgs
         Inherits System.EventArgs
@@ -27,10 +28,12 @@ Namespace EventArgs
             End Get
         End Property
     End Class
+#End If
     ''' <summary>
     ''' DebuggerNonUserCode makes the debugger step over these members, so breakpoints set inside
     ''' them are not hit during normal stepping.
     ''' </summary>
+#If False Then ' OsiControlEventArgs is built from 016_DALDATORCore/src/EventArgs/OsiChannelEventArgs.vb
     <System.Diagnostics.DebuggerNonUserCodeAttribute()>
     Public Class OsiControlEventArgs
         Inherits System.EventArgs
@@ -45,6 +48,7 @@ Namespace EventArgs
             End Get
         End Property
     End Class
+#End If
     <System.Diagnostics.DebuggerNonUserCodeAttribute()> _
     Public Class PointStreamViewerOfflineFileEventArgs
         Inherits System.EventArgs
@@ -100,6 +104,7 @@ Namespace EventArgs
         End Property
     End Class
 
+#If False Then ' SelectedChannelChangedEventArgs is built from 016_DALDATORCore/src/EventArgs/OsiChannelEventArgs.vb
     <System.Diagnostics.DebuggerNonUserCodeAttribute()> _
     Public Class SelectedChannelChangedEventArgs
         Inherits OsiChannelEventArgs
@@ -108,11 +113,13 @@ Namespace EventArgs
             MyBase.new(channel)
         End Sub
     End Class
+#End If
 
     ''' <summary>
     ''' Setting Cancel keeps CurChannel selected. NewChannel is the channel that would have become
     ''' selected.
     ''' </summary>
+#If False Then ' SelectedChannelChangingEventArgs is built from 016_DALDATORCore/src/EventArgs/OsiChannelEventArgs.vb
     <System.Diagnostics.DebuggerNonUserCodeAttribute()> _
     Public Class SelectedChannelChangingEventArgs
         Inherits System.ComponentModel.CancelEventArgs
@@ -136,6 +143,7 @@ Namespace EventArgs
             End Get
         End Property
     End Class
+#End If
 
     <System.Diagnostics.DebuggerNonUserCodeAttribute()> _
     Public Class PointStreamViewerOfflineSaveBeginEventArgs
@@ -213,6 +221,7 @@ Namespace EventArgs
         End Sub
     End Class
 
+#If False Then ' FileCancelEventArgs is built from 016_DALDATORCore/src/EventArgs/FileCancelEventArgs.vb
     <System.Diagnostics.DebuggerNonUserCodeAttribute()> _
     Public Class FileCancelEventArgs
         Inherits System.ComponentModel.CancelEventArgs
@@ -228,7 +237,9 @@ Namespace EventArgs
             End Get
         End Property
     End Class
+#End If
 
+#If False Then ' FileOpenEventArgs is built from 016_DALDATORCore/src/EventArgs/FileOpenEventArgs.vb
     <System.Diagnostics.DebuggerNonUserCodeAttribute()> _
     Public Class FileOpenEventArgs
         Inherits System.EventArgs
@@ -253,7 +264,9 @@ Namespace EventArgs
             End Get
         End Property
     End Class
+#End If
 
+#If False Then ' FileEventArgs is built from 016_DALDATORCore/src/EventArgs/FileEventArgs.vb
     <System.Diagnostics.DebuggerNonUserCodeAttribute()> _
     Public Class FileEventArgs
         Inherits System.EventArgs
@@ -269,7 +282,9 @@ Namespace EventArgs
             End Get
         End Property
     End Class
+#End If
 
+#If False Then ' FileErrorEventArgs is built from 016_DALDATORCore/src/EventArgs/FileErrorEventArgs.vb
     <System.Diagnostics.DebuggerNonUserCodeAttribute()>
     Public Class FileErrorEventArgs
         Inherits FileEventArgs
@@ -301,7 +316,9 @@ Namespace EventArgs
             End Set
         End Property
     End Class
+#End If
 
+#If False Then ' InputTextBoxAcceptingEventArgs is built from 016_DALDATORCore/src/EventArgs/InputTextBoxAcceptingEventArgs.vb
     <System.Diagnostics.DebuggerNonUserCodeAttribute()> _
     Public Class InputTextBoxAcceptingEventArgs
         Inherits System.EventArgs
@@ -382,7 +399,9 @@ Namespace EventArgs
             End Set
         End Property
     End Class
+#End If
 
+#If False Then ' InputTextBoxEditEndEventArgs is built from 016_DALDATORCore/src/EventArgs/InputTextBoxEditEndEventArgs.vb
     <System.Diagnostics.DebuggerNonUserCodeAttribute()> _
     Public Class InputTextBoxEditEndEventArgs
         Inherits System.EventArgs
@@ -399,10 +418,12 @@ Namespace EventArgs
             End Get
         End Property
     End Class
+#End If
     ''' <summary>
     ''' The unit string and pyrometer range are passed through unchanged. No conversion or range
     ''' check is made against Temperature.
     ''' </summary>
+#If False Then ' TemperatureAvailableEventArgs is built from 016_DALDATORCore/src/EventArgs/TemperatureAvailableEventArgs.vb
     <System.Diagnostics.DebuggerNonUserCodeAttribute(), System.Diagnostics.DebuggerDisplayAttribute("{ToString}")> _
     Public Class TemperatureAvailableEventArgs
         Inherits System.EventArgs
@@ -455,7 +476,9 @@ Namespace EventArgs
             Return DeviceNr & "- " & DeviceName & "{" & Temperature & "}"
         End Function
     End Class
+#End If
 
+#If False Then ' OsiChannelEventArgs is built from 016_DALDATORCore/src/EventArgs/OsiChannelEventArgs.vb
     <System.Diagnostics.DebuggerNonUserCodeAttribute()>
     Public Class OsiChannelEventArgs
         Inherits System.EventArgs
@@ -471,11 +494,13 @@ Namespace EventArgs
             End Get
         End Property
     End Class
+#End If
 
     ''' <summary>
     ''' Inherits Cancel, so a handler can reject this one sample. The sample is a structure, so
     ''' changing the returned copy does not change what is stored here.
     ''' </summary>
+#If False Then ' OsiChannelSampleEventArgs is built from 016_DALDATORCore/src/EventArgs/OsiChannelEventArgs.vb
     <System.Diagnostics.DebuggerNonUserCodeAttribute()>
     Public Class OsiChannelSampleEventArgs
         Inherits System.ComponentModel.CancelEventArgs
@@ -499,9 +524,11 @@ Namespace EventArgs
             End Get
         End Property
     End Class
+#End If
     ''' <summary>
     ''' Inherits Cancel, so a handler can reject the new shift value for the channel.
     ''' </summary>
+#If False Then ' OsiChannelShiftChangedEventArgs is built from 016_DALDATORCore/src/EventArgs/OsiChannelEventArgs.vb
     <System.Diagnostics.DebuggerNonUserCodeAttribute()>
     Public Class OsiChannelShiftChangedEventArgs
         Inherits System.ComponentModel.CancelEventArgs
@@ -524,10 +551,12 @@ Namespace EventArgs
             End Get
         End Property
     End Class
+#End If
     ''' <summary>
     ''' Direction tells which axis the zoom event concerns. The Is... properties classify Control by
     ''' the interfaces it implements, so handlers need no casts of their own.
     ''' </summary>
+#If False Then ' AxisEventArgs is built from 016_DALDATORCore/src/EventArgs/AxisEventArgs.vb
     Public Class AxisEventArgs
         Inherits System.EventArgs
 
@@ -622,6 +651,7 @@ Namespace EventArgs
         End Property
 
     End Class
+#End If
 
     <System.Diagnostics.DebuggerNonUserCodeAttribute()>
     Public Class TrendControlEventArgs
@@ -737,6 +767,7 @@ Namespace EventArgs
 
     End Class
 
+#If False Then ' DrawObjectEventArgs is built from 016_DALDATORCore/src/EventArgs/SwitchContactEventArgs.2.vb
     <System.Diagnostics.DebuggerNonUserCodeAttribute()>
     Public Class DrawObjectEventArgs
         Inherits System.EventArgs
@@ -753,7 +784,9 @@ Namespace EventArgs
             End Get
         End Property
     End Class
+#End If
 
+#If False Then ' FilePrintEndEventArgs is built from 016_DALDATORCore/src/EventArgs/FilePrintEndEventArgs.vb
     <System.Diagnostics.DebuggerNonUserCodeAttribute()> _
     Public Class FilePrintEndEventArgs
         Inherits System.EventArgs
@@ -788,7 +821,9 @@ Namespace EventArgs
         End Property
 
     End Class
+#End If
 
+#If False Then ' FileCopyClipEventArgs is built from 016_DALDATORCore/src/EventArgs/FileCopyClipEventArgs.vb
     <System.Diagnostics.DebuggerNonUserCodeAttribute()> _
     Public Class FileCopyClipEventArgs
         Inherits System.EventArgs
@@ -813,15 +848,19 @@ Namespace EventArgs
             End Get
         End Property
     End Class
+#End If
+#If False Then ' DrawObjectDeletedEventArgs is built from 016_DALDATORCore/src/EventArgs/SwitchContactEventArgs.2.vb
     Public Class DrawObjectDeletedEventArgs : Inherits DrawObjectEdittedEventArgs
         Public Sub New(vCreatedDrawObjects As INTERFACEs.IDrawObject())
             MyBase.New(vCreatedDrawObjects, Enums.DrawObjectHandlingType.Deleted)
         End Sub
     End Class
+#End If
     ''' <summary>
     ''' Handlers get the file serialization args, so they can read the draw objects through the same
     ''' formatter and stream the file is using.
     ''' </summary>
+#If False Then ' DrawObjectLoadEventArgs is built from 016_DALDATORCore/src/EventArgs/SwitchContactEventArgs.2.vb
     Public Class DrawObjectLoadEventArgs : Inherits DrawObjectEdittedEventArgs
         Private _SerializationEventArgs As FileSerializationEventArgs
         Public Sub New(vCreatedDrawObjects As INTERFACEs.IDrawObject(), vSerializationEventArgs As FileSerializationEventArgs)
@@ -834,11 +873,15 @@ Namespace EventArgs
             End Get
         End Property
     End Class
+#End If
+#If False Then ' DrawObjectMoveEndEventArgs is built from 016_DALDATORCore/src/EventArgs/SwitchContactEventArgs.2.vb
     Public Class DrawObjectMoveEndEventArgs : Inherits DrawObjectEdittedEventArgs
         Public Sub New(vCreatedDrawObjects As INTERFACEs.IDrawObject())
             MyBase.New(vCreatedDrawObjects, Enums.DrawObjectHandlingType.Moved)
         End Sub
     End Class
+#End If
+#If False Then ' DrawObjectSelectionChangedEventArgs is built from 016_DALDATORCore/src/EventArgs/SwitchContactEventArgs.2.vb
     Public Class DrawObjectSelectionChangedEventArgs : Inherits DrawObjectEdittedEventArgs
         Public Sub New(vCreatedDrawObjects As INTERFACEs.IDrawObject())
             ' An empty array maps to Unselect and any non-empty array to Select. IIf evaluates
@@ -847,16 +890,22 @@ Namespace EventArgs
             MyBase.New(vCreatedDrawObjects, IIf(vCreatedDrawObjects.Length = 0, Enums.DrawObjectHandlingType.Unselect, Enums.DrawObjectHandlingType.Select))
         End Sub
     End Class
+#End If
+#If False Then ' DrawObjectResizeEventArgs is built from 016_DALDATORCore/src/EventArgs/SwitchContactEventArgs.2.vb
     Public Class DrawObjectResizeEventArgs : Inherits DrawObjectEdittedEventArgs
         Public Sub New(vCreatedDrawObjects As INTERFACEs.IDrawObject())
             MyBase.New(vCreatedDrawObjects, Enums.DrawObjectHandlingType.Resize)
         End Sub
     End Class
+#End If
+#If False Then ' DrawObjectResizeEndEventArgs is built from 016_DALDATORCore/src/EventArgs/SwitchContactEventArgs.2.vb
     Public Class DrawObjectResizeEndEventArgs : Inherits DrawObjectEdittedEventArgs
         Public Sub New(vCreatedDrawObjects As INTERFACEs.IDrawObject())
             MyBase.New(vCreatedDrawObjects, Enums.DrawObjectHandlingType.Resized)
         End Sub
     End Class
+#End If
+#If False Then ' DrawObjectPaintEventArgs is built from 016_DALDATORCore/src/EventArgs/SwitchContactEventArgs.2.vb
     Public Class DrawObjectPaintEventArgs : Inherits DrawObjectEdittedEventArgs
         Private _e As System.Windows.Forms.PaintEventArgs
         Public Sub New(vCreatedDrawObjects As INTERFACEs.IDrawObject(), e As System.Windows.Forms.PaintEventArgs)
@@ -881,22 +930,28 @@ Namespace EventArgs
             End Get
         End Property
     End Class
+#End If
+#If False Then ' DrawObjectMoveEventArgs is built from 016_DALDATORCore/src/EventArgs/SwitchContactEventArgs.2.vb
     Public Class DrawObjectMoveEventArgs : Inherits DrawObjectEdittedEventArgs
         Public Sub New(vCreatedDrawObjects As INTERFACEs.IDrawObject())
             MyBase.New(vCreatedDrawObjects, Enums.DrawObjectHandlingType.Move)
         End Sub
     End Class
+#End If
+#If False Then ' DrawObjectCreatedEventArgs is built from 016_DALDATORCore/src/EventArgs/SwitchContactEventArgs.2.vb
     Public Class DrawObjectCreatedEventArgs : Inherits DrawObjectEdittedEventArgs
         Public Sub New(vCreatedDrawObjects As INTERFACEs.IDrawObject())
             MyBase.New(vCreatedDrawObjects, Enums.DrawObjectHandlingType.Created)
         End Sub
     End Class
+#End If
 
     ''' <summary>
     ''' Base for all draw-object events. The array is kept by reference, so changes made to it after
     ''' the event is raised are seen by every handler. HandlingType is fixed by the derived class
     ''' that is raised.
     ''' </summary>
+#If False Then ' DrawObjectEdittedEventArgs is built from 016_DALDATORCore/src/EventArgs/SwitchContactEventArgs.2.vb
     Public Class DrawObjectEdittedEventArgs
         Inherits System.EventArgs
         Private _vDrawObjects As INTERFACEs.IDrawObject()
@@ -918,10 +973,12 @@ Namespace EventArgs
             End Get
         End Property
     End Class
+#End If
     ''' <summary>
     ''' Shares the formatter and stream of the file being saved, so handlers should write in the
     ''' order the matching load reads.
     ''' </summary>
+#If False Then ' DrawObjectSaveEventArgs is built from 016_DALDATORCore/src/EventArgs/SwitchContactEventArgs.2.vb
     Public Class DrawObjectSaveEventArgs : Inherits DrawObjectEdittedEventArgs
         Private _SerializationEventArgs As FileSerializationEventArgs
         Public Sub New(vCreatedDrawObjects As INTERFACEs.IDrawObject(), vSerializationEventArgs As FileSerializationEventArgs)
@@ -934,11 +991,13 @@ Namespace EventArgs
             End Get
         End Property
     End Class
+#End If
 
     ''' <summary>
     ''' The array is kept by reference. Handlers that reorder or clear it change what later handlers
     ''' receive.
     ''' </summary>
+#If False Then ' FilesDroppedEventArgs is built from 016_DALDATORCore/src/EventArgs/ToolDragDropFile.vb
     Public Class FilesDroppedEventArgs
         Inherits System.EventArgs
 
@@ -954,6 +1013,8 @@ Namespace EventArgs
             End Get
         End Property
     End Class
+#End If
+#If False Then ' FilePrintBeginEventArgs is built from 016_DALDATORCore/src/EventArgs/FilePrintBeginEventArgs.vb
     <System.Diagnostics.DebuggerNonUserCodeAttribute()> _
     Public Class FilePrintBeginEventArgs
         Inherits System.ComponentModel.CancelEventArgs
@@ -1036,11 +1097,13 @@ Namespace EventArgs
             End Get
         End Property
     End Class
+#End If
 
     ''' <summary>
     ''' The formatter and stream are shared by all handlers of one file operation, so each handler
     ''' continues at the stream position left by the previous one.
     ''' </summary>
+#If False Then ' FileSerializationEventArgs is built from 016_DALDATORCore/src/EventArgs/FileSerializationEventArgs.vb
     <System.Diagnostics.DebuggerNonUserCodeAttribute()> _
     Public Class FileSerializationEventArgs
         Inherits System.EventArgs
@@ -1082,11 +1145,13 @@ Namespace EventArgs
             End Get
         End Property
     End Class
+#End If
 
     ''' <summary>
     ''' Setting Cancel rejects the action for the whole array of ROI objects at once, not for single
     ''' objects.
     ''' </summary>
+#If False Then ' RoiObjectsEventArgs is built from 016_DALDATORCore/src/EventArgs/ToolBarMenuEvents.vb
     <System.Diagnostics.DebuggerDisplayAttribute("{ToString}")> _
     Public Class RoiObjectsEventArgs
         Inherits System.ComponentModel.CancelEventArgs
@@ -1103,4 +1168,5 @@ Namespace EventArgs
             End Get
         End Property
     End Class
+#End If
 End Namespace
