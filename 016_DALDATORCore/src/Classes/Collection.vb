@@ -1,4 +1,4 @@
-Imports DALDATOR.Framework.Core.INTERFACEs
+Imports DALDATOR.Core.INTERFACEs
 
 Namespace Classes
 
@@ -12,7 +12,7 @@ Namespace Classes
 ''' </summary>
 <Serializable(), System.ComponentModel.TypeConverter(GetType(System.ComponentModel.ExpandableObjectConverter)), System.Diagnostics.DebuggerDisplay("{ToString}")> _
 Public Class ObjectCollection : Inherits System.Collections.Generic.List(Of Object)
-    Implements DALDATOR.Framework.Core.INTERFACEs.ICollectionEx
+    Implements DALDATOR.Core.INTERFACEs.ICollectionEx
 
     ''' <summary>
     ''' Shared by every ObjectCollection-derived class, so instance numbers are counted across all
@@ -27,7 +27,7 @@ Public Class ObjectCollection : Inherits System.Collections.Generic.List(Of Obje
     End Sub
 
     Public Shared Shadows Function XmlDeserialize(ByVal vXmlPath As String, vType As Type) As Object
-        Return DALDATOR.Framework.Core.Classes.Basics.XmlDeserialize(vXmlPath, vType)
+        Return DALDATOR.Core.Classes.Basics.XmlDeserialize(vXmlPath, vType)
     End Function
 
     Public Sub New()
@@ -208,28 +208,28 @@ End Class
 ''' </summary>
 <System.ComponentModel.TypeConverter(GetType(System.ComponentModel.ExpandableObjectConverter)), System.Diagnostics.DebuggerDisplay("{ToString}")> _
 Public Class ThreadExCollection : Inherits ObjectCollection
-    Implements DALDATOR.Framework.Core.INTERFACEs.IThreadExCollection
+    Implements DALDATOR.Core.INTERFACEs.IThreadExCollection
 
-    Public Sub New(vBaseClass As DALDATOR.Framework.Core.INTERFACEs.IBaseClass)
+    Public Sub New(vBaseClass As DALDATOR.Core.INTERFACEs.IBaseClass)
         ' BaseClass must be set before WriteLine, which logs through it when threading debug
         ' output is enabled.
         Call SetBaseClass(vBaseClass)
         Call WriteLine(ToString & " Created")
     End Sub
 
-    Public Overridable Overloads Sub Add(ByVal vItem As DALDATOR.Framework.Core.INTERFACEs.IThreadEx) Implements DALDATOR.Framework.Core.INTERFACEs.IThreadExCollection.Add
+    Public Overridable Overloads Sub Add(ByVal vItem As DALDATOR.Core.INTERFACEs.IThreadEx) Implements DALDATOR.Core.INTERFACEs.IThreadExCollection.Add
         MyBase.Add(vItem)
         Call [AddHandler](vItem)
         Call WriteLine(vItem.ToString & " Added ")
     End Sub
 
-    Public Overridable Overloads Sub Remove(ByVal vItem As DALDATOR.Framework.Core.INTERFACEs.IThreadEx) Implements DALDATOR.Framework.Core.INTERFACEs.IThreadExCollection.Remove
+    Public Overridable Overloads Sub Remove(ByVal vItem As DALDATOR.Core.INTERFACEs.IThreadEx) Implements DALDATOR.Core.INTERFACEs.IThreadExCollection.Remove
         MyBase.Remove(vItem)
         Call [RemoveHandler](vItem)
         Call WriteLine(vItem.ToString & " Removed ")
     End Sub
 
-    Public Overridable Overloads Sub AddRange(ByVal collection As System.Collections.Generic.IEnumerable(Of DALDATOR.Framework.Core.INTERFACEs.IThreadEx)) Implements DALDATOR.Framework.Core.INTERFACEs.IThreadExCollection.AddRange
+    Public Overridable Overloads Sub AddRange(ByVal collection As System.Collections.Generic.IEnumerable(Of DALDATOR.Core.INTERFACEs.IThreadEx)) Implements DALDATOR.Core.INTERFACEs.IThreadExCollection.AddRange
         MyBase.AddRange(collection)
     End Sub
 
@@ -260,7 +260,7 @@ Public Class ThreadExCollection : Inherits ObjectCollection
         ' Handlers are detached from every thread before the list is emptied, so cleared threads
         ' no longer report here. An empty collection skips the log line.
         If Count > 0 Then
-            For Each vThreadEx As DALDATOR.Framework.Core.INTERFACEs.IThreadEx In Me
+            For Each vThreadEx As DALDATOR.Core.INTERFACEs.IThreadEx In Me
                 Call [RemoveHandler](vThreadEx)
             Next
             MyBase.Clear()
@@ -268,24 +268,24 @@ Public Class ThreadExCollection : Inherits ObjectCollection
         End If
     End Sub
 
-    Private Overloads Sub [AddHandler](ByVal vThreadEx As DALDATOR.Framework.Core.INTERFACEs.IThreadEx)
+    Private Overloads Sub [AddHandler](ByVal vThreadEx As DALDATOR.Core.INTERFACEs.IThreadEx)
         ' Detaching first keeps a thread added twice from being subscribed twice; removing a
         ' handler that was never attached does nothing.
         Call [RemoveHandler](vThreadEx)
         AddHandler vThreadEx._ERunWorkerCompleted, AddressOf ThreadEx__ERunWorkerCompleted
         ' Items must be the concrete ThreadEx class; any other IThreadEx makes DirectCast throw,
         ' after the item has already been added.
-        AddHandler DirectCast(vThreadEx, DALDATOR.Framework.Core.Classes.ThreadEx)._EDoWorkEndAutoReset, AddressOf ThreadEx__EDoWorkEndAutoReset
+        AddHandler DirectCast(vThreadEx, DALDATOR.Core.Classes.ThreadEx)._EDoWorkEndAutoReset, AddressOf ThreadEx__EDoWorkEndAutoReset
     End Sub
 
-    Private Overloads Sub [RemoveHandler](ByVal vThreadEx As DALDATOR.Framework.Core.INTERFACEs.IThreadEx)
+    Private Overloads Sub [RemoveHandler](ByVal vThreadEx As DALDATOR.Core.INTERFACEs.IThreadEx)
         RemoveHandler vThreadEx._ERunWorkerCompleted, AddressOf ThreadEx__ERunWorkerCompleted
-        RemoveHandler DirectCast(vThreadEx, DALDATOR.Framework.Core.Classes.ThreadEx)._EDoWorkEndAutoReset, AddressOf ThreadEx__EDoWorkEndAutoReset
+        RemoveHandler DirectCast(vThreadEx, DALDATOR.Core.Classes.ThreadEx)._EDoWorkEndAutoReset, AddressOf ThreadEx__EDoWorkEndAutoReset
     End Sub
 
-    Public Overridable Shadows ReadOnly Property Items As DALDATOR.Framework.Core.INTERFACEs.IThreadEx() Implements INTERFACEs.IThreadExCollection.Items
+    Public Overridable Shadows ReadOnly Property Items As DALDATOR.Core.INTERFACEs.IThreadEx() Implements INTERFACEs.IThreadExCollection.Items
         Get
-            Dim vList As New List(Of DALDATOR.Framework.Core.INTERFACEs.IThreadEx)
+            Dim vList As New List(Of DALDATOR.Core.INTERFACEs.IThreadEx)
             For Each vObject As Object In MyBase.Items
                 vList.Add(vObject)
             Next
@@ -293,14 +293,14 @@ Public Class ThreadExCollection : Inherits ObjectCollection
         End Get
     End Property
 
-    Default Public Overridable Shadows ReadOnly Property Item(vIndex As Integer) As DALDATOR.Framework.Core.INTERFACEs.IThreadEx Implements INTERFACEs.IThreadExCollection.Item
+    Default Public Overridable Shadows ReadOnly Property Item(vIndex As Integer) As DALDATOR.Core.INTERFACEs.IThreadEx Implements INTERFACEs.IThreadExCollection.Item
         Get
-            Return DirectCast(MyBase.Item(vIndex), DALDATOR.Framework.Core.INTERFACEs.IThreadEx)
+            Return DirectCast(MyBase.Item(vIndex), DALDATOR.Core.INTERFACEs.IThreadEx)
         End Get
     End Property
 
 #Region "IDisposable Support"
-    Private _vBaseClass As DALDATOR.Framework.Core.INTERFACEs.IBaseClass
+    Private _vBaseClass As DALDATOR.Core.INTERFACEs.IBaseClass
     Private _vIsClearing As Boolean
     Private _vIsDisposing As Boolean
 
@@ -390,7 +390,7 @@ Public Class ThreadExCollection : Inherits ObjectCollection
     Public Event _ERunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Implements INTERFACEs.IThreadExCollectionEvent._ERunWorkerCompleted
 
     Protected Overridable Overloads Sub OnRunWorkerCompleted(e As System.ComponentModel.RunWorkerCompletedEventArgs)
-        Dim vStopwatchID As DALDATOR.Framework.Core.INTERFACEs.IStopwatchID = BaseClass.StopwatchID
+        Dim vStopwatchID As DALDATOR.Core.INTERFACEs.IStopwatchID = BaseClass.StopwatchID
         WriteLine(System.Reflection.MethodInfo.GetCurrentMethod().Name & " *** " & Name & " ************* ")
         WriteLine("     <" & vStopwatchID.LockID & "=" & vStopwatchID.ElapsedMilliseconds & "ms>")
         vStopwatchID = Nothing
@@ -429,7 +429,7 @@ Public Class ThreadExCollection : Inherits ObjectCollection
             BaseClass.StopwatchID.Reset("CancelSync")
             BaseClass.StopwatchID.Start("CancelSync")
             OnAbortRequested(New System.ComponentModel.CancelEventArgs(True))
-            For Each vThreadEx As DALDATOR.Framework.Core.INTERFACEs.IThreadEx In Me
+            For Each vThreadEx As DALDATOR.Core.INTERFACEs.IThreadEx In Me
                 vThreadEx.CancelAsync()
             Next
             ' Blocks with no timeout until every thread has reported the end of its work; if all

@@ -1,8 +1,8 @@
 Imports System.ComponentModel
-Imports DALDATOR.Framework.Core.Classes
-Imports DALDATOR.Framework.Core.INTERFACEs
-Imports DALDATOR.Framework.Core.EventArgs
-Imports DALDATOR.Framework.Core.COMPONENTS
+Imports DALDATOR.Core.Classes
+Imports DALDATOR.Core.INTERFACEs
+Imports DALDATOR.Core.EventArgs
+Imports DALDATOR.Core.COMPONENTS
 
 Imports System.Xml.Serialization
 
@@ -1352,8 +1352,8 @@ Namespace Classes
                 XmlSerialize(vXmlPath, Me)
             Else
                 ' For a user control the file holds its BaseClassEx object, not the control.
-                If TypeOf DerivedClass Is DALDATOR.Framework.Core.INTERFACEs.IBaseUserControl Then
-                    XmlSerialize(vXmlPath, (CType(DerivedClass, DALDATOR.Framework.Core.INTERFACEs.IBaseUserControl).BaseClassEx))
+                If TypeOf DerivedClass Is DALDATOR.Core.INTERFACEs.IBaseUserControl Then
+                    XmlSerialize(vXmlPath, (CType(DerivedClass, DALDATOR.Core.INTERFACEs.IBaseUserControl).BaseClassEx))
                 Else
                     XmlSerialize(vXmlPath, DerivedClass)
                 End If

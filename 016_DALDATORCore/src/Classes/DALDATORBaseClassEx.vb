@@ -94,7 +94,7 @@ Namespace Classes
     '''This property should be implemented by inheriting class!
     '''Except base class can overriden properties isn't overriden, else Me.IsDisposed has to be implemented in inheriting class!
     '''</note>
-    Public Overridable ReadOnly Property IsDisposed As Boolean
+    Public Overridable ReadOnly Property IsDisposed As Boolean Implements IBaseClassEx.IsDisposed
       Get
         If Me._vBaseClass Is Nothing Then
           Return True
@@ -107,7 +107,7 @@ Namespace Classes
     ''' <summary>
     ''' Reads the base class's IsDisposed state.
     ''' </summary>
-    Protected Overridable ReadOnly Property IsDisposing As Boolean
+    Protected Overridable ReadOnly Property IsDisposing As Boolean Implements IBaseClassEx.IsDisposing
       Get
         If Me._vBaseClass Is Nothing Then
           Return True

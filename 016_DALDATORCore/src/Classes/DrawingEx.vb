@@ -1,6 +1,6 @@
 #Region "Imports"
 
-Imports DALDATOR.Framework.Core.Structures
+Imports DALDATOR.Core.Structures
 Imports System.Drawing.Drawing2D
 
 #End Region 'Imports

@@ -2,10 +2,10 @@
 
 Imports System.IO
 
-Imports DALDATOR.Framework.Core.Enums
-Imports DALDATOR.Framework.Core.Helper
-Imports DALDATOR.Framework.Core.Structures
-Imports DALDATOR.Framework.Core.Zip
+Imports DALDATOR.Core.Enums
+Imports DALDATOR.Core.Helper
+Imports DALDATOR.Core.Structures
+Imports DALDATOR.Core.Zip
 
 Imports System.Runtime.InteropServices
 Imports System.Text
@@ -162,7 +162,7 @@ Namespace Classes
         ''' Maps a file name or a dialog filter such as "Video (*.avi)" to FileExtention. Matching
         ''' ignores case. Unlisted extensions, and names without an extension, give Unknown.
         ''' </summary>
-        Public Shared Function GetFileExtention(ByVal vFile As String) As DALDATOR.Framework.Core.Enums.FileExtention
+        Public Shared Function GetFileExtention(ByVal vFile As String) As DALDATOR.Core.Enums.FileExtention
             ' get file ext
             Dim file_ext As String = IO.Path.GetExtension(vFile)
 

@@ -3,8 +3,8 @@ Option Strict On
 Option Infer Off
 
 Imports System.IO
-Imports DALDATOR.Framework.Core.INTERFACEs
-Imports DALDATOR.Framework.Core.EventArgs
+Imports DALDATOR.Core.INTERFACEs
+Imports DALDATOR.Core.EventArgs
 
 Namespace Classes
     ''' <summary>

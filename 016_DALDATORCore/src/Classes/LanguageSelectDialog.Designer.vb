@@ -30,7 +30,7 @@ Partial Class LanguageSelectDialog
         Me.Button_Close.FlatAppearance.MouseDownBackColor = System.Drawing.Color.Transparent
         Me.Button_Close.FlatAppearance.MouseOverBackColor = System.Drawing.Color.Transparent
         Me.Button_Close.FlatStyle = System.Windows.Forms.FlatStyle.Flat
-        Me.Button_Close.Image = Global.DALDATOR.Framework.Core.My.Resources.Resources.Close_10
+        Me.Button_Close.Image = Global.DALDATOR.Core.My.Resources.Resources.Close_10
         Me.Button_Close.Location = New System.Drawing.Point(246, 12)
         Me.Button_Close.Name = "Button_Close"
         Me.Button_Close.Size = New System.Drawing.Size(22, 22)

@@ -121,17 +121,17 @@ Public Class OsiTabpageSettings
     ' ###############################################################################################################
     ' OsiTabpage Backup
     ' ###############################################################################################################
-    Public Sub Backup()
+    Public Sub Backup() Implements ITabpageBackup.Backup
         ' Every backup method needs an attached OsiControl and throws NotImplementedException
         ' without one.
         If Me.OsiControl Is Nothing Then Throw New NotImplementedException
         Me.OsiControl.TabPage.Backup()
     End Sub
-    Public Sub Backup(ByVal tabPageData As ITabpageData)
+    Public Sub Backup(ByVal tabPageData As ITabpageData) Implements ITabpageBackup.Backup
         If Me.OsiControl Is Nothing Then Throw New NotImplementedException
         Me.OsiControl.TabPage.Backup(tabPageData)
     End Sub
-    Public Sub Restore()
+    Public Sub Restore() Implements ITabpageBackup.Restore
         If Me.OsiControl Is Nothing Then Throw New NotImplementedException
         ' After the tab page restores itself, the base values are refreshed from it through
         ' CopyFromTabpageSettings.
@@ -140,13 +140,13 @@ Public Class OsiTabpageSettings
             Me.CopyFromTabpageSettings(Me)
         End If
     End Sub
-    Public Function ClearBackup() As Boolean
+    Public Function ClearBackup() As Boolean Implements ITabpageBackup.ClearBackup
         If Me.OsiControl Is Nothing Then Throw New NotImplementedException
         ' Without a tab page there is nothing to clear, so False is returned instead of throwing.
         If Me.OsiControl.TabPage Is Nothing Then Return False
         Return Me.OsiControl.TabPage.ClearBackup()
     End Function
-    Public ReadOnly Property BackupSupported() As Boolean
+    Public ReadOnly Property BackupSupported() As Boolean Implements ITabpageBackup.BackupSupported
         Get
             ' Nothing converts to False for a Boolean, so an unattached instance reports False
             ' instead of throwing.
@@ -155,7 +155,7 @@ Public Class OsiTabpageSettings
             Return True
         End Get
     End Property
-    Public ReadOnly Property BackupAvailable() As Boolean
+    Public ReadOnly Property BackupAvailable() As Boolean Implements ITabpageBackup.BackupAvailable
         Get
             ' False when there is no control or tab page, which lets Dispose and
             ' CopyFromTabpageSettings test this without an exception.

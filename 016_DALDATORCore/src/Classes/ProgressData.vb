@@ -1,5 +1,5 @@
-Imports DALDATOR.Framework.Core.INTERFACEs
-Imports DALDATOR.Framework.Core.Classes
+Imports DALDATOR.Core.INTERFACEs
+Imports DALDATOR.Core.Classes
 
 Namespace Classes
 ''' <summary>

@@ -1,8 +1,8 @@
 Imports System.ComponentModel
 Imports System.Runtime.InteropServices
-Imports DALDATOR.Framework.Core.Classes
-Imports DALDATOR.Framework.Core.Enums
-Imports DALDATOR.Framework.Core.Structures
+Imports DALDATOR.Core.Classes
+Imports DALDATOR.Core.Enums
+Imports DALDATOR.Core.Structures
 
 Namespace Classes
 <ProgId("DALDATOR.TextBoxMark")> _

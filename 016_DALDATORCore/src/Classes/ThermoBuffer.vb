@@ -1,4 +1,4 @@
-Imports DALDATOR.Framework.Core.INTERFACEs
+Imports DALDATOR.Core.INTERFACEs
 
 Namespace Classes
 

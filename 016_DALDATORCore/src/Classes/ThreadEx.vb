@@ -1,11 +1,11 @@
 Option Explicit On
 Option Strict On
 Option Infer Off
-Imports DALDATOR.Framework.Core.MainClass
+Imports DALDATOR.Core.MainClass
 Imports System.Threading
 Imports System.ComponentModel
 Imports System.Reflection
-Imports DALDATOR.Framework.Core.INTERFACEs
+Imports DALDATOR.Core.INTERFACEs
 
 Namespace Classes
     <DebuggerNonUserCode()> <DebuggerDisplay("{ToString}")> <TypeConverter(GetType(ExpandableObjectConverter))> Public Class ThreadEx

@@ -1,6 +1,6 @@
 Imports System.Windows.Forms
-Imports DALDATOR.Framework.Core.INTERFACEs
-Imports DALDATOR.Framework.Core.EventArgs
+Imports DALDATOR.Core.INTERFACEs
+Imports DALDATOR.Core.EventArgs
 
 Namespace Classes
     ''' <summary>
@@ -46,7 +46,7 @@ Namespace Classes
             If (e.Language IsNot Nothing) Then
                 ' The language must implement ILanguageGet or the cast throws. The English text is
                 ' the fallback passed to Get.
-                text = CType(e.Language, ILanguageGet).Get(DALDATOR.Framework.Core.Enums.Translate.EditLanguage, text)
+                text = CType(e.Language, ILanguageGet).Get(DALDATOR.Core.Enums.Translate.EditLanguage, text)
             End If
 
             MyBase.Text = text

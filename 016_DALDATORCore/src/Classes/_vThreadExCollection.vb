@@ -1,12 +1,12 @@
 Imports System.ComponentModel
 Imports System.Threading
-Imports DALDATOR.Framework.Core.INTERFACEs
+Imports DALDATOR.Core.INTERFACEs
 
 Namespace Classes
     <DebuggerDisplay("{ToString}")>
     <TypeConverter(GetType(ExpandableObjectConverter))>
     Public Class _vThreadExCollection
-        Inherits DALDATORCollection
+        Inherits DALDATORCollectionClass
         Implements IThreadExCollection
 
         Public Sub New(ByVal vBaseClass As IBaseClass)

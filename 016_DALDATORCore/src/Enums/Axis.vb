@@ -7,5 +7,7 @@ Public Enum Axis
     X
     Y
     XY
+    Both = XY
+    None = -1
 End Enum
 End Namespace

@@ -323,7 +323,7 @@ Namespace EventArgs
     Public Class InputTextBoxAcceptingEventArgs
         Inherits System.EventArgs
         Private _accept As Boolean
-        Private _inputTextBox As Framework.Core.Classes.InputTextBox
+        Private _inputTextBox As Core.Classes.InputTextBox
 
         ''' <summary>
         ''' Accept defaults to True, so handlers only need to set it to reject the input.
@@ -406,13 +406,13 @@ Namespace EventArgs
     Public Class InputTextBoxEditEndEventArgs
         Inherits System.EventArgs
 
-        Private _endEditReason As Framework.Core.Enums.TextBoxInputEndEditReason
+        Private _endEditReason As Core.Enums.TextBoxInputEndEditReason
 
-        Public Sub New(endEditReason As Framework.Core.Enums.TextBoxInputEndEditReason)
+        Public Sub New(endEditReason As Core.Enums.TextBoxInputEndEditReason)
             _endEditReason = endEditReason
         End Sub
 
-        Public ReadOnly Property EndEditReason As Framework.Core.Enums.TextBoxInputEndEditReason
+        Public ReadOnly Property EndEditReason As Core.Enums.TextBoxInputEndEditReason
             Get
                 Return _endEditReason
             End Get
@@ -429,12 +429,12 @@ Namespace EventArgs
         Inherits System.EventArgs
         Private _vTemperature As Double
         Private _vUnit As String
-        Private _vPyrometerRange As Framework.Core.Structures.Range
+        Private _vPyrometerRange As Core.Structures.Range
 
         Private _vDeviceNr As Integer
         Private _vDeviceName As String
 
-        Public Sub New(ByVal vTemperature As Double, ByVal vUnit As String, ByVal vPyrometerRange As Framework.Core.Structures.Range, ByVal vDeviceNr As Integer, ByVal vDeviceName As String)
+        Public Sub New(ByVal vTemperature As Double, ByVal vUnit As String, ByVal vPyrometerRange As Core.Structures.Range, ByVal vDeviceNr As Integer, ByVal vDeviceName As String)
             _vTemperature = vTemperature
             _vUnit = vUnit
             _vPyrometerRange = vPyrometerRange
@@ -461,7 +461,7 @@ Namespace EventArgs
                 Return _vUnit
             End Get
         End Property
-        Public ReadOnly Property PyrometerRange() As Framework.Core.Structures.Range
+        Public ReadOnly Property PyrometerRange() As Core.Structures.Range
             Get
                 Return _vPyrometerRange
             End Get
@@ -560,8 +560,8 @@ Namespace EventArgs
     Public Class AxisEventArgs
         Inherits System.EventArgs
 
-        Private _control As DALDATOR.Framework.Core.INTERFACEs.IZoomControl
-        Private _direction As DALDATOR.Framework.Core.Enums.Axis
+        Private _control As DALDATOR.Core.INTERFACEs.IZoomControl
+        Private _direction As DALDATOR.Core.Enums.Axis
 
         Public Sub New(control As INTERFACEs.IZoomControl, direction As Enums.Axis)
             _control = control
@@ -676,14 +676,14 @@ Namespace EventArgs
     <System.Diagnostics.DebuggerNonUserCodeAttribute()> _
     Public Class PointStreamViewerHeaderLoadedEventArgs
         Inherits PointStreamViewerOfflineEventArgs
-        Private _OfflineData As Framework.Core.Classes.OsiOfflineData
+        Private _OfflineData As Core.Classes.OsiOfflineData
 
         Public Sub New(viewer As INTERFACEs.IPointStreamViewerOffline, offlineData As Classes.OsiOfflineData)
             MyBase.New(viewer)
             _OfflineData = offlineData
         End Sub
 
-        Public ReadOnly Property OfflineData As Framework.Core.Classes.OsiOfflineData
+        Public ReadOnly Property OfflineData As Core.Classes.OsiOfflineData
             Get
                 Return _OfflineData
             End Get
@@ -1156,13 +1156,13 @@ Namespace EventArgs
     Public Class RoiObjectsEventArgs
         Inherits System.ComponentModel.CancelEventArgs
 
-        Private _vRoiObjects As DALDATOR.Framework.Core.INTERFACEs.IRoiObject()
+        Private _vRoiObjects As DALDATOR.Core.INTERFACEs.IRoiObject()
 
-        Public Sub New(vRoiObjects As DALDATOR.Framework.Core.INTERFACEs.IRoiObject())
+        Public Sub New(vRoiObjects As DALDATOR.Core.INTERFACEs.IRoiObject())
             _vRoiObjects = vRoiObjects
         End Sub
 
-        Public ReadOnly Property RoiObjects As DALDATOR.Framework.Core.INTERFACEs.IRoiObject()
+        Public ReadOnly Property RoiObjects As DALDATOR.Core.INTERFACEs.IRoiObject()
             Get
                 Return _vRoiObjects
             End Get

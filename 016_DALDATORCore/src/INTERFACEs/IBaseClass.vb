@@ -1,13 +1,21 @@
-Imports DALDATOR.Framework.Core.Classes
+Imports DALDATOR.Core.Classes
 Imports System.ComponentModel
 
 Namespace INTERFACEs
 
     ''' <summary>
-    ''' Combines class info and class events; declares no members of its own.
+    ''' Combines class info and class events with the class's parent, tag and the control it stands for.
     ''' </summary>
     <Description("BaseClass")> _
-    Public Interface IBaseClass : Inherits IClassInfoProperty, IClassInfoFunction, IBaseClassEvent
+    Public Interface IBaseClass : Inherits IClassInfoProperty, IClassInfoFunction, IBaseClassEvent, IDisposableEx
+        ReadOnly Property BaseClass As IBaseClass
+        Sub SetBaseClass(ByVal value As IBaseClass)
+        ReadOnly Property ClassParent As Object
+        Sub SetClassParent(ByVal value As Object)
+        ReadOnly Property ClassTag As Object
+        ReadOnly Property ToControl As Control
+        ReadOnly Property ToUserControl As UserControl
+        ReadOnly Property ToForm As Form
     End Interface
 
 End Namespace

@@ -2,9 +2,14 @@ Imports System.ComponentModel
 
 Namespace INTERFACEs
     ''' <summary>
-    ''' Adds IDisposableEx to IBaseClass; declares no members of its own.
+    ''' Wrapper around a DALDATORBaseClass that passes on its errors, settings events and disposal.
     ''' </summary>
     <Description("BaseClassEx")>
-    Public Interface IBaseClassEx : Inherits IDisposableEx, IBaseClass
+    Public Interface IBaseClassEx : Inherits IDisposableEx, IBaseClassHelpers, IErrorEvents, IBaseSettingsEvent
+        ReadOnly Property BaseClass As DALDATORBaseClass
+        Sub SetBaseClass(ByVal value As DALDATORBaseClass)
+        ReadOnly Property BaseClassEx As IBaseClassEx
+        Sub SetBaseClassEx(ByVal value As IBaseClassEx)
+        ReadOnly Property IsDisposing As Boolean
     End Interface
 End Namespace

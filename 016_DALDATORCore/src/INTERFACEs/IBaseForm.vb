@@ -1,10 +1,10 @@
 Imports System.ComponentModel
 
-Imports DALDATOR.Framework.Core.Classes
-Imports DALDATOR.Framework.Core.Enums
-Imports DALDATOR.Framework.Core.Structures
-Imports DALDATOR.Framework.Core.EventArgs
-Imports DALDATOR.Framework.Core.DataBinding
+Imports DALDATOR.Core.Classes
+Imports DALDATOR.Core.Enums
+Imports DALDATOR.Core.Structures
+Imports DALDATOR.Core.EventArgs
+Imports DALDATOR.Core.DataBinding
 
 Namespace INTERFACEs
 

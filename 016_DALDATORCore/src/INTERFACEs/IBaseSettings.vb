@@ -1,5 +1,5 @@
-Imports DALDATOR.Framework.Core.Enums
-Imports DALDATOR.Framework.Core.Classes
+Imports DALDATOR.Core.Enums
+Imports DALDATOR.Core.Classes
 Imports System.ComponentModel
 
 Namespace INTERFACEs

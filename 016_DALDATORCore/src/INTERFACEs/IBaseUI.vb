@@ -7,17 +7,13 @@ Namespace INTERFACEs
     ''' </summary>
     <TypeConverter(GetType(ExpandableObjectConverter))> _
     Public Interface IBaseUI
-        Inherits IBaseUIEvent, IBaseUIFunction, IBaseUIProperty
+        Inherits IBaseUIEvent, IBaseUIFunction, IBaseUIProperty, IBaseType
 
 
 #Region "Reference-Obj"
 
         Sub SetBaseUI(ByVal value As IBaseUI)
         Sub SetBaseType(ByVal value As Type)
-
-        ReadOnly Property BaseType() As Type
-        ReadOnly Property IsInherited() As Boolean 
-        ReadOnly Property IsInstance() As Boolean
 
 
 #End Region

@@ -2,6 +2,13 @@ Imports System.Drawing.Imaging
 
 Namespace INTERFACEs
 
+    ''' <summary>
+    ''' Bitmap with direct access to its bytes.
+    ''' </summary>
+    Public Interface IBitmapEx
+        Inherits IBitmapExProperty, IBitmapExFunction, IBitmapExEvent, IDisposableEx
+    End Interface
+
     Public Interface IBitmapExProperty
 
 #Region "Public"

@@ -1,3 +1,10 @@
 Namespace INTERFACEs
 
+    ''' <summary>
+    ''' Thread that refreshes a BitmapEx at a set frame rate.
+    ''' </summary>
+    Public Interface IBitmapExUpdater
+        Inherits IBitmapExUpdaterProperty, IBitmapExUpdaterFunction, IDisposableEx
+    End Interface
+
 End Namespace

@@ -18,7 +18,6 @@ Namespace INTERFACEs
 
 #Region "Custom"
 
-        ReadOnly Property IsDisposed As Boolean
         Sub SetCollectionEx(ByVal value As ICollectionEx)
         ReadOnly Property CollectionEx As ICollectionEx
 

@@ -1,4 +1,4 @@
-Imports DALDATOR.Framework.Core.Classes
+Imports DALDATOR.Core.Classes
 
 Namespace Structures
 ''' <summary>

@@ -1,4 +1,4 @@
-Imports DALDATOR.Framework.Core.Enums
+Imports DALDATOR.Core.Enums
 
 Namespace Structures
 ''' <summary>

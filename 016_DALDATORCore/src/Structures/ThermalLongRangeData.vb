@@ -1,6 +1,6 @@
-Imports DALDATOR.Framework.Core.Enums
-Imports DALDATOR.Framework.Core.INTERFACEs
-Imports DALDATOR.Framework.Core.Classes
+Imports DALDATOR.Core.Enums
+Imports DALDATOR.Core.INTERFACEs
+Imports DALDATOR.Core.Classes
 
 Imports System.Drawing
 Imports System.Runtime.InteropServices

@@ -1,12 +1,12 @@
 #Disable Warning BC42376 ' Aufgrund einer fehlenden XML-Kommentar zu einem Element, das öffentlich sichtbar ist oder sein kann, können die aufgerufenen XML-Kommentare möglicherweise nicht gefunden werden.
 
-Imports DALDATOR.Framework.Core.Obsolete.EventArgs
+Imports DALDATOR.Core.Obsolete.EventArgs
 Imports System.IO.Ports
-Imports DALDATOR.Framework.Core.Obsolete.Enums
-Imports DALDATOR.Framework.Core.INTERFACEs
+Imports DALDATOR.Core.Obsolete.Enums
+Imports DALDATOR.Core.INTERFACEs
 Imports System.ComponentModel
 Imports System.Xml
-Imports DALDATOR.Framework.Core.Enums
+Imports DALDATOR.Core.Enums
 Namespace Obsolete.INTERFACEs
 
 #Region "- PORT -"

@@ -1,4 +1,4 @@
-Namespace Obsolete.Classes.Pyrom
+Namespace Obsolete.Classes
 
     ''' <summary>
     ''' Base for one sensor setting. The public Read/Write methods set TargetFunc, raise the begin

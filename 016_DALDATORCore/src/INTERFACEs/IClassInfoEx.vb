@@ -1,0 +1,13 @@
+Namespace INTERFACEs
+
+    ''' <summary>
+    ''' Class name, type and kind of a class, with the derived class it stands for.
+    ''' </summary>
+    Public Interface IClassInfo
+        Inherits IClassInfoProperty, IClassInfoFunction
+
+        ReadOnly Property DerivedClass() As Object
+
+    End Interface
+
+End Namespace

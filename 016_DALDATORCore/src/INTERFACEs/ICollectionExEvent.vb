@@ -1,0 +1,6 @@
+Namespace INTERFACEs
+
+    Public Interface ICollectionExEvent
+    End Interface
+
+End Namespace

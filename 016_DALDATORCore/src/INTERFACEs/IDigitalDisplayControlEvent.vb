@@ -1,0 +1,6 @@
+Namespace INTERFACEs
+
+    Public Interface IDigitalDisplayControlEvent
+    End Interface
+
+End Namespace

@@ -1,0 +1,6 @@
+Namespace INTERFACEs
+
+    Public Interface IFrameSpotEvents
+    End Interface
+
+End Namespace

@@ -1,0 +1,6 @@
+Namespace INTERFACEs
+
+    Public Interface IRecordItemEvent
+    End Interface
+
+End Namespace

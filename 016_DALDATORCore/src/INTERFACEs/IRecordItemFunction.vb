@@ -1,0 +1,6 @@
+Namespace INTERFACEs
+
+    Public Interface IRecordItemFunction
+    End Interface
+
+End Namespace

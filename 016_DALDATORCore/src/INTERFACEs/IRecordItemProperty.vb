@@ -1,0 +1,6 @@
+Namespace INTERFACEs
+
+    Public Interface IRecordItemProperty
+    End Interface
+
+End Namespace

@@ -1,0 +1,6 @@
+Namespace INTERFACEs
+
+    Public Interface IRecordProtocolEvent
+    End Interface
+
+End Namespace

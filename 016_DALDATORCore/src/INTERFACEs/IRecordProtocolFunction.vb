@@ -1,0 +1,6 @@
+Namespace INTERFACEs
+
+    Public Interface IRecordProtocolFunction
+    End Interface
+
+End Namespace

@@ -1,0 +1,6 @@
+Namespace INTERFACEs
+
+    Public Interface IRecordProtocolProperty
+    End Interface
+
+End Namespace

@@ -1,0 +1,6 @@
+Namespace INTERFACEs
+
+    Public Interface IRoiIOcontrol
+    End Interface
+
+End Namespace

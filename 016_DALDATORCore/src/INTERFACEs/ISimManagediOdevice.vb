@@ -1,0 +1,6 @@
+Namespace INTERFACEs
+
+    Public Interface ISimManagediOdevice
+    End Interface
+
+End Namespace

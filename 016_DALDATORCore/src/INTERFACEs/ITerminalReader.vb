@@ -1,0 +1,6 @@
+Namespace INTERFACEs
+
+    Public Interface ITerminalReader
+    End Interface
+
+End Namespace
