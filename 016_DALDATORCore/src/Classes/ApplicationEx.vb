@@ -173,7 +173,7 @@ Namespace Classes
       _vIsError = False
     End Sub
 
-    Friend Shared Sub ApplicationEx_OnApplicationExit(sender As Object, e As EventArgs)
+    Friend Shared Sub ApplicationEx_OnApplicationExit(sender As Object, e As System.EventArgs)
 
       ' Nothing in this class sets IsLive back to True.
       _vIsLive = False
@@ -201,7 +201,7 @@ Namespace Classes
 
     End Sub
 
-    Friend Shared Sub ApplicationEx_OnIdle(sender As Object, e As EventArgs)
+    Friend Shared Sub ApplicationEx_OnIdle(sender As Object, e As System.EventArgs)
 
       ' Static locals keep their value between calls. It starts at Date.MinValue, so the first
       ' idle event is always logged.
@@ -239,7 +239,7 @@ Namespace Classes
 
 #Region " -=< Event ON THREAD EXIT =>"
 
-    Friend Shared Sub ApplicationEx_OnThreadExit(sender As Object, e As EventArgs)
+    Friend Shared Sub ApplicationEx_OnThreadExit(sender As Object, e As System.EventArgs)
 
       ' Set once and never reset here.
       _vIsThreadExit = True

@@ -38,13 +38,13 @@ Namespace Classes
         Public Overridable Overloads Sub RaiseProgressCompleted()
             OnProgressCompleted(EventArgs.Empty)
         End Sub
-        Public Overridable Overloads Sub RaiseProgressCompleted(ByVal e As EventArgs)
+        Public Overridable Overloads Sub RaiseProgressCompleted(ByVal e As System.EventArgs)
             OnProgressCompleted(e)
         End Sub
-        Protected Overridable Sub OnProgressCompleted(ByVal e As EventArgs)
+        Protected Overridable Sub OnProgressCompleted(ByVal e As System.EventArgs)
             RaiseEvent _ProgressCompleted(Me, e)
         End Sub
-        Public Event _ProgressCompleted(ByVal sender As Object, ByVal e As EventArgs)
+        Public Event _ProgressCompleted(ByVal sender As Object, ByVal e As System.EventArgs)
 
         Protected Overridable Function OnError(ByVal e As ErrorEventArgs) As ErrorEventArgs
             RaiseEvent _Error(Me, e)
@@ -304,7 +304,7 @@ Namespace Classes
         ''' Set Handled in an _Error handler to suppress the message box.
         ''' </summary>
         Public Class ErrorEventArgs
-            Inherits EventArgs
+            Inherits System.EventArgs
 
             Private _handled As Boolean
             Private _ex As Exception
@@ -329,7 +329,7 @@ Namespace Classes
         End Class
 
         Public Class ProgressEventArgs
-            Inherits EventArgs
+            Inherits System.EventArgs
 
             Private _max As Double
             Private _min As Double

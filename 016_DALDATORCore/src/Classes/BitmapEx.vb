@@ -236,7 +236,7 @@ Partial Public Class BitmapEx
 #End Region
 
 #Region " Public Properties "
-    Public Overridable ReadOnly Property Bitmap() As Bitmap
+    Public Overridable ReadOnly Property Bitmap() As Bitmap Implements IBitmapExProperty.Bitmap
         Get
             Return _vBitmap
         End Get
@@ -244,41 +244,41 @@ Partial Public Class BitmapEx
     ''' <summary>
     ''' Returns the same object as Bitmap, not a copy, so disposing it disposes this buffer's image.
     ''' </summary>
-    Public Function CopyClip() As System.Drawing.Bitmap
+    Public Function CopyClip() As System.Drawing.Bitmap Implements IBitmapExFunction.CopyClip
         Return Bitmap
     End Function
-    Public Overridable ReadOnly Property Height() As Integer
+    Public Overridable ReadOnly Property Height() As Integer Implements IBitmapExProperty.Height
         Get
             Return _vHeight
         End Get
     End Property
-    Public ReadOnly Property BitmapExImpl() As IBitmapEx
+    Public ReadOnly Property BitmapExImpl() As IBitmapEx Implements IBitmapExProperty.BitmapExImpl
         Get
             Return Me
         End Get
     End Property
-    Public Overridable ReadOnly Property Locked() As Boolean
+    Public Overridable ReadOnly Property Locked() As Boolean Implements IBitmapExProperty.Locked
         Get
             Return _vLocked
         End Get
     End Property
 
-    Public Overridable ReadOnly Property PixelFormat() As PixelFormat
+    Public Overridable ReadOnly Property PixelFormat() As PixelFormat Implements IBitmapExProperty.PixelFormat
         Get
             Return _vPixelFormat
         End Get
     End Property
-    Public Overridable ReadOnly Property BottomTop() As Boolean
+    Public Overridable ReadOnly Property BottomTop() As Boolean Implements IBitmapExProperty.BottomTop
         Get
             Return _vBottomTop
         End Get
     End Property
-    Public Overridable ReadOnly Property Size() As Size
+    Public Overridable ReadOnly Property Size() As Size Implements IBitmapExProperty.Size
         Get
             Return _vSize
         End Get
     End Property
-    Public Overridable ReadOnly Property Width() As Integer
+    Public Overridable ReadOnly Property Width() As Integer Implements IBitmapExProperty.Width
         Get
             Return _vWidth
         End Get
@@ -302,12 +302,12 @@ Partial Public Class BitmapEx
 
 #Region " Events "
     Public Event _EBitmapAvailable As IBitmapExEvent._EBitmapAvailableEventHandler Implements IBitmapExEvent._EBitmapAvailable
-    Public Overridable Sub OnBitmapAvailable(ByVal e As BitmapAvailableEventArgs)
+    Public Overridable Sub OnBitmapAvailable(ByVal e As BitmapAvailableEventArgs) Implements IBitmapExEvent.OnBitmapAvailable
         RaiseEvent _EBitmapAvailable(Me, e)
     End Sub
 
     Public Event _EBitmapDisposed As IBitmapExEvent._EBitmapDisposedEventHandler Implements IBitmapExEvent._EBitmapDisposed
-    Public Overridable Sub OnBitmapDisposed(ByVal e As System.EventArgs)
+    Public Overridable Sub OnBitmapDisposed(ByVal e As System.EventArgs) Implements IBitmapExEvent.OnBitmapDisposed
         RaiseEvent _EBitmapDisposed(Me, e)
     End Sub
 

@@ -387,13 +387,13 @@ Namespace Classes
             End Get
         End Property
 
-        Public Overridable ReadOnly Property ThreadPriority As System.Threading.ThreadPriority
+        Public Overridable ReadOnly Property ThreadPriority As System.Threading.ThreadPriority Implements IBitmapExUpdaterProperty.ThreadPriority
             Get
                 Return _vLiveVideoThreadPriority
             End Get
         End Property
 
-        Public ReadOnly Property ByteArray As Byte()
+        Public ReadOnly Property ByteArray As Byte() Implements IBitmapExUpdaterProperty.ByteArray
             Get
                 Return _vByteArray
             End Get

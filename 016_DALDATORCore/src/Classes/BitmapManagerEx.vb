@@ -13,9 +13,9 @@ Namespace Classes
 
 #Region " Event "
 
-        Public Event _EBitmapCopyed(ByVal owner As Object, ByVal e As EventArgs)
-        Public Event _EBitmapDeleted(ByVal owner As Object, ByVal e As EventArgs)
-        Public Event _EDisposed(ByVal sender As Object, ByVal e As EventArgs)
+        Public Event _EBitmapCopyed(ByVal owner As Object, ByVal e As System.EventArgs)
+        Public Event _EBitmapDeleted(ByVal owner As Object, ByVal e As System.EventArgs)
+        Public Event _EDisposed(ByVal sender As Object, ByVal e As System.EventArgs)
 
 #End Region
 

@@ -325,7 +325,7 @@ Public NotInheritable Class CheckMessageBox
     ''' <param name="sender">The source of the event.</param>
     ''' <param name="e">The <see cref="System.EventArgs" /> instance containing the event data.</param>
     ''' <remarks></remarks>
-    Private Sub Button_abort_yes_ok_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button_abort_yes_ok.Click
+    Private Sub Button_abort_yes_ok_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button_abort_yes_ok.Click
         ' Each button maps to a result by the current button set. Cases that throw are caught
         ' below and the dialog stays open.
         Try
@@ -360,7 +360,7 @@ Public NotInheritable Class CheckMessageBox
     ''' <param name="sender">The source of the event.</param>
     ''' <param name="e">The <see cref="System.EventArgs" /> instance containing the event data.</param>
     ''' <remarks></remarks>
-    Private Sub Button_retry_no_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button_retry_no.Click
+    Private Sub Button_retry_no_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button_retry_no.Click
         Try
             Select Case _buttons
                 Case MessageBoxButtons.AbortRetryIgnore
@@ -391,7 +391,7 @@ Public NotInheritable Class CheckMessageBox
     ''' <param name="sender">The source of the event.</param>
     ''' <param name="e">The <see cref="System.EventArgs" /> instance containing the event data.</param>
     ''' <remarks></remarks>
-    Private Sub Button_cancel_ignore_Click(ByVal sender As Object, ByVal e As EventArgs) Handles Button_cancel_ignore.Click
+    Private Sub Button_cancel_ignore_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button_cancel_ignore.Click
         Try
             Select Case _buttons
                 Case MessageBoxButtons.AbortRetryIgnore
@@ -421,7 +421,7 @@ Public NotInheritable Class CheckMessageBox
     ''' <param name="sender">The source of the event.</param>
     ''' <param name="e">The <see cref="System.EventArgs" /> instance containing the event data.</param>
     ''' <remarks></remarks>
-    Private Sub CheckMessageBox_Shown(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Shown
+    Private Sub CheckMessageBox_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
 
         'set the focus to the requested button
         Select Case _defaultButton

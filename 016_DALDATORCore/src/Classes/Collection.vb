@@ -166,7 +166,7 @@ Public Class ObjectCollection : Inherits System.Collections.Generic.List(Of Obje
         End Get
     End Property
 
-    Public Overridable Overloads Property Items As Object()
+    Public Overridable Overloads Property Items As Object() Implements ICollectionExProperty.Items
         Get
             ' Each call copies the whole list; Item and IsEmpty also go through this copy.
             Return ToArray()
@@ -182,7 +182,7 @@ Public Class ObjectCollection : Inherits System.Collections.Generic.List(Of Obje
         End Get
     End Property
 
-    Public Overridable Overloads ReadOnly Property Count As Integer
+    Public Overridable Overloads ReadOnly Property Count As Integer Implements ICollectionExProperty.Count
         Get
             Return MyBase.Count
         End Get

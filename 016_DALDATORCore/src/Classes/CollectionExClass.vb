@@ -14,21 +14,21 @@ Namespace Classes
         ''' <summary>
         ''' Replaces all contents. Items are added one by one through the overridable Add.
         ''' </summary>
-        Overridable Shadows Sub SetRange(collection As IEnumerable(Of Object))
+        Overridable Shadows Sub SetRange(collection As IEnumerable(Of Object)) Implements DALDATOR.Core.INTERFACEs.ICollectionExFunction.SetRange
             Me.Clear()
             Me.AddRange(collection)
         End Sub
-        Overridable Shadows Sub Add(vItem As Object)
+        Overridable Shadows Sub Add(vItem As Object) Implements DALDATOR.Core.INTERFACEs.ICollectionExFunction.Add
             MyBase.Add(vItem)
         End Sub
-        Overridable Shadows Sub Clear()
+        Overridable Shadows Sub Clear() Implements DALDATOR.Core.INTERFACEs.ICollectionExFunction.Clear
             MyBase.Clear()
         End Sub
         ''' <summary>
         ''' This equality, not List's default, decides what Contains and Remove treat as the same
         ''' item.
         ''' </summary>
-        Overridable Overloads Function Equals(vObject1 As Object, vObject2 As Object) As Boolean
+        Overridable Overloads Function Equals(vObject1 As Object, vObject2 As Object) As Boolean Implements DALDATOR.Core.INTERFACEs.ICollectionExFunction.Equals
             Return DALDATORBaseClass.Equals(vObject1, vObject2)
 
         End Function
@@ -40,14 +40,14 @@ Namespace Classes
             _vIDCounter = _vIDCounter + 1
             Me._vID = _vIDCounter
         End Sub
-        Overridable Shadows Function ToArray() As Object()
+        Overridable Shadows Function ToArray() As Object() Implements DALDATOR.Core.INTERFACEs.ICollectionExFunction.ToArray
             Return MyBase.ToArray()
         End Function
         ''' <summary>
         ''' Adds through the overridable Add, so subclasses see every item. A Nothing collection
         ''' fails in For Each.
         ''' </summary>
-        Overridable Shadows Sub AddRange(collection As IEnumerable(Of Object))
+        Overridable Shadows Sub AddRange(collection As IEnumerable(Of Object)) Implements DALDATOR.Core.INTERFACEs.ICollectionExFunction.AddRange
             For Each IObject As Object In collection
                 Me.Add(IObject)
             Next
@@ -56,7 +56,7 @@ Namespace Classes
         ''' Rebuilds the list without every item that Equals vItem, so all matching items are
         ''' removed, not only the first.
         ''' </summary>
-        Overridable Shadows Sub Remove(vItem As Object)
+        Overridable Shadows Sub Remove(vItem As Object) Implements DALDATOR.Core.INTERFACEs.ICollectionExFunction.Remove
             Dim List As New List(Of Object)
             For Each IObject In Me
                 If Equals(vItem, IObject) Then Continue For
@@ -67,7 +67,7 @@ Namespace Classes
         ''' <summary>
         ''' Disposes each IDisposable item and then removes it.
         ''' </summary>
-        Overridable Shadows Sub Clear(disposing As Boolean)
+        Overridable Shadows Sub Clear(disposing As Boolean) Implements DALDATOR.Core.INTERFACEs.ICollectionExFunction.Clear
             Dim restart As Boolean
 
             Do
@@ -98,7 +98,7 @@ Namespace Classes
         ''' <summary>
         ''' Linear search that uses the overridable Equals.
         ''' </summary>
-        Overridable Shadows Function Contains(vObject As Object) As Boolean
+        Overridable Shadows Function Contains(vObject As Object) As Boolean Implements DALDATOR.Core.INTERFACEs.ICollectionExFunction.Contains
             If Me.Count > 0 Then
                 For Each IObject In Me
                     If Equals(IObject, vObject) Then
@@ -152,7 +152,7 @@ Namespace Classes
 
 
 
-        Public Overridable ReadOnly Property IsEmpty As Boolean
+        Public Overridable ReadOnly Property IsEmpty As Boolean Implements DALDATOR.Core.INTERFACEs.ICollectionExProperty.IsEmpty
             Get
                 Return Items.Count = 0
             End Get
@@ -189,7 +189,7 @@ Namespace Classes
             _vIsDisposed = True
         End Sub
 
-        Public Overridable Sub Dispose()
+        Public Overridable Sub Dispose() Implements IDisposable.Dispose
             Dispose(True)
             GC.SuppressFinalize(Me)
         End Sub

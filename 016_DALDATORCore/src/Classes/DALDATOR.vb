@@ -63,7 +63,7 @@ Namespace Classes
             MyBase.OnEnter(e)
             _TextBoxEnter = True
         End Sub
-        Protected Overrides Sub OnGotFocus(ByVal e As EventArgs)
+        Protected Overrides Sub OnGotFocus(ByVal e As System.EventArgs)
             If _Focused Then Exit Sub
             _Focused = True
             MyBase.OnGotFocus(e)
@@ -78,7 +78,7 @@ Namespace Classes
                 _TextBoxEnter = False
             End If
         End Sub
-        Protected Overrides Sub OnLostFocus(ByVal e As EventArgs)
+        Protected Overrides Sub OnLostFocus(ByVal e As System.EventArgs)
             Try
                 ' While the entering click is still pending, the base handling is skipped. The
                 ' Finally still resets both flags once the control really has no focus.
@@ -90,7 +90,7 @@ Namespace Classes
                 tryResetVars("OnLostFocus")
             End Try
         End Sub
-        Protected Overrides Sub OnLeave(ByVal e As EventArgs)
+        Protected Overrides Sub OnLeave(ByVal e As System.EventArgs)
             Try
                 If _TextBoxEnter Then Exit Sub
                 MyBase.OnLeave(e)

@@ -177,12 +177,12 @@ Partial Public Class DALDATORBaseForm
 #Region "   Setter"
 #Region "       BaseClass"
 #Region "           SetBaseClass"
-    Private Sub SetBaseClass(value As DALDATORBaseClass)
+    Private Sub SetBaseClass(value As DALDATORBaseClass) Implements IBaseClassEx.SetBaseClass
         'Ref: "Class Interface"
     End Sub
 #End Region
 #Region "           SetBaseClassEx"
-    Private Sub SetBaseClassEx(value As IBaseClassEx)
+    Private Sub SetBaseClassEx(value As IBaseClassEx) Implements IBaseClassEx.SetBaseClassEx
         BaseUI.SetBaseClassEx(value)
     End Sub
 #End Region
@@ -205,7 +205,7 @@ Partial Public Class DALDATORBaseForm
     End Sub
 #End Region
 #Region "           NewDaldatorForm"
-    Public Overridable Sub NewDaldatorForm()
+    Public Overridable Sub NewDaldatorForm() Implements IBaseForm.NewDaldatorForm
         ' The third argument is always Nothing here.
         DirectCast(BaseUI, DALDATORBaseUI).NewDaldatorUI(Me, BaseUI.BaseClassEx, Nothing)
     End Sub
@@ -213,47 +213,47 @@ Partial Public Class DALDATORBaseForm
 #End Region
 #Region "       IBaseUIHelper"
 #Region "           SetBaseType"
-    Public Overridable Sub SetBaseType(value As Type)
+    Public Overridable Sub SetBaseType(value As Type) Implements IBaseUI.SetBaseType
         BaseUI.SetBaseType(value)
     End Sub
 #End Region
 #Region "           UpgradeBindingEvents"
-    Public Overridable Sub UpgradeBindingEvents()
+    Public Overridable Sub UpgradeBindingEvents() Implements IBaseUIFunction.UpgradeBindingEvents
         BaseUI.UpgradeBindingEvents()
     End Sub
 #End Region
 #End Region
 #Region "       IBaseUIFunction"
 #Region "           BindElements"
-    Public Overridable Sub BindElements(vArray As IEnumerable(Of Object))
+    Public Overridable Sub BindElements(vArray As IEnumerable(Of Object)) Implements IBaseUIFunction.BindElements
         DirectCast(BaseUI, IBaseUIFunction).BindElements(vArray)
     End Sub
-    Public Overridable Sub BindElements()
+    Public Overridable Sub BindElements() Implements IBaseUIFunction.BindElements
         DirectCast(BaseUI, IBaseUIFunction).BindElements()
     End Sub
 #End Region
 #Region "           ReleaseElements"
-    Public Overridable Sub ReleaseElements()
+    Public Overridable Sub ReleaseElements() Implements IBaseUIFunction.ReleaseElements
         BaseUI.ReleaseElements()
     End Sub
 #End Region
 #Region "           SetElementsEventsEnabled"
-    Public Overridable Sub SetElementsEventsEnabled(value As Boolean)
+    Public Overridable Sub SetElementsEventsEnabled(value As Boolean) Implements IBaseUIFunction.SetElementsEventsEnabled
         BaseUI.SetElementsEventsEnabled(value)
     End Sub
 #End Region
 #Region "           DisableElementsEvents"
-    Public Sub DisableElementsEvents()
+    Public Sub DisableElementsEvents() Implements IBaseUIFunction.DisableElementsEvents
         BaseUI.DisableElementsEvents()
     End Sub
 #End Region
 #Region "           EnableElementsEvents"
-    Public Sub EnableElementsEvents()
+    Public Sub EnableElementsEvents() Implements IBaseUIFunction.EnableElementsEvents
         BaseUI.EnableElementsEvents()
     End Sub
 #End Region
 #Region "           PerformEvent"
-    Public Sub PerformEvent(vElement As Object, e As Object)
+    Public Sub PerformEvent(vElement As Object, e As Object) Implements IBaseUIFunction.PerformEvent
         BaseUI.PerformEvent(vElement, e)
     End Sub
 #End Region
@@ -280,12 +280,12 @@ Partial Public Class DALDATORBaseForm
     End Sub
 #End Region
 #Region "           SetGuiEnabled"
-    Public Overridable Sub SetGuiEnabled(value As Boolean)
+    Public Overridable Sub SetGuiEnabled(value As Boolean) Implements IBaseUIFunction.SetGuiEnabled
         BaseUI.SetGuiEnabled(value)
     End Sub
 #End Region
 #Region "           IgnoreNextGuiUpdate"
-    Public Overridable Sub IgnoreNextGuiUpdate()
+    Public Overridable Sub IgnoreNextGuiUpdate() Implements IBaseUIFunction.IgnoreNextGuiUpdate
         BaseUI.IgnoreNextGuiUpdate()
     End Sub
 #End Region
@@ -293,35 +293,35 @@ Partial Public Class DALDATORBaseForm
     Friend Overridable Sub SetGuiUpdateEnabled(value As Boolean) Implements IBaseUIFunction.SetGuiUpdateEnabled
         BaseUI.SetGuiUpdateEnabled(value)
     End Sub
-    Public Sub DisableGuiUpdate()
+    Public Sub DisableGuiUpdate() Implements IBaseUIFunction.DisableGuiUpdate
         BaseUI.DisableGuiUpdate()
     End Sub
-    Public Sub EnableGuiUpdate()
+    Public Sub EnableGuiUpdate() Implements IBaseUIFunction.EnableGuiUpdate
         BaseUI.EnableGuiUpdate()
     End Sub
 #End Region
 #Region "           SetErrorMessageBoxEnabled"
-    Public Sub SetErrorMessageBoxEnabled(value As Boolean)
+    Public Sub SetErrorMessageBoxEnabled(value As Boolean) Implements IBaseUIFunction.SetErrorMessageBoxEnabled
         BaseClass.SetErrorMessageBoxEnabled(value)
     End Sub
 #End Region
 #Region "           EnableErrorMessageBox"
-    Public Sub EnableErrorMessageBox()
+    Public Sub EnableErrorMessageBox() Implements IBaseUIFunction.EnableErrorMessageBox
         BaseClass.EnableErrorMessageBox()
     End Sub
 #End Region
 #Region "           DisableErrorMessageBox"
-    Public Sub DisableErrorMessageBox()
+    Public Sub DisableErrorMessageBox() Implements IBaseUIFunction.DisableErrorMessageBox
         BaseClass.DisableErrorMessageBox()
     End Sub
 #End Region
 #Region "           ShowWaitCursor"
-    Public Sub ShowWaitCursor(value As Cursor)
+    Public Sub ShowWaitCursor(value As Cursor) Implements IBaseUIFunction.ShowWaitCursor
         BaseUI.ShowWaitCursor(value)
     End Sub
 #End Region
 #Region "           ShowAppStarting"
-    Public Sub ShowAppStarting(value As Boolean)
+    Public Sub ShowAppStarting(value As Boolean) Implements IBaseUIFunction.ShowAppStarting
         BaseUI.ShowAppStarting(value)
     End Sub
 #End Region
@@ -354,20 +354,20 @@ Partial Public Class DALDATORBaseForm
 #End Region
 #Region "       CoreFunctions"
 #Region "           SetGuiUpdateTimerEnabled"
-    Public Overridable Sub SetGuiUpdateTimerEnabled(vEnabled As Boolean, Optional vInterval As Integer = 100)
+    Public Overridable Sub SetGuiUpdateTimerEnabled(vEnabled As Boolean, Optional vInterval As Integer = 100) Implements IBaseUIFunction.SetGuiUpdateTimerEnabled
         ' CheckIfCritical runs before the helper's timer is changed, in all three timer methods.
         CheckIfCritical()
         DirectCast(BaseUI, IBaseUIFunction).SetGuiUpdateTimerEnabled(vEnabled, vInterval)
     End Sub
 #End Region
 #Region "           EnableGuiUpdateTimer"
-    Public Overridable Sub EnableGuiUpdateTimer(Optional vInterval As Integer = 100)
+    Public Overridable Sub EnableGuiUpdateTimer(Optional vInterval As Integer = 100) Implements IBaseUIFunction.EnableGuiUpdateTimer
         CheckIfCritical()
         DirectCast(BaseUI, IBaseUIFunction).EnableGuiUpdateTimer(vInterval)
     End Sub
 #End Region
 #Region "           DisableGuiUpdateTimer"
-    Public Overridable Sub DisableGuiUpdateTimer()
+    Public Overridable Sub DisableGuiUpdateTimer() Implements IBaseUIFunction.DisableGuiUpdateTimer
         CheckIfCritical()
         BaseUI.DisableGuiUpdateTimer()
     End Sub
@@ -376,7 +376,7 @@ Partial Public Class DALDATORBaseForm
     ''' <summary>
     ''' While IsCritical returns True, this reports False whatever the helper's timer state is.
     ''' </summary>
-    Public Overridable ReadOnly Property GuiUpdateTimerEnabled As Boolean
+    Public Overridable ReadOnly Property GuiUpdateTimerEnabled As Boolean Implements IBaseUIFunction.GuiUpdateTimerEnabled
         Get
             If IsCritical() Then
                 Return False
@@ -417,7 +417,7 @@ Partial Public Class DALDATORBaseForm
 #End Region
 #Region "   Properties"
 #Region "       BaseClass"
-    Public Overridable ReadOnly Property BaseClass As DALDATORBaseClass Implements IBaseClass.BaseClass
+    Public Overridable ReadOnly Property BaseClass As DALDATORBaseClass Implements IBaseClass.BaseClass, DALDATOR.Core.INTERFACEs.IBaseClassEx.BaseClass
         Get
             Return BaseUI.BaseClass
         End Get
@@ -426,7 +426,7 @@ Partial Public Class DALDATORBaseForm
     ''' Protected, so only derived forms reach the helper's extended base class. The Dispose
     ''' override reads it to decide whether errors can still go to SetError.
     ''' </summary>
-    Protected Overridable ReadOnly Property BaseClassEx As IBaseClassEx
+    Protected Overridable ReadOnly Property BaseClassEx As IBaseClassEx Implements IBaseClassEx.BaseClassEx
         Get
             Return BaseUI.BaseClassEx
         End Get
@@ -445,14 +445,14 @@ Partial Public Class DALDATORBaseForm
     ''' form as a Form or Control reads the Windows Forms value. Code that holds it as
     ''' DALDATORBaseForm reads the helper's value.
     ''' </summary>
-    Public Overloads ReadOnly Property IsDisposed As Boolean
+    Public Overloads ReadOnly Property IsDisposed As Boolean Implements IBaseForm.IsDisposed, DALDATOR.Core.INTERFACEs.IDisposableEx.IsDisposed
         Get
             Return BaseUI.IsDisposed
         End Get
     End Property
 #End Region
 #Region "       IsDisposing"
-    Protected Overridable ReadOnly Property IsDisposing As Boolean
+    Protected Overridable ReadOnly Property IsDisposing As Boolean Implements IBaseClassEx.IsDisposing
         Get
             Return BaseUI.IsDisposing
         End Get
@@ -510,7 +510,7 @@ Partial Public Class DALDATORBaseForm
     End Property
 #End Region
 #Region "       ElementsEventsEnabled"
-    Public ReadOnly Property ElementsEventsEnabled As Boolean
+    Public ReadOnly Property ElementsEventsEnabled As Boolean Implements IBaseUIProperty.ElementsEventsEnabled
         Get
             Return BaseUI.ElementsEventsEnabled
         End Get
@@ -529,7 +529,7 @@ Partial Public Class DALDATORBaseForm
     ''' so MyBase.Name is left unchanged. The designer and Control references keep seeing the
     ''' Windows Forms name.
     ''' </summary>
-    Public Overloads Property Name As String
+    Public Overloads Property Name As String Implements IBaseUIProperty.Name
         Get
             Return BaseUI.Name
         End Get

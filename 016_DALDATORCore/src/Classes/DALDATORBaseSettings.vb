@@ -36,7 +36,7 @@ Public Class DALDATORBaseSettings
   ''' raises loaded. A read error throws FileLoadException and leaves the current settings
   ''' unchanged.
   ''' </summary>
-  Public Overridable Sub LoadFromFile(ByVal vFilename As String)
+  Public Overridable Sub LoadFromFile(ByVal vFilename As String) Implements DALDATOR.Core.INTERFACEs.IBaseSettings.LoadFromFile
 
     Dim vNameValueCollectionEx As New NameValueCollectionEx
 
@@ -96,13 +96,13 @@ Public Class DALDATORBaseSettings
   ''' <summary>
   ''' Raises the loaded notification again, using the current collection.
   ''' </summary>
-  Public Overridable Sub PerformSettingsLoaded()
+  Public Overridable Sub PerformSettingsLoaded() Implements DALDATOR.Core.INTERFACEs.IBaseSettings.PerformSettingsLoaded
 
     Me.SetCache(Me.NameValueCollection)
 
   End Sub
 
-  Public Overridable Sub SaveToFile(ByVal vFilename As String)
+  Public Overridable Sub SaveToFile(ByVal vFilename As String) Implements DALDATOR.Core.INTERFACEs.IBaseSettings.SaveToFile
     ' The file is checked before anything else, and saving is announced before writing. Handlers
     ' can therefore still put values into the cache that is serialized below.
     Call Basics.CheckFile(vFilename, System.IO.FileAccess.Write)
@@ -136,12 +136,12 @@ Public Class DALDATORBaseSettings
 
   End Sub
 
-  Public Overridable Sub PerformSettingsSaving()
+  Public Overridable Sub PerformSettingsSaving() Implements DALDATOR.Core.INTERFACEs.IBaseSettings.PerformSettingsSaving
     ' Nothing keeps the collection and selects the saving notification.
     SetCache(Nothing)
   End Sub
 
-  Public Overridable Sub SetCache(ByVal value As NameValueCollectionEx)
+  Public Overridable Sub SetCache(ByVal value As NameValueCollectionEx) Implements DALDATOR.Core.INTERFACEs.IBaseSettings.SetCache
     SetNameValueCollection(value)
   End Sub
 
@@ -204,7 +204,7 @@ Public Class DALDATORBaseSettings
   ''' Supported keys come from the enum names. CollectedKeys already contains this object's current
   ''' keys, so calling this twice with the same enum throws ExSettingsKeyInUse.
   ''' </summary>
-  Public Overridable Sub SetSupportedKeys(ByVal vEnumType As System.Type)
+  Public Overridable Sub SetSupportedKeys(ByVal vEnumType As System.Type) Implements DALDATOR.Core.INTERFACEs.IBaseSettings.SetSupportedKeys
 
     Dim vListOfCollectedKeys As New List(Of String)
     vListOfCollectedKeys.AddRange(CollectedKeys)
@@ -273,13 +273,13 @@ Public Class DALDATORBaseSettings
 
 #Region "Public properties"
 
-  Public Overridable ReadOnly Property Filename() As String
+  Public Overridable ReadOnly Property Filename() As String Implements DALDATOR.Core.INTERFACEs.IBaseSettings.Filename
     Get
       Return Me._vFilename
     End Get
   End Property
 
-  Public Overridable ReadOnly Property Cache() As NameValueCollectionEx
+  Public Overridable ReadOnly Property Cache() As NameValueCollectionEx Implements DALDATOR.Core.INTERFACEs.IBaseSettings.Cache
     Get
       Return NameValueCollection
     End Get

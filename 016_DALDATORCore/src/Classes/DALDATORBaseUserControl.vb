@@ -74,10 +74,10 @@ Public Class DALDATORBaseUserControl
 #End Region
 
 #Region " Class "
-    Private Sub SetBaseClass(ByVal value As DALDATORBaseClass)
+    Private Sub SetBaseClass(ByVal value As DALDATORBaseClass) Implements IBaseClassEx.SetBaseClass
         ' Do nothing
     End Sub
-    Private Sub SetBaseClassEx(ByVal value As IBaseClassEx)
+    Private Sub SetBaseClassEx(ByVal value As IBaseClassEx) Implements IBaseClassEx.SetBaseClassEx
         BaseUI.SetBaseClassEx(value)
     End Sub
     ''' <summary>
@@ -270,27 +270,27 @@ Public Class DALDATORBaseUserControl
 #End Region
 #Region "Properties"
 
-    Public Overridable ReadOnly Property BaseClass() As DALDATORBaseClass
+    Public Overridable ReadOnly Property BaseClass() As DALDATORBaseClass Implements IBaseClassEx.BaseClass
         Get
             Return BaseUI.BaseClass
         End Get
     End Property
-    Protected Overridable ReadOnly Property BaseClassEx() As IBaseClassEx
+    Protected Overridable ReadOnly Property BaseClassEx() As IBaseClassEx Implements IBaseClassEx.BaseClassEx
         Get
             Return BaseUI.BaseClassEx
         End Get
     End Property
-    Public Overridable ReadOnly Property IsError() As Boolean
+    Public Overridable ReadOnly Property IsError() As Boolean Implements IBaseClassHelpers.IsError
         Get
             Return BaseUI.IsError
         End Get
     End Property
-    Public ReadOnly Property IsDisposed() As Boolean Implements IBaseUserControl.IsDisposed
+    Public ReadOnly Property IsDisposed() As Boolean Implements IBaseUserControl.IsDisposed, DALDATOR.Core.INTERFACEs.IDisposableEx.IsDisposed
         Get
             Return BaseUI.IsDisposed
         End Get
     End Property
-    Protected Overridable ReadOnly Property IsDisposing() As Boolean
+    Protected Overridable ReadOnly Property IsDisposing() As Boolean Implements IBaseClassEx.IsDisposing
         Get
             Return BaseUI.IsDisposing
         End Get

@@ -5,7 +5,6 @@ Imports System.ComponentModel
 
 Imports DALDATOR.Core.INTERFACEs
 Imports DALDATOR.Core.BaseClass
-Imports DALDATOR.Core.INTERFACEs.IDerivedClass
 Imports DALDATOR.Core.EventArgs
 
 Namespace Classes
@@ -66,7 +65,7 @@ Namespace Classes
 
 #Region " On "
 
-        Public Sub OnSwitchContactEditted(ByVal e As SwitchContactEventArgs)
+        Public Sub OnSwitchContactEditted(ByVal e As SwitchContactEventArgs) Implements ISwitchContactCollectionEvent.OnSwitchContactEditted
 
             RaiseEvent _ESwitchContactEditted(Me, e)
 

@@ -199,7 +199,7 @@ Namespace Classes
 
 #Region " Properties "
 
-        Public Overridable ReadOnly Property ThreadExCollection() As INTERFACEs.IThreadExCollection
+        Public Overridable ReadOnly Property ThreadExCollection() As INTERFACEs.IThreadExCollection Implements IThreadExCollection.ThreadExCollection
 
             Get
                 Return Me

@@ -188,7 +188,7 @@ Namespace Classes
 			End Try
 		End Function
 
-		Public Overridable Sub SetClassName(ByVal value As String)
+		Public Overridable Sub SetClassName(ByVal value As String) Implements DALDATOR.Core.INTERFACEs.IClassInfoFunction.SetClassName
 			Try
 				Dim tNewListOfNames As List(Of String)
 				While True
@@ -507,7 +507,7 @@ Continue_:
 		''' <summary>
 		''' im IsDebug... Kann Throw ExTestException geworfen oder mit Application_TestException abgefangen werden
 		''' </summary>
-		Public Sub ThrowTestException()
+		Public Sub ThrowTestException() Implements DALDATOR.Core.INTERFACEs.IErrorFunction.ThrowTestException
 			Dim ex As Exception = New ExTestException()
 			ExceptionEx.Throw(ex)
 		End Sub
@@ -590,7 +590,7 @@ Continue_:
 		End Sub
 
 		Private _vErrorMessageBoxEnabled As Boolean
-		Public Overridable Sub SetErrorMessageBoxEnabled(ByVal value As Boolean)
+		Public Overridable Sub SetErrorMessageBoxEnabled(ByVal value As Boolean) Implements DALDATOR.Core.INTERFACEs.IErrorFunction.SetErrorMessageBoxEnabled
 			_vErrorMessageBoxEnabled = value
 			If Debug.Enabled_BaseClass Then
 				If value Then
@@ -601,12 +601,12 @@ Continue_:
 			End If
 		End Sub
 
-		Public Overridable Sub EnableErrorMessageBox()
+		Public Overridable Sub EnableErrorMessageBox() Implements DALDATOR.Core.INTERFACEs.IErrorFunction.EnableErrorMessageBox
 			Me.SetErrorMessageBoxEnabled(True)
 		End Sub
 
 
-		Public Overridable Sub DisableErrorMessageBox()
+		Public Overridable Sub DisableErrorMessageBox() Implements DALDATOR.Core.INTERFACEs.IErrorFunction.DisableErrorMessageBox
 			Me.SetErrorMessageBoxEnabled(False)
 		End Sub
 		Private _vErrorDateStamp As System.DateTime

@@ -305,7 +305,7 @@ Namespace Classes
         ''' <summary>
         ''' Reports 0 after disposal, once the collection has been released.
         ''' </summary>
-        Public ReadOnly Property Count As Integer Implements ILanguageProperty.Count
+        Public ReadOnly Property Count As Integer Implements ILanguageProperty.Count, DALDATOR.Core.INTERFACEs.ILanguageManager.Count
             <DebuggerNonUserCode()>
             Get
                 If (Me._LanguageCollection Is Nothing) Then Return 0
@@ -313,7 +313,7 @@ Namespace Classes
             End Get
         End Property
 
-        Public ReadOnly Property Languages() As LanguageCollection Implements ILanguageProperty.Languages
+        Public ReadOnly Property Languages() As LanguageCollection Implements ILanguageProperty.Languages, DALDATOR.Core.INTERFACEs.ILanguageManager.Languages
             <DebuggerNonUserCode()>
             Get
                 Return _LanguageCollection

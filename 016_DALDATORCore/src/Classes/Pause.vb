@@ -170,7 +170,7 @@ Namespace Classes
         ''' </summary>
         ''' <param name="e">Passes to award EventArgs</param>
         ''' <remarks></remarks>
-        Protected Overridable Sub OnPaused(ByVal e As EventArgs)
+        Protected Overridable Sub OnPaused(ByVal e As System.EventArgs)
             RaiseEvent _paused(Me, e)
         End Sub
 
@@ -181,7 +181,7 @@ Namespace Classes
         ''' </summary>
         ''' <param name="e">Passes to award EventArgs</param>
         ''' <remarks>PauseChanged occurs after Paused, instead of Paused occurs PauseChanged setter state</remarks>
-        Protected Overridable Sub OnPauseChanged(ByVal e As EventArgs)
+        Protected Overridable Sub OnPauseChanged(ByVal e As System.EventArgs)
             RaiseEvent _pauseChanged(Me, e)
         End Sub
 
@@ -192,10 +192,10 @@ Namespace Classes
         ''' </summary>
         ''' <param name="e">Passes to award EventArgs</param>
         ''' <remarks>PauseEnd occurs continue executing before paused</remarks>
-        Protected Overridable Sub OnPauseEnd(ByVal e As EventArgs)
+        Protected Overridable Sub OnPauseEnd(ByVal e As System.EventArgs)
             RaiseEvent _PauseEnd(Me, e)
         End Sub
-        Public Event _PauseEnd(ByVal sender As Object, ByVal e As EventArgs) Implements IPause._PauseEnd
+        Public Event _PauseEnd(ByVal sender As Object, ByVal e As System.EventArgs) Implements IPause._PauseEnd
         ''' <summary>
         ''' Gets a value that indicates if pause is requied
         ''' </summary>

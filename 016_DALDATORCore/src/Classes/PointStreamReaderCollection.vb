@@ -42,7 +42,7 @@ Namespace Classes
 #End Region
 
 
-        Public Shadows Event _ReaderAdded(ByVal sender As Object, ByVal e As EventArgs)
+        Public Shadows Event _ReaderAdded(ByVal sender As Object, ByVal e As System.EventArgs)
 
         ''' <summary>
         ''' Nothing is rejected. _ReaderAdded is raised only after the reader is in the list.

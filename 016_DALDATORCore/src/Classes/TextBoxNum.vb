@@ -55,7 +55,7 @@ Partial Public Class TextBoxNum
 #End Region
 #Region "Events"
 
-    Protected Overrides Sub OnTextChanged(ByVal e As EventArgs)
+    Protected Overrides Sub OnTextChanged(ByVal e As System.EventArgs)
         MyBase.OnTextChanged(e)
         Try
             SetState_BackColor()
@@ -63,7 +63,7 @@ Partial Public Class TextBoxNum
             HandleException(Me, ex)
         End Try
     End Sub
-    Protected Overrides Sub OnLeave(ByVal e As EventArgs)
+    Protected Overrides Sub OnLeave(ByVal e As System.EventArgs)
         MyBase.OnLeave(e)
         Try
             SetState_TextFormat_xxxxxxx()

@@ -16,6 +16,10 @@ Namespace Classes
     Friend _ToolTipText As String
 
     Protected MustOverride Sub Clicked(sender As Object, e As System.EventArgs)
+    ''' <summary>
+    ''' Refreshes the tool's state; the timer calls it on every tick.
+    ''' </summary>
+    Protected MustOverride Sub SetState() Implements INTERFACEs.IToolStateFunction.SetState
 
     Public Sub New()
       MyBase.New()

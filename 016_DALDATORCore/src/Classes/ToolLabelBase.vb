@@ -93,6 +93,11 @@ Partial Public MustInherit Class ToolLabelBase
 #End Region ' Constructors (Hauptkonstruktor)
 
 #Region "Interface"
+    ''' <summary>
+    ''' Refreshes the tool's state; the timer calls it on every tick.
+    ''' </summary>
+    Protected MustOverride Sub SetState() Implements IToolStateFunction.SetState
+
 #Region "Implements ITool"
 
     Private Sub SetShortCutKeys(ByVal value As System.Windows.Forms.Keys) Implements ITool.SetShortCutKeys
@@ -116,7 +121,7 @@ Partial Public MustInherit Class ToolLabelBase
 	''' <summary>
 	''' Reads from the ToolTip component, not from the cached _ToolTipText.
 	''' </summary>
-	Public Shadows ReadOnly Property ToolTipText() As String
+	Public Shadows ReadOnly Property ToolTipText() As String Implements IToolTipTextProperty.ToolTipText
 		Get
             Return _ToolTip.GetToolTip(Me)
 		End Get

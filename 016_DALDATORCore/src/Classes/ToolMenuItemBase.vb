@@ -203,6 +203,10 @@ restart:
         End Sub
 
         Protected MustOverride Sub Clicked(ByVal sender As Object, ByVal e As System.EventArgs)
+        ''' <summary>
+        ''' Refreshes the tool's state; the timer calls it on every tick.
+        ''' </summary>
+        Protected MustOverride Sub SetState() Implements INTERFACEs.IToolStateFunction.SetState
 
         ''' <summary>
         ''' Order is children, then separator, then this item.
@@ -249,13 +253,13 @@ restart:
         ''' <summary>
         ''' Read-only here; changes go through SetShortCutKeys.
         ''' </summary>
-        <DebuggerNonUserCode()> Overloads ReadOnly Property ShortCutKeys() As Keys
+        <DebuggerNonUserCode()> Overloads ReadOnly Property ShortCutKeys() As Keys Implements IToolShortcutProperty.ShortCutKeys
             Get
                 Return MyBase.ShortcutKeys
             End Get
         End Property
 
-        Overloads ReadOnly Property ToolTipText() As String
+        Overloads ReadOnly Property ToolTipText() As String Implements IToolTipTextProperty.ToolTipText
             Get
                 Return MyBase.ToolTipText
             End Get

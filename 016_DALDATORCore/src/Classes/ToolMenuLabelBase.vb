@@ -39,6 +39,11 @@ Public MustInherit Class ToolMenuLabelBase
 #End Region ' Constructors (Hauptkonstruktor)
 
 #Region "Interface"
+    ''' <summary>
+    ''' Refreshes the tool's state; the timer calls it on every tick.
+    ''' </summary>
+    Public MustOverride Sub SetState() Implements IToolStateFunction.SetState
+
 #Region "Implements ITool"
 
     Private Sub SetShortCutKeys(ByVal value As System.Windows.Forms.Keys) Implements ITool.SetShortCutKeys
@@ -58,7 +63,7 @@ Public MustInherit Class ToolMenuLabelBase
         End Get
     End Property
 
-    Public Shadows ReadOnly Property ToolTipText() As String
+    Public Shadows ReadOnly Property ToolTipText() As String Implements IToolTipTextProperty.ToolTipText
         Get
             Return MyBase.ToolTipText
         End Get

@@ -116,13 +116,13 @@ Namespace Classes
         End Sub
 
 
-        <DebuggerNonUserCode()> ReadOnly Property ShortCutKeys() As System.Windows.Forms.Keys
+        <DebuggerNonUserCode()> ReadOnly Property ShortCutKeys() As System.Windows.Forms.Keys Implements IToolShortcutProperty.ShortCutKeys
             Get
                 Return Keys.None
             End Get
         End Property
 
-        Overloads ReadOnly Property ToolTipText() As String
+        Overloads ReadOnly Property ToolTipText() As String Implements IToolTipTextProperty.ToolTipText
             Get
                 ' Read back from the ToolTip, not from _ToolTipText.
                 Return _ToolTip.GetToolTip(Me)

@@ -74,6 +74,26 @@ Namespace Classes
 
 #End Region
 
+        ''' <summary>
+        ''' Refreshes the label's state; the timer calls it on every tick.
+        ''' </summary>
+        Protected MustOverride Sub SetState() Implements IToolStateFunction.SetState
+
+        ''' <summary>
+        ''' A status label has no shortcut keys.
+        ''' </summary>
+        Public ReadOnly Property ShortCutKeys() As Keys Implements IToolShortcutProperty.ShortCutKeys
+            Get
+                Return Keys.None
+            End Get
+        End Property
+
+        Public Overloads ReadOnly Property ToolTipText() As String Implements IToolTipTextProperty.ToolTipText
+            Get
+                Return MyBase.ToolTipText
+            End Get
+        End Property
+
 #Region "Language"
 
         <DebuggerNonUserCode()> Public Sub PerformLanguageChanged() Implements ILanguageProperty.PerformLanguageChanged

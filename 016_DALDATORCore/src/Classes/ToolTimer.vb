@@ -29,7 +29,7 @@ Public NotInheritable Class ToolTimer
         _obj = Nothing
     End Sub
 
-    Private Shared Sub Application_Idle(ByVal sender As Object, ByVal e As EventArgs)
+    Private Shared Sub Application_Idle(ByVal sender As Object, ByVal e As System.EventArgs)
         If _SW.IsRunning Then
             _SW.Stop()
             _Idle = _SW.ElapsedMilliseconds
@@ -40,7 +40,7 @@ Public NotInheritable Class ToolTimer
         _SW.Start()
     End Sub
 
-    Protected Overrides Sub OnTick(ByVal e As EventArgs)
+    Protected Overrides Sub OnTick(ByVal e As System.EventArgs)
         Try
             ' Tick is raised only while the element, and its owner or top-level window, exist, are
             ' undisposed and are visible. _obj is late-bound, so an object without IsDisposed or

@@ -19,7 +19,7 @@ Namespace Classes
         ''' Subscribing after the base Add means the collection receives completion and end-of-work
         ''' events from the new worker.
         ''' </summary>
-        Public Overridable Overloads Sub Add(ByVal vItem As IThreadEx)
+        Public Overridable Overloads Sub Add(ByVal vItem As IThreadEx) Implements IThreadExCollection.Add
             MyBase.Add(vItem)
             [AddHandler](vItem)
 
@@ -29,22 +29,22 @@ Namespace Classes
         ''' <summary>
         ''' Unhooking stops a removed worker from calling back into this collection.
         ''' </summary>
-        Public Overridable Overloads Sub Remove(ByVal vItem As INTERFACEs.IThreadEx)
+        Public Overridable Overloads Sub Remove(ByVal vItem As INTERFACEs.IThreadEx) Implements IThreadExCollection.Remove
             MyBase.Remove(vItem)
             [RemoveHandler](vItem)
 
             WriteLine(vItem.ToString & " Removed ")
         End Sub
 
-        Public Overridable Overloads Sub AddRange(ByVal collection As IEnumerable(Of IThreadEx))
+        Public Overridable Overloads Sub AddRange(ByVal collection As IEnumerable(Of IThreadEx)) Implements IThreadExCollection.AddRange
             MyBase.AddRange(collection)
         End Sub
 
-        Public Overridable Overloads Sub SetRange(ByVal collection As IEnumerable(Of IThreadEx))
+        Public Overridable Overloads Sub SetRange(ByVal collection As IEnumerable(Of IThreadEx)) Implements IThreadExCollection.SetRange
             MyBase.SetRange(collection)
         End Sub
 
-        Public Overridable Overloads Function Contains(ByVal vItem As IThreadEx) As Boolean
+        Public Overridable Overloads Function Contains(ByVal vItem As IThreadEx) As Boolean Implements IThreadExCollection.Contains
             Return MyBase.Contains(vItem)
         End Function
 
@@ -97,7 +97,7 @@ Namespace Classes
         ''' <summary>
         ''' Returns a snapshot array, so changing the array does not change the collection.
         ''' </summary>
-        Public Overridable Shadows ReadOnly Property Items As IThreadEx()
+        Public Overridable Shadows ReadOnly Property Items As IThreadEx() Implements IThreadExCollection.Items
             Get
                 Dim vItems As New List(Of IThreadEx)
                 For Each vItem As Object In MyBase.Items
@@ -108,7 +108,7 @@ Namespace Classes
             End Get
         End Property
 
-        Default Public Overridable Shadows ReadOnly Property Item(ByVal vIndex As Integer) As IThreadEx
+        Default Public Overridable Shadows ReadOnly Property Item(ByVal vIndex As Integer) As IThreadEx Implements IThreadExCollection.Item
             Get
                 Return MyBase.Item(vIndex)
             End Get

@@ -4,7 +4,7 @@ Namespace Global.DALDATOR
     ''' Adds no members, so instances carry no data beyond System.EventArgs.
     ''' </summary>
     Public Class ParamEventArgs
-        Inherits EventArgs
+        Inherits System.EventArgs
 
         Public Sub New()
             MyBase.New()

@@ -6,8 +6,8 @@ Namespace INTERFACEs
     ''' </summary>
     <Description("BaseClassEx")>
     Public Interface IBaseClassEx : Inherits IDisposableEx, IBaseClassHelpers, IErrorEvents, IBaseSettingsEvent
-        ReadOnly Property BaseClass As DALDATORBaseClass
-        Sub SetBaseClass(ByVal value As DALDATORBaseClass)
+        ReadOnly Property BaseClass As Classes.DALDATORBaseClass
+        Sub SetBaseClass(ByVal value As Classes.DALDATORBaseClass)
         ReadOnly Property BaseClassEx As IBaseClassEx
         Sub SetBaseClassEx(ByVal value As IBaseClassEx)
         ReadOnly Property IsDisposing As Boolean

@@ -16,6 +16,10 @@ Namespace INTERFACEs
     Public Interface IClassInfoFunction
         Sub SetClassName(ByVal vNewClassName As String)
         Sub SetClassType(ByVal vNewClassType As System.Type)
+        ReadOnly Property IsInherited() As Boolean
+        ReadOnly Property IsInheritedEx() As Boolean
+        ReadOnly Property IsImplemented() As Boolean
+        ReadOnly Property IsImplementedEx() As Boolean
 
     End Interface
 

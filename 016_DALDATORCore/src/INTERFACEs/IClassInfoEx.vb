@@ -4,10 +4,7 @@ Namespace INTERFACEs
     ''' Class name, type and kind of a class, with the derived class it stands for.
     ''' </summary>
     Public Interface IClassInfo
-        Inherits IClassInfoProperty, IClassInfoFunction
-
-        ReadOnly Property DerivedClass() As Object
-
+        Inherits IClassInfoProperty, IClassInfoFunction, IDerivedClass
     End Interface
 
 End Namespace

@@ -3,13 +3,12 @@ Imports System.ComponentModel
 Namespace INTERFACEs
 
     ''' <summary>
-    ''' Several members below repeat IList(Of Object) members by name and signature, so one
-    ''' implementing method may serve both interfaces.
+    ''' Enumerable list of objects; the list members are its own (ICollectionExFunction/Property).
     ''' </summary>
     <TypeConverter(GetType(ExpandableObjectConverter))> _
     Public Interface ICollectionEx
         Inherits _
-            IList(Of Object), _
+            IEnumerable(Of Object), _
             ICollectionExFunction, _
             ICollectionExProperty, _
             ICollectionExEvent, _

@@ -19,6 +19,14 @@ Namespace INTERFACEs
         ReadOnly Property IsDisposed() As Boolean
         ReadOnly Property IsDisposing() As Boolean
 
+        Overloads Sub Add(ByVal vItem As IThreadEx)
+        Overloads Sub Remove(ByVal vItem As IThreadEx)
+        Overloads Sub AddRange(ByVal collection As IEnumerable(Of IThreadEx))
+        Overloads Sub SetRange(ByVal collection As IEnumerable(Of IThreadEx))
+        Overloads Function Contains(ByVal vItem As IThreadEx) As Boolean
+        Shadows ReadOnly Property Items() As IThreadEx()
+        Shadows Default ReadOnly Property Item(ByVal vIndex As Integer) As IThreadEx
+
     End Interface
 
 End Namespace

@@ -4,9 +4,8 @@ Namespace INTERFACEs
     ''' Tool (button, box, label, menu item) that refreshes its state on a timer.
     ''' </summary>
     Public Interface IToolStateFunction
+        Inherits IToolShortcutProperty, IToolTipTextProperty
         Sub SetState()
-        ReadOnly Property ToolTipText() As String
-        ReadOnly Property ShortCutKeys() As Keys
     End Interface
 
 End Namespace

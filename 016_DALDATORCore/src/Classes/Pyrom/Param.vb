@@ -57,48 +57,48 @@ Namespace Classes.Pyrom
 
 #Region "Implements Protected Subs for Params class"
 
-    Protected Overridable Sub OnLoadEnd(ByVal e As EventArgs) Implements IPARAMEvent.OnLoadEnd
+    Protected Overridable Sub OnLoadEnd(ByVal e As System.EventArgs) Implements IPARAMEvent.OnLoadEnd
       Debug.WriteLine(Me, System.Reflection.MethodInfo.GetCurrentMethod.Name)
       RaiseEvent _ELoadEnd(Me, e)
     End Sub
 
-    Protected Sub OnReadBegin(ByVal e As EventArgs) Implements IPARAMEvent.OnReadBegin
+    Protected Sub OnReadBegin(ByVal e As System.EventArgs) Implements IPARAMEvent.OnReadBegin
       Debug.WriteLine(Me, System.Reflection.MethodInfo.GetCurrentMethod.Name)
       RaiseEvent _EReadBegin(Me, e)
     End Sub
 
-    Protected Sub OnReadEnd(ByVal e As EventArgs) Implements IPARAMEvent.OnReadEnd
+    Protected Sub OnReadEnd(ByVal e As System.EventArgs) Implements IPARAMEvent.OnReadEnd
       Debug.WriteLine(Me, System.Reflection.MethodInfo.GetCurrentMethod.Name)
       RaiseEvent _EReadEnd(Me, e)
     End Sub
 
-    Protected Sub OnWriteBegin(ByVal e As EventArgs) Implements IPARAMEvent.OnWriteBegin
+    Protected Sub OnWriteBegin(ByVal e As System.EventArgs) Implements IPARAMEvent.OnWriteBegin
       Debug.WriteLine(Me, System.Reflection.MethodInfo.GetCurrentMethod.Name)
       RaiseEvent _EWriteBegin(Me, e)
     End Sub
 
-    Protected Sub OnWriteEnd(ByVal e As EventArgs) Implements IPARAMEvent.OnWriteEnd
+    Protected Sub OnWriteEnd(ByVal e As System.EventArgs) Implements IPARAMEvent.OnWriteEnd
       Debug.WriteLine(Me, System.Reflection.MethodInfo.GetCurrentMethod.Name)
       RaiseEvent _EWriteEnd(Me, e)
     End Sub
 
-    Protected Overridable Sub OnSend(ByVal e As EventArgs) Implements IPARAMEvent.OnSend
+    Protected Overridable Sub OnSend(ByVal e As System.EventArgs) Implements IPARAMEvent.OnSend
       Debug.WriteLine(Me, System.Reflection.MethodInfo.GetCurrentMethod.Name)
       RaiseEvent _ESend(Me, e)
     End Sub
 
-    Protected Overridable Sub OnDisposed(ByVal e As EventArgs) Implements IPARAMEvent.OnDisposed
+    Protected Overridable Sub OnDisposed(ByVal e As System.EventArgs) Implements IPARAMEvent.OnDisposed
       Debug.WriteLine(Me, System.Reflection.MethodInfo.GetCurrentMethod.Name)
       RaiseEvent _EDisposed(Me, e)
     End Sub
     Public Event _ERangeChanged(ByVal sender As Object, ByVal e As EventArgs) Implements IPARAMEvent._ERangeChanged
-    Protected Sub OnTotalRangeChanged(ByVal e As EventArgs) Implements IPARAMEvent.OnTotalRangeChanged
+    Protected Sub OnTotalRangeChanged(ByVal e As System.EventArgs) Implements IPARAMEvent.OnTotalRangeChanged
       Debug.WriteLine(Me, System.Reflection.MethodInfo.GetCurrentMethod.Name & "= " & _vRange.ToString)
       RaiseEvent _ERangeChanged(Me, e)
     End Sub
 
     Public Event _EvalueChanged(ByVal sender As Object, ByVal e As EventArgs) Implements IPARAMEvent._EvalueChanged
-    Protected Sub OnValueChanged(ByVal e As EventArgs) Implements IPARAMEvent.OnValueChanged
+    Protected Sub OnValueChanged(ByVal e As System.EventArgs) Implements IPARAMEvent.OnValueChanged
       Debug.WriteLine(Me, System.Reflection.MethodInfo.GetCurrentMethod.Name & "= " & _value.ToString)
       RaiseEvent _EvalueChanged(Me, e)
     End Sub

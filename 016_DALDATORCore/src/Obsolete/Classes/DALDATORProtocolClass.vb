@@ -210,7 +210,7 @@ Public Class DALDATORProtocolClass
         SetRecievedDate(Now)
         SetDuration(0)
     End Sub
-    Public Overridable Sub SetDuration(value As Long)
+    Public Overridable Sub SetDuration(value As Long) Implements IRecievedDataFunction.SetDuration
         _vDuration = value
     End Sub
 
@@ -222,7 +222,7 @@ Public Class DALDATORProtocolClass
         SetSendData(vProtocol)
     End Sub
 
-    Public Overridable Sub SetSendData(vProtocol As IProtocol)
+    Public Overridable Sub SetSendData(vProtocol As IProtocol) Implements ISendDataFunction.SetSendData
         ' vProtocol has to be a DALDATORProtocolClass for the CType below.
         Basics.CheckIfNullOrEmpty(vProtocol)
 
@@ -231,7 +231,7 @@ Public Class DALDATORProtocolClass
         SetSendData(vProtocol.Protocol, vProtocol.AddINF)
     End Sub
 
-    Public Overridable Sub SetSendData(vProtocol As String)
+    Public Overridable Sub SetSendData(vProtocol As String) Implements ISendDataFunction.SetSendData
         SetSendData(vProtocol, -1)
     End Sub
 
@@ -260,7 +260,7 @@ Public Class DALDATORProtocolClass
     ''' cleared first, so input of two characters or fewer leaves Activity None and SendDate as
     ''' Nothing.
     ''' </summary>
-    Public Overridable Sub SetSendData(vProtocol As String, vAddINFPosition As Integer)
+    Public Overridable Sub SetSendData(vProtocol As String, vAddINFPosition As Integer) Implements ISendDataFunction.SetSendData
         SetProtocol(Nothing)
         SetAddress(Nothing)
         SetCommand(Nothing)
@@ -297,7 +297,7 @@ Public Class DALDATORProtocolClass
         ResetRecievedData()
     End Sub
 
-    Public Overridable Sub SetSendDate(value As Date)
+    Public Overridable Sub SetSendDate(value As Date) Implements ISendDataFunction.SetSendDate
         _vSendDate = value
     End Sub
 
@@ -389,7 +389,7 @@ Public Class DALDATORProtocolClass
         SetResult(vProtocol.Result)
     End Sub
 
-    Public Overridable Sub SetRecievedData(vProtocol As IProtocol)
+    Public Overridable Sub SetRecievedData(vProtocol As IProtocol) Implements IRecievedDataFunction.SetRecievedData
         Basics.CheckIfNullOrEmpty(vProtocol)
 
         ' Unlike CopyRecievedData, the source's array reference is kept as it is.
@@ -425,7 +425,7 @@ Public Class DALDATORProtocolClass
         End If
     End Sub
 
-    Public Overridable Sub SetRecievedDate(value As Date)
+    Public Overridable Sub SetRecievedDate(value As Date) Implements IRecievedDataFunction.SetRecievedDate
         _vRecievedDate = value
     End Sub
 

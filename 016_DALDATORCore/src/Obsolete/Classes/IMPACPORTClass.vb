@@ -100,7 +100,7 @@ Namespace Obsolete.Classes
     ''' <summary>
     ''' PORT Mode to overwrite
     ''' </summary>
-    Public Overridable Sub SetPORTImpl(ByVal value As DALDATOR.Core.Obsolete.INTERFACEs.IPORT)
+    Public Overridable Sub SetPORTImpl(ByVal value As DALDATOR.Core.Obsolete.INTERFACEs.IPORT) Implements IPORTFunction.SetPORTImpl
     End Sub
     ''' <summary>
     ''' reads everything is there
@@ -185,7 +185,7 @@ Namespace Obsolete.Classes
     Protected MustOverride Sub DoCleanUp()
 #End Region
 
-    Public MustOverride Sub SetClassDevice(ByVal value As Object)
+    Public MustOverride Sub SetClassDevice(ByVal value As Object) Implements IPORTFunction.SetClassDevice
 
     ''' <summary>
     ''' To Set ReadTimeOut
@@ -256,13 +256,13 @@ Namespace Obsolete.Classes
     ''' CType throws InvalidCastException if the derived class does not implement IPORTCOM. Check
     ''' Type first.
     ''' </summary>
-    Public Function ToCOM() As DALDATOR.Core.Obsolete.INTERFACEs.IPORTCOM
+    Public Function ToCOM() As DALDATOR.Core.Obsolete.INTERFACEs.IPORTCOM Implements IPORT.ToCOM
       Return CType(Me, DALDATOR.Core.Obsolete.INTERFACEs.IPORTCOM)
     End Function
     ''' <summary>
     ''' CType throws InvalidCastException if the derived class does not implement IPORTEthernet.
     ''' </summary>
-    Public Function ToEthernet() As DALDATOR.Core.Obsolete.INTERFACEs.IPORTEthernet
+    Public Function ToEthernet() As DALDATOR.Core.Obsolete.INTERFACEs.IPORTEthernet Implements IPORT.ToEthernet
       Return CType(Me, DALDATOR.Core.Obsolete.INTERFACEs.IPORTEthernet)
     End Function
 
@@ -281,7 +281,7 @@ Namespace Obsolete.Classes
         Return _vLine
       End Get
     End Property
-    Public ReadOnly Property Type() As Enums.PORTtype Implements INTERFACEs.IPORTEvents.Type
+    Public ReadOnly Property Type() As Enums.PORTtype Implements INTERFACEs.IPORTEvents.Type, DALDATOR.Core.Obsolete.INTERFACEs.IPORTProperty.Type
       Get
         ' Checked in this order: a class implementing both interfaces reports COM, and one
         ' implementing neither also falls back to COM.
