@@ -79,6 +79,25 @@ Partial Public Class BitmapEx
 #Region " Class Methods "
 
     ''' <summary>
+    ''' A new size discards the old pixels and keeps the pixel format given at construction. Calling
+    ''' with the current size returns without clearing.
+    ''' </summary>
+    Public Overridable Sub SetBitmapSize(ByVal vWidth As Integer, ByVal vHeight As Integer) Implements IBitmapExFunction.SetBitmapSize
+        If vWidth < 1 OrElse vHeight < 1 Then Exit Sub
+        If vWidth = _vWidth AndAlso vHeight = _vHeight Then Exit Sub
+
+        Delete(_vBitmap)
+        _vHeight = vHeight
+        _vWidth = vWidth
+        _vSize = New Size(vWidth, vHeight)
+        Dim nBitmap As Bitmap = Nothing
+        nBitmap = Create(nBitmap, _vSize, _vPixelFormat)
+        _vBitmap = nBitmap
+        nBitmap = Nothing
+        SetBitmap(_vBitmap)
+    End Sub
+
+    ''' <summary>
     ''' Keeps the caller's Bitmap object itself, not a copy. Width, Height and PixelFormat are not
     ''' updated here, and LockBits later uses them, so the new bitmap has to match the stored
     ''' values. A null or undefined-format bitmap is ignored and no event is raised.
@@ -292,7 +311,7 @@ Partial Public Class BitmapEx
             _vName = value
         End Set
     End Property
-    Overloads ReadOnly Property IsDisposed() As Boolean
+    Public Overrides ReadOnly Property IsDisposed() As Boolean
         Get
             Return MyBase.IsDisposed
         End Get

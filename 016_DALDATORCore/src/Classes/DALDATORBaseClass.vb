@@ -1447,6 +1447,34 @@ Namespace Classes
 
 #End Region
 
+#Region "IBaseClassEvent"
+        ''' <summary>
+        ''' Raised after SetClassName or SetClassType gave this class another name or type.
+        ''' </summary>
+        Public Event ClassNameChanged() Implements IBaseClassEvent.ClassNameChanged
+        Public Event ClassTypeChanged() Implements IBaseClassEvent.ClassTypeChanged
+
+        Public Overridable Sub OnClassNameChanged() Implements IBaseClassEvent.OnClassNameChanged
+            RaiseEvent ClassNameChanged()
+        End Sub
+
+        Public Overridable Sub OnClassTypeChanged() Implements IBaseClassEvent.OnClassTypeChanged
+            RaiseEvent ClassTypeChanged()
+        End Sub
+
+        Public Overrides Sub SetClassName(ByVal vNewClassName As String)
+            Dim oldName As String = ClassName
+            MyBase.SetClassName(vNewClassName)
+            If ClassName <> oldName Then OnClassNameChanged()
+        End Sub
+
+        Protected Friend Overrides Sub SetClassType(ByVal value As System.Type)
+            Dim oldType As System.Type = ClassType
+            MyBase.SetClassType(value)
+            If ClassType IsNot oldType Then OnClassTypeChanged()
+        End Sub
+#End Region
+
 #Region "IBaseClass Operator Overloadings"
         ''' <summary>
         ''' Equality is by ClassName and by the simple name of ClassType, not by reference. Two

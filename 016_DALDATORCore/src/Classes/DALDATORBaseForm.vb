@@ -417,7 +417,7 @@ Partial Public Class DALDATORBaseForm
 #End Region
 #Region "   Properties"
 #Region "       BaseClass"
-    Public Overridable ReadOnly Property BaseClass As DALDATORBaseClass Implements IBaseClass.BaseClass, DALDATOR.Core.INTERFACEs.IBaseClassEx.BaseClass
+    Public Overridable ReadOnly Property BaseClass As DALDATORBaseClass Implements IBaseClassEx.BaseClass
         Get
             Return BaseUI.BaseClass
         End Get

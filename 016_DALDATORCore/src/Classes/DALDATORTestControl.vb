@@ -71,7 +71,7 @@ Namespace Classes
 
 #Region " Read "
 
-        Public Overridable ReadOnly Property TestControl() As ITestControl Implements ITestClass.TestControl, DALDATOR.ITestControl.TestControl
+        Public Overridable ReadOnly Property TestControl() As ITestControl Implements DALDATOR.ITestControl.TestControl
 
             Get
                 Return Me

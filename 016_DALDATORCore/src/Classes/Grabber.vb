@@ -487,6 +487,18 @@ ResetEventSource:
 
   End Sub
 
+  Public Overridable Sub GetSize(ByRef vSizes As Size) Implements IGrabber.GetSize
+    ' Callers get 0x0 when size is not available.
+    vSizes = New Size(0, 0)
+    Try
+      If StatusFlags.AbleToGetSize Then
+        Me.DoGetSize(vSizes)
+      End If
+    Catch ex As Exception
+      BaseClass.SetError(ex, True)
+    End Try
+  End Sub
+
   Public Overridable Sub GetCompatibilityID(ByRef vCompatibilityID As String) Implements IGrabber.GetCompatibilityID
 
     'clear arg

@@ -305,7 +305,7 @@ Namespace Classes
         ''' <summary>
         ''' Reports 0 after disposal, once the collection has been released.
         ''' </summary>
-        Public ReadOnly Property Count As Integer Implements ILanguageProperty.Count, DALDATOR.Core.INTERFACEs.ILanguageManager.Count
+        Public ReadOnly Property Count As Integer Implements ILanguageManager.Count
             <DebuggerNonUserCode()>
             Get
                 If (Me._LanguageCollection Is Nothing) Then Return 0
@@ -313,7 +313,7 @@ Namespace Classes
             End Get
         End Property
 
-        Public ReadOnly Property Languages() As LanguageCollection Implements ILanguageProperty.Languages, DALDATOR.Core.INTERFACEs.ILanguageManager.Languages
+        Public ReadOnly Property Languages() As LanguageCollection Implements ILanguageManager.Languages
             <DebuggerNonUserCode()>
             Get
                 Return _LanguageCollection
@@ -323,7 +323,7 @@ Namespace Classes
         ''' <summary>
         ''' The match ignores case and the first match wins. A Nothing name throws.
         ''' </summary>
-        Public ReadOnly Property Language(ByVal name As String) As ILanguage Implements ILanguageProperty.Language
+        Public ReadOnly Property Language(ByVal name As String) As ILanguage
             Get
                 For Each lang As ILanguage In Me.Languages
                     If (lang.Name.ToLower = name.ToLower) Then Return lang
@@ -332,7 +332,7 @@ Namespace Classes
             End Get
         End Property
 
-        Public ReadOnly Property Language(ByVal cultureInfo As System.Globalization.CultureInfo) As ILanguage Implements ILanguageProperty.Language
+        Public ReadOnly Property Language(ByVal cultureInfo As System.Globalization.CultureInfo) As ILanguage
             Get
                 ' Both the native name and the culture name must match exactly.
                 If cultureInfo Is Nothing Then Throw New ExNullParamException("cultureInfo")

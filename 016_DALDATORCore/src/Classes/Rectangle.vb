@@ -11,6 +11,20 @@ Namespace Classes
 
 #Region " Methods "
 
+        ''' <summary>
+        ''' Moves the rectangle; its width and height stay.
+        ''' </summary>
+        Public Overridable Sub SetLocation(ByVal x As Integer, ByVal y As Integer) Implements INTERFACEs.ISpotFigure.SetLocation
+            Me._vRectangle = New Rectangle(x, y, _vRectangle.Width, _vRectangle.Height)
+        End Sub
+
+        ''' <summary>
+        ''' Resizes the rectangle; its position stays.
+        ''' </summary>
+        Public Overridable Sub SetSize(ByVal width As Integer, ByVal height As Integer) Implements INTERFACEs.ISpotFigure.SetSize
+            Me._vRectangle = New Rectangle(_vRectangle.X, _vRectangle.Y, width, height)
+        End Sub
+
         Public Overridable Function Contains(ByVal x As Integer, ByVal y As Integer) As Boolean Implements INTERFACEs.ISpotFigure.Contains
             Return _vRectangle.Contains(x, y)
         End Function

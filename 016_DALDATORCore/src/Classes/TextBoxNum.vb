@@ -11,7 +11,7 @@ Namespace Classes
 <TypeConverter(GetType(ExpandableObjectConverter))> _
 <DebuggerDisplay("{ToString}")> _
 Partial Public Class TextBoxNum
-    Inherits TextBoxMark
+    Inherits MarkTextBox
 	Private _Range As RangeF
 
 	''' <summary>
@@ -139,12 +139,15 @@ Partial Public Class TextBoxNum
         _InputType = value
         SetState_TextFormat_xxxxxxx()
     End Sub
-    Public Overridable Sub Setvalue(ByVal value As Double)
-        ' The value is written with the current format, then formatted again and marked.
+    Public Overridable Function Setvalue(ByVal value As Double) As Boolean
+        ' The value is written with the current format, then formatted again and marked. True
+        ' when the text changed.
+        Dim oldText As String = MyBase.Text
         MyBase.Text = value.ToString(InputFormat)
         SetState_TextFormat_xxxxxxx()
         MarkText()
-    End Sub
+        Return MyBase.Text <> oldText
+    End Function
     Public Overridable Sub SetShowToolTip(ByVal value As Boolean)
         If _ShowToolTip = value Then Exit Sub
         _ShowToolTip = value

@@ -4,8 +4,6 @@ Namespace EventArgs
 
 Partial Public Class TextBoxInputAcceptingEventArgs
 
-    Inherits System.EventArgs
-
     ''' <summary>
     ''' A shared instance with Value 0, built once when the type is first used.
     ''' </summary>
@@ -31,7 +29,6 @@ Partial Public Class TextBoxInputAcceptingEventArgs
     ''' <remarks>
     ''' Has to be Invoked Only if the Input is Valid
     ''' </remarks>
-    Public Cancel As Boolean
 
 
     Private _value As Double

@@ -16,6 +16,7 @@ Namespace INTERFACEs
         ReadOnly Property IsDisposed() As Boolean
         Sub SetBaseForm(ByVal value As IBaseForm)
         ReadOnly Property BaseForm() As IBaseForm
+        ReadOnly Property BaseUI() As IBaseUI
 
 #End Region
 

@@ -4,7 +4,7 @@ Namespace INTERFACEs
     ''' Thread that refreshes a BitmapEx at a set frame rate.
     ''' </summary>
     Public Interface IBitmapExUpdater
-        Inherits IBitmapExUpdaterProperty, IBitmapExUpdaterFunction, IDisposableEx
+        Inherits IBitmapExUpdaterProperty, IBitmapExUpdaterFunction, IBitmapExUpdaterDelegate, IDisposableEx
     End Interface
 
 End Namespace

@@ -10,10 +10,10 @@ Namespace INTERFACEs
         ''' </summary>
         Function CalThermoArray( _
             ByVal vSpotTemperature As Double, _
-            ByVal vTemperatureSubRange As Range, _
-            ByVal vTemperatureRange As Range, _
+            ByVal vTemperatureSubRange As Structures.Range, _
+            ByVal vTemperatureRange As Structures.Range, _
             ByVal vSpotBrightness As Byte, _
-            ByVal vPixelBrightnessRange As Range, _
+            ByVal vPixelBrightnessRange As Structures.Range, _
             ByVal vPaletteImpl As IPalette, _
             ByVal vLUTsT As ILUTsT _
         ) As IThermoFrameProperty

@@ -3,7 +3,6 @@ Imports DALDATOR.Core.Enums
 Imports DALDATOR.Core.Classes
 Imports DALDATOR.Core.Structures
 Imports DALDATOR.Core.Obsolete.INTERFACEs
-Imports DALDATOR.Core.INTERFACEs
 
 Namespace Classes.Pyrom
   ''' <summary>

@@ -1,5 +1,4 @@
-Imports DALDATOR.Core.Enums
-Imports DALDATOR.Core.INTERFACEs
+Imports DALDATOR.Core.Obsolete.Enums
 Imports DALDATOR.Core.Structures
 Imports DALDATOR.Core.Obsolete.INTERFACEs
 
@@ -91,13 +90,13 @@ Namespace Classes.Pyrom
       Debug.WriteLine(Me, System.Reflection.MethodInfo.GetCurrentMethod.Name)
       RaiseEvent _EDisposed(Me, e)
     End Sub
-    Public Event _ERangeChanged(ByVal sender As Object, ByVal e As EventArgs) Implements IPARAMEvent._ERangeChanged
+    Public Event _ERangeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Implements IPARAMEvent._ERangeChanged
     Protected Sub OnTotalRangeChanged(ByVal e As System.EventArgs) Implements IPARAMEvent.OnTotalRangeChanged
       Debug.WriteLine(Me, System.Reflection.MethodInfo.GetCurrentMethod.Name & "= " & _vRange.ToString)
       RaiseEvent _ERangeChanged(Me, e)
     End Sub
 
-    Public Event _EvalueChanged(ByVal sender As Object, ByVal e As EventArgs) Implements IPARAMEvent._EvalueChanged
+    Public Event _EvalueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Implements IPARAMEvent._EvalueChanged
     Protected Sub OnValueChanged(ByVal e As System.EventArgs) Implements IPARAMEvent.OnValueChanged
       Debug.WriteLine(Me, System.Reflection.MethodInfo.GetCurrentMethod.Name & "= " & _value.ToString)
       RaiseEvent _EvalueChanged(Me, e)

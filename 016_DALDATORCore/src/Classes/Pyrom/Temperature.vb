@@ -2,7 +2,6 @@ Imports DALDATOR.Core.Enums
 Imports DALDATOR.Core.Classes
 Imports DALDATOR.Core.Structures
 Imports DALDATOR.Core.Obsolete.INTERFACEs
-Imports DALDATOR.Core.INTERFACEs
 
 
 Namespace Classes.Pyrom

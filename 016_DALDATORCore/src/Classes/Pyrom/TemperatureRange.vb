@@ -1,5 +1,4 @@
 Imports DALDATOR.Core.Enums
-Imports DALDATOR.Core.INTERFACEs
 Imports DALDATOR.Core.Structures
 
 Namespace Classes.Pyrom
@@ -14,7 +13,7 @@ Namespace Classes.Pyrom
 #Region "Constructors"
 
 
-    Public Sub New(ByVal vDeviceImpl As IDevice)
+    Public Sub New(ByVal vDeviceImpl As Obsolete.INTERFACEs.IDevice)
       MyBase.New(vDeviceImpl, ParamName.TemperatureRange, ParamGroup.Properties)
       SetClassType(GetType(TemperatureRange))
     End Sub

@@ -5,13 +5,13 @@ Namespace Classes.Pyrom
     ''' </summary>
     Public Class Unit
         Inherits Param
-        Implements INTERFACEs.IUnit
+        Implements Obsolete.INTERFACEs.IUnit
 
 
 #Region "NonUserCode"
 
 #Region "Construct"
-        Public Sub New(ByVal vDeviceImpl As INTERFACEs.IDevice)
+        Public Sub New(ByVal vDeviceImpl As Obsolete.INTERFACEs.IDevice)
             MyBase.New(vDeviceImpl, Enums.ParamName.Unit, Enums.ParamGroup.PyromFunc)
             CType(MyBase.BaseClass, DALDATORErrorClass).SetClassType(GetType(Temperature))
         End Sub
@@ -72,7 +72,7 @@ Namespace Classes.Pyrom
 #End Region
 
 #Region "IUnit"
-        Property Value() As Enums.TempUnit Implements INTERFACEs.IUnit.Value
+        Property Value() As Enums.TempUnit Implements Obsolete.INTERFACEs.IUnit.Value
             Get
                 ' Val turns the Object from ReadValue into a number before it becomes a TempUnit,
                 ' so a failed read arrives as -1.
@@ -83,7 +83,7 @@ Namespace Classes.Pyrom
             End Set
         End Property
 
-        Property IsC() As Boolean Implements INTERFACEs.IUnit.IsC
+        Property IsC() As Boolean Implements Obsolete.INTERFACEs.IUnit.IsC
             Get
                 Dim p As Boolean
                 Return p
@@ -93,7 +93,7 @@ Namespace Classes.Pyrom
             End Set
         End Property
 
-        Property IsF() As Boolean Implements INTERFACEs.IUnit.IsF
+        Property IsF() As Boolean Implements Obsolete.INTERFACEs.IUnit.IsF
             Get
                 Dim p As Boolean
                 Return p

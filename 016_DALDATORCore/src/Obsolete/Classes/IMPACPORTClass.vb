@@ -206,7 +206,7 @@ Namespace Obsolete.Classes
         Return _vReadTimeOut
       End Get
     End Property
-    Public Overridable Shadows ReadOnly Property IsDisposed As Boolean Implements INTERFACEs.IPORTEvents.IsDisposed
+    Public Overridable Shadows ReadOnly Property IsDisposed As Boolean
       Get
         Return BaseClass.IsDisposed
       End Get
@@ -281,7 +281,7 @@ Namespace Obsolete.Classes
         Return _vLine
       End Get
     End Property
-    Public ReadOnly Property Type() As Enums.PORTtype Implements INTERFACEs.IPORTEvents.Type, DALDATOR.Core.Obsolete.INTERFACEs.IPORTProperty.Type
+    Public ReadOnly Property Type() As Enums.PORTtype Implements DALDATOR.Core.Obsolete.INTERFACEs.IPORTProperty.Type
       Get
         ' Checked in this order: a class implementing both interfaces reports COM, and one
         ' implementing neither also falls back to COM.
@@ -318,7 +318,7 @@ Namespace Obsolete.Classes
     ''' </summary>
     Private _vPORTEventArgs As New DALDATOR.Core.Obsolete.EventArgs.PORTEventArgs(Me)
 
-    Public Overrides Sub Dispose() Implements INTERFACEs.IPORTEvents.Dispose
+    Public Overrides Sub Dispose()
       ' Once the base reports disposed, further calls do nothing.
       If IsDisposed = True Then Exit Sub
       ' Closing first makes Closing and Closed fire before Disposing. Close records its own
@@ -333,7 +333,7 @@ Namespace Obsolete.Classes
       MyBase.Dispose()
     End Sub
 
-    Public MustOverride Sub DoDispose() Implements INTERFACEs.IPORT.DoDispose
+    Public MustOverride Sub DoDispose()
 
     Public Overrides Function ToString() As String
       Return MyBase.ToString

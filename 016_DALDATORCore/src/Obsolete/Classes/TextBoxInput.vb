@@ -277,7 +277,7 @@ Namespace EventArgs
     ''' input must not be Nothing, because every property below reads from it.
     ''' </summary>
     <DebuggerDisplay("{ToString}")>
-    Public Class TextBoxInputAcceptingEventArgs
+    Partial Public Class TextBoxInputAcceptingEventArgs
         Inherits System.ComponentModel.CancelEventArgs
         Public Sub New(vNewValue As Double, vTextBoxInput As TextBoxInput)
             SetNewValue(vNewValue)
@@ -337,9 +337,6 @@ Namespace EventArgs
             End Get
         End Property
         Private ReadOnly _TextBoxInput As TextBoxInput
-        Public Overrides Function ToString() As String
-            Return _TextBoxInput.ToString
-        End Function
 
     End Class
 

@@ -12,7 +12,7 @@ Namespace Obsolete.INTERFACEs
     ''' ITerminalEvent.
     ''' </summary>
     <TypeConverter(GetType(ExpandableObjectConverter))> _
-    Public Interface ITerminal
+    Partial Public Interface ITerminal
         Inherits IBaseClassEx
         Inherits ITerminalEvent
 

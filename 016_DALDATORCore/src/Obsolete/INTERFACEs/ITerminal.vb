@@ -2,8 +2,8 @@ Imports DALDATOR.Core.EventArgs
 Imports DALDATOR.Core.Enums
 
 Namespace Obsolete.INTERFACEs
-    Public Interface ITerminal
-        Inherits INTERFACEs.IDisposableEx
+    Partial Public Interface ITerminal
+        Inherits Core.INTERFACEs.IDisposableEx
         Inherits System.ComponentModel.INotifyPropertyChanged
 
         ''' <summary>

@@ -29,7 +29,7 @@ Namespace Obsolete.Classes
         ''' Device errors are reported as errors of this setting, so callers listening to the
         ''' setting also see terminal failures.
         ''' </summary>
-        Private Sub _vTerminalImpl__EError(sender As Object, e As EventArgs.ErrorEventArgs) Handles _vDeviceImpl._EError
+        Private Sub _vTerminalImpl__EError(sender As Object, e As Core.EventArgs.ErrorEventArgs) Handles _vDeviceImpl._EError
             BaseClass.OnError(e)
         End Sub
 

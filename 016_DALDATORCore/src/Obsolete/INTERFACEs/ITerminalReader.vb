@@ -1,4 +1,4 @@
-Namespace INTERFACEs
+Namespace Obsolete.INTERFACEs
 
     Public Interface ITerminalReader
     End Interface
