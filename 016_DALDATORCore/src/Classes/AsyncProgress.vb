@@ -36,7 +36,7 @@ Namespace Classes
         Public Event _ProgressBegin(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
 
         Public Overridable Overloads Sub RaiseProgressCompleted()
-            OnProgressCompleted(EventArgs.Empty)
+            OnProgressCompleted(System.EventArgs.Empty)
         End Sub
         Public Overridable Overloads Sub RaiseProgressCompleted(ByVal e As System.EventArgs)
             OnProgressCompleted(e)
@@ -161,7 +161,7 @@ Namespace Classes
                 Thread.Sleep(WaitTime)
 
                 setStateVar(CurStatus.Stopped)
-                Me.OnProgressCompleted(EventArgs.Empty)
+                Me.OnProgressCompleted(System.EventArgs.Empty)
 
                 ' Clearing _e here makes Maximum, Minimum and Value read 0 again once a run ends.
                 _thread = Nothing

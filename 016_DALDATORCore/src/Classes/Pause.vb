@@ -104,8 +104,8 @@ Namespace Classes
             ' PauseChanged and Paused are raised on the worker thread before it blocks, while
             ' Paused reads True.
             _pauseEnabled = True
-            OnPauseChanged(EventArgs.Empty)
-            Me.OnPaused(EventArgs.Empty)
+            OnPauseChanged(System.EventArgs.Empty)
+            Me.OnPaused(System.EventArgs.Empty)
 
             ' read only once the PauseRequired to avoid the dependecy
             ' if thread 2 changed the _autoResetEvent = Nothing 
@@ -118,8 +118,8 @@ Namespace Classes
             _autoResetEvent.WaitOne()
             ' The resume events are raised on the worker thread after it wakes.
             _pauseEnabled = False
-            OnPauseChanged(EventArgs.Empty)
-            OnPauseEnd(EventArgs.Empty)
+            OnPauseChanged(System.EventArgs.Empty)
+            OnPauseEnd(System.EventArgs.Empty)
         End Sub
 
         ''' <summary>

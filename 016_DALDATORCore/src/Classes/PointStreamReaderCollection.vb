@@ -50,12 +50,12 @@ Namespace Classes
         Public Shadows Sub Add(ByVal reader As INTERFACEs.IPointStreamReader)
             If reader Is Nothing Then Throw New ArgumentNullException("reader")
             MyBase.Add(reader)
-            RaiseEvent _ReaderAdded(Me, EventArgs.Empty)
+            RaiseEvent _ReaderAdded(Me, System.EventArgs.Empty)
         End Sub
         Public Shadows Sub Insert(ByVal index As Integer, ByVal reader As INTERFACEs.IPointStreamReader)
             If reader Is Nothing Then Throw New ArgumentNullException("reader")
             MyBase.Insert(index, reader)
-            RaiseEvent _ReaderAdded(Me, EventArgs.Empty)
+            RaiseEvent _ReaderAdded(Me, System.EventArgs.Empty)
         End Sub
         ''' <summary>
         ''' Replaces the first reader whose runtime type has the same full name, and disposes the

@@ -119,7 +119,7 @@ Namespace Classes.Pyrom
         ReadValue()
         ReadRange()
 
-        OnLoadEnd(EventArgs.Empty)
+        OnLoadEnd(System.EventArgs.Empty)
 
       Catch ex As Exception
         SetError(ex)
@@ -156,16 +156,16 @@ Namespace Classes.Pyrom
       Try
 
         _vTargetFunc = TargetFunc.Range
-        OnReadBegin(EventArgs.Empty)
+        OnReadBegin(System.EventArgs.Empty)
 
         Dim ret As Range = DoReadRange()
 
-        OnReadEnd(EventArgs.Empty)
+        OnReadEnd(System.EventArgs.Empty)
 
         ' The change event fires only when the device returns something different from the cache.
         If _vRange <> ret Then
           _vRange = ret
-          OnTotalRangeChanged(EventArgs.Empty)
+          OnTotalRangeChanged(System.EventArgs.Empty)
         End If
 
         _vTargetFunc = TargetFunc.None
@@ -181,16 +181,16 @@ Namespace Classes.Pyrom
     Protected Overridable Function ReadValue() As Object Implements IPARAM.ReadValue
       Try
         _vTargetFunc = TargetFunc.value
-        OnReadBegin(EventArgs.Empty)
+        OnReadBegin(System.EventArgs.Empty)
 
         Dim ret As Object = DoReadValue()
 
-        OnReadEnd(EventArgs.Empty)
+        OnReadEnd(System.EventArgs.Empty)
 
         ' _value starts as Nothing, so the first successful read always raises OnValueChanged.
         If _value Is Nothing Or _value <> ret Then
           _value = ret
-          OnValueChanged(EventArgs.Empty)
+          OnValueChanged(System.EventArgs.Empty)
         End If
         _vTargetFunc = TargetFunc.None
 
@@ -213,15 +213,15 @@ Namespace Classes.Pyrom
         End If
 
         _vTargetFunc = TargetFunc.Range
-        OnWriteBegin(EventArgs.Empty)
+        OnWriteBegin(System.EventArgs.Empty)
 
         DoWriteRange(value)
 
-        OnWriteEnd(EventArgs.Empty)
+        OnWriteEnd(System.EventArgs.Empty)
         ' The cache is updated only after DoWriteRange returns. A failed write keeps the old range
         ' and raises no change event.
         _vRange = value
-        OnTotalRangeChanged(EventArgs.Empty)
+        OnTotalRangeChanged(System.EventArgs.Empty)
 
         _vTargetFunc = TargetFunc.None
       Catch ex As Exception
@@ -243,15 +243,15 @@ Namespace Classes.Pyrom
 
         _vTargetFunc = TargetFunc.value
 
-        OnWriteBegin(EventArgs.Empty)
+        OnWriteBegin(System.EventArgs.Empty)
 
         DoWriteValue(value)
 
-        OnWriteEnd(EventArgs.Empty)
+        OnWriteEnd(System.EventArgs.Empty)
 
         ' As with ranges, the cache changes only after a successful device write.
         _value = value
-        OnValueChanged(EventArgs.Empty)
+        OnValueChanged(System.EventArgs.Empty)
 
         _vTargetFunc = TargetFunc.None
 
@@ -289,7 +289,7 @@ Namespace Classes.Pyrom
       End If
 
       Try
-        OnDisposed(EventArgs.Empty)
+        OnDisposed(System.EventArgs.Empty)
       Catch ex As Exception
         SetError(ex)
       End Try
