@@ -237,7 +237,7 @@ Partial Public Class BitmapEx
                 ' BottomTop keeps its old value.
                 _vBitmap.UnlockBits(vBitmapData)
                 _vLocked = False
-                DALDATOR.Core.Debug.WriteError(Me, ex.Message)
+                DALDATOR.Core.Classes.Debug.WriteError(Me, ex.Message)
                 Exit Sub
             End Try
 

@@ -28,8 +28,8 @@ Public Class ClosingSplashScreen
             Label1.Text = "Closing (&x1) ...".Replace("&x1", DALDATORClassInfo.ListOfNames.Count)
             If DALDATORClassInfo.ListOfNames.Count > 1 Then
                 If _vInvoked = False Then
-                    If DALDATOR.Core.Basics.GetBaseClass(_sender) IsNot Nothing Then
-                        If DALDATOR.Core.Basics.GetBaseClass(_sender).ClassParent IsNot Nothing Then
+                    If DALDATOR.Core.Classes.Basics.GetBaseClass(_sender) IsNot Nothing Then
+                        If DALDATOR.Core.Classes.Basics.GetBaseClass(_sender).ClassParent IsNot Nothing Then
                             ' Pumps messages only on a direct UI-thread call with more than one
                             ' name listed and a sender whose base class has a parent.
                             Application.DoEvents()

@@ -6,6 +6,10 @@ Namespace Classes
         Inherits List(Of Object)
         Implements INTERFACEs.ICollectionEx
 
+        Private Shared _vIDCounter As Integer
+        Protected _vID As Integer
+        Private _vIsDisposed As Boolean
+
 #Region "ICollectionBaseClass"
         Private Sub ICollectionEx_SetCollectionEx(value As INTERFACEs.ICollectionEx) Implements INTERFACEs.ICollectionEx.SetCollectionEx
 
@@ -72,7 +76,7 @@ Namespace Classes
 
             Do
                 restart = False
-                For Each item In Me
+                For Each item As Object In Me
                     ' The count is taken before the item is disposed. Any change, from Remove or
                     ' from the item's own Dispose, ends the For Each and restarts it, because a
                     ' List enumerator fails once the list is modified.

@@ -64,10 +64,12 @@ Namespace Classes
             ' Each instance owns its thread collection; it is disposed with the instance.
             _vThreadExCollection = New DALDATORThreadExCollection(Me)
         End Sub
+        Private _vThreadExCollection As DALDATORThreadExCollection
+
         ''' <summary>
         ''' Returns the internal ClassThreadExCollection
         ''' </summary>
-        Public ReadOnly Property ClassThreadExCollection As DALDATORThreadExCollection
+        Public ReadOnly Property ClassThreadExCollection As DALDATORThreadExCollection Implements IBaseClass.ClassThreadExCollection
 
             Get
                 Return _vThreadExCollection
@@ -743,7 +745,7 @@ Namespace Classes
         ''' <summary>
         ''' Returns the BaseSettings instance of the Class
         ''' </summary>
-        Public ReadOnly Property BaseSettings As DALDATORBaseSettings
+        Public ReadOnly Property BaseSettings As DALDATORBaseSettings Implements IBaseClass.BaseSettings
 
             Get
                 Return _vDALDATORBaseSettings
@@ -973,7 +975,7 @@ Namespace Classes
         ''' <summary>
         ''' Returns the top DALDATOR Baseclass-Implementation BaseForm for this DALDATOR component
         ''' </summary>
-        <XmlIgnore()> Public ReadOnly Property ClassTopForm As IBaseForm
+        <XmlIgnore()> Public ReadOnly Property ClassTopForm As IBaseForm Implements IBaseClass.ClassTopForm
             Get
                 ' Falls back to this instance's own form when no ancestor is a form.
                 Dim vRTN As Object = GetClassTop(GetType(IBaseForm).Name)
@@ -1054,7 +1056,9 @@ Namespace Classes
         ''' All Child objects of this Base-Class
         ''' </summary>
         ''' <remarks></remarks>
-        <XmlIgnore()> Public ReadOnly Property ClassChilds As DALDATORChildColloction
+        Private _vClassChilds As DALDATORChildColloction
+
+        <XmlIgnore()> Public ReadOnly Property ClassChilds As DALDATORChildColloction Implements IBaseClass.ClassChilds
             Get
                 Return _vClassChilds
             End Get
@@ -1210,7 +1214,7 @@ Namespace Classes
         ''' <summary>
         ''' Returns the StopwatchID instance of the Class
         ''' </summary>
-        Public ReadOnly Property StopwatchID As IStopwatchID
+        Public ReadOnly Property StopwatchID As IStopwatchID Implements IBaseClass.StopwatchID
 
             Get
                 Return _vStopwatchID

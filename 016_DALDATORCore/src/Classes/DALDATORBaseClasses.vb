@@ -12,6 +12,10 @@ Namespace Classes
         Inherits List(Of Object)
         Implements DALDATOR.Core.INTERFACEs.ICollectionEx
 
+        Private Shared _vIDCounter As Integer
+        Protected _vID As Integer
+        Private _vIsDisposed As Boolean
+
 #Region " DALDATOR.Core.INTERFACEs.ICollectionEx Interface "
 #Region " SetCollectionEx "
         ''' <summary>
@@ -285,6 +289,8 @@ WhileRemove:
     <System.Diagnostics.DebuggerDisplay("{ToString}")> _
     <TypeConverter(GetType(ExpandableObjectConverter))> Partial Public Class DALDATORChildColloction
         Inherits DALDATORCollectionClass
+
+        Private _vCorrespondenceBaseClass As DALDATORBaseClass
 
 #Region " New(vCorrespondenceBaseClass As DALDATORBaseClass) "
         ''' <summary>

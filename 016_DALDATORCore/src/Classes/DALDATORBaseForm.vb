@@ -182,7 +182,7 @@ Partial Public Class DALDATORBaseForm
     End Sub
 #End Region
 #Region "           SetBaseClassEx"
-    Private Sub SetBaseClassEx(value As IBaseClassEx) Implements IBaseClassEx.SetBaseClassEx
+    Private Sub SetBaseClassEx(value As IBaseClassEx) Implements IBaseClassEx.SetBaseClassEx, DALDATOR.Core.INTERFACEs.IBaseUI.SetBaseClassEx
         BaseUI.SetBaseClassEx(value)
     End Sub
 #End Region
@@ -331,7 +331,7 @@ Partial Public Class DALDATORBaseForm
     ''' <summary>
     ''' Delegates to the helper. The property name is kept as it appears on BaseUI.
     ''' </summary>
-    Public ReadOnly Property GuiUpdateEnabed As Boolean
+    Public ReadOnly Property GuiUpdateEnabed As Boolean Implements DALDATOR.Core.INTERFACEs.IBaseUI.GuiUpdateEnabed
         Get
             Return BaseUI.GuiUpdateEnabed
         End Get
@@ -417,7 +417,7 @@ Partial Public Class DALDATORBaseForm
 #End Region
 #Region "   Properties"
 #Region "       BaseClass"
-    Public Overridable ReadOnly Property BaseClass As DALDATORBaseClass Implements IBaseClassEx.BaseClass
+    Public Overridable ReadOnly Property BaseClass As DALDATORBaseClass Implements IBaseClassEx.BaseClass, DALDATOR.Core.INTERFACEs.IBaseUI.BaseClass
         Get
             Return BaseUI.BaseClass
         End Get
@@ -426,14 +426,14 @@ Partial Public Class DALDATORBaseForm
     ''' Protected, so only derived forms reach the helper's extended base class. The Dispose
     ''' override reads it to decide whether errors can still go to SetError.
     ''' </summary>
-    Protected Overridable ReadOnly Property BaseClassEx As IBaseClassEx Implements IBaseClassEx.BaseClassEx
+    Protected Overridable ReadOnly Property BaseClassEx As IBaseClassEx Implements IBaseClassEx.BaseClassEx, DALDATOR.Core.INTERFACEs.IBaseUI.BaseClassEx
         Get
             Return BaseUI.BaseClassEx
         End Get
     End Property
 #End Region
 #Region "       IsError"
-    Public Overridable ReadOnly Property IsError As Boolean Implements IBaseClassHelpers.IsError
+    Public Overridable ReadOnly Property IsError As Boolean Implements IBaseClassHelpers.IsError, DALDATOR.Core.INTERFACEs.IBaseUI.IsError
         Get
             Return BaseUI.IsError
         End Get
@@ -445,21 +445,21 @@ Partial Public Class DALDATORBaseForm
     ''' form as a Form or Control reads the Windows Forms value. Code that holds it as
     ''' DALDATORBaseForm reads the helper's value.
     ''' </summary>
-    Public Overloads ReadOnly Property IsDisposed As Boolean Implements IBaseForm.IsDisposed, DALDATOR.Core.INTERFACEs.IDisposableEx.IsDisposed
+    Public Overloads ReadOnly Property IsDisposed As Boolean Implements IBaseForm.IsDisposed, DALDATOR.Core.INTERFACEs.IDisposableEx.IsDisposed, DALDATOR.Core.INTERFACEs.IBaseUI.IsDisposed
         Get
             Return BaseUI.IsDisposed
         End Get
     End Property
 #End Region
 #Region "       IsDisposing"
-    Protected Overridable ReadOnly Property IsDisposing As Boolean Implements IBaseClassEx.IsDisposing
+    Protected Overridable ReadOnly Property IsDisposing As Boolean Implements IBaseClassEx.IsDisposing, DALDATOR.Core.INTERFACEs.IBaseUI.IsDisposing
         Get
             Return BaseUI.IsDisposing
         End Get
     End Property
 #End Region
 #Region "       IsClosing"
-    Friend Overridable ReadOnly Property IsClosing As Boolean
+    Friend Overridable ReadOnly Property IsClosing As Boolean Implements DALDATOR.Core.INTERFACEs.IBaseUI.IsClosing
         Get
             Return BaseUI.IsClosing
         End Get
@@ -517,7 +517,7 @@ Partial Public Class DALDATORBaseForm
     End Property
 #End Region
 #Region "       GuiEnabled"
-    Public ReadOnly Property GuiEnabled As Boolean
+    Public ReadOnly Property GuiEnabled As Boolean Implements DALDATOR.Core.INTERFACEs.IBaseUI.GuiEnabled
         Get
             Return BaseUI.GuiEnabled
         End Get

@@ -160,14 +160,14 @@ Public Class DALDATORBaseSettings
     ' Every child receives the same collection instance, or Nothing, before the derived class is
     ' notified.
     For Each vObject As Object In Me._vBaseClass.ClassChilds
-      vBaseClass = DALDATOR.Core.Basics.GetBaseClass(vObject)
+      vBaseClass = DALDATOR.Core.Classes.Basics.GetBaseClass(vObject)
       If vBaseClass Is Nothing Then
       Else
         vBaseClass.BaseSettings.SetCache(value)
       End If
     Next
 
-    vBaseClassEx = DALDATOR.Core.Basics.GetBaseClassEx(Me._vBaseClass.DerivedClass)
+    vBaseClassEx = DALDATOR.Core.Classes.Basics.GetBaseClassEx(Me._vBaseClass.DerivedClass)
 
     If vBaseClassEx Is Nothing Then
     Else

@@ -11,7 +11,7 @@ Namespace Classes
     Public Class DALDATORBaseUI
         Implements INTERFACEs.IBaseUI
 
-        Private Sub SetBaseClassEx(ByVal value As INTERFACEs.IBaseClassEx)
+        Private Sub SetBaseClassEx(ByVal value As INTERFACEs.IBaseClassEx) Implements DALDATOR.Core.INTERFACEs.IBaseUI.SetBaseClassEx
             _vBaseClassEx = value
         End Sub
         Private Sub SetBaseClass(ByVal value As DALDATORBaseClass)
@@ -36,7 +36,7 @@ Namespace Classes
 #End Region
 
 #Region " Properties "
-        Friend ReadOnly Property BaseClassEx() As INTERFACEs.IBaseClassEx
+        Friend ReadOnly Property BaseClassEx() As INTERFACEs.IBaseClassEx Implements DALDATOR.Core.INTERFACEs.IBaseUI.BaseClassEx
             Get
                 Return _vBaseClassEx
             End Get
@@ -45,7 +45,7 @@ Namespace Classes
         ''' Returns the Base Class of the instance, if it is set.
         ''' </summary>
         ''' <value>Returns the instance, which has been set as BaseClass.</value>
-        Friend Overridable ReadOnly Property BaseClass() As Classes.DALDATORBaseClass
+        Friend Overridable ReadOnly Property BaseClass() As Classes.DALDATORBaseClass Implements DALDATOR.Core.INTERFACEs.IBaseUI.BaseClass
             Get
                 If (_vBaseClassEx Is Nothing) Then
                     Return Nothing
@@ -63,7 +63,7 @@ Namespace Classes
         ''' These state flags all read False before binding, so callers cannot tell unbound apart
         ''' from healthy.
         ''' </summary>
-        Friend Overridable ReadOnly Property IsError() As Boolean
+        Friend Overridable ReadOnly Property IsError() As Boolean Implements DALDATOR.Core.INTERFACEs.IBaseUI.IsError
             Get
                 If (_vBaseClassEx Is Nothing) Then
                     Return False
@@ -72,7 +72,7 @@ Namespace Classes
                 End If
             End Get
         End Property
-        Friend Overridable ReadOnly Property IsDisposed() As Boolean
+        Friend Overridable ReadOnly Property IsDisposed() As Boolean Implements DALDATOR.Core.INTERFACEs.IBaseUI.IsDisposed
             Get
                 If (_vBaseClassEx Is Nothing) Then
                     Return False
@@ -81,7 +81,7 @@ Namespace Classes
                 End If
             End Get
         End Property
-        Friend Overridable ReadOnly Property IsDisposing() As Boolean
+        Friend Overridable ReadOnly Property IsDisposing() As Boolean Implements DALDATOR.Core.INTERFACEs.IBaseUI.IsDisposing
             Get
                 If (_vBaseClassEx Is Nothing) Then
                     Return False
@@ -90,7 +90,7 @@ Namespace Classes
                 End If
             End Get
         End Property
-        Friend Overridable ReadOnly Property IsClosing() As Boolean
+        Friend Overridable ReadOnly Property IsClosing() As Boolean Implements DALDATOR.Core.INTERFACEs.IBaseUI.IsClosing
             Get
                 If (_vBaseClassEx Is Nothing) Then
                     Return False
@@ -494,13 +494,13 @@ Namespace Classes
             End If
         End Sub
 
-        Public ReadOnly Property GuiUpdateEnabed() As Boolean
+        Public ReadOnly Property GuiUpdateEnabed() As Boolean Implements DALDATOR.Core.INTERFACEs.IBaseUI.GuiUpdateEnabed
             Get
                 ' False while an ignore is pending, even when updates are enabled.
                 Return (Me._vGuiUpdateEnabed AndAlso Not Me._vIgnoreNextGuiUpdate)
             End Get
         End Property
-        Friend Overridable ReadOnly Property GuiEnabled() As Boolean
+        Friend Overridable ReadOnly Property GuiEnabled() As Boolean Implements DALDATOR.Core.INTERFACEs.IBaseUI.GuiEnabled
             Get
                 Return Me._vGuiEnabled
             End Get

@@ -15,7 +15,7 @@ Partial Class DALDATORBaseUserControl
             If Not BaseClassEx Is Nothing AndAlso Not BaseClassEx.IsDisposed Then
                 BaseClass.SetError(ex, False)
             Else
-                WriteError(Me, ex.Message)
+                Debug.WriteError(Me, ex.Message)
             End If
         Finally
             Try
@@ -24,7 +24,7 @@ Partial Class DALDATORBaseUserControl
                 If Not BaseClassEx Is Nothing AndAlso Not BaseClassEx.IsDisposed Then
                     BaseClass.SetError(ex, False)
                 Else
-                    WriteError(Me, ex.Message)
+                    Debug.WriteError(Me, ex.Message)
                 End If
             End Try
         End Try

@@ -77,7 +77,7 @@ Public Class DALDATORBaseUserControl
     Private Sub SetBaseClass(ByVal value As DALDATORBaseClass) Implements IBaseClassEx.SetBaseClass
         ' Do nothing
     End Sub
-    Private Sub SetBaseClassEx(ByVal value As IBaseClassEx) Implements IBaseClassEx.SetBaseClassEx
+    Private Sub SetBaseClassEx(ByVal value As IBaseClassEx) Implements IBaseClassEx.SetBaseClassEx, DALDATOR.Core.INTERFACEs.IBaseUI.SetBaseClassEx
         BaseUI.SetBaseClassEx(value)
     End Sub
     ''' <summary>
@@ -205,7 +205,7 @@ Public Class DALDATORBaseUserControl
 #End Region
 
 #Region " GuiUpdateTimer "
-    Public ReadOnly Property GuiUpdateEnabed As Boolean
+    Public ReadOnly Property GuiUpdateEnabed As Boolean Implements DALDATOR.Core.INTERFACEs.IBaseUI.GuiUpdateEnabed
         Get
             Return BaseUI.GuiUpdateEnabed
         End Get
@@ -270,32 +270,32 @@ Public Class DALDATORBaseUserControl
 #End Region
 #Region "Properties"
 
-    Public Overridable ReadOnly Property BaseClass() As DALDATORBaseClass Implements IBaseClassEx.BaseClass
+    Public Overridable ReadOnly Property BaseClass() As DALDATORBaseClass Implements IBaseClassEx.BaseClass, DALDATOR.Core.INTERFACEs.IBaseUI.BaseClass
         Get
             Return BaseUI.BaseClass
         End Get
     End Property
-    Protected Overridable ReadOnly Property BaseClassEx() As IBaseClassEx Implements IBaseClassEx.BaseClassEx
+    Protected Overridable ReadOnly Property BaseClassEx() As IBaseClassEx Implements IBaseClassEx.BaseClassEx, DALDATOR.Core.INTERFACEs.IBaseUI.BaseClassEx
         Get
             Return BaseUI.BaseClassEx
         End Get
     End Property
-    Public Overridable ReadOnly Property IsError() As Boolean Implements IBaseClassHelpers.IsError
+    Public Overridable ReadOnly Property IsError() As Boolean Implements IBaseClassHelpers.IsError, DALDATOR.Core.INTERFACEs.IBaseUI.IsError
         Get
             Return BaseUI.IsError
         End Get
     End Property
-    Public ReadOnly Property IsDisposed() As Boolean Implements IBaseUserControl.IsDisposed, DALDATOR.Core.INTERFACEs.IDisposableEx.IsDisposed
+    Public ReadOnly Property IsDisposed() As Boolean Implements IBaseUserControl.IsDisposed, DALDATOR.Core.INTERFACEs.IDisposableEx.IsDisposed, DALDATOR.Core.INTERFACEs.IBaseUI.IsDisposed
         Get
             Return BaseUI.IsDisposed
         End Get
     End Property
-    Protected Overridable ReadOnly Property IsDisposing() As Boolean Implements IBaseClassEx.IsDisposing
+    Protected Overridable ReadOnly Property IsDisposing() As Boolean Implements IBaseClassEx.IsDisposing, DALDATOR.Core.INTERFACEs.IBaseUI.IsDisposing
         Get
             Return BaseUI.IsDisposing
         End Get
     End Property
-    Friend Overridable ReadOnly Property IsClosing() As Boolean
+    Friend Overridable ReadOnly Property IsClosing() As Boolean Implements DALDATOR.Core.INTERFACEs.IBaseUI.IsClosing
         Get
             Return BaseUI.IsClosing
         End Get
@@ -338,7 +338,7 @@ Public Class DALDATORBaseUserControl
             Return BaseUI.ElementsEventsEnabled
         End Get
     End Property
-    Public ReadOnly Property GuiEnabled() As Boolean
+    Public ReadOnly Property GuiEnabled() As Boolean Implements DALDATOR.Core.INTERFACEs.IBaseUI.GuiEnabled
         Get
             Return BaseUI.GuiEnabled
         End Get

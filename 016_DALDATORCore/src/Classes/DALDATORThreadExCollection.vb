@@ -82,14 +82,14 @@ Namespace Classes
             AddHandler vThreadEx._ERunWorkerCompleted, AddressOf Me.ThreadEx__ERunWorkerCompleted
             ' The cast requires every member to be a DALDATORThreadEx. Any other IThreadEx throws
             ' InvalidCastException here.
-            AddHandler CType(vThreadEx, DALDATORThreadEx)._EDoWorkEndAutoReset, AddressOf Me.ThreadEx__EDoWorkEndAutoReset
+            AddHandler CType(vThreadEx, ThreadEx)._EDoWorkEndAutoReset, AddressOf Me.ThreadEx__EDoWorkEndAutoReset
 
         End Sub
 
         Private Sub RemoveHandler_ThreadEx(ByVal vThreadEx As IThreadEx)
 
             RemoveHandler vThreadEx._ERunWorkerCompleted, AddressOf Me.ThreadEx__ERunWorkerCompleted
-            RemoveHandler CType(vThreadEx, DALDATORThreadEx)._EDoWorkEndAutoReset, AddressOf Me.ThreadEx__EDoWorkEndAutoReset
+            RemoveHandler CType(vThreadEx, ThreadEx)._EDoWorkEndAutoReset, AddressOf Me.ThreadEx__EDoWorkEndAutoReset
 
         End Sub
 

@@ -89,7 +89,7 @@ Namespace Classes
         e.Cancel = False
 
       Catch ex As Exception
-        DALDATOR.Core.Debug.WriteError(Me, ex.Message)
+        DALDATOR.Core.Classes.Debug.WriteError(Me, ex.Message)
       Finally
         _vIsOpening = False
       End Try
@@ -104,7 +104,7 @@ Namespace Classes
         Me.DisposeToolStripInnerItems()
 
       Catch ex As Exception
-        DALDATOR.Core.Debug.WriteError(Me, ex.Message)
+        DALDATOR.Core.Classes.Debug.WriteError(Me, ex.Message)
       End Try
     End Sub
 

@@ -4,10 +4,10 @@ Imports System.ComponentModel
 Namespace INTERFACEs
 
     ''' <summary>
-    ''' Combines class info and class events with the class's parent, tag and the control it stands for.
+    ''' Combines class info, the error record and class events with the class's parent, tag and the control it stands for.
     ''' </summary>
     <Description("BaseClass")> _
-    Public Interface IBaseClass : Inherits IClassInfoProperty, IClassInfoFunction, IBaseClassEvent, IDisposableEx
+    Public Interface IBaseClass : Inherits IClassInfo, IError, IBaseClassEvent, IDisposableEx
         ReadOnly Property BaseClass As IBaseClass
         Sub SetBaseClass(ByVal value As IBaseClass)
         ReadOnly Property ClassParent As Object
@@ -16,6 +16,11 @@ Namespace INTERFACEs
         ReadOnly Property ToControl As Control
         ReadOnly Property ToUserControl As UserControl
         ReadOnly Property ToForm As Form
+        ReadOnly Property ClassChilds As DALDATORChildColloction
+        ReadOnly Property ClassTopForm As IBaseForm
+        ReadOnly Property ClassThreadExCollection As DALDATORThreadExCollection
+        ReadOnly Property BaseSettings As DALDATORBaseSettings
+        ReadOnly Property StopwatchID As IStopwatchID
     End Interface
 
 End Namespace

@@ -15,6 +15,16 @@ Namespace INTERFACEs
         Sub SetBaseUI(ByVal value As IBaseUI)
         Sub SetBaseType(ByVal value As Type)
 
+        Sub SetBaseClassEx(ByVal value As IBaseClassEx)
+        ReadOnly Property BaseClassEx() As IBaseClassEx
+        ReadOnly Property BaseClass() As Classes.DALDATORBaseClass
+        ReadOnly Property IsError() As Boolean
+        ReadOnly Property IsDisposed() As Boolean
+        ReadOnly Property IsDisposing() As Boolean
+        ReadOnly Property IsClosing() As Boolean
+        ReadOnly Property GuiEnabled() As Boolean
+        ReadOnly Property GuiUpdateEnabed() As Boolean
+
 
 #End Region
 

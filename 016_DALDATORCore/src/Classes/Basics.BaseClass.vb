@@ -1,0 +1,128 @@
+Imports DALDATOR.Core.INTERFACEs
+
+Namespace Classes
+    ''' <summary>
+    ''' Helpers the base classes use to find the DALDATORBaseClass and the control behind an object
+    ''' (the object itself, a wrapper of it, or its derived control) and to test for null or empty.
+    ''' </summary>
+    Partial Public Class Basics
+
+#Region "BaseClass / Control"
+
+        ''' <summary>
+        ''' The base class an object carries: the object itself when it is one, else the BaseClass of
+        ''' its IBaseClassEx wrapper (base form, base user control, …); Nothing otherwise.
+        ''' </summary>
+        Public Shared Function GetBaseClass(ByVal value As Object) As IBaseClass
+            If value Is Nothing Then Return Nothing
+            If TypeOf value Is IBaseClass Then Return DirectCast(value, IBaseClass)
+            If TypeOf value Is IBaseClassEx Then Return DirectCast(value, IBaseClassEx).BaseClass
+            Return Nothing
+        End Function
+
+        Public Shared Function GetBaseClassEx(ByVal value As Object) As IBaseClassEx
+            If TypeOf value Is IBaseClassEx Then Return DirectCast(value, IBaseClassEx)
+            Return Nothing
+        End Function
+
+        ''' <summary>
+        ''' The control an object stands for: the control itself, or the derived control of its base
+        ''' class; Nothing when there is none.
+        ''' </summary>
+        Public Shared Function GetControl(ByVal value As Object) As Control
+            If value Is Nothing Then Return Nothing
+            If TypeOf value Is Control Then Return DirectCast(value, Control)
+            Dim vBaseClass As IBaseClass = GetBaseClass(value)
+            If vBaseClass IsNot Nothing AndAlso TypeOf vBaseClass.DerivedClass Is Control Then Return DirectCast(vBaseClass.DerivedClass, Control)
+            Return Nothing
+        End Function
+
+        ''' <summary>
+        ''' True for controls and classes built on the DALDATOR base classes (IBaseClassEx).
+        ''' </summary>
+        Public Shared Function IsDALDATORFrameworkCompatible(ByVal value As Object) As Boolean
+            Return TypeOf value Is IBaseClassEx
+        End Function
+
+        ''' <summary>
+        ''' True when sender is the class parent of the base class.
+        ''' </summary>
+        Public Shared Function IsClassParent(ByVal sender As Object, ByVal vBaseClass As IBaseClass) As Boolean
+            If sender Is Nothing OrElse vBaseClass Is Nothing OrElse vBaseClass.ClassParent Is Nothing Then Return False
+            Return sender Is vBaseClass.ClassParent OrElse GetBaseClass(sender) Is GetBaseClass(vBaseClass.ClassParent)
+        End Function
+
+        ''' <summary>
+        ''' True when sender is the derived class (the form or control) of the base class.
+        ''' </summary>
+        Public Shared Function IsDerivedClass(ByVal sender As Object, ByVal vBaseClass As IBaseClass) As Boolean
+            If sender Is Nothing OrElse vBaseClass Is Nothing OrElse vBaseClass.DerivedClass Is Nothing Then Return False
+            Return sender Is vBaseClass.DerivedClass
+        End Function
+
+        ''' <summary>
+        ''' How sender stands to the base class: "ClassParent", "DerivedClass", "ClassChild" or
+        ''' "Class" (none of these).
+        ''' </summary>
+        Public Shared Function GetBaseClassControlRelationship(ByVal sender As Object, ByVal vBaseClass As IBaseClass) As String
+            If IsClassParent(sender, vBaseClass) Then Return "ClassParent"
+            If IsDerivedClass(sender, vBaseClass) Then Return "DerivedClass"
+            Dim vSenderBaseClass As IBaseClass = GetBaseClass(sender)
+            If vSenderBaseClass IsNot Nothing AndAlso vSenderBaseClass.ClassParent IsNot Nothing AndAlso
+               GetBaseClass(vSenderBaseClass.ClassParent) Is vBaseClass Then Return "ClassChild"
+            Return "Class"
+        End Function
+
+        ''' <summary>
+        ''' Switches a container's automatic scaling off and keeps the given font.
+        ''' </summary>
+        Public Shared Sub DeactivateAutoScaleMode(ByVal vControl As Control, ByVal vFont As Font)
+            If TypeOf vControl Is ContainerControl Then
+                DirectCast(vControl, ContainerControl).AutoScaleMode = AutoScaleMode.None
+            End If
+            If vFont IsNot Nothing AndAlso vControl.Font IsNot vFont Then vControl.Font = vFont
+        End Sub
+
+#End Region
+
+#Region "Null or empty"
+
+        ''' <summary>
+        ''' Nothing, an empty string, or a disposed object.
+        ''' </summary>
+        Public Shared Function IsNullOrEmpty(ByVal value As Object) As Boolean
+            If value Is Nothing Then Return True
+            If TypeOf value Is String Then Return DirectCast(value, String).Length = 0
+            Return False
+        End Function
+
+        Public Shared Function IsNotNullOrEmpty(ByVal value As Object) As Boolean
+            Return Not IsNullOrEmpty(value)
+        End Function
+
+        Public Shared Function IsNullOrEmptyObject(ByVal value As Object) As Boolean
+            Return IsNullOrEmpty(value)
+        End Function
+
+        Public Shared Function IsNotNullOrEmptyObject(ByVal value As Object) As Boolean
+            Return Not IsNullOrEmpty(value)
+        End Function
+
+        ''' <summary>
+        ''' Throws ExNullParamException when the value is null or empty.
+        ''' </summary>
+        Public Shared Sub CheckIfNullOrEmpty(ByVal value As Object)
+            If IsNullOrEmpty(value) Then Throw New ExNullParamException(If(value Is Nothing, "value", value.GetType.Name))
+        End Sub
+
+#End Region
+
+        ''' <summary>
+        ''' Caption for the program's message boxes: the product name of the running program.
+        ''' </summary>
+        Public Shared Function GetTitle() As String
+            Return Application.ProductName
+        End Function
+
+    End Class
+End Namespace
