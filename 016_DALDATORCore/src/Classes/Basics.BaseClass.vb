@@ -117,6 +117,36 @@ Namespace Classes
 
 #End Region
 
+#Region "Cursor"
+
+        ''' <summary>
+        ''' Shows the given cursor (AppStarting while a window builds, Default afterwards) for the
+        ''' program's windows.
+        ''' </summary>
+        Public Shared Sub SetSystemCursor(ByVal value As Cursor)
+            Cursor.Current = value
+        End Sub
+
+#End Region
+
+#Region "Answers"
+
+        ''' <summary>
+        ''' True when a read gave an answer: not empty and not the refusal "no".
+        ''' </summary>
+        Public Shared Function CheckReadAnswer(ByVal vAnswer As String) As Boolean
+            Return Not String.IsNullOrEmpty(vAnswer) AndAlso Not vAnswer.ToLower.StartsWith(Enums.RESPONSE.no.ToString)
+        End Function
+
+        ''' <summary>
+        ''' Result of an exchange: Ok for an answer, Err for an empty or refused one.
+        ''' </summary>
+        Public Shared Function GetAnswerResult(ByVal vAnswer As String) As Enums.CHECKRESULT
+            Return If(CheckReadAnswer(vAnswer), Enums.CHECKRESULT.Ok, Enums.CHECKRESULT.Err)
+        End Function
+
+#End Region
+
         ''' <summary>
         ''' Caption for the program's message boxes: the product name of the running program.
         ''' </summary>

@@ -1357,7 +1357,7 @@ Namespace Classes
             Else
                 ' For a user control the file holds its BaseClassEx object, not the control.
                 If TypeOf DerivedClass Is DALDATOR.Core.INTERFACEs.IBaseUserControl Then
-                    XmlSerialize(vXmlPath, (CType(DerivedClass, DALDATOR.Core.INTERFACEs.IBaseUserControl).BaseClassEx))
+                    XmlSerialize(vXmlPath, (CType(DerivedClass, DALDATOR.Core.INTERFACEs.IBaseClassEx).BaseClassEx))
                 Else
                     XmlSerialize(vXmlPath, DerivedClass)
                 End If

@@ -128,7 +128,7 @@ Namespace Classes
         Public Overrides Function ToString() As String
             ' A contact made with the parameterless constructor has an Empty colour and therefore
             ' uses the base text.
-            If IsDisposed OrElse Enabled_BaseClass_DisplayBaseTYPE OrElse Color = Color.Empty Then Return MyBase.ToString
+            If IsDisposed OrElse Debug.Enabled_BaseClass_DisplayBaseTYPE OrElse Color = Color.Empty Then Return MyBase.ToString
 
             Return "{" & BaseClass.ClassName & "; " & String.Format("Name={0}; Threshold={1}; Color={2}", Name, Threshold, Color.ToString) & "}"
         End Function

@@ -125,7 +125,7 @@ Namespace Classes
         Public Shared Function GetVisualBasicCommand() As String
             ' Command() returns the raw text after the executable name, and it is empty when no
             ' arguments were given.
-            Dim cmdText As String = Command()
+            Dim cmdText As String = Interaction.Command()
             If Not String.IsNullOrEmpty(cmdText) Then
                 ' Mid is 1-based, so this drops only the first character. Together with the next
                 ' line, one pair of surrounding quotes is stripped: "C:\a b.txt" becomes C:\a

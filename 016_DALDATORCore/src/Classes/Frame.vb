@@ -371,6 +371,37 @@ Namespace Classes
 
 #End Region
 
+        ''' <summary>
+        ''' Sets the type's fields from its name; only "RGB24" (three bytes per pixel, rows without
+        ''' padding) is known, any other name gives a zero-sized type.
+        ''' </summary>
+        Private Sub CreateInstance(ByVal vName As String, ByVal vWidth As Integer, ByVal vHeight As Integer, ByVal vBufferSize As Integer)
+            _vIsDisposed = False
+            _vName = vName
+            _vWidth = 0
+            _vHeight = 0
+            _vSize = New Size(0, 0)
+            _vBufferSize = 0
+            _vBitsPerPixel = 0
+            _vBytePerPixel = 0
+            _vBytesPerLine = 0
+            _vPixelPerLine = 0
+            _vPixelFormat = Drawing.Imaging.PixelFormat.Undefined
+
+            Select Case vName
+                Case "RGB24"
+                    _vWidth = vWidth
+                    _vHeight = vHeight
+                    _vSize = New Size(vWidth, vHeight)
+                    _vBufferSize = vBufferSize
+                    _vBytePerPixel = 3
+                    _vBitsPerPixel = _vBytePerPixel * 8
+                    _vBytesPerLine = vWidth * _vBytePerPixel
+                    _vPixelPerLine = vWidth
+                    _vPixelFormat = Drawing.Imaging.PixelFormat.Format24bppRgb
+            End Select
+        End Sub
+
 #Region " Constructor "
 
         Sub New()

@@ -323,7 +323,7 @@ Namespace Classes
         ''' <summary>
         ''' The match ignores case and the first match wins. A Nothing name throws.
         ''' </summary>
-        Public ReadOnly Property Language(ByVal name As String) As ILanguage
+        Public ReadOnly Property Language(ByVal name As String) As ILanguage Implements ILanguageManager.Language
             Get
                 For Each lang As ILanguage In Me.Languages
                     If (lang.Name.ToLower = name.ToLower) Then Return lang

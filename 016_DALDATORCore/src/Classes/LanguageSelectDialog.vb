@@ -31,7 +31,7 @@ Public Class LanguageSelectDialog
         Me._UserSelectedLanguage = Nothing
         If languageManager Is Nothing Then Throw New ExNullParamException("languageManager")
         ' The tooltip comes from the entry named "english" and falls back to "Close".
-        Dim language As INTERFACEs.ILanguage = languageManager.Item("english")
+        Dim language As INTERFACEs.ILanguage = languageManager.Language("english")
         Dim toolTipText As String = "Close"
         If language IsNot Nothing Then toolTipText = language.Get(Enums.Translate.Close, toolTipText)
         Me._ToolTip.SetToolTip(Me.Button_Close, toolTipText)

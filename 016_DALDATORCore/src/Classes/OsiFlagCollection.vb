@@ -23,7 +23,7 @@ Public Class OsiFlagData
     Public OnlineBarVisible As Boolean
     Public Visible As OsiFlagParam
 
-    Public Sub New(ByVal name As String, ByVal value As Single, ByVal text As String, ByVal image As System.Drawing.Bitmap, Optional ByVal onlineBarVisible As Boolean = False, Optional ByVal visible As OsiFlagParam = OsiFlagParam.All)
+    Public Sub New(ByVal name As String, ByVal value As Single, ByVal text As String, Optional ByVal image As System.Drawing.Bitmap = Nothing, Optional ByVal onlineBarVisible As Boolean = False, Optional ByVal visible As OsiFlagParam = OsiFlagParam.All)
         Me.Name = name
         Me.Value = value
         Me.Text = text

@@ -19,7 +19,7 @@ Public Class OsiTabpageSettings
         If OsiControl Is Nothing Then
             Return String.Format("Settings Osi={0},BackupAvailable={1}", "null", Me.BackupAvailable)
         Else
-            Return String.Format("Settings Osi={0},BackupAvailable={1}", Me.OsiControl.Name, Me.BackupAvailable)
+            Return String.Format("Settings Osi={0},BackupAvailable={1}", CType(Me.OsiControl, Control).Name, Me.BackupAvailable)
         End If
     End Function
 #End Region

@@ -7,6 +7,10 @@ Namespace Classes
 
         Private _vRectangle As Rectangle
 
+        Public Sub New(ByVal x As Integer, ByVal y As Integer, ByVal width As Integer, ByVal hight As Integer)
+            _vRectangle = New Rectangle(x, y, width, hight)
+        End Sub
+
 #End Region
 
 #Region " Methods "

@@ -110,5 +110,9 @@ Public Enum Address
     Add97
     Add98
     Add99
+    ''' <summary>
+    ''' No address (unset or not found).
+    ''' </summary>
+    AddNONE = -1
 End Enum
 End Namespace

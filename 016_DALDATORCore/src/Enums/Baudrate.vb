@@ -20,5 +20,9 @@ Public Enum Baudrate
     Bd1500000 = 1500000
     Bd2250000 = 2250000
     Bd4500000 = 4500000
+    ''' <summary>
+    ''' No baud rate (unset or not found).
+    ''' </summary>
+    BdNONE = -1
 End Enum
 End Namespace

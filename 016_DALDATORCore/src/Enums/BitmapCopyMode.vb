@@ -9,5 +9,9 @@ Public Enum BitmapCopyMode
     NewBitmap = 4
     ByteArray = 8
     DrawFrame = 16
+    ''' <summary>
+    ''' Copy the pixel memory directly (LockBits).
+    ''' </summary>
+    ByMemory = 32
 End Enum
 End Namespace

@@ -38,6 +38,7 @@ Public Interface ILanguageManager
     Overloads Sub AddRange(languageArray() As ILanguage)
 
     ReadOnly Property Count() As Int32
+    ReadOnly Property Language(ByVal name As String) As ILanguage
     ''' <summary>
     ''' Languages returns the concrete LanguageCollection class rather than an interface.
     ''' </summary>
