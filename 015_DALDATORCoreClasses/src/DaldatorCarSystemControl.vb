@@ -18,7 +18,7 @@ Imports DALDATOR.Core.EventArgs
 <ToolboxBitmap("C:\DALDATOR\FrameWork\CarSystemControl\Control\Resources\CarSys16x16.png")> _
 Public Class DaldatorCarSystemControl
     Inherits PictureBox
-    Implements ICarSystemControl
+    Implements ICarSystemControl, IDrawArea, IScaleable, ITransparentImage, IImagePadding, IImageBand
 
     ''' <summary>
     ''' Nearly every member forwards to this engine. It is created by CreateCarSystem in the

@@ -12,7 +12,7 @@ Imports System.Drawing.Drawing2D
 <Serializable(), DebuggerDisplay("{ToString}"), ToolboxBitmap("C:\DALDATOR\FrameWork\CarSystemControl\Control\Resources\OsiChannel16x16.png")>
 Partial Public Class OsiChannel
     Inherits DaldatorZoomControl
-    Implements IOsiChannel
+    Implements IOsiChannel, IChannelCarSystem
 
 #Region " Construction "
 

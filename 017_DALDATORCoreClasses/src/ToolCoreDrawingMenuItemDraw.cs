@@ -199,7 +199,7 @@ namespace DALDATOR.Core.Classes
         /// </summary>
         /// <param name="sender">The sender.</param>
         /// <param name="e">The <see cref="System.EventArgs"/> instance containing the event data.</param>
-        protected override void Clicked(object sender, EventArgs e)
+        protected override void Clicked(object sender, System.EventArgs e)
         {
             // Without a draw area a click changes nothing.
             if (DrawAreaBase.IsNullOrEmpty(_vDrawArea)) return;
@@ -273,7 +273,7 @@ namespace DALDATOR.Core.Classes
 		/// Raises the <see cref="E:EnabledChanged"/> event.
 		/// </summary>
 		/// <param name="e">The <see cref="System.EventArgs"/> instance containing the event data.</param>
-		protected override void OnEnabledChanged(EventArgs e)
+		protected override void OnEnabledChanged(System.EventArgs e)
 		{
 			base.OnEnabledChanged(e);
 		}

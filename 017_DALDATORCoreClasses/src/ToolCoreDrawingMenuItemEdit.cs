@@ -166,7 +166,7 @@ namespace DALDATOR.Core.Classes
 		
 		#region Events
 
-		void MenuItem_Click(object sender, EventArgs e)
+		void MenuItem_Click(object sender, System.EventArgs e)
 		{
 			// A click can arrive after Dispose has nulled the draw area or while the canvas is
 			// empty; all commands are skipped then.
