@@ -398,8 +398,6 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
     Protected Overridable Sub OnCopyClipChannelSplittTableCountChanged(ByVal e As EventArgs)
         RaiseEvent _CopyClipChannelSplittTableCountChanged(Me, e)
     End Sub
-    Public Event _CopyClipChannelSplittTableCountChanged As IPointStreamViewerExplorer._CopyClipChannelSplittTableCountChangedEventHandler _
-        Implements IPointStreamViewerExplorer._CopyClipChannelSplittTableCountChanged
 
 #End Region
 

@@ -256,7 +256,6 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
         OnLanguageChanged(New LanguageChangedEventArgs(value))
     End Sub
 
-    Public Event _LanguageChanged As INTERFACEs.ILanguageProperty._LanguageChangedEventHandler Implements INTERFACEs.ILanguageProperty._LanguageChanged
     Protected Overridable Sub OnLanguageChanged(ByVal e As LanguageChangedEventArgs)
         RaiseEvent _LanguageChanged(Me, e)
     End Sub
@@ -304,7 +303,6 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
         RaiseEvent _ViewerLoadBegin(Me, e)
     End Sub
 
-    Public Event _ViewerLoadBegin As IPointStreamViewerExplorer._ViewerLoadBeginEventHandler Implements IPointStreamViewerExplorer._ViewerLoadBegin
 
 #End Region
 
@@ -316,7 +314,6 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
         RaiseEvent _ViewerLoadEnd(Me, New PointStreamViewerOfflineEventArgs(sender))
     End Sub
 
-    Public Event _ViewerLoadEnd As IPointStreamViewerExplorer._ViewerLoadEndEventHandler Implements IPointStreamViewerExplorer._ViewerLoadEnd
 
 #End Region
 
@@ -326,7 +323,6 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
         RaiseEvent _ViewerSaveBegin(Me, e)
     End Sub
 
-    Public Event _ViewerSaveBegin As IPointStreamViewerExplorer._ViewerSaveBeginEventHandler Implements IPointStreamViewerExplorer._ViewerSaveBegin
 
 #End Region
 
@@ -336,7 +332,6 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
         RaiseEvent _ViewerSaveEnd(Me, e)
     End Sub
 
-    Public Event _ViewerSaveEnd As IPointStreamViewerExplorer._ViewerSaveEndEventHandler Implements IPointStreamViewerExplorer._ViewerSaveEnd
 
 #End Region
 
@@ -346,7 +341,6 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
         RaiseEvent _ViewerStreamHeaderLoaded(Me, e)
     End Sub
 
-    Public Event _ViewerStreamHeaderLoaded As IPointStreamViewerExplorer._ViewerStreamHeaderLoadedEventHandler Implements IPointStreamViewerExplorer._ViewerStreamHeaderLoaded
 
 #End Region
 
@@ -356,7 +350,6 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
         RaiseEvent _ViewerDisposing(Me, e)
     End Sub
 
-    Public Event _ViewerDisposing As IPointStreamViewerExplorer._ViewerDisposingEventHandler Implements IPointStreamViewerExplorer._ViewerDisposing
 
 #End Region
 
@@ -366,7 +359,6 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
         RaiseEvent _ViewerOpened(Me, New PointStreamViewerOfflineEventArgs(sender))
     End Sub
 
-    Public Event _ViewerOpened As IPointStreamViewerExplorer._ViewerOpenedEventHandler Implements IPointStreamViewerExplorer._ViewerOpened
 
 #End Region
 
@@ -376,7 +368,6 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
         RaiseEvent _ViewerClosed(Me, New PointStreamViewerOfflineEventArgs(sender))
     End Sub
 
-    Public Event _ViewerClosed As IPointStreamViewerExplorer._ViewerClosedEventHandler Implements IPointStreamViewerExplorer._ViewerClosed
 
 #End Region
 
@@ -386,7 +377,6 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
         RaiseEvent _ViewerChannelsCreated(Me, New PointStreamViewerOfflineEventArgs(sender))
     End Sub
 
-    Public Event _ViewerChannelsCreated As IPointStreamViewerExplorer._ViewerChannelsCreatedEventHandler Implements IPointStreamViewerExplorer._ViewerChannelsCreated
 
 #End Region
 
@@ -443,7 +433,6 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
         RaiseEvent _ViewerPauseChanged(Me, New PointStreamViewerOfflineEventArgs(sender))
     End Sub
 
-    Public Event _ViewerPauseChanged As IPointStreamViewerExplorer._ViewerPauseChangedEventHandler Implements IPointStreamViewerExplorer._ViewerPauseChanged
 
 #End Region
 

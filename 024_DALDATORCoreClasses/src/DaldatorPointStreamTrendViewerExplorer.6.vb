@@ -10,12 +10,6 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
 
 #Region " CalibInfo "
 
-  Public Event _ViewerDisposed As INTERFACEs.IPointStreamViewerExplorer._ViewerDisposedEventHandler Implements INTERFACEs.IPointStreamViewerExplorer._ViewerDisposed
-  Public Event _ViewerCreated As INTERFACEs.IPointStreamViewerExplorer._ViewerCreatedEventHandler Implements INTERFACEs.IPointStreamViewerExplorer._ViewerCreated
-  Public Event _ViewerAdded As INTERFACEs.IPointStreamViewerExplorer._ViewerAddedEventHandler Implements INTERFACEs.IPointStreamViewerExplorer._ViewerAdded
-  Public Event _ViewerRemoved As INTERFACEs.IPointStreamViewerExplorer._ViewerRemovedEventHandler Implements INTERFACEs.IPointStreamViewerExplorer._ViewerRemoved
-  Public Event _ViewerRemoving As INTERFACEs.IPointStreamViewerExplorer._ViewerRemovingEventHandler Implements INTERFACEs.IPointStreamViewerExplorer._ViewerRemoving
-  Public Event _ViewerClosing As INTERFACEs.IPointStreamViewerExplorer._ViewerClosingEventHandler Implements INTERFACEs.IPointStreamViewerExplorer._ViewerClosing
 
 #End Region
 

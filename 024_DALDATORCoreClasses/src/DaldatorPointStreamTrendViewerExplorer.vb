@@ -57,7 +57,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
     Friend WithEvents _PictureBox_Offset_BB As System.Windows.Forms.PictureBox
     Friend WithEvents _Panel_RangeXshiftShadow As Panel
     Friend WithEvents _Button_RangeXshiftShadow_now As System.Windows.Forms.Button
-    Friend WithEvents _ScrollBarHistory As DALDATOR.Classes.DaldatorOsiScrollBarHistory
+    Friend WithEvents _ScrollBarHistory As DALDATOR.Core.Classes.DaldatorOsiScrollBarHistory
     Friend WithEvents _Button_RangeXshiftShadow_start As System.Windows.Forms.Button
     Friend WithEvents _PictureBox_left_top_cc As System.Windows.Forms.PictureBox
     Friend WithEvents _PictureBox_right_top_cc As System.Windows.Forms.PictureBox
