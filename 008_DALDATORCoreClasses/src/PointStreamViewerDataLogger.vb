@@ -36,6 +36,65 @@ Partial Public Class PointStreamViewerDataLogger
     End Sub
 
     ''' <summary>
+    ''' Reads the header sections back in the order WriteStreamHeader writes them and keeps the
+    ''' start date that turns sample offsets into dates; must run before ReadStreamSample.
+    ''' </summary>
+    Public Sub ReadStreamHeader(ByVal sender As INTERFACEs.IOsiControl, ByRef channelCount As Integer, ByRef samplesCount As Integer, ByRef startDate As Date, ByRef endDate As Date, ByRef rangeYarray() As Structures.RangeF, ByRef rangeYunitArray() As String, ByRef rangeYnameArray() As String, ByRef penArray() As Pen, ByRef uniqueArray() As Enums.UniqueState, ByRef flagArray()() As OsiFlagData, ByRef attachedValueArray() As Object) Implements INTERFACEs.IPointStreamReader.ReadStreamHeader
+        Dim header As String()() = _dataLoggerReader.ReadHeader()
+        channelCount = CInt(header(0)(0))
+        samplesCount = CInt(header(1)(0))
+        startDate = New Date(CLng(header(2)(0)))
+        endDate = New Date(CLng(header(3)(0)))
+        Array.Resize(rangeYarray, channelCount)
+        Array.Resize(rangeYunitArray, channelCount)
+        Array.Resize(rangeYnameArray, channelCount)
+        Array.Resize(penArray, channelCount)
+        Array.Resize(uniqueArray, channelCount)
+        For index As Integer = 0 To channelCount - 1
+            rangeYarray(index) = New Structures.RangeF(CDbl(header(4)(index)), CDbl(header(5)(index)))
+            rangeYunitArray(index) = header(6)(index)
+            rangeYnameArray(index) = header(7)(index)
+            penArray(index) = New Pen(Color.FromArgb(CInt(header(8)(index))))
+            uniqueArray(index) = CType(CInt(header(9)(index)), Enums.UniqueState)
+        Next
+        _rangeXstartDate = startDate
+        _readerSampleCount = samplesCount
+
+        Dim last As Integer = header.Length - 1
+        ' Section 10 holds attached values when the last section's first entry has no ';'.
+        If header.Length > 10 AndAlso header(last).Length > 0 AndAlso Not header(last)(0).Contains(_splittChar) Then
+            Array.Resize(attachedValueArray, header(10).Length)
+            For index As Integer = 0 To header(10).Length - 1
+                attachedValueArray(index) = header(10)(index)
+            Next
+        End If
+
+        ' The last four sections are the flags (names, values, texts, bar visible), joined by ';'
+        ' per channel.
+        If header.Length > 3 AndAlso header(last).Length > 0 AndAlso header(last)(0).Contains(_splittChar) AndAlso header(last - 1).Length > 0 AndAlso header(last - 1)(0).Contains(_splittChar) AndAlso header(last - 2).Length > 0 AndAlso header(last - 2)(0).Contains(_splittChar) AndAlso header(last - 3).Length > 0 AndAlso header(last - 3)(0).Contains(_splittChar) Then
+            Dim flagList As New List(Of OsiFlagData())
+            For channelIndex As Integer = 0 To channelCount - 1
+                Dim names As String() = header(last - 3)(channelIndex).Split(_splittChar)
+                Dim values As String() = header(last - 2)(channelIndex).Split(_splittChar)
+                Dim texts As String() = header(last - 1)(channelIndex).Split(_splittChar)
+                Dim visibles As String() = header(last)(channelIndex).Split(_splittChar)
+                Dim flags As New List(Of OsiFlagData)
+                For flagIndex As Integer = 0 To names.Length - 1
+                    flags.Add(New OsiFlagData(names(flagIndex), CSng(values(flagIndex)), texts(flagIndex), Nothing, CBool(visibles(flagIndex)), Enums.OsiFlagParam.All))
+                Next
+                flagList.Add(flags.ToArray)
+            Next
+            flagArray = flagList.ToArray
+        ElseIf flagArray Is Nothing OrElse flagArray.Length = 0 Then
+            Dim flagList As New List(Of OsiFlagData())
+            For channelIndex As Integer = 1 To channelCount
+                flagList.Add(OsiFlagCollection.TemperaturFlags.ToArray)
+            Next
+            flagArray = flagList.ToArray
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Samples must be requested in file order, sample by sample with channels inside, because
     ''' the reader only returns the next line. A request out of order fails the checks below.
     ''' </summary>
@@ -407,7 +466,7 @@ Partial Public Class PointStreamViewerDataLogger
     End Property
 
     'IDisposable
-    Public ReadOnly Property IsDisposed() As Boolean Implements INTERFACEs.IDisposable.IsDisposed
+    Public ReadOnly Property IsDisposed() As Boolean Implements INTERFACEs.IDisposableEx.IsDisposed
         Get
             Return _IsDisposed
         End Get
@@ -425,7 +484,7 @@ Partial Public Class PointStreamViewerDataLogger
         End If
         Me._IsDisposed = True
     End Sub
-    Public Sub Dispose() Implements INTERFACEs.IDisposable.Dispose
+    Public Sub Dispose() Implements INTERFACEs.IDisposableEx.Dispose
         Dispose(True)
         GC.SuppressFinalize(Me)
     End Sub

@@ -6,7 +6,7 @@ Public Class i12Demo
   Implements INTERFACEs.IDisposableEx
 
   Public Class i12ProgressEventArgs
-    Inherits EventArgs
+    Inherits System.EventArgs
     Public DeviceNr As Integer
     Public SampleNr As Integer
     Public Header As i12HeaderData
@@ -20,7 +20,7 @@ Public Class i12Demo
   End Class
   Public Event _Begin(ByVal sender As Object, ByVal e As OsiOnlineData)
   Public Event _Progress(ByVal sender As Object, ByVal e As i12ProgressEventArgs)
-  Public Event _End(ByVal sender As Object, ByVal e As EventArgs)
+  Public Event _End(ByVal sender As Object, ByVal e As System.EventArgs)
   Friend WithEvents _i12Reader As i12Reader
   Friend _ProgressThread As Threading.Thread
   Friend _i12FullFilename As String

@@ -253,6 +253,7 @@ Public Class DaldatorTabPage
     Implements ITabpage
 
     Private _parent As DaldatorTabPagesControl
+    Private _backup As TabpageData
     Private _closeToolTipText As String = "Close"
 
     Public Sub New(ByVal control As Control, ByVal text As String, ByVal toolTipText As String, ByVal closeBtnVisible As Boolean, ByVal textEndColor As Color)
@@ -280,6 +281,48 @@ Public Class DaldatorTabPage
         _closeToolTipText = "Close"
         If language IsNot Nothing Then _closeToolTipText = language.Get(Enums.Translate.Close, _closeToolTipText)
     End Sub
+
+    ''' <summary>
+    ''' Keeps the tab's text, tooltip, close box, image and colours (while a viewer shows progress
+    ''' in them) until Restore puts them back.
+    ''' </summary>
+    Public Sub Backup() Implements ITabpageBackup.Backup
+        Backup(Me)
+    End Sub
+
+    Public Sub Backup(ByVal tabPageData As ITabpageData) Implements ITabpageBackup.Backup
+        _backup = New TabpageData(tabPageData)
+    End Sub
+
+    Public Sub Restore() Implements ITabpageBackup.Restore
+        If _backup Is Nothing Then Return
+        Text = _backup.Text
+        ToolTipText = _backup.ToolTipText
+        CloseBtnVisible = _backup.CloseBtnVisible
+        Image = _backup.Image
+        TextStartColor = _backup.TextStartColor
+        TextEndColor = _backup.TextEndColor
+        _backup = Nothing
+        If _parent IsNot Nothing Then _parent.Invalidate()
+    End Sub
+
+    Public Function ClearBackup() As Boolean Implements ITabpageBackup.ClearBackup
+        If _backup Is Nothing Then Return False
+        _backup = Nothing
+        Return True
+    End Function
+
+    Public ReadOnly Property BackupSupported() As Boolean Implements ITabpageBackup.BackupSupported
+        Get
+            Return True
+        End Get
+    End Property
+
+    Public ReadOnly Property BackupAvailable() As Boolean Implements ITabpageBackup.BackupAvailable
+        Get
+            Return _backup IsNot Nothing
+        End Get
+    End Property
 
     ''' <summary>
     ''' Removes the page from its tab control (the control's _TabPageRemoving handlers may refuse).
