@@ -212,6 +212,39 @@ Public Class SchmiedeReader
     End Structure
     Private SampleData As SchmiedeSampleData
 
+    ''' <summary>
+    ''' Parses a sample line "[dd.mm.yyyy] [hh:mm:ss] [nr] = t1 = t2" (fields separated by spaces
+    ''' and one of = < > ?); any other line gives a SampleDate of Constants.EmptyDate.
+    ''' </summary>
+    Private Function getData(ByVal readLine As String) As SchmiedeSampleData
+        If readLine Is Nothing Then Return Nothing
+        If readLine.Contains("=") = False AndAlso readLine.Contains("<") = False _
+            AndAlso readLine.Contains(">") = False AndAlso readLine.Contains("?") = False Then Return Nothing
+
+        ' Runs of spaces, longest first, become one "#".
+        For max As Integer = 20 To 1 Step -1
+            If readLine.Contains(Space(max)) Then readLine = readLine.Replace(Space(max), "#")
+        Next
+        Dim lst As New List(Of String)
+        For Each field As String In readLine.Split("#"c)
+            field = field.Replace("[", Nothing).Replace("]", Nothing)
+            If field <> "" AndAlso field <> "=" AndAlso field <> "<" AndAlso field <> ">" AndAlso field <> "?" Then lst.Add(field)
+        Next
+        ' A sample line has exactly five fields: date, time, sample number, Temp1 and Temp2.
+        If lst.Count <> 5 Then Return Nothing
+
+        Dim datSplit As String() = lst(0).Split("."c)
+        Dim timeSplit As String() = lst(1).Split(":"c)
+        Dim data As New SchmiedeSampleData
+        data.SampleDate = New Date(CInt(datSplit(2)), CInt(datSplit(1)), CInt(datSplit(0)), CInt(timeSplit(0)), CInt(timeSplit(1)), CInt(timeSplit(2)))
+        data.SampleNr = CInt(lst(2))
+        ' "," and "." both become the current decimal mark.
+        Dim commaString As String = StringEx.GetCommaString()
+        data.Temp1 = Single.Parse(lst(3).Replace(",", commaString).Replace(".", commaString))
+        data.Temp2 = Single.Parse(lst(4).Replace(",", commaString).Replace(".", commaString))
+        Return data
+    End Function
+
 #End Region
 
     Public Sub ReadStreamSample(ByVal sender As INTERFACEs.IOsiControl, ByVal channelNr As Integer, ByVal sampleNr As Integer, ByRef sampleDate As Date, ByRef sampleValue As Single, ByRef attachedValueArray() As Object) Implements IPointStreamReader.ReadStreamSample

@@ -72,6 +72,18 @@ Partial Public Class i12Reader
     ' ** Open / Close
     ' **
     ' ******************************************************************************************
+    Private _FileNr As Integer = -1
+    Private _TempFullFilename As String
+
+    ''' <summary>
+    ''' Opens the file for reading in binary mode (positions passed to Seek start at 1).
+    ''' </summary>
+    Public Sub Open(ByVal fullFilename As String)
+        Close()
+        _FileNr = FreeFile()
+        FileOpen(_FileNr, fullFilename, OpenMode.Binary, OpenAccess.Read, OpenShare.Shared)
+        _TempFullFilename = fullFilename
+    End Sub
     Public Sub Close()
         If Not IsOpend Then Exit Sub
         ' The channel-2 flag is cached per file. It must be reset here, or the next opened

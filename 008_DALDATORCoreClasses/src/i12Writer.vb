@@ -4,7 +4,7 @@ Partial Public Class i12Writer
   ''' Writes header fields and samples at fixed byte positions passed to Seek, where the first byte
   ''' is position 1.
   ''' </summary>
-  Private _FileNr As Integer
+  Private _FileNr As Integer = -1
   Private _FullFilename As String
   Private _Channel2Flag As Enums.i12Channel2Flag
 
@@ -36,6 +36,15 @@ Partial Public Class i12Writer
 #End Region
 
 #Region " IO "
+  ''' <summary>
+  ''' Opens the file for writing in binary mode; the record positions passed to Seek start at 1.
+  ''' </summary>
+  Public Sub Open(ByVal fullFilename As String)
+    Close()
+    _FileNr = FreeFile()
+    FileOpen(_FileNr, fullFilename, OpenMode.Binary, OpenAccess.Write, OpenShare.LockWrite)
+    _FullFilename = fullFilename
+  End Sub
   ''' <summary>
   ''' Does nothing when _FileNr is -1 or when the file no longer exists on disk.
   ''' </summary>
