@@ -24,7 +24,7 @@ Partial Public Class DALDATORPalettesControl
     Private Sub InitializeComponent()
         Me.ComboBox1 = New System.Windows.Forms.ComboBox()
         Me.CheckBox1 = New System.Windows.Forms.CheckBox()
-        Me.PictureBoxEx1 = New DALDATOR.Framework.Core.Classes.PictureBoxEx()
+        Me.PictureBoxEx1 = New DALDATOR.Core.Classes.PictureBoxEx()
         Me.Panel1 = New System.Windows.Forms.Panel()
         Me.Button_User3ColorPaletteConfig = New System.Windows.Forms.Button()
         CType(Me.PictureBoxEx1, System.ComponentModel.ISupportInitialize).BeginInit()

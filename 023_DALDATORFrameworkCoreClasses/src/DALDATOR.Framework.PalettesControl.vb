@@ -13,8 +13,8 @@ Partial Public Class DALDATORPalettesControl
 
 #Region " EVENTS & ACCESSORS "
 
-    Public Event _ESelectedPaletteDisposed(ByVal sender As Object, ByVal e As DALDATOR.Framework.Core.EventArgs.PaletteChangedEventArgs) Implements DALDATOR.Framework.Core.INTERFACEs.IPaletteEvents._EDisposed
-    Public Event _ESelectedPaletteChanged(ByVal sender As Object, ByVal e As DALDATOR.Framework.Core.EventArgs.PaletteChangedEventArgs) Implements DALDATOR.Framework.Core.INTERFACEs.IPalettesEvents._ESelectedPaletteChanged
+    Public Event _ESelectedPaletteDisposed(ByVal sender As Object, ByVal e As DALDATOR.Core.EventArgs.PaletteChangedEventArgs) Implements DALDATOR.Core.INTERFACEs.IPaletteEvents._EDisposed
+    Public Event _ESelectedPaletteChanged(ByVal sender As Object, ByVal e As DALDATOR.Core.EventArgs.PaletteChangedEventArgs) Implements DALDATOR.Core.INTERFACEs.IPalettesEvents._ESelectedPaletteChanged
 
 #End Region
 
@@ -37,7 +37,7 @@ Partial Public Class DALDATORPalettesControl
             If ComboBox1.Tag = "FLAG_IgnoreEvent" Then Return
 
             Me.SelectPaletteByRef(DirectCast(ComboBox1.SelectedItem, IPalette))
-            If Me.SelectedPalette.Name = DALDATOR.Framework.Core.Enums.Palettes.User3Color.ToString() Then
+            If Me.SelectedPalette.Name = DALDATOR.Core.Enums.Palettes.USER.ToString() Then
                 ' Blinking starts only if the control is visible when the custom palette is
                 ' picked. Picking another palette leaves the flag as it is, but the timer
                 ' stops blinking because the button is then disabled.
@@ -112,17 +112,17 @@ Partial Public Class DALDATORPalettesControl
 
 #Region " WRAPPED CLASS EVENTS "
 
-    Private Sub _vDALDATORPalettesClass1__EError(ByVal sender As Object, ByVal e As DALDATOR.Framework.Core.EventArgs.ErrorEventArgs) Handles _vDALDATORPalettesClass1._EError
+    Private Sub _vDALDATORPalettesClass1__EError(ByVal sender As Object, ByVal e As DALDATOR.Core.EventArgs.ErrorEventArgs) Handles _vDALDATORPalettesClass1._EError
         Me.OnError(e)
     End Sub
 
-    Private Sub _vDALDATORPalettesClass1__ESelectedPaletteChanged(ByVal sender As Object, ByVal e As DALDATOR.Framework.Core.EventArgs.PaletteChangedEventArgs) Handles _vDALDATORPalettesClass1._ESelectedPaletteChanged
+    Private Sub _vDALDATORPalettesClass1__ESelectedPaletteChanged(ByVal sender As Object, ByVal e As DALDATOR.Core.EventArgs.PaletteChangedEventArgs) Handles _vDALDATORPalettesClass1._ESelectedPaletteChanged
         Me.OnSelectedPaletteChanged(e)
     End Sub
-    Private Sub _vDALDATORPalettesClass1__ESelectedPaletteDisposed(ByVal sender As Object, ByVal e As DALDATOR.Framework.Core.EventArgs.PaletteChangedEventArgs) Handles _vDALDATORPalettesClass1._ESelectedPaletteDisposed
+    Private Sub _vDALDATORPalettesClass1__ESelectedPaletteDisposed(ByVal sender As Object, ByVal e As DALDATOR.Core.EventArgs.PaletteChangedEventArgs) Handles _vDALDATORPalettesClass1._ESelectedPaletteDisposed
         Me.OnDisposed(e)
     End Sub
-    Public Overridable Sub OnDisposed(ByVal e As DALDATOR.Framework.Core.EventArgs.PaletteChangedEventArgs) Implements DALDATOR.Framework.Core.INTERFACEs.IPaletteEvents.OnDisposed
+    Public Overridable Sub OnDisposed(ByVal e As DALDATOR.Core.EventArgs.PaletteChangedEventArgs) Implements DALDATOR.Core.INTERFACEs.IPaletteEvents.OnDisposed
         ' When Basics.Invokable is true, the same call is re-sent through the parent's Invoke
         ' and this call returns, so the event is raised only on that path.
         If Basics.Invokable(Me) Then
@@ -133,7 +133,7 @@ Partial Public Class DALDATORPalettesControl
         RaiseEvent _ESelectedPaletteDisposed(Me, e)
     End Sub
 
-    Public Overridable Sub OnSelectedPaletteChanged(ByVal e As DALDATOR.Framework.Core.EventArgs.PaletteChangedEventArgs) Implements DALDATOR.Framework.Core.INTERFACEs.IPalettesEvents.OnSelectedPaletteChanged
+    Public Overridable Sub OnSelectedPaletteChanged(ByVal e As DALDATOR.Core.EventArgs.PaletteChangedEventArgs) Implements DALDATOR.Core.INTERFACEs.IPalettesEvents.OnSelectedPaletteChanged
         If Basics.Invokable(Me) Then
             Me.Parent.Invoke(New IPalettesEvents.OnSelectedPaletteChangedDelegate(AddressOf OnSelectedPaletteChanged), New Object() {e})
             Return
@@ -143,50 +143,50 @@ Partial Public Class DALDATORPalettesControl
     End Sub
 
 
-    Public Overridable Sub SetPalettes(ByVal vPalettes() As DALDATOR.Framework.Core.INTERFACEs.IPalette) Implements DALDATOR.Framework.Core.INTERFACEs.IPalettes.SetPalettes
+    Public Overridable Sub SetPalettes(ByVal vPalettes() As DALDATOR.Core.INTERFACEs.IPalette) Implements DALDATOR.Core.INTERFACEs.IPalettes.SetPalettes
         _vDALDATORPalettesClass1.SetPalettes(vPalettes)
     End Sub
-    Public Sub SetPalettesImpl(ByVal vPalettesImpl As DALDATOR.Framework.Core.INTERFACEs.IPalettes) Implements DALDATOR.Framework.Core.INTERFACEs.IPalettesControl.SetPalettesImpl
+    Public Sub SetPalettesImpl(ByVal vPalettesImpl As DALDATOR.Core.INTERFACEs.IPalettes) Implements DALDATOR.Core.INTERFACEs.IPalettesControl.SetPalettesImpl
         _vDALDATORPalettesClass1 = vPalettesImpl
     End Sub
 
-    Public Overridable Sub SelectPaletteByRef(ByVal vPaletteImpl As DALDATOR.Framework.Core.INTERFACEs.IPalette) Implements DALDATOR.Framework.Core.INTERFACEs.IPalettes.SelectPaletteByRef
+    Public Overridable Sub SelectPaletteByRef(ByVal vPaletteImpl As DALDATOR.Core.INTERFACEs.IPalette) Implements DALDATOR.Core.INTERFACEs.IPalettes.SelectPaletteByRef
         _vDALDATORPalettesClass1.SelectPaletteByRef(vPaletteImpl)
     End Sub
-    Public Sub SelectNextPalette() Implements DALDATOR.Framework.Core.INTERFACEs.IPalettes.SelectNextPalette
+    Public Sub SelectNextPalette() Implements DALDATOR.Core.INTERFACEs.IPalettes.SelectNextPalette
         _vDALDATORPalettesClass1.SelectNextPalette()
     End Sub
-    Public Overridable Sub SelectPaletteByName(ByVal vPaletteName As DALDATOR.Framework.Core.Enums.Palettes) Implements DALDATOR.Framework.Core.INTERFACEs.IPalettes.SelectPaletteByName
+    Public Overridable Sub SelectPaletteByName(ByVal vPaletteName As DALDATOR.Core.Enums.Palettes) Implements DALDATOR.Core.INTERFACEs.IPalettes.SelectPaletteByName
         _vDALDATORPalettesClass1.SelectPaletteByName(vPaletteName)
     End Sub
-    Public Sub PerformSelectedPaletteChanged() Implements DALDATOR.Framework.Core.INTERFACEs.IPalettes.PerformSelectedPaletteChanged
+    Public Sub PerformSelectedPaletteChanged() Implements DALDATOR.Core.INTERFACEs.IPalettes.PerformSelectedPaletteChanged
         _vDALDATORPalettesClass1.PerformSelectedPaletteChanged()
     End Sub
 
 
-    Public ReadOnly Property PalettesImpl() As DALDATOR.Framework.Core.INTERFACEs.IPalettes Implements DALDATOR.Framework.Core.INTERFACEs.IPalettesControl.PalettesImpl
+    Public ReadOnly Property PalettesImpl() As DALDATOR.Core.INTERFACEs.IPalettes Implements DALDATOR.Core.INTERFACEs.IPalettesControl.PalettesImpl
         Get
             Return _vDALDATORPalettesClass1
         End Get
     End Property
-    Public Overridable ReadOnly Property Palette(ByVal vIndex As Integer) As DALDATOR.Framework.Core.INTERFACEs.IPalette Implements DALDATOR.Framework.Core.INTERFACEs.IPalettes.Palette
+    Public Overridable ReadOnly Property Palette(ByVal vIndex As Integer) As DALDATOR.Core.INTERFACEs.IPalette Implements DALDATOR.Core.INTERFACEs.IPalettes.Palette
         Get
             Return _vDALDATORPalettesClass1.Palette(vIndex)
         End Get
     End Property
-    Public Overridable ReadOnly Property SelectedPalette() As DALDATOR.Framework.Core.INTERFACEs.IPalette Implements DALDATOR.Framework.Core.INTERFACEs.IPalettes.SelectedPalette
+    Public Overridable ReadOnly Property SelectedPalette() As DALDATOR.Core.INTERFACEs.IPalette Implements DALDATOR.Core.INTERFACEs.IPalettes.SelectedPalette
         Get
             Return _vDALDATORPalettesClass1.SelectedPalette
         End Get
     End Property
-    Public Overridable ReadOnly Property Palettes() As DALDATOR.Framework.Core.INTERFACEs.IPalette() Implements DALDATOR.Framework.Core.INTERFACEs.IPalettes.Palettes
+    Public Overridable ReadOnly Property Palettes() As DALDATOR.Core.INTERFACEs.IPalette() Implements DALDATOR.Core.INTERFACEs.IPalettes.Palettes
         Get
             Return _vDALDATORPalettesClass1.Palettes
         End Get
     End Property
 
 
-    Public ReadOnly Property IsDisposed() As Boolean Implements DALDATOR.Framework.Core.INTERFACEs.IPaletteProperty.IsDisposed
+    Public ReadOnly Property IsDisposed() As Boolean Implements DALDATOR.Core.INTERFACEs.IPalettes.IsDisposed
         Get
             Return _vDALDATORPalettesClass1.IsDisposed
         End Get
@@ -248,7 +248,7 @@ Partial Public Class DALDATORPalettesControl
     ''' OnSelectedPaletteChanged. The tags keep these updates from feeding back into
     ''' SelectPaletteByRef or SetInverted.
     ''' </summary>
-    Private Sub _vDALDATORPalettesClass1__EPaletteChanged(ByVal sender As Object, ByVal e As DALDATOR.Framework.Core.EventArgs.PaletteChangedEventArgs) Handles Me._ESelectedPaletteChanged
+    Private Sub _vDALDATORPalettesClass1__EPaletteChanged(ByVal sender As Object, ByVal e As DALDATOR.Core.EventArgs.PaletteChangedEventArgs) Handles Me._ESelectedPaletteChanged
         Me.PictureBoxEx1.Image = e.Image
         ComboBox1.Tag = "FLAG_IgnoreEvent"
         Me.ComboBox1.SelectedItem = e.PaletteImpl
@@ -257,7 +257,7 @@ Partial Public Class DALDATORPalettesControl
         CheckBox1.Checked = e.Inverted
         CheckBox1.Tag = Nothing
     End Sub
-    Private Sub _vDALDATORPalettesClass1__EPaletteDisposed(ByVal sender As Object, ByVal e As DALDATOR.Framework.Core.EventArgs.PaletteChangedEventArgs) Handles Me._ESelectedPaletteDisposed
+    Private Sub _vDALDATORPalettesClass1__EPaletteDisposed(ByVal sender As Object, ByVal e As DALDATOR.Core.EventArgs.PaletteChangedEventArgs) Handles Me._ESelectedPaletteDisposed
         Me.PictureBoxEx1.Image = Nothing
     End Sub
     Private Sub Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_User3ColorPaletteConfig.Click
@@ -280,7 +280,7 @@ Partial Public Class DALDATORPalettesControl
 
 #Region " OTHER "
 
-    Public Function ShowUser3ColorPaletteDialog() As DialogResult Implements DALDATOR.Framework.Core.INTERFACEs.IPalettes.ShowUser3ColorPaletteDialog
+    Public Function ShowUser3ColorPaletteDialog() As DialogResult Implements DALDATOR.Core.INTERFACEs.IPalettes.ShowUser3ColorPaletteDialog
         ' Opening the dialog counts as configuring the palette, so blinking stops until the
         ' custom palette is picked again.
         _vBlinkUser3ColorPaletteConfigButton = False
@@ -293,7 +293,7 @@ Partial Public Class DALDATORPalettesControl
         With Me.Button_User3ColorPaletteConfig
             ' The button is enabled only when the custom palette is selected. The 0 and 1
             ' results convert to False and True.
-            .Enabled = If(Me.SelectedPalette Is Nothing OrElse Me.SelectedPalette.Name <> DALDATOR.Framework.Core.Enums.Palettes.User3Color.ToString, 0, 1)
+            .Enabled = If(Me.SelectedPalette Is Nothing OrElse Me.SelectedPalette.Name <> DALDATOR.Core.Enums.Palettes.USER.ToString, 0, 1)
         End With
     End Sub
     ''' <summary>
@@ -330,7 +330,7 @@ Partial Public Class DALDATORPalettesControl
     End Sub
 
 
-    Public ReadOnly Property User3ColorPalette() As IUser3ColorPalette Implements DALDATOR.Framework.Core.INTERFACEs.IPalettesControl.User3ColorPalette
+    Public ReadOnly Property User3ColorPalette() As IUser3ColorPalette Implements DALDATOR.Core.INTERFACEs.IPalettesControl.User3ColorPalette
         Get
             ' Returns Nothing instead of failing when no palettes instance has been set.
             If _vDALDATORPalettesClass1 Is Nothing Then Return Nothing

@@ -111,7 +111,7 @@ Public Class DALDATORPalettesClass
 	''' The first palette whose Name equals the enum name is selected; if none matches, the
 	''' selection stays as it was and no event is raised.
 	''' </summary>
-	Public Overridable Sub SelectPaletteByName(vPaletteName As Enums.Palettes) Implements IPalettes.SelectPaletteByName
+	Public Overridable Sub SelectPaletteByName(vPaletteName As DALDATOR.Core.Enums.Palettes) Implements IPalettes.SelectPaletteByName
 
 		' NOTE: Get Reference to Selected Palette
 		For Each vPalette In Palettes
@@ -137,13 +137,13 @@ Public Class DALDATORPalettesClass
 	Public Function ShowUser3ColorPaletteDialog() As System.Windows.Forms.DialogResult Implements IPalettes.ShowUser3ColorPaletteDialog
 
 		' The data is captured before showing so that Cancel can restore it.
-		Dim vCurrentUser3ColorPaletteData As DALDATOR.Framework.Core.Structures.User3ColorPaletteData = _vUser3ColorPaletteDialog.User3ColorPalette.User3ColorPaletteData
+		Dim vCurrentUser3ColorPaletteData As DALDATOR.Core.Structures.User3ColorPaletteData = _vUser3ColorPaletteDialog.User3ColorPalette.User3ColorPaletteData
 
-		Dim vUser3ColorPaletteData As New DALDATOR.Framework.Core.Structures.User3ColorPaletteData
+		Dim vUser3ColorPaletteData As New DALDATOR.Core.Structures.User3ColorPaletteData
 
 		Dim vDialogResult As System.Windows.Forms.DialogResult = _vUser3ColorPaletteDialog.ShowDialog()
 		' This must be read before the dialog is disposed on the next line.
-		Dim vNewUser3ColorPaletteData As DALDATOR.Framework.Core.Structures.User3ColorPaletteData = _vUser3ColorPaletteDialog.User3ColorPalette.User3ColorPaletteData
+		Dim vNewUser3ColorPaletteData As DALDATOR.Core.Structures.User3ColorPaletteData = _vUser3ColorPaletteDialog.User3ColorPalette.User3ColorPaletteData
 		_vUser3ColorPaletteDialog.Dispose()
 		' The dialog is disposed after every show and a fresh one is created, so the chosen
 		' data is written to the new instance below.
@@ -179,11 +179,11 @@ Public Class DALDATORPalettesClass
 
 	Private Sub _vUser3ColorPaletteDialog__EColorByteArrayChanged(sender As Object, e As System.EventArgs) Handles _vUser3ColorPaletteDialog._EColorByteArrayChanged
 
-		Dim User3Palette As UInt32() = _vUser3ColorPaletteDialog.ColorByteArray
+		Dim User3Palette As Byte(,) = _vUser3ColorPaletteDialog.ColorByteArray
 
 		' The User3Color palette must be the last array entry, as the constructor adds it; an
 		' array passed to SetPalettes has to keep that order.
-		CType(_vArrayOfPalette(_vArrayOfPalette.Length - 1), DALDATORPaletteClass).SetColorByteArray(CType(Enums.Palettes.User3Color, Palettes), User3Palette)
+		CType(_vArrayOfPalette(_vArrayOfPalette.Length - 1), DALDATORPaletteClass).SetColorByteArray(CType(DALDATOR.Core.Enums.Palettes.USER, Palettes), User3Palette)
 
 		PerformSelectedPaletteChanged()
 
@@ -193,7 +193,7 @@ Public Class DALDATORPalettesClass
 
 		' For the user palette, the dialog's current data string is stored on the palette
 		' before listeners are notified.
-		If _vSelected_DALDATORPaletteClass1.Name = CType(Enums.Palettes.User3Color, Palettes).ToString() Then _
+		If _vSelected_DALDATORPaletteClass1.Name = CType(DALDATOR.Core.Enums.Palettes.USER, Palettes).ToString() Then _
 																														 _vSelected_DALDATORPaletteClass1._vUser3ColorPaletteDataString = _vUser3ColorPaletteDialog.User3ColorPalette.User3ColorPaletteData.ToString()
 
 		OnSelectedPaletteChanged(New PaletteChangedEventArgs(_vSelected_DALDATORPaletteClass1))
@@ -214,25 +214,25 @@ Public Class DALDATORPalettesClass
 
 		Dim vListOfPalettes As New List(Of DALDATORPaletteClass)
 
-		vListOfPalettes.Add(New DALDATORPaletteClass(Enums.Palettes.Brightness, Basics.BRIGHTNESS))
-		vListOfPalettes.Add(New DALDATORPaletteClass(Enums.Palettes.Fine, Basics.FINE))
-		vListOfPalettes.Add(New DALDATORPaletteClass(Enums.Palettes.Fire, Basics.FIRE))
-		vListOfPalettes.Add(New DALDATORPaletteClass(Enums.Palettes.Grayscale, Basics.GRAYSCALE))
-		vListOfPalettes.Add(New DALDATORPaletteClass(Enums.Palettes.GreyRai2, Basics.GREYRAI2))
-		vListOfPalettes.Add(New DALDATORPaletteClass(Enums.Palettes.GreyRai3, Basics.GREYRAI3))
-		vListOfPalettes.Add(New DALDATORPaletteClass(Enums.Palettes.GreyRai4, Basics.GREYRAI4))
-		vListOfPalettes.Add(New DALDATORPaletteClass(Enums.Palettes.HotIron, Basics.HOTIRON))
-		vListOfPalettes.Add(New DALDATORPaletteClass(Enums.Palettes.HotIron2, Basics.HOTIRON2))
-		vListOfPalettes.Add(New DALDATORPaletteClass(Enums.Palettes.HotMetal, Basics.HOTMETAL))
-		vListOfPalettes.Add(New DALDATORPaletteClass(Enums.Palettes.Medical1, Basics.MEDICAL1))
-		vListOfPalettes.Add(New DALDATORPaletteClass(Enums.Palettes.MikroScan, Basics.MIKROSCAN))
-		vListOfPalettes.Add(New DALDATORPaletteClass(Enums.Palettes.Prism2, Basics.PRISM2))
-		vListOfPalettes.Add(New DALDATORPaletteClass(Enums.Palettes.Rain, Basics.RAIN))
-		vListOfPalettes.Add(New DALDATORPaletteClass(Enums.Palettes.Rain7200, Basics.RAIN7200))
-		vListOfPalettes.Add(New DALDATORPaletteClass(Enums.Palettes.Rainbow, Basics.RAINBOW))
-		vListOfPalettes.Add(New DALDATORPaletteClass(Enums.Palettes.Saturn, Basics.SATURN))
-		vListOfPalettes.Add(New DALDATORPaletteClass(Enums.Palettes.Shine, Basics.SHINE))
-		vListOfPalettes.Add(New DALDATORPaletteClass(Enums.Palettes.User3Color, _vUser3ColorPaletteDialog.ColorByteArray))
+		vListOfPalettes.Add(New DALDATORPaletteClass(DALDATOR.Core.Enums.Palettes.Brightness, Basics.BRIGHTNESS))
+		vListOfPalettes.Add(New DALDATORPaletteClass(DALDATOR.Core.Enums.Palettes.Fine, Basics.FINE))
+		vListOfPalettes.Add(New DALDATORPaletteClass(DALDATOR.Core.Enums.Palettes.Fire, Basics.FIRE))
+		vListOfPalettes.Add(New DALDATORPaletteClass(DALDATOR.Core.Enums.Palettes.Grayscale, Basics.GRAYSCALE))
+		vListOfPalettes.Add(New DALDATORPaletteClass(DALDATOR.Core.Enums.Palettes.GreyRai2, Basics.GREYRAI2))
+		vListOfPalettes.Add(New DALDATORPaletteClass(DALDATOR.Core.Enums.Palettes.GreyRai3, Basics.GREYRAI3))
+		vListOfPalettes.Add(New DALDATORPaletteClass(DALDATOR.Core.Enums.Palettes.GreyRai4, Basics.GREYRAI4))
+		vListOfPalettes.Add(New DALDATORPaletteClass(DALDATOR.Core.Enums.Palettes.HotIron, Basics.HOTIRON))
+		vListOfPalettes.Add(New DALDATORPaletteClass(DALDATOR.Core.Enums.Palettes.HotIron2, Basics.HOTIRON2))
+		vListOfPalettes.Add(New DALDATORPaletteClass(DALDATOR.Core.Enums.Palettes.HotMetal, Basics.HOTMETAL))
+		vListOfPalettes.Add(New DALDATORPaletteClass(DALDATOR.Core.Enums.Palettes.Medical1, Basics.MEDICAL1))
+		vListOfPalettes.Add(New DALDATORPaletteClass(DALDATOR.Core.Enums.Palettes.MikroScan, Basics.MIKROSCAN))
+		vListOfPalettes.Add(New DALDATORPaletteClass(DALDATOR.Core.Enums.Palettes.Prism2, Basics.PRISM2))
+		vListOfPalettes.Add(New DALDATORPaletteClass(DALDATOR.Core.Enums.Palettes.Rain, Basics.RAIN))
+		vListOfPalettes.Add(New DALDATORPaletteClass(DALDATOR.Core.Enums.Palettes.Rain7200, Basics.RAIN7200))
+		vListOfPalettes.Add(New DALDATORPaletteClass(DALDATOR.Core.Enums.Palettes.Rainbow, Basics.RAINBOW))
+		vListOfPalettes.Add(New DALDATORPaletteClass(DALDATOR.Core.Enums.Palettes.Saturn, Basics.SATURN))
+		vListOfPalettes.Add(New DALDATORPaletteClass(DALDATOR.Core.Enums.Palettes.Shine, Basics.SHINE))
+		vListOfPalettes.Add(New DALDATORPaletteClass(DALDATOR.Core.Enums.Palettes.USER, _vUser3ColorPaletteDialog.ColorByteArray))
 
 		_vArrayOfPalette = vListOfPalettes.ToArray()
 

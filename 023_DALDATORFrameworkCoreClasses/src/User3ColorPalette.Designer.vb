@@ -26,7 +26,7 @@ Partial Class User3ColorPalette
         Me.Button_RangeMin = New System.Windows.Forms.Button()
         Me.Button_RangeMax = New System.Windows.Forms.Button()
         Me.DaldatorTrackBarDoubleControl1 = New DALDATORTrackBarDoubleControl()
-        Me.DaldatorScalingControl1 = New DALDATOR.Framework.Core.Obsolete.Classes._DaldatorCarSystemControl()
+        Me.DaldatorScalingControl1 = New DALDATOR.Core.Obsolete.Classes._DaldatorCarSystemControl()
         Me.NumericUpDown_SwitchContactTop = New System.Windows.Forms.NumericUpDown()
         Me.NumericUpDown_SwitchContactBottom = New System.Windows.Forms.NumericUpDown()
         CType(Me.NumericUpDown_SwitchContactTop, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -151,7 +151,7 @@ Partial Class User3ColorPalette
 	Friend WithEvents Button_RangeMin As System.Windows.Forms.Button
     Friend WithEvents Button_RangeMax As System.Windows.Forms.Button
     Friend WithEvents DaldatorTrackBarDoubleControl1 As DALDATORTrackBarDoubleControl
-    Friend WithEvents DaldatorScalingControl1 As DALDATOR.Framework.Core.Obsolete.Classes._DaldatorCarSystemControl
+    Friend WithEvents DaldatorScalingControl1 As DALDATOR.Core.Obsolete.Classes._DaldatorCarSystemControl
     Friend WithEvents NumericUpDown_SwitchContactTop As System.Windows.Forms.NumericUpDown
     Friend WithEvents NumericUpDown_SwitchContactBottom As System.Windows.Forms.NumericUpDown
 

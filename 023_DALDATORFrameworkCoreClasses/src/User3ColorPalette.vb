@@ -70,7 +70,7 @@ Public Class User3ColorPalette
 #End Region
 
 #Region "INTERFACE"
-    Private Sub SetColorSchemaIndex(ByVal value As Integer) Implements INTERFACEs.IUser3ColorPalette.SetColorSchemaIndex
+    Private Sub SetColorSchemaIndex(ByVal value As Integer) Implements DALDATOR.Core.INTERFACEs.IUser3ColorPalette.SetColorSchemaIndex
 		If _vUser3ColorPaletteData.ColorSchemaIndex = value Then Exit Sub
 		Me.SetUser3ColorPaletteData(New User3ColorPaletteData(Me._vUser3ColorPaletteData, value))
     End Sub
@@ -155,7 +155,7 @@ Out:
 	Protected Overridable Sub OnColorByteArrayChanged(ByVal e As EventArgs)
 		RaiseEvent _EColorByteArrayChanged(Me, EventArgs.Empty)
 	End Sub
-	Private Sub OnColorByteArrayChanged1(ByVal e As System.EventArgs) Implements INTERFACEs.IUser3ColorPalette.OnColorByteArrayChanged
+	Private Sub OnColorByteArrayChanged1(ByVal e As System.EventArgs) Implements DALDATOR.Core.INTERFACEs.IUser3ColorPalette.OnColorByteArrayChanged
 		Me.OnColorByteArrayChanged(e)
 	End Sub
 #End Region
