@@ -4,15 +4,15 @@ Namespace Classes
     <System.ComponentModel.TypeConverter(GetType(System.ComponentModel.ExpandableObjectConverter))>
     Public Class DALDATORRecordProtocolClass
         Inherits CollectionBase
-        Implements INTERFACEs.IRecordProtocol
+        Implements DALDATOR.Core.INTERFACEs.IRecordProtocol
 
-        Private _vRecordProtocolEventArgs As New EventArgs.RecordProtocolEventArgs(Me)
+        Private _vRecordProtocolEventArgs As New DALDATOR.Core.EventArgs.RecordProtocolEventArgs(Me)
         Private _vPath As String
         Private _vIsRunning As Boolean
 
         Private _vIsDisposed As Boolean
 
-        Public Sub SetRecordProtocolImpl(vRecordProtocolImpl As INTERFACEs.IRecord) Implements IRecordProtocol.SetRecordProtocolImpl
+        Public Sub SetRecordProtocolImpl(vRecordProtocolImpl As DALDATOR.Core.INTERFACEs.IRecord) Implements IRecordProtocol.SetRecordProtocolImpl
         End Sub
 
         Public Sub Open() Implements IRecordFunction.Open
@@ -38,7 +38,7 @@ Namespace Classes
 
         End Sub
 
-        Public Sub SetRecordImpl(vRecordImpl As INTERFACEs.IRecord) Implements IRecord.SetRecordImpl
+        Public Sub SetRecordImpl(vRecordImpl As DALDATOR.Core.INTERFACEs.IRecord) Implements IRecord.SetRecordImpl
         End Sub
 
         Public Sub Add(item As Object) Implements ICollection(Of Object).Add
@@ -89,7 +89,7 @@ Namespace Classes
         End Property
 
         <System.ComponentModel.Browsable(False)>
-        Public ReadOnly Property RecordProtocolImpl As INTERFACEs.IRecordProtocol Implements IRecordProtocol.RecordProtocolImpl
+        Public ReadOnly Property RecordProtocolImpl As DALDATOR.Core.INTERFACEs.IRecordProtocol Implements IRecordProtocol.RecordProtocolImpl
             Get
                 Return Me
             End Get
@@ -159,21 +159,21 @@ Namespace Classes
 #End Region
 
 #Region "EVENTS"
-        Public Event _ERecordBegin(sender As Object, e As EventArgs.RecordEventArgs) Implements IRecordEvent._ERecordBegin
+        Public Event _ERecordBegin(sender As Object, e As DALDATOR.Core.EventArgs.RecordEventArgs) Implements IRecordEvent._ERecordBegin
 
-        Public Sub OnRecordBegin(e As EventArgs.RecordEventArgs) Implements IRecordEvent.OnRecordBegin
+        Public Sub OnRecordBegin(e As DALDATOR.Core.EventArgs.RecordEventArgs) Implements IRecordEvent.OnRecordBegin
             RaiseEvent _ERecordBegin(Me, _vRecordProtocolEventArgs)
         End Sub
 
-        Public Event _ERecordEnd(sender As Object, e As EventArgs.RecordEventArgs) Implements IRecordEvent._ERecordEnd
+        Public Event _ERecordEnd(sender As Object, e As DALDATOR.Core.EventArgs.RecordEventArgs) Implements IRecordEvent._ERecordEnd
 
-        Public Sub OnRecordEnd(e As EventArgs.RecordEventArgs) Implements IRecordEvent.OnRecordEnd
+        Public Sub OnRecordEnd(e As DALDATOR.Core.EventArgs.RecordEventArgs) Implements IRecordEvent.OnRecordEnd
             RaiseEvent _ERecordEnd(Me, _vRecordProtocolEventArgs)
         End Sub
 
-        Public Event _ERecordProgress(sender As Object, e As EventArgs.RecordEventArgs) Implements IRecordEvent._ERecordProgress
+        Public Event _ERecordProgress(sender As Object, e As DALDATOR.Core.EventArgs.RecordEventArgs) Implements IRecordEvent._ERecordProgress
 
-        Public Sub OnRecordProgress(e As EventArgs.RecordEventArgs) Implements IRecordEvent.OnRecordProgress
+        Public Sub OnRecordProgress(e As DALDATOR.Core.EventArgs.RecordEventArgs) Implements IRecordEvent.OnRecordProgress
             RaiseEvent _ERecordProgress(Me, _vRecordProtocolEventArgs)
         End Sub
 

@@ -17,7 +17,7 @@ Namespace Classes
         ''' its entries were edited in place.
         ''' </summary>
         <DebuggerNonUserCode()>
-        Public Sub PerformLanguageChanged() Implements INTERFACEs.ILanguageProperty.PerformLanguageChanged
+        Public Sub PerformLanguageChanged() Implements DALDATOR.Core.INTERFACEs.ILanguageProperty.PerformLanguageChanged
 
             OnLanguageChanged(New LanguageChangedEventArgs(Language))
 

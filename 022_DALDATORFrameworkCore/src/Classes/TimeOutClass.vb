@@ -13,13 +13,13 @@ Namespace Classes
         Inherits DALDATORBaseClass
         Implements ITimeOut
 
-        Private _vTimeOutEventArgs As EventArgs.TimeOutEventArgs
+        Private _vTimeOutEventArgs As DALDATOR.Core.EventArgs.TimeOutEventArgs
         Private _vStopwatch As New Stopwatch
         Private _vTimeOut As Integer
 
         Public Sub New()
             MyBase.New(GetType(TimeOutClass))
-            _vTimeOutEventArgs = New EventArgs.TimeOutEventArgs(Me)
+            _vTimeOutEventArgs = New DALDATOR.Core.EventArgs.TimeOutEventArgs(Me)
         End Sub
 
         Public Overridable Sub SetTimeOutImpl(ByVal vTimeOutImpl As ITimeOut)
@@ -158,29 +158,29 @@ Namespace Classes
 #Region "ITimeOutEvents"
 
         Public Event _ETimeOutExceedBegin(ByVal sender As Object,
-                                          ByVal e As EventArgs.TimeOutEventArgs) Implements ITimeOutEvents._ETimeOutExceedBegin
-        Public Overridable Sub OnTimeOutExceedBegin(ByVal e As EventArgs.TimeOutEventArgs)
+                                          ByVal e As DALDATOR.Core.EventArgs.TimeOutEventArgs) Implements ITimeOutEvents._ETimeOutExceedBegin
+        Public Overridable Sub OnTimeOutExceedBegin(ByVal e As DALDATOR.Core.EventArgs.TimeOutEventArgs)
             Debug.WriteLine(Me, ClassName & "." & System.Reflection.MethodBase.GetCurrentMethod.Name)
             RaiseEvent _ETimeOutExceedBegin(Me, e)
         End Sub
 
         Public Event _ETimeOutExceeded(ByVal sender As Object,
-                                       ByVal e As EventArgs.TimeOutEventArgs) Implements ITimeOutEvents._ETimeOutExceeded
-        Public Overridable Sub OnTimeOutExceeded(ByVal e As EventArgs.TimeOutEventArgs)
+                                       ByVal e As DALDATOR.Core.EventArgs.TimeOutEventArgs) Implements ITimeOutEvents._ETimeOutExceeded
+        Public Overridable Sub OnTimeOutExceeded(ByVal e As DALDATOR.Core.EventArgs.TimeOutEventArgs)
             Debug.WriteLine(Me, ClassName & "." & System.Reflection.MethodBase.GetCurrentMethod.Name)
             RaiseEvent _ETimeOutExceeded(Me, e)
         End Sub
 
         Public Event _ETimeOutExceeding(ByVal sender As Object,
-                                        ByVal e As EventArgs.TimeOutEventArgs) Implements ITimeOutEvents._ETimeOutExceeding
-        Public Overridable Sub OnTimeOutExceeding(ByVal e As EventArgs.TimeOutEventArgs)
+                                        ByVal e As DALDATOR.Core.EventArgs.TimeOutEventArgs) Implements ITimeOutEvents._ETimeOutExceeding
+        Public Overridable Sub OnTimeOutExceeding(ByVal e As DALDATOR.Core.EventArgs.TimeOutEventArgs)
             Debug.WriteLine(Me, ClassName & "." & System.Reflection.MethodBase.GetCurrentMethod.Name & " " & e.value & "-" & e.Maximum)
             RaiseEvent _ETimeOutExceeding(Me, e)
         End Sub
 
         Public Event _ETimeOutIgnored(ByVal sender As Object,
-                                      ByVal e As EventArgs.TimeOutEventArgs) Implements ITimeOutEvents._ETimeOutIgnored
-        Public Overridable Sub OnTimeOutIgnored(ByVal e As EventArgs.TimeOutEventArgs)
+                                      ByVal e As DALDATOR.Core.EventArgs.TimeOutEventArgs) Implements ITimeOutEvents._ETimeOutIgnored
+        Public Overridable Sub OnTimeOutIgnored(ByVal e As DALDATOR.Core.EventArgs.TimeOutEventArgs)
             Debug.WriteLine(Me, ClassName & "." & System.Reflection.MethodBase.GetCurrentMethod.Name)
             RaiseEvent _ETimeOutIgnored(Me, e)
         End Sub
