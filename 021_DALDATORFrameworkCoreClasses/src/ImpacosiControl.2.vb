@@ -158,12 +158,12 @@ Namespace DALDATOR.Framework.Core.Classes
 
 #Region "ShiftSamples"
 
-        Public Overridable Sub ShiftSamples() Implements INTERFACEs.ICsharpOsiControl.ShiftSamples
+        Public Overridable Sub ShiftSamples() Implements DALDATOR.Core.INTERFACEs.ICsharpOsiControl.ShiftSamples
             ' A single timestamp is taken once and used for all channels.
             ShiftSamples(DateTime.Now)
         End Sub
 
-        Public Overridable Sub ShiftSamples(ByVal curDate As Date) Implements INTERFACEs.ICsharpOsiControl.ShiftSamples
+        Public Overridable Sub ShiftSamples(ByVal curDate As Date) Implements DALDATOR.Core.INTERFACEs.ICsharpOsiControl.ShiftSamples
             ' The x range is spread before the channels shift, and only once _spreadSampleCalled
             ' is set.
             If _spreadSampleCalled Then spreadRangeX()
@@ -172,7 +172,7 @@ Namespace DALDATOR.Framework.Core.Classes
             Next
         End Sub
 
-        Public Overridable Sub ShiftSamples(ByVal channelIndex As Integer) Implements INTERFACEs.ICsharpOsiControl.ShiftSamples
+        Public Overridable Sub ShiftSamples(ByVal channelIndex As Integer) Implements DALDATOR.Core.INTERFACEs.ICsharpOsiControl.ShiftSamples
             ShiftSamples(channelIndex, DateTime.Now)
         End Sub
 
@@ -287,7 +287,7 @@ Namespace DALDATOR.Framework.Core.Classes
 
         Private Sub DaldatorOsiControl__ChannelsCreated( _
                 ByVal sender As Object, _
-                ByVal e As System.EventArgs)
+                ByVal e As System.EventArgs) Handles Me._ChannelsCreated
 
             If DataLoggingSupported Then
                 onOpened_DataLogger_create()
@@ -296,7 +296,7 @@ Namespace DALDATOR.Framework.Core.Classes
             End If
         End Sub
 
-        Private Sub Me__Closed(ByVal sender As Object, ByVal e As System.EventArgs)
+        Private Sub Me__Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me._Closed
             If Not _dataLogger Is Nothing Then
                 onClosed_DataLogger_release()
                 onClosed_DataLogger_eachSample()
@@ -304,7 +304,7 @@ Namespace DALDATOR.Framework.Core.Classes
             End If
         End Sub
 
-        Private Sub Me__Sampled(ByVal sender As Object, ByVal e As OsiChannelSampleEventArgs)
+        Private Sub Me__Sampled(ByVal sender As Object, ByVal e As OsiChannelSampleEventArgs) Handles Me._Sampled
             ' This runs for every sample, whether or not logging is active.
             OnSampled_RangeXsynchronized(e)
             ' A logger can exist without being open, so IsOpen is checked here as well.

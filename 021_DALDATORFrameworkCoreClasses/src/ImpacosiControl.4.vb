@@ -31,7 +31,7 @@ Namespace DALDATOR.Framework.Core.Classes
 #Region "properties"
 
 
-    Public Overridable ReadOnly Property HistoryData() As OsiHistoryData Implements INTERFACEs.IOsiControl.HistoryData
+    Public Overridable ReadOnly Property HistoryData() As OsiHistoryData Implements DALDATOR.Core.INTERFACEs.IOsiControl.HistoryData
       <DebuggerNonUserCode()> _
       Get
         ' Nothing is returned when the offline data is not history data.
@@ -78,12 +78,12 @@ Namespace DALDATOR.Framework.Core.Classes
 
 #Region "IPointHistoryControl"
 
-    Public Event _HistoryCopied(ByVal sender As Object, ByVal e As OsiHistoryCopiedEventArgs) Implements INTERFACEs.IOsiControl._HistoryCopied
+    Public Event _HistoryCopied(ByVal sender As Object, ByVal e As OsiHistoryCopiedEventArgs) Implements DALDATOR.Core.INTERFACEs.IOsiControl._HistoryCopied
 
 
 #Region "properties"
 
-    Public ReadOnly Property SampleRate() As Double Implements INTERFACEs.IOsiControl.SampleRate
+    Public ReadOnly Property SampleRate() As Double Implements DALDATOR.Core.INTERFACEs.IOsiControl.SampleRate
       Get
         ' The rate of the first enabled channel is returned; with no enabled channel the result is
         ' 0.
@@ -319,7 +319,7 @@ Namespace DALDATOR.Framework.Core.Classes
     End Sub
 
 
-    Private Sub Me_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs)
+    Private Sub Me_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
 
     End Sub
 
@@ -520,32 +520,32 @@ Namespace DALDATOR.Framework.Core.Classes
 
           renderer = DirectCast(DirectCast(channel, ICarSystem).Renderer, CarSystemRenderer)
           Select Case axis
-            Case Enums.Axis.X
+            Case DALDATOR.Core.Enums.Axis.X
               ' The zoom range is in pixels and is converted, after rounding to Integer, into each
               ' channel's own X or Y values through its renderer.
               rangeOsi.Min = renderer.GetCarSysX(RangeBounds, DirectCast(channel, ICarSystem).RangeX, CInt(rangeZoom.Min), False)
               rangeOsi.Max = renderer.GetCarSysX(RangeBounds, DirectCast(channel, ICarSystem).RangeX, CInt(rangeZoom.Max), False)
 
-            Case Enums.Axis.Y
+            Case DALDATOR.Core.Enums.Axis.Y
               rangeOsi.Min = renderer.GetCarSysY(RangeBounds, DirectCast(channel, ICarSystem).RangeY, CInt(rangeZoom.Min), False)
               rangeOsi.Max = renderer.GetCarSysY(RangeBounds, DirectCast(channel, ICarSystem).RangeY, CInt(rangeZoom.Max), False)
           End Select
 
           Select Case axis
-            Case Enums.Axis.X
+            Case DALDATOR.Core.Enums.Axis.X
               ' X ranges are kept ascending and Y ranges descending.
               If rangeOsi.Diff < 0 Then rangeOsi.Reverse()
-            Case Enums.Axis.Y
+            Case DALDATOR.Core.Enums.Axis.Y
               If rangeOsi.Diff > 0 Then rangeOsi.Reverse()
           End Select
 
           Select Case axis
-            Case Enums.Axis.X
+            Case DALDATOR.Core.Enums.Axis.X
               ' Only ranges that actually differ are passed to the channel.
               If rangeOsi <> DirectCast(channel, IZoomControl).RangeXzoom Then
                 DirectCast(channel, IZoomControl).SetRangeXzoom(rangeOsi)
               End If
-            Case Enums.Axis.Y
+            Case DALDATOR.Core.Enums.Axis.Y
               If rangeOsi <> DirectCast(channel, IZoomControl).RangeYzoom Then
                 DirectCast(channel, IZoomControl).SetRangeYzoom(rangeOsi)
               End If

@@ -300,7 +300,7 @@ Namespace DALDATOR.Framework.Core.Classes
     ''' <inheritdoc/>
     Public Sub SetChannelsVisible(value As Boolean) Implements ICsharpOsiControl.SetChannelsVisible
       ' The always state selects the full channel collection.
-      SetChannelsVisible(Enums.UniqueState.always, value)
+      SetChannelsVisible(DALDATOR.Core.Enums.UniqueState.always, value)
     End Sub
 
     ''' <inheritdoc/>
@@ -396,12 +396,12 @@ Namespace DALDATOR.Framework.Core.Classes
       <DebuggerNonUserCode>
       Get
         Select Case unique
-          Case Enums.UniqueState.right
+          Case DALDATOR.Core.Enums.UniqueState.right
             ' A missing left or right collection throws ExParamNotSupportedException instead of
             ' returning Nothing. Every other state returns the full collection.
             If _osiChannelCollection_right Is Nothing Then Throw New ExParamNotSupportedException(GetType(OsiChannelUniqueCollection).Name)
             Return _osiChannelCollection_right
-          Case Enums.UniqueState.left
+          Case DALDATOR.Core.Enums.UniqueState.left
             If _osiChannelCollection_left Is Nothing Then Throw New ExParamNotSupportedException(GetType(OsiChannelUniqueCollection).Name)
             Return _osiChannelCollection_left
           Case Else
@@ -473,7 +473,7 @@ Namespace DALDATOR.Framework.Core.Classes
     Public ReadOnly Property SelectedChannel() As IOsiChannel Implements ICsharpOsiControl.SelectedChannel
       <DebuggerNonUserCode>
       Get
-        Return Me.SelectedChannel(Enums.UniqueState.always)
+        Return Me.SelectedChannel(DALDATOR.Core.Enums.UniqueState.always)
       End Get
     End Property
 
@@ -482,7 +482,7 @@ Namespace DALDATOR.Framework.Core.Classes
       <DebuggerNonUserCode>
       Get
         Select Case unique
-          Case Enums.UniqueState.always
+          Case DALDATOR.Core.Enums.UniqueState.always
             ' The always state returns the remembered selection without scanning the channels'
             ' Selected flags.
             Return _lastSelectedChannel

@@ -152,7 +152,7 @@ Namespace DALDATOR.Framework.Core.Classes
          End Get
       End Property
 
-      Private Sub DaldatorOsiControl__LanguageChanged(sender As Object, e As LanguageChangedEventArgs)
+      Private Sub DaldatorOsiControl__LanguageChanged(sender As Object, e As LanguageChangedEventArgs) Handles Me._LanguageChanged
 
          For Each channelItem As IOsiChannel In OsiChannels
             DirectCast(channelItem, ILanguageProperty).SetLanguage(e.Language)

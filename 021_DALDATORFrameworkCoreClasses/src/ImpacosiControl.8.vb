@@ -562,7 +562,7 @@ Partial Public Class ImpacosiControl
     ''' The zoom state runs for every added control. Only IOsiChannel controls get handlers and are
     ''' docked.
     ''' </summary>
-    Private Sub DaldatorOsiControl_ControlAdded(sender As Object, e As System.Windows.Forms.ControlEventArgs)
+    Private Sub DaldatorOsiControl_ControlAdded(sender As Object, e As System.Windows.Forms.ControlEventArgs) Handles Me.ControlAdded
         Me.setState_channels_RangeZoom_XY(e)
         Dim channel As IOsiChannel = TryCast(e.Control, IOsiChannel)
         If channel IsNot Nothing Then
@@ -579,7 +579,7 @@ Partial Public Class ImpacosiControl
     ''' Handlers are detached so a removed channel no longer drives this control. Undocking keeps it
     ''' from filling a later parent.
     ''' </summary>
-    Private Sub DaldatorOsiControl_ControlRemoved(sender As Object, e As System.Windows.Forms.ControlEventArgs)
+    Private Sub DaldatorOsiControl_ControlRemoved(sender As Object, e As System.Windows.Forms.ControlEventArgs) Handles Me.ControlRemoved
         Dim channel As IOsiChannel = TryCast(e.Control, IOsiChannel)
         If channel IsNot Nothing Then
             RemoveChannelHandlers(channel)
@@ -593,7 +593,7 @@ Partial Public Class ImpacosiControl
     ''' control itself or a channel) is skipped, so the origin does not handle its own message
     ''' twice.
     ''' </summary>
-    Private Sub Me__EWindowsMessageCreated(sender As Object, e As WindowsMessageCreatedEventArgs)
+    Private Sub Me__EWindowsMessageCreated(sender As Object, e As WindowsMessageCreatedEventArgs) Handles Me._EWindowsMessageCreated
         Dim windowsMessage As Message = e.Message
         ' Pads the hex text to four digits so the Select Case can match fixed strings. For
         ' example, Hex(&H200) gives "200", which becomes "0200".

@@ -25,8 +25,8 @@ Namespace DALDATOR.Framework.Core.Classes
   <TypeConverter(GetType(ExpandableObjectConverter))> _
   <DebuggerDisplay("{ToString}")> _
   <ToolboxBitmap("C:\DALDATOR\FrameWork\CarSystemControl\Control\Resources\OsiControl16x16.png")> _
-  Partial Public Class ImpacosiControl : Inherits DALDATOR.Framework.Core.Classes.DaldatorZoomControl
-    Implements DALDATOR.Framework.Core.INTERFACEs.ICsharpOsiControl, DALDATOR.Framework.Core.INTERFACEs.IFotGraphControl, DALDATOR.Framework.Core.INTERFACEs.IOsiControl
+  Partial Public Class ImpacosiControl : Inherits DALDATOR.Core.Classes.DaldatorZoomControl
+    Implements DALDATOR.Core.INTERFACEs.ICsharpOsiControl, DALDATOR.Core.INTERFACEs.IFotGraphControl, DALDATOR.Core.INTERFACEs.IOsiControl
 
 #Region "Fields"
 
@@ -137,27 +137,27 @@ Namespace DALDATOR.Framework.Core.Classes
     ''' Each delegate must name the same handler that was attached, or the channel stays subscribed
     ''' and keeps this control reachable. Removing a handler that was never added has no effect.
     ''' </summary>
-    Public Sub RemoveChannelHandlers(ByVal channel As DALDATOR.Framework.Core.INTERFACEs.IOsiChannel)
-      RemoveHandler DirectCast(channel, DALDATOR.Framework.Core.INTERFACEs.ICarSystemControl)._EWindowsMessageCreated, New DALDATOR.Framework.Core.INTERFACEs.ICarSystemControl._EWindowsMessageCreatedEventHandler(AddressOf Me__EWindowsMessageCreated)
+    Public Sub RemoveChannelHandlers(ByVal channel As DALDATOR.Core.INTERFACEs.IOsiChannel)
+      RemoveHandler DirectCast(channel, DALDATOR.Core.INTERFACEs.ICarSystemControl)._EWindowsMessageCreated, New DALDATOR.Core.INTERFACEs.ICarSystemControl._EWindowsMessageCreatedEventHandler(AddressOf Me__EWindowsMessageCreated)
       RemoveHandler DirectCast(channel, System.Windows.Forms.Control).MouseDoubleClick, AddressOf OsiChannel__MouseDoubleClick
 
 
-      RemoveHandler channel._DrawChannelBegin, New DALDATOR.Framework.Core.INTERFACEs.IOsiChannel._DrawChannelBeginEventHandler(AddressOf OnChannelDrawChannelBegin)
-      RemoveHandler channel._DrawChannelEnd, New DALDATOR.Framework.Core.INTERFACEs.IOsiChannel._DrawChannelEndEventHandler(AddressOf OnChannelDrawChannelEnd)
-      RemoveHandler channel._RangeXcountedChanged, New DALDATOR.Framework.Core.INTERFACEs.IOsiChannel._RangeXcountedChangedEventHandler(AddressOf OnChannelRangeXcountedChanged)
-      RemoveHandler channel._RangeXsteppedChanged, New DALDATOR.Framework.Core.INTERFACEs.IOsiChannel._RangeXsteppedChangedEventHandler(AddressOf OnChannelRangeXsteppedChanged)
-      RemoveHandler DirectCast(channel, DALDATOR.Framework.Core.INTERFACEs.IZoomControl)._RangeTotalChanged, New DALDATOR.Framework.Core.INTERFACEs.IZoomControl._RangeTotalChangedEventHandler(AddressOf OnChannelRangeTotalChanged)
-      RemoveHandler DirectCast(channel, DALDATOR.Framework.Core.INTERFACEs.IZoomControl)._RangeYoverridedChanged, New DALDATOR.Framework.Core.INTERFACEs.IZoomControl._RangeYoverridedChangedEventHandler(AddressOf OnChannelRangeYoverridedChanged)
+      RemoveHandler channel._DrawChannelBegin, New DALDATOR.Core.INTERFACEs.IOsiChannel._DrawChannelBeginEventHandler(AddressOf OnChannelDrawChannelBegin)
+      RemoveHandler channel._DrawChannelEnd, New DALDATOR.Core.INTERFACEs.IOsiChannel._DrawChannelEndEventHandler(AddressOf OnChannelDrawChannelEnd)
+      RemoveHandler channel._RangeXcountedChanged, New DALDATOR.Core.INTERFACEs.IOsiChannel._RangeXcountedChangedEventHandler(AddressOf OnChannelRangeXcountedChanged)
+      RemoveHandler channel._RangeXsteppedChanged, New DALDATOR.Core.INTERFACEs.IOsiChannel._RangeXsteppedChangedEventHandler(AddressOf OnChannelRangeXsteppedChanged)
+      RemoveHandler DirectCast(channel, DALDATOR.Core.INTERFACEs.IZoomControl)._RangeTotalChanged, New DALDATOR.Core.INTERFACEs.IZoomControl._RangeTotalChangedEventHandler(AddressOf OnChannelRangeTotalChanged)
+      RemoveHandler DirectCast(channel, DALDATOR.Core.INTERFACEs.IZoomControl)._RangeYoverridedChanged, New DALDATOR.Core.INTERFACEs.IZoomControl._RangeYoverridedChangedEventHandler(AddressOf OnChannelRangeYoverridedChanged)
 
 
-      RemoveHandler channel._UniqueChanged, New DALDATOR.Framework.Core.INTERFACEs.IOsiChannel._UniqueChangedEventHandler(AddressOf OnChannelUniqueChanged)
+      RemoveHandler channel._UniqueChanged, New DALDATOR.Core.INTERFACEs.IOsiChannel._UniqueChangedEventHandler(AddressOf OnChannelUniqueChanged)
 
-      RemoveHandler DirectCast(channel, DALDATOR.Framework.Core.INTERFACEs.ICarSystemControl)._RangeTextChanged, New DALDATOR.Framework.Core.INTERFACEs.ICarSystemControl._RangeTextChangedEventHandler(AddressOf OnChannelRangeTextChanged)
+      RemoveHandler DirectCast(channel, DALDATOR.Core.INTERFACEs.ICarSystemControl)._RangeTextChanged, New DALDATOR.Core.INTERFACEs.ICarSystemControl._RangeTextChangedEventHandler(AddressOf OnChannelRangeTextChanged)
       RemoveHandler DirectCast(channel, System.Windows.Forms.Control).VisibleChanged, AddressOf OnChannelVisibleChanged
-      RemoveHandler channel._PenChanged, New DALDATOR.Framework.Core.INTERFACEs.IOsiChannel._PenChangedEventHandler(AddressOf OnChannelPenChanged)
-      RemoveHandler channel._PenColorChanged, New DALDATOR.Framework.Core.INTERFACEs.IOsiChannel._PenColorChangedEventHandler(AddressOf OnChannelPenColorChanged)
-      RemoveHandler channel._PointMarkedChanged, New DALDATOR.Framework.Core.INTERFACEs.IOsiChannel._PointMarkedChangedEventHandler(AddressOf OnChannelPointMarkedChanged)
-      RemoveHandler DirectCast(channel, DALDATOR.Framework.Core.INTERFACEs.ICarSystemControl)._RangeUnitChanged, New DALDATOR.Framework.Core.INTERFACEs.ICarSystemControl._RangeUnitChangedEventHandler(AddressOf OnChannelRangeUnitChanged)
+      RemoveHandler channel._PenChanged, New DALDATOR.Core.INTERFACEs.IOsiChannel._PenChangedEventHandler(AddressOf OnChannelPenChanged)
+      RemoveHandler channel._PenColorChanged, New DALDATOR.Core.INTERFACEs.IOsiChannel._PenColorChangedEventHandler(AddressOf OnChannelPenColorChanged)
+      RemoveHandler channel._PointMarkedChanged, New DALDATOR.Core.INTERFACEs.IOsiChannel._PointMarkedChangedEventHandler(AddressOf OnChannelPointMarkedChanged)
+      RemoveHandler DirectCast(channel, DALDATOR.Core.INTERFACEs.ICarSystemControl)._RangeUnitChanged, New DALDATOR.Core.INTERFACEs.ICarSystemControl._RangeUnitChangedEventHandler(AddressOf OnChannelRangeUnitChanged)
     End Sub
 
 #Region "Handlers"
@@ -166,7 +166,7 @@ Namespace DALDATOR.Framework.Core.Classes
       OnMouseDoubleClick(DirectCast(e, System.Windows.Forms.MouseEventArgs))
     End Sub
 
-    Protected Overridable Sub OnSampled_RangeXsynchronized(ByVal e As DALDATOR.Framework.Core.EventArgs.OsiChannelSampleEventArgs)
+    Protected Overridable Sub OnSampled_RangeXsynchronized(ByVal e As DALDATOR.Core.EventArgs.OsiChannelSampleEventArgs)
       If Me.RangeXsynchronized Then
         Me.SyncRangeXchannels()
       End If

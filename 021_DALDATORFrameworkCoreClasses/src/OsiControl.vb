@@ -97,10 +97,10 @@ Namespace DALDATOR.Framework.Core.Classes
           '********************************************
 
           Select Case axis
-            Case Enums.Axis.axis_x
+            Case DALDATOR.Core.Enums.Axis.axis_x
               zoomRangePixel.Min = renderer.GetPositionX(zoomBounds, wideRangeChannel.RangeX, range_original.Min)
               zoomRangePixel.Max = renderer.GetPositionX(zoomBounds, wideRangeChannel.RangeX, range_original.Max)
-            Case Enums.Axis.axis_y
+            Case DALDATOR.Core.Enums.Axis.axis_y
               zoomRangePixel.Min = renderer.GetPositionY(zoomBounds, wideRangeChannel.RangeY, range_original.Min)
               zoomRangePixel.Max = renderer.GetPositionY(zoomBounds, wideRangeChannel.RangeY, range_original.Max)
           End Select
@@ -109,9 +109,9 @@ Namespace DALDATOR.Framework.Core.Classes
           zoomRangePixel *= 10000
 
           Select Case axis
-            Case Enums.Axis.axis_x
+            Case DALDATOR.Core.Enums.Axis.axis_x
               Me.SetRangeXzoom(zoomRangePixel)
-            Case Enums.Axis.axis_y
+            Case DALDATOR.Core.Enums.Axis.axis_y
               Me.SetRangeYzoom(zoomRangePixel)
           End Select
 
@@ -212,8 +212,8 @@ wh:
       End Try
     End Function
 
-    Public Event _Closing As INTERFACEs.IOsiControl._ClosingEventHandler Implements INTERFACEs.IOsiControl._Closing
-    Public Event _Closed As INTERFACEs.IOsiControl._ClosedEventHandler Implements INTERFACEs.IOsiControl._Closed
+    Public Event _Closing As DALDATOR.Core.INTERFACEs.IOsiControl._ClosingEventHandler Implements DALDATOR.Core.INTERFACEs.IOsiControl._Closing
+    Public Event _Closed As DALDATOR.Core.INTERFACEs.IOsiControl._ClosedEventHandler Implements DALDATOR.Core.INTERFACEs.IOsiControl._Closed
 
     <DebuggerNonUserCode>
     Protected Overridable Function OnClosing(ByVal e As OsiControlCancelEventArgs) As Boolean
@@ -227,7 +227,7 @@ wh:
     End Sub
 #Region "Channels"
 
-    Public ReadOnly Property IsClosing As Boolean Implements INTERFACEs.IOsiControl.IsClosing
+    Public ReadOnly Property IsClosing As Boolean Implements DALDATOR.Core.INTERFACEs.IOsiControl.IsClosing
       Get
         Return Me._isClosing
       End Get
@@ -298,7 +298,7 @@ wh:
     ''' </summary>
     ''' <value>Liefert einen leeren OSI-Kanal</value>
     ''' <returns>Der von <see cref="IOsiControl"/> geliefert Kanal wird zuvor gelöscht.</returns>
-    Public ReadOnly Property EmptyChannel(ByVal unique As Enums.UniqueState) As IOsiChannel Implements IOsiControl.EmptyChannel
+    Public ReadOnly Property EmptyChannel(ByVal unique As DALDATOR.Core.Enums.UniqueState) As IOsiChannel Implements IOsiControl.EmptyChannel
       Get
         ' One shared instance is returned every time, so each get changes the unique state seen
         ' through earlier references too.
@@ -329,7 +329,7 @@ wh:
 <System.ComponentModel.EditorBrowsable(ComponentModel.EditorBrowsableState.Never)> _
 <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
     <System.Obsolete("Accessing this property is invalid", True)> _
-    Public Overrides Function SetRangeYzoom(value As Structures.RangeF) As Boolean Implements IZoomControl.SetRangeYzoom
+    Public Overrides Function SetRangeYzoom(value As DALDATOR.Core.Structures.RangeF) As Boolean Implements IZoomControl.SetRangeYzoom
       ' An unchanged, zero-width or negative zoom is refused without touching the base or the
       ' channels.
       If value = CType(Me, IZoomControl).RangeYzoom Then Return False
@@ -372,7 +372,7 @@ wh:
 <System.ComponentModel.EditorBrowsable(ComponentModel.EditorBrowsableState.Never)> _
 <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
     <System.Obsolete("Accessing this property is invalid", True)> _
-Public Overrides Function SetRangeXzoom(value As Structures.RangeF) As Boolean
+Public Overrides Function SetRangeXzoom(value As DALDATOR.Core.Structures.RangeF) As Boolean
       If value = CType(Me, IZoomControl).RangeXzoom Then Return False
       If value.Diff = 0 Then Return False
       If value.Min < 0 OrElse value.Max < 0 Then Return False
