@@ -17,7 +17,7 @@ Imports DALDATOR.API
 <DebuggerDisplay("{ToString}")>
 <Serializable>
 Public Class DoEventsGenerator
-    Implements DALDATOR.Interfaces.IDisposable
+    Implements Interfaces.IDisposable
     Implements IDoEventsGenerator
 
     ''' <summary>
@@ -234,7 +234,7 @@ Public Class DoEventsGenerator
         Me.SetDeviceCollection = devices
     End Sub
 
-    Public Overridable Sub TryRunDoEventThread()
+    Public Overridable Sub TryRunDoEventThread() Implements IDoEventsGenerator.TryRunDoEventThread
 
         ' Locking the instance makes the checks and setting the pending flag one step.
         SyncLock Me
@@ -262,7 +262,7 @@ Public Class DoEventsGenerator
         End SyncLock
     End Sub
 
-    Public Overridable Sub StopDoEventThread()
+    Public Overridable Sub StopDoEventThread() Implements IDoEventsGenerator.StopDoEventThread
         If Me.DoEventThreadRunning Then
             ' Only sets a flag, so this never blocks. The loop sees it through Cancel after
             ' the current DoEvents call returns.
@@ -271,7 +271,7 @@ Public Class DoEventsGenerator
         End If
     End Sub
 
-    Public Overridable Sub StopDoEventThreadAndWait(ByVal tout As Integer)
+    Public Overridable Sub StopDoEventThreadAndWait(ByVal tout As Integer) Implements IDoEventsGenerator.StopDoEventThreadAndWait
 
         If Me.DoEventThreadRunning Then
             Me.DebugLine(".StopDoEventThreadAndWait({0})", tout.ToString)
@@ -592,6 +592,20 @@ Public Class DoEventsGenerator
 
         Sub DoEvents()
 
+        Sub TryRunDoEventThread()
+        Sub StopDoEventThread()
+        Sub StopDoEventThreadAndWait(tout As Integer)
+
+    End Interface
+
+    ''' <summary>
+    ''' An owner of a loop (DeviceCollection) that reports the diagnosis events of its queue.
+    ''' </summary>
+    Public Interface IDoEventsGeneratorObject
+        Sub RaiseEventQueued(e As RaiseEventArgs)
+        Sub RaiseEventRaised(e As RaiseEventArgs)
+        Sub RaiseEventRaising(e As RaiseEventArgs)
+        Sub RaiseEventModeChanged(e As EventArgs)
     End Interface
 
 End Class

@@ -64,7 +64,6 @@ Partial Public Class DeviceCollection
 
 
 #Region "DoEventsGenerator"
-    Protected Friend Overridable Property _doeventsgenerator As DoEventsGenerator = New DoEventsGenerator(Me) Implements DoEventsGenerator.IDoEventsGeneratorObject._doeventsgenerator
 
     ''' <summary>
     ''' Waits on each live collection in turn, so the worst-case total wait grows with the list

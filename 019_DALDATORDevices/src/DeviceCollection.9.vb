@@ -3,7 +3,7 @@ Imports System.Threading
 Imports DALDATOR.API
 
 Partial Public Class DeviceCollection
-    Inherits Collections.Generic.PyCollection(Of Device)
+    Inherits PyCollection(Of Device)
     Implements Runtime.Serialization.ISerializable, DoEventsGenerator.IDoEventsGenerator, DoEventsGenerator.IDoEventsGeneratorObject, Interfaces.IErrorHandler
 
     ''' <summary>
@@ -11,7 +11,6 @@ Partial Public Class DeviceCollection
     ''' adding never leaves this thread stopped when it had been running.
     ''' </summary>
     Protected Friend WithEvents _doeventsgenerator As New DoEventsGenerator(Me)
-    Protected _selectedparameternames As New Classes.SelectedParameterCollection
 
     Public Overridable Property Site As Object
         <DebuggerNonUserCode()>

@@ -30,6 +30,13 @@ Public MustInherit Class PyCollection(Of T)
         System.GC.SuppressFinalize(Me)
     End Sub
     ''' <summary>
+    ''' A collection disposes at once; DeviceCollection overrides this with its loop.
+    ''' </summary>
+    Public Overridable Function DisposeAsync() As Boolean Implements Interfaces.IDisposable.DisposeAsync
+        Me.Dispose()
+        Return False
+    End Function
+    ''' <summary>
     ''' disposes for real!
     ''' </summary>
     Protected Sub Dispose(disposing As Boolean)

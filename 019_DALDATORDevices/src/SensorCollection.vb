@@ -5,7 +5,7 @@ Imports System.Runtime.CompilerServices
 <TypeConverter(GetType(ExpandableObjectConverter))> _
 <System.Diagnostics.DebuggerDisplay("{ToString}")> _
 Public Class SensorCollection
-    Inherits Collections.Generic.PyCollection(Of Sensor)
+    Inherits PyCollection(Of Sensor)
 
     Private _device As Device
 
