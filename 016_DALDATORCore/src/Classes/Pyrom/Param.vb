@@ -1,5 +1,4 @@
-Imports DALDATOR.Core.Enums
-Imports DALDATOR.Core.INTERFACEs
+Imports DALDATOR.Core.Obsolete.Enums
 Imports DALDATOR.Core.Structures
 Imports DALDATOR.Core.Obsolete.INTERFACEs
 
@@ -57,48 +56,48 @@ Namespace Classes.Pyrom
 
 #Region "Implements Protected Subs for Params class"
 
-    Protected Overridable Sub OnLoadEnd(ByVal e As EventArgs) Implements IPARAMEvent.OnLoadEnd
+    Protected Overridable Sub OnLoadEnd(ByVal e As System.EventArgs) Implements IPARAMEvent.OnLoadEnd
       Debug.WriteLine(Me, System.Reflection.MethodInfo.GetCurrentMethod.Name)
       RaiseEvent _ELoadEnd(Me, e)
     End Sub
 
-    Protected Sub OnReadBegin(ByVal e As EventArgs) Implements IPARAMEvent.OnReadBegin
+    Protected Sub OnReadBegin(ByVal e As System.EventArgs) Implements IPARAMEvent.OnReadBegin
       Debug.WriteLine(Me, System.Reflection.MethodInfo.GetCurrentMethod.Name)
       RaiseEvent _EReadBegin(Me, e)
     End Sub
 
-    Protected Sub OnReadEnd(ByVal e As EventArgs) Implements IPARAMEvent.OnReadEnd
+    Protected Sub OnReadEnd(ByVal e As System.EventArgs) Implements IPARAMEvent.OnReadEnd
       Debug.WriteLine(Me, System.Reflection.MethodInfo.GetCurrentMethod.Name)
       RaiseEvent _EReadEnd(Me, e)
     End Sub
 
-    Protected Sub OnWriteBegin(ByVal e As EventArgs) Implements IPARAMEvent.OnWriteBegin
+    Protected Sub OnWriteBegin(ByVal e As System.EventArgs) Implements IPARAMEvent.OnWriteBegin
       Debug.WriteLine(Me, System.Reflection.MethodInfo.GetCurrentMethod.Name)
       RaiseEvent _EWriteBegin(Me, e)
     End Sub
 
-    Protected Sub OnWriteEnd(ByVal e As EventArgs) Implements IPARAMEvent.OnWriteEnd
+    Protected Sub OnWriteEnd(ByVal e As System.EventArgs) Implements IPARAMEvent.OnWriteEnd
       Debug.WriteLine(Me, System.Reflection.MethodInfo.GetCurrentMethod.Name)
       RaiseEvent _EWriteEnd(Me, e)
     End Sub
 
-    Protected Overridable Sub OnSend(ByVal e As EventArgs) Implements IPARAMEvent.OnSend
+    Protected Overridable Sub OnSend(ByVal e As System.EventArgs) Implements IPARAMEvent.OnSend
       Debug.WriteLine(Me, System.Reflection.MethodInfo.GetCurrentMethod.Name)
       RaiseEvent _ESend(Me, e)
     End Sub
 
-    Protected Overridable Sub OnDisposed(ByVal e As EventArgs) Implements IPARAMEvent.OnDisposed
+    Protected Overridable Sub OnDisposed(ByVal e As System.EventArgs) Implements IPARAMEvent.OnDisposed
       Debug.WriteLine(Me, System.Reflection.MethodInfo.GetCurrentMethod.Name)
       RaiseEvent _EDisposed(Me, e)
     End Sub
-    Public Event _ERangeChanged(ByVal sender As Object, ByVal e As EventArgs) Implements IPARAMEvent._ERangeChanged
-    Protected Sub OnTotalRangeChanged(ByVal e As EventArgs) Implements IPARAMEvent.OnTotalRangeChanged
+    Public Event _ERangeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Implements IPARAMEvent._ERangeChanged
+    Protected Sub OnTotalRangeChanged(ByVal e As System.EventArgs) Implements IPARAMEvent.OnTotalRangeChanged
       Debug.WriteLine(Me, System.Reflection.MethodInfo.GetCurrentMethod.Name & "= " & _vRange.ToString)
       RaiseEvent _ERangeChanged(Me, e)
     End Sub
 
-    Public Event _EvalueChanged(ByVal sender As Object, ByVal e As EventArgs) Implements IPARAMEvent._EvalueChanged
-    Protected Sub OnValueChanged(ByVal e As EventArgs) Implements IPARAMEvent.OnValueChanged
+    Public Event _EvalueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Implements IPARAMEvent._EvalueChanged
+    Protected Sub OnValueChanged(ByVal e As System.EventArgs) Implements IPARAMEvent.OnValueChanged
       Debug.WriteLine(Me, System.Reflection.MethodInfo.GetCurrentMethod.Name & "= " & _value.ToString)
       RaiseEvent _EvalueChanged(Me, e)
     End Sub
@@ -120,7 +119,7 @@ Namespace Classes.Pyrom
         ReadValue()
         ReadRange()
 
-        OnLoadEnd(EventArgs.Empty)
+        OnLoadEnd(System.EventArgs.Empty)
 
       Catch ex As Exception
         SetError(ex)
@@ -157,16 +156,16 @@ Namespace Classes.Pyrom
       Try
 
         _vTargetFunc = TargetFunc.Range
-        OnReadBegin(EventArgs.Empty)
+        OnReadBegin(System.EventArgs.Empty)
 
         Dim ret As Range = DoReadRange()
 
-        OnReadEnd(EventArgs.Empty)
+        OnReadEnd(System.EventArgs.Empty)
 
         ' The change event fires only when the device returns something different from the cache.
         If _vRange <> ret Then
           _vRange = ret
-          OnTotalRangeChanged(EventArgs.Empty)
+          OnTotalRangeChanged(System.EventArgs.Empty)
         End If
 
         _vTargetFunc = TargetFunc.None
@@ -182,16 +181,16 @@ Namespace Classes.Pyrom
     Protected Overridable Function ReadValue() As Object Implements IPARAM.ReadValue
       Try
         _vTargetFunc = TargetFunc.value
-        OnReadBegin(EventArgs.Empty)
+        OnReadBegin(System.EventArgs.Empty)
 
         Dim ret As Object = DoReadValue()
 
-        OnReadEnd(EventArgs.Empty)
+        OnReadEnd(System.EventArgs.Empty)
 
         ' _value starts as Nothing, so the first successful read always raises OnValueChanged.
         If _value Is Nothing Or _value <> ret Then
           _value = ret
-          OnValueChanged(EventArgs.Empty)
+          OnValueChanged(System.EventArgs.Empty)
         End If
         _vTargetFunc = TargetFunc.None
 
@@ -214,15 +213,15 @@ Namespace Classes.Pyrom
         End If
 
         _vTargetFunc = TargetFunc.Range
-        OnWriteBegin(EventArgs.Empty)
+        OnWriteBegin(System.EventArgs.Empty)
 
         DoWriteRange(value)
 
-        OnWriteEnd(EventArgs.Empty)
+        OnWriteEnd(System.EventArgs.Empty)
         ' The cache is updated only after DoWriteRange returns. A failed write keeps the old range
         ' and raises no change event.
         _vRange = value
-        OnTotalRangeChanged(EventArgs.Empty)
+        OnTotalRangeChanged(System.EventArgs.Empty)
 
         _vTargetFunc = TargetFunc.None
       Catch ex As Exception
@@ -244,15 +243,15 @@ Namespace Classes.Pyrom
 
         _vTargetFunc = TargetFunc.value
 
-        OnWriteBegin(EventArgs.Empty)
+        OnWriteBegin(System.EventArgs.Empty)
 
         DoWriteValue(value)
 
-        OnWriteEnd(EventArgs.Empty)
+        OnWriteEnd(System.EventArgs.Empty)
 
         ' As with ranges, the cache changes only after a successful device write.
         _value = value
-        OnValueChanged(EventArgs.Empty)
+        OnValueChanged(System.EventArgs.Empty)
 
         _vTargetFunc = TargetFunc.None
 
@@ -290,7 +289,7 @@ Namespace Classes.Pyrom
       End If
 
       Try
-        OnDisposed(EventArgs.Empty)
+        OnDisposed(System.EventArgs.Empty)
       Catch ex As Exception
         SetError(ex)
       End Try
