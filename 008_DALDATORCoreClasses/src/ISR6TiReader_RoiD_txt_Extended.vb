@@ -1,6 +1,8 @@
 Public Class ISR6TiReader_RoiD_txt_Extended
   Inherits ISR6TiReader
 
+  Private Const ConstFileExtention As String = ".RoiD.txt"
+
 
 #Region " PROPS "
 

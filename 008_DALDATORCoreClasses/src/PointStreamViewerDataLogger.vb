@@ -129,12 +129,12 @@ Partial Public Class PointStreamViewerDataLogger
             Return "data logger file"
         End Get
     End Property
-    Public ReadOnly Property IsReaderOpen() As Boolean Implements INTERFACEs.IPointStreamReader.IsReaderOpen
+    Public ReadOnly Property IsReaderOpen() As Boolean Implements INTERFACEs.IPointStreamDataLogger.IsReaderOpen
         Get
             Return _dataLoggerReader IsNot Nothing
         End Get
     End Property
-    Public ReadOnly Property ReaderSampleCount() As Integer Implements INTERFACEs.IPointStreamReader.ReaderSampleCount
+    Public ReadOnly Property ReaderSampleCount() As Integer Implements INTERFACEs.IPointStreamDataLogger.ReaderSampleCount
         Get
             Return _readerSampleCount
         End Get
@@ -337,7 +337,7 @@ Partial Public Class PointStreamViewerDataLogger
 
     'SaveAs File
 
-    Public Sub SaveStreamAsFile(ByVal sourceFullFilename As String, ByVal targetFullFilename As String, ByVal startSampleNr As Integer, ByVal endSampleNr As Integer, ByVal progressData As ProgressData)
+    Public Sub SaveStreamAsFile(ByVal sourceFullFilename As String, ByVal targetFullFilename As String, ByVal startSampleNr As Integer, ByVal endSampleNr As Integer, ByVal progressData As ProgressData) Implements INTERFACEs.IPointStreamWriter.SaveStreamAsFile
         ' Copies samples startSampleNr..endSampleNr of the source file to the target. The
         ' copied samples are renumbered from 1, and their time offsets are rebased to the
         ' first copied sample.
@@ -448,12 +448,12 @@ Partial Public Class PointStreamViewerDataLogger
         End Try
     End Sub
 
-    Public ReadOnly Property IsWriterOpen() As Boolean Implements INTERFACEs.IPointStreamWriter.IsWriterOpen
+    Public ReadOnly Property IsWriterOpen() As Boolean Implements INTERFACEs.IPointStreamDataLogger.IsWriterOpen
         Get
             Return _dataLoggerWriter IsNot Nothing
         End Get
     End Property
-    Public ReadOnly Property WriterSampleCount() As Integer Implements INTERFACEs.IPointStreamWriter.WriterSampleCount
+    Public ReadOnly Property WriterSampleCount() As Integer Implements INTERFACEs.IPointStreamDataLogger.WriterSampleCount
         Get
             Return _writerSampleCount
         End Get

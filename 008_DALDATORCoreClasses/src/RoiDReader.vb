@@ -114,13 +114,13 @@ Protected _SampleValueArray() As Single
   	value = _SampleValueArray(channelNr - 1)
   End Sub
 
-  Protected Overridable ReadOnly Property FileExtention() As String
+  Protected Overridable ReadOnly Property FileExtention() As String Implements IPointStreamReader.FileExtention
     Get
       Return ".RoiD"
     End Get
   End Property
 
-  Protected Overridable ReadOnly Property FileExtentionDescription() As String
+  Protected Overridable ReadOnly Property FileExtentionDescription() As String Implements IPointStreamReader.FileExtentionDescription
     Get
       Return "Thermal imaging record"
     End Get

@@ -78,13 +78,13 @@ Partial Public Class i12Reader
     ''' <summary>
     ''' Opens the file for reading in binary mode (positions passed to Seek start at 1).
     ''' </summary>
-    Public Sub Open(ByVal fullFilename As String)
+    Public Sub Open(ByVal fullFilename As String) Implements Ii12Reader.Open
         Close()
         _FileNr = FreeFile()
         FileOpen(_FileNr, fullFilename, OpenMode.Binary, OpenAccess.Read, OpenShare.Shared)
         _TempFullFilename = fullFilename
     End Sub
-    Public Sub Close()
+    Public Sub Close() Implements Ii12Reader.Close
         If Not IsOpend Then Exit Sub
         ' The channel-2 flag is cached per file. It must be reset here, or the next opened
         ' file would reuse it.
@@ -96,7 +96,7 @@ Partial Public Class i12Reader
         End Try
         _TempFullFilename = Nothing
     End Sub
-    Public ReadOnly Property IsOpend() As Boolean
+    Public ReadOnly Property IsOpend() As Boolean Implements Ii12Reader.IsOpend
         Get
             If _FileNr = -1 Then Return False
             ' A file number alone is not enough: the file must still exist on disk.
@@ -116,7 +116,7 @@ Partial Public Class i12Reader
     Public Function ReadHeader() As i12HeaderData Implements Ii12Reader.ReadHeader
         Return New i12HeaderData(Me)
     End Function
-    Public Function ReadDevicesNrs() As String
+    Public Function ReadDevicesNrs() As String Implements Ii12Reader.ReadDevicesNrs
         If IsPI6000() Then
             ' PI6000 files report three channels. ReadSample derives the third from the second
             ' stored record.
@@ -130,7 +130,7 @@ Partial Public Class i12Reader
             Return result
         End If
     End Function
-    Public Function ReadChannel2Flag() As Enums.i12Channel2Flag
+    Public Function ReadChannel2Flag() As Enums.i12Channel2Flag Implements Ii12Reader.ReadChannel2Flag
         Dim oValue As Enums.i12Channel2Flag
         ' Cached until Close, so the flag word is read once per open file.
         If _ReadChannel2Flag_Initialized Then Return _ReadChannel2Flag
@@ -165,7 +165,7 @@ Partial Public Class i12Reader
     ' ** Read Count
     ' **
     ' ******************************************************************************************
-    Public Function ReadCount() As Integer
+    Public Function ReadCount() As Integer Implements Ii12Reader.ReadCount
         Dim intCount As Integer
         ' The stored count is an Integer at positions 2 to 5, right after the device count.
         Seek(_FileNr, 2)
@@ -194,14 +194,14 @@ Partial Public Class i12Reader
     ' ** Read StartDate / EndDate
     ' **
     ' ******************************************************************************************
-    Public Function ReadStartDate() As Date
+    Public Function ReadStartDate() As Date Implements Ii12Reader.ReadStartDate
         ' The start date is a Date at positions 6 to 13, and the end date follows at 14.
         Seek(_FileNr, 6)
         Dim Result As Date
         FileGet(_FileNr, Result)
         Return Result
     End Function
-    Public Function ReadEndDate() As Date
+    Public Function ReadEndDate() As Date Implements Ii12Reader.ReadEndDate
         Seek(_FileNr, 14)
         Dim Result As Date
         FileGet(_FileNr, Result)
@@ -212,7 +212,7 @@ Partial Public Class i12Reader
     ' ** Read i12Format
     ' **
     ' ******************************************************************************************
-    Public Function Readi12Format(ByVal devicesNrs As Integer, ByVal measurementCount As Integer) As FileFormat
+    Public Function Readi12Format(ByVal devicesNrs As Integer, ByVal measurementCount As Integer) As FileFormat Implements Ii12Reader.Readi12Format
         ' Called for its ByRef effect: for PI6000 files devicesNrs becomes 2, the number of
         ' devices actually stored per measurement.
         Call IsPI6000(devicesNrs)
@@ -236,7 +236,7 @@ Partial Public Class i12Reader
     ' ** Read Address / Maximum / Minimum
     ' **
     ' ******************************************************************************************
-    Public Function ReadAddress(ByVal deviceNr As Integer) As String
+    Public Function ReadAddress(ByVal deviceNr As Integer) As String Implements Ii12Reader.ReadAddress
         Dim ccPI6000 As Integer
         If deviceNr = 3 Then
             If IsPI6000() Then
@@ -270,7 +270,7 @@ Partial Public Class i12Reader
             End Select
         End If
     End Function
-    Public Function ReadMaximum(ByVal deviceNr As Integer) As Single
+    Public Function ReadMaximum(ByVal deviceNr As Integer) As Single Implements Ii12Reader.ReadMaximum
         Dim ccPI6000 As Integer
         If deviceNr = 3 Then
             If IsPI6000() Then
@@ -292,7 +292,7 @@ Partial Public Class i12Reader
             Return oValue
         End If
     End Function
-    Public Function ReadMinimum(ByVal deviceNr As Integer) As Single
+    Public Function ReadMinimum(ByVal deviceNr As Integer) As Single Implements Ii12Reader.ReadMinimum
         Dim ccPI6000 As Integer
         If deviceNr = 3 Then
             If IsPI6000() Then
@@ -317,7 +317,7 @@ Partial Public Class i12Reader
     ' ** Read Name / SerialNr / T90 / TCL / Unit
     ' **
     ' ******************************************************************************************
-    Public Function ReadName(ByVal devicesNrs As Integer, ByVal measurementCount As Integer, ByVal deviceNr As Integer) As String
+    Public Function ReadName(ByVal devicesNrs As Integer, ByVal measurementCount As Integer, ByVal deviceNr As Integer) As String Implements Ii12Reader.ReadName
         Dim Result As String
         Dim lngPos As Long
         If Readi12Format(devicesNrs, measurementCount) = FileFormat.Noformat Then Return Nothing
@@ -337,7 +337,7 @@ Partial Public Class i12Reader
         Result = Trim(Result)
         Return Result
     End Function
-    Public Function ReadSerialNr(ByVal devicesNrs As Integer, ByVal measurementCount As Integer, ByVal deviceNr As Integer) As String
+    Public Function ReadSerialNr(ByVal devicesNrs As Integer, ByVal measurementCount As Integer, ByVal deviceNr As Integer) As String Implements Ii12Reader.ReadSerialNr
         Dim Result As String
         Dim lngPos As Long
         If Readi12Format(devicesNrs, measurementCount) = FileFormat.Noformat Then Return Nothing
@@ -354,7 +354,7 @@ Partial Public Class i12Reader
         FileGet(_FileNr, Result)
         Return Result
     End Function
-    Public Function ReadT90(ByVal deviceNr As Integer) As String
+    Public Function ReadT90(ByVal deviceNr As Integer) As String Implements Ii12Reader.ReadT90
         Dim strValue As String
         Dim ccPI6000 As Integer
         If deviceNr = 3 Then
@@ -378,7 +378,7 @@ Partial Public Class i12Reader
             Return strValue
         End If
     End Function
-    Public Function ReadTCL(ByVal deviceNr As Integer) As String
+    Public Function ReadTCL(ByVal deviceNr As Integer) As String Implements Ii12Reader.ReadTCL
         Dim strValue As String
         Dim ccPI6000 As Integer
         If deviceNr = 3 Then
@@ -402,7 +402,7 @@ Partial Public Class i12Reader
             Return strValue
         End If
     End Function
-    Public Function ReadUnit(ByVal deviceNr As Integer) As String
+    Public Function ReadUnit(ByVal deviceNr As Integer) As String Implements Ii12Reader.ReadUnit
         Dim ccPI6000 As Integer
         If deviceNr = 3 Then
             If IsPI6000() Then
@@ -431,7 +431,7 @@ Partial Public Class i12Reader
                                ByVal deviceNr As Integer, _
                                ByVal measuringNr As Double, _
                                Optional ByVal ccPI6000 As Boolean = True _
-                              ) As i12SampleData
+                              ) As i12SampleData Implements Ii12Reader.ReadSample
         Dim ptr As Int16
         Dim iLngPos As Long
         Dim strValue As String
@@ -489,13 +489,13 @@ Partial Public Class i12Reader
 
 #Region "Overrides"
 
-    Public Function ReadSampleArray() As i12SampleData()()
+    Public Function ReadSampleArray() As i12SampleData()() Implements Ii12Reader.ReadSampleArray
         Return ReadSampleArray(ReadHeader)
     End Function
-    Public Function ReadSampleArray(ByVal header As i12HeaderData) As i12SampleData()()
+    Public Function ReadSampleArray(ByVal header As i12HeaderData) As i12SampleData()() Implements Ii12Reader.ReadSampleArray
         Return ReadSampleArray(header.DevicesNrs, header.Count)
     End Function
-    Public Function ReadSampleArray(ByVal devicesNrs As Integer, ByVal measurementCount As Integer) As i12SampleData()()
+    Public Function ReadSampleArray(ByVal devicesNrs As Integer, ByVal measurementCount As Integer) As i12SampleData()() Implements Ii12Reader.ReadSampleArray
         Dim sampleDatas As New List(Of i12SampleData())
         _ProgressData.SetMaximum(measurementCount)
         For measurementIndex = 0 To measurementCount - 1
@@ -515,22 +515,22 @@ Partial Public Class i12Reader
         ReadSampleArray = sampleDatas.ToArray
         sampleDatas = Nothing
     End Function
-    Public Function FormMeasuringTimeToShortTime(ByVal measuringTime As Integer) As String
+    Public Function FormMeasuringTimeToShortTime(ByVal measuringTime As Integer) As String Implements Ii12Reader.FormMeasuringTimeToShortTime
         ' measuringTime is milliseconds since midnight, and only whole seconds are turned into
         ' a fraction of a day. 45,296,789 ms gives 45,296 s, shown as 12:34:56.
         Dim x = Date.FromOADate(Int(measuringTime / 1000) / 86400)
         Return x.ToLongTimeString
     End Function
-    Public Function FormMeasuringTimeToShortDate(ByVal relativeDate As Integer) As String
+    Public Function FormMeasuringTimeToShortDate(ByVal relativeDate As Integer) As String Implements Ii12Reader.FormMeasuringTimeToShortDate
         Return ReadStartDate.AddDays(relativeDate).ToShortDateString
     End Function
-    Public Function FormMeasuringTimeToShortString(ByVal measuringTime As Integer) As String
+    Public Function FormMeasuringTimeToShortString(ByVal measuringTime As Integer) As String Implements Ii12Reader.FormMeasuringTimeToShortString
         Return (measuringTime / 1000).ToString("0.000")
     End Function
-    Public Function FormTemperatureToShortString(ByVal temperature As Single, ByVal unit As String) As String
+    Public Function FormTemperatureToShortString(ByVal temperature As Single, ByVal unit As String) As String Implements Ii12Reader.FormTemperatureToShortString
         Return Pyrometry.Temperature.FromTemperatureToText(CStr(temperature), unit, "###0.00")
     End Function
-    Public Function FormEmissivityToShortString(ByVal emissivity As Short) As String
+    Public Function FormEmissivityToShortString(ByVal emissivity As Short) As String Implements Ii12Reader.FormEmissivityToShortString
         Return Pyrometry.Emissivity.FromEmissivityToText(emissivity)
     End Function
 
@@ -562,10 +562,10 @@ Partial Public Class i12Reader
     Dim _ReadChannel2Flag_Initialized As Boolean
 
 
-    Public Function FromMeasuringtimeToDate(ByVal i12Header As i12HeaderData, ByVal i12SampleData As i12SampleData) As Date
+    Public Function FromMeasuringtimeToDate(ByVal i12Header As i12HeaderData, ByVal i12SampleData As i12SampleData) As Date Implements Ii12Reader.FromMeasuringtimeToDate
         Return FromMeasuringtimeToDate(i12Header.StartDate, i12SampleData.MeasuringTime, i12SampleData.RelativeDate)
     End Function
-    Public Function FromMeasuringtimeToDate(ByVal startDate As Date, ByVal measuringTime As Integer, ByVal relativeDate As Integer) As Date
+    Public Function FromMeasuringtimeToDate(ByVal startDate As Date, ByVal measuringTime As Integer, ByVal relativeDate As Integer) As Date Implements Ii12Reader.FromMeasuringtimeToDate
         Dim Result As Date = startDate
         ' measuringTime counts milliseconds from midnight of the day that lies relativeDate
         ' days after the start date, so the start's own time of day is subtracted. With a
@@ -582,7 +582,7 @@ Partial Public Class i12Reader
     ' ** Save
     ' **
     ' ******************************************************************************************
-    Public Sub SaveAs(ByVal fullFilename As String, ByVal startSampleNr As Integer, ByVal endSampleNr As Integer)
+    Public Sub SaveAs(ByVal fullFilename As String, ByVal startSampleNr As Integer, ByVal endSampleNr As Integer) Implements Ii12Reader.SaveAs
         If Not IsOpend Then Throw New System.Exception(String.Format("{0} failed because {1} is closed", MethodInfo.GetCurrentMethod.Name, GetType(i12Reader).Name))
         Using fileWriter As New Classes.i12Writer(fullFilename)
             Dim headerData = New i12HeaderData(Me, startSampleNr, endSampleNr)
@@ -599,7 +599,7 @@ Partial Public Class i12Reader
             Next
         End Using
     End Sub
-    Public Sub SaveAs(ByVal fullFilename As String)
+    Public Sub SaveAs(ByVal fullFilename As String) Implements Ii12Reader.SaveAs
         If Not IsOpend Then Throw New System.Exception(String.Format("{0} failed because {1} is closed", MethodInfo.GetCurrentMethod.Name, GetType(i12Reader).Name))
         ' Copies the open file as a whole, without selecting a range.
         My.Computer.FileSystem.CopyFile(_TempFullFilename, fullFilename)
@@ -608,7 +608,7 @@ Partial Public Class i12Reader
 #Region "IPointStreamReader"
 
     Private _ProgressData As New ProgressData
-    ReadOnly Property ProgressData As ProgressData Implements IPointStreamReader.ProgressData
+    ReadOnly Property ProgressData As ProgressData Implements Ii12Reader.ProgressData
         Get
             Return _ProgressData
         End Get
@@ -705,17 +705,33 @@ Partial Public Class i12Reader
         _SampleCollection(channelNr - 1).Add(_Viewer_i12Sample)
     End Sub
 
-    Protected Overridable ReadOnly Property FileExtention As String
+    Protected Overridable ReadOnly Property FileExtention As String Implements IPointStreamReader.FileExtention
         Get
             Return ".i12"
         End Get
     End Property
-    Protected Overridable ReadOnly Property FileExtentionDescription As String
+    Protected Overridable ReadOnly Property FileExtentionDescription As String Implements IPointStreamReader.FileExtentionDescription
         Get
             Return "InfraWin file"
         End Get
     End Property
 
+    ' The i12 reader writes files only through SaveStreamAsFile (a range of an open file).
+    Private Sub OpenStreamWriter(ByVal sender As IOsiControl, ByVal fullFilename As String) Implements IPointStreamWriter.OpenStreamWriter
+        Throw New NotSupportedException
+    End Sub
+    Private Sub CloseStreamWriter() Implements IPointStreamWriter.CloseStreamWriter
+        Throw New NotSupportedException
+    End Sub
+    Private Sub WriteStreamHeader(ByVal sender As IOsiControl, ByVal openData As OsiOpenData, ByVal samplesCount As Integer, ByVal startDate As Date, ByVal endDate As Date, ByVal ParamArray attachedValueArray() As Object) Implements IPointStreamWriter.WriteStreamHeader
+        Throw New NotSupportedException
+    End Sub
+    Private Sub WriteStreamHeader(ByVal sender As IOsiControl, ByVal channelCount As Integer, ByVal samplesCount As Integer, ByVal startDate As Date, ByVal endDate As Date, ByVal rangeYarray() As RangeF, ByVal rangeYunitArray() As String, ByVal rangeYnameArray() As String, ByVal penArray() As Pen, ByVal uniqueArray() As UniqueState, ByVal flagArray()() As OsiFlagData, ByVal ParamArray attachedValueArray() As Object) Implements IPointStreamWriter.WriteStreamHeader
+        Throw New NotSupportedException
+    End Sub
+    Private Sub WriteStreamSample(ByVal sender As IOsiControl, ByVal channelNr As Integer, ByVal sampleNr As Integer, ByVal sampleDate As Integer, ByVal sampleValue As Single, ByVal ParamArray attachedValueArray() As Object) Implements IPointStreamWriter.WriteStreamSample
+        Throw New NotSupportedException
+    End Sub
     Private Sub SaveStreamAsFile(ByVal sourceFullFilename As String, ByVal targetFullFilename As String, ByVal startSampleNr As Integer, ByVal endSampleNr As Integer, ByVal progressData As ProgressData) Implements IPointStreamWriter.SaveStreamAsFile
         ' Opens and closes the source only if it was not already open, and swaps in the
         ' caller's progress object. Finally restores both even when saving throws.
