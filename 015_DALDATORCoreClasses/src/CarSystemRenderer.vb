@@ -1575,6 +1575,58 @@ Partial Public Class CarSystemRenderer
 
     End Function
 
+    ''' <summary>
+    ''' First pass of thinning: one entry per pixel column from xS to xE holding the first and last
+    ''' point index that falls into it, or (-1,-1) for a column without points. The last point of
+    ''' each filled column is marked with Y = -1 in outputPixelPointArray.
+    ''' </summary>
+    Private Function drawPoints_covToPixelPointArray_dimPoints_xScann(ByRef outputPixelPointArray() As Point _
+                                                   , ByRef pointArrayF() As OsiPointF _
+                                                   , ByRef pointArray() As Point _
+                                                   , isPointF As Boolean _
+                                                   , pointArrayLength As Integer _
+                                                   , rect As Rectangle _
+                                                   , xRangeCarSys As RangeF _
+                                                   , yRangeCarSys As RangeF _
+                                                   , ByRef yFlags As OsiFlagCollection _
+                                                   , ByRef yFlagDetectValue As Single _
+                                                   , ByRef yFlagList As List(Of Point) _
+                                                   , ByRef yLastValue As Single _
+                                                   , xS As Integer _
+                                                   , xE As Integer _
+                                                   , xD As Integer) As Point()
+        Dim iArray As Point() = Nothing : ReDim iArray(xD - 1)
+        Dim xLast As Integer = 0
+        Dim xLastLabel As New Point(-1, -1)
+
+        For xi As Integer = xS To xE
+            ' The next column search starts after the last index found, so each point belongs to
+            ' one column only.
+            Dim i As Point = drawPoints_covToPixelPointArray_dimPoints_xScann_FindiRangeX(xi, xLast, pointArrayLength - 1, pointArrayF, pointArray, isPointF, outputPixelPointArray, rect, xRangeCarSys, xLastLabel)
+            If i <> xLastLabel Then
+                iArray(xi - xS) = New Point(xLast, i.Y)
+                xLast = i.Y + 1
+                Dim iX As Integer = iArray(xi - xS).X
+                Dim iY As Integer = iArray(xi - xS).Y
+                If iY > 0 Then
+                    For k As Integer = iX To iY Step iY
+                        If outputPixelPointArray(k).Y <> xLastLabel.Y Then
+                            If isPointF Then
+                                outputPixelPointArray(k).X = CInt(Me.GetPositionX(rect, xRangeCarSys, pointArrayF(k).X))
+                            Else
+                                outputPixelPointArray(k).X = CInt(Me.GetPositionX(rect, xRangeCarSys, pointArray(k).X))
+                            End If
+                            outputPixelPointArray(k).Y = -1
+                        End If
+                    Next
+                End If
+            Else
+                iArray(xi - xS) = xLastLabel
+            End If
+        Next
+        Return iArray
+    End Function
+
     Private Function drawPoints_covToPixelPointArray_dimPoints_xScann_FindiRangeX(xi As Integer _
                                                                                   , [iS] As Integer _
                                                                                   , iE As Integer _

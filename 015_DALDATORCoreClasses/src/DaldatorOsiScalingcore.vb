@@ -888,6 +888,36 @@ Partial Public MustInherit Class DaldatorOsiScalingcore
    Private _mouseDownMousPosition As Point
    Private _startValue As Single
    Private _startRange As RangeF
+   Private _startValue_scrollBarHistory As Double
+   Private _startValue_xZoom As Double
+   Private _startRange_xZoom As RangeF
+   Private _startValue_history As Double
+   Private _startRange_history As RangeF
+
+   ''' <summary>
+   ''' Start values of an X drag that moves the zoom range or scrolls history. getMouseCarSystem
+   ''' maps the mouse through _startRange, so _startRange is set to the channel zoom range before
+   ''' the history start is read, then to the control zoom range before the zoom start is read; it
+   ''' ends as the pixel span CarSysBounds.Left..Right with a pixel start.
+   ''' </summary>
+   Private Sub setStartValues()
+      Me._startRange = Me._osi.OsiChannel(0).RangeXzoom
+      Me._startValue_history = Me.getMouseCarSystem(Enums.Axis.X)
+      Me._startRange_history = Me._startRange
+
+      If Me.ScrollBarHistory Is Nothing Then
+         Me._startValue_scrollBarHistory = 0
+      Else
+         Me._startValue_scrollBarHistory = Me.ScrollBarHistory.Value
+      End If
+
+      Me._startRange = Me._osi.RangeXzoom
+      Me._startValue_xZoom = Me.getMouseCarSystem(Enums.Axis.X)
+      Me._startRange_xZoom = Me._startRange
+
+      Me._startRange = New RangeF(Me.CarSysBounds.Left, Me.CarSysBounds.Right)
+      Me._startValue = Me.PointToClient(MousePosition).X
+   End Sub
 
    Private Sub DaldatorOsiScalingY_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
       ' The press position is stored before any early return. ShowInputs compares it with the
