@@ -17,6 +17,7 @@ Partial Public Class DaldatorOsiControl
     ''' </summary>
     Private WithEvents _online As IPointStreamViewerOnline
     Private WithEvents _history As IPointStreamViewerOffline
+    Private _channelSelectedEventEnabled As Boolean
 
 
     ''' <summary>

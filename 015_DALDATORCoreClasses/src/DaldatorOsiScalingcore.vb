@@ -830,6 +830,47 @@ Partial Public MustInherit Class DaldatorOsiScalingcore
 
    Friend _axis As Enums.Axis
 
+   ''' <summary>
+   ''' The scaling data this scale shows: X from the first channel (counted X without unit), Y from
+   ''' the selected channel of this Unique; without channels the control's own data over an empty
+   ''' range. Clears the empty flag, so Paint draws from then on.
+   ''' </summary>
+   Friend Function GetScalingData() As ScalingData
+      If Me._osi Is Nothing Then Return Nothing
+      Dim result As New ScalingData
+      If Me._osi.OsiChannels.Count > 0 Then
+         Dim channel As IOsiChannel = Nothing
+         Select Case Me._axis
+            Case Enums.Axis.X
+               If Me._osi.OsiChannelCount > 0 Then channel = Me._osi.OsiChannel(0)
+            Case Enums.Axis.Y
+               channel = Me._osi.SelectedChannel(Unique)
+         End Select
+         If channel Is Nothing Then Return Nothing
+         Select Case Me._axis
+            Case Enums.Axis.X
+               result = channel.RangeXdata
+               If result.Counted Then result.Unit = " "
+            Case Enums.Axis.Y
+               result = channel.RangeYdata
+               result.Unit = Me.OsiControl.RangeYunit(Unique)
+         End Select
+      Else
+         Select Case Me._axis
+            Case Enums.Axis.X
+               result = Me._osi.RangeXdata
+            Case Enums.Axis.Y
+               result = Me._osi.RangeYdata
+         End Select
+         result.Range = New RangeF(0, 0)
+         result.RangeZoom = result.Range
+         result.ForeColor = Color.Black
+         result.Unit = ""
+      End If
+      Me._ScalingData_IsEmpty = False
+      Return result
+   End Function
+
    Friend _scalingData As ScalingData
    Friend _ScalingData_IsEmpty As Boolean
    Friend _ShadowSelectedChannel As Boolean

@@ -16,6 +16,7 @@ Imports DALDATOR.Core.EventArgs
 ''' below the zoom net.
 ''' </summary>
 Public Class DaldatorTrendControl : Inherits DaldatorOsiControl : Implements ITrendControl
+    Private _TotalBitmap As Bitmap
 
 #Region " Declarations "
 
