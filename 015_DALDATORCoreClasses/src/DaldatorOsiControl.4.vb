@@ -17,6 +17,8 @@ Imports System.ComponentModel
 Partial Public Class DaldatorOsiControl
     Inherits DaldatorZoomControl
     Implements IOsiControl, ICsharpOsiControl, IFotGraphControl
+    Private _isOpenning As Boolean
+    Private _pause As Pause
 
 #Region "+++++++++++++++++++++++++++++++++++++++++++ CREATE / DISPOSE / LOAD / SAVE +++++++++++++++++++++++++++++++++++++++++++"
 

@@ -17,6 +17,9 @@ Partial Public Class DaldatorOsiControl
     Implements INTERFACEs.IOsiControl
     Implements INTERFACEs.ICsharpOsiControl
     Implements INTERFACEs.IFotGraphControl
+    Private _lastSelectedChannel As IOsiChannel
+    Private _sampleCounter As Integer
+    Private _nextUpdateDate As Date
 
 
     Private Sub onClosed_DataLogger_release()

@@ -14,6 +14,7 @@ Imports System.Threading
     Implements IOsiControl
     Implements ICsharpOsiControl
     Implements IFotGraphControl
+    Private _set_tabPageSetting_isTempo As Boolean
 
 #Region "ChannelHandler"
     Public Sub AddChannelsHandlers()

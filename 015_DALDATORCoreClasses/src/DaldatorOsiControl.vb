@@ -18,6 +18,8 @@ Partial Public Class DaldatorOsiControl
     Implements IOsiControl
     Implements ICsharpOsiControl
     Implements IFotGraphControl
+    Private _OsiChannelAllCollection As OsiChannelAllCollection
+    Private _EmptyChannel As OsiEmptyChannel
 
     Private ReadOnly _constEvent_SelectedChannelChanged As String = "SelectedChannel"
     Private ReadOnly _constEvent_SameScalingForAllChannelsEnabled As String = "SameScalingForAllChannelsEnabled"

@@ -17,6 +17,8 @@ Imports DALDATOR.Core.EventArgs
 ''' </summary>
 Public Class DaldatorTrendControl : Inherits DaldatorOsiControl : Implements ITrendControl
     Private _TotalBitmap As Bitmap
+    Private _PaintStopwatch As Stopwatch
+    Private _IsBusy_Refresh As Boolean
 
 #Region " Declarations "
 

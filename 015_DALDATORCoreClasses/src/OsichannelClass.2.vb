@@ -13,6 +13,11 @@ Imports System.Drawing.Drawing2D
 Partial Public Class OsiChannel
     Inherits DaldatorZoomControl
     Implements IOsiChannel, IChannelCarSystem
+    Private _curSample As OsiPointF
+    Private _iSample As Integer
+    Private _xMouseShift As Double
+    Private _xCcRequired As Boolean
+    Private _yCcRequired As Boolean
 
 #Region " Construction "
 
