@@ -1,11 +1,11 @@
 Namespace Global.DALDATOR.Core.INTERFACEs
 
     ''' <summary>
-    ''' A trend control that saves the samples it holds in memory to a file.
+    ''' A trend control as a graph: the Osi control's members (SaveRamToFile, IsClosing, ...) under
+    ''' this name.
     ''' </summary>
     Public Interface IFotGraphControl
-        Function SaveRamToFile(ByVal fullFilename As String) As Boolean
-        Sub SaveRamToFileAsync(ByVal fullFilename As String)
+        Inherits IOsiControl
     End Interface
 
 End Namespace
