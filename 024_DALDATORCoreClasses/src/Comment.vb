@@ -1,7 +1,7 @@
 Imports DALDATOR.Core.INTERFACEs
 
 ''' <summary>
-''' A comment marker drawn as a rectangle. It owns its inline editor: a TextBoxMark and accept,
+''' A comment marker drawn as a rectangle. It owns its inline editor: a MarkTextBox and accept,
 ''' cancel and colour buttons. CommentEllipse and CommentPolygon repeat this logic line for line, so
 ''' a change to one class normally has to be made in all three.
 ''' </summary>
@@ -175,7 +175,7 @@ Public Class CommentRectangle
     ''' These controls are created with the object and released in Dispose. The interface hands the
     ''' same instances out through the read-only properties below.
     ''' </summary>
-    Private WithEvents _TextBox As New TextBoxMark
+    Private WithEvents _TextBox As New MarkTextBox
     Private WithEvents _AcceptButton As New System.Windows.Forms.Button
     Private WithEvents _CancelButton As New System.Windows.Forms.Button
     Private WithEvents _ColorButton As New System.Windows.Forms.Button
@@ -184,7 +184,7 @@ Public Class CommentRectangle
     Public Property PointToCarSystem2() As System.Drawing.PointF Implements INTERFACEs.IPointStreamCommentObject.PointToCarSystem2
 
     Public Property Unique() As Boolean Implements INTERFACEs.IPointStreamCommentObject.Unique
-    Public ReadOnly Property TextBox() As TextBoxMark Implements INTERFACEs.IPointStreamCommentObject.TextBox
+    Public ReadOnly Property TextBox() As MarkTextBox Implements INTERFACEs.IPointStreamCommentObject.TextBox
         Get
             Return _TextBox
         End Get
@@ -352,7 +352,7 @@ Public Class CommentEllipse
     End Sub
 
 #Region "IPointStreamCommentObject"
-    Private WithEvents _TextBox As New TextBoxMark
+    Private WithEvents _TextBox As New MarkTextBox
     Private WithEvents _AcceptButton As New System.Windows.Forms.Button
     Private WithEvents _CancelButton As New System.Windows.Forms.Button
     Private WithEvents _ColorButton As New System.Windows.Forms.Button
@@ -361,7 +361,7 @@ Public Class CommentEllipse
     Public Property PointToCarSystem2() As System.Drawing.PointF Implements INTERFACEs.IPointStreamCommentObject.PointToCarSystem2
 
     Public Property Unique() As Boolean Implements INTERFACEs.IPointStreamCommentObject.Unique
-    Public ReadOnly Property TextBox() As TextBoxMark Implements INTERFACEs.IPointStreamCommentObject.TextBox
+    Public ReadOnly Property TextBox() As MarkTextBox Implements INTERFACEs.IPointStreamCommentObject.TextBox
         Get
             Return _TextBox
         End Get
@@ -542,7 +542,7 @@ Public Class CommentPolygon
     ''' These WithEvents fields feed the Handles methods above. Dispose clears them to Nothing,
     ''' which detaches those handlers.
     ''' </summary>
-    Dim WithEvents _TextBox As New TextBoxMark
+    Dim WithEvents _TextBox As New MarkTextBox
     Dim WithEvents _AcceptButton As New System.Windows.Forms.Button
     Dim WithEvents _CancelButton As New System.Windows.Forms.Button
     Dim WithEvents _ColorButton As New System.Windows.Forms.Button
@@ -568,7 +568,7 @@ Public Class CommentPolygon
         End Set
     End Property
 
-    Public ReadOnly Property TextBox() As TextBoxMark Implements INTERFACEs.IPointStreamCommentObject.TextBox
+    Public ReadOnly Property TextBox() As MarkTextBox Implements INTERFACEs.IPointStreamCommentObject.TextBox
         Get
             Return _TextBox
         End Get

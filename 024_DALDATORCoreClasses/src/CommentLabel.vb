@@ -142,7 +142,7 @@ Public Class CommentLabel
     Public Property PointToCarSystem1() As System.Drawing.PointF Implements INTERFACEs.IPointStreamCommentObject.PointToCarSystem1
     Public Property PointToCarSystem2() As System.Drawing.PointF Implements INTERFACEs.IPointStreamCommentObject.PointToCarSystem2
     Public Property Unique() As Boolean Implements INTERFACEs.IPointStreamCommentObject.Unique
-    Public ReadOnly Property TextBox() As TextBoxMark Implements INTERFACEs.IPointStreamCommentObject.TextBox
+    Public ReadOnly Property TextBox() As MarkTextBox Implements INTERFACEs.IPointStreamCommentObject.TextBox
         Get
             Return _TextBox
         End Get
@@ -166,7 +166,7 @@ Public Class CommentLabel
     ''' Created with the label and disposed in Dispose. They are parented to the draw area only
     ''' while the edit is shown.
     ''' </summary>
-    Private WithEvents _TextBox As New TextBoxMark
+    Private WithEvents _TextBox As New MarkTextBox
     Private WithEvents _AcceptButton As New Button
     Private WithEvents _CancelButton As New Button
     Private WithEvents _ColorButton As New Button

@@ -12,7 +12,7 @@ Public Class CommentLine
     Inherits DrawLine
     Implements IPointStreamCommentObject
 
-    Private WithEvents _TextBox As New TextBoxMark()
+    Private WithEvents _TextBox As New MarkTextBox()
     Private WithEvents _AcceptButton As New System.Windows.Forms.Button()
     Private WithEvents _CancelButton As New System.Windows.Forms.Button()
     Private WithEvents _ColorButton As New System.Windows.Forms.Button()
@@ -159,7 +159,7 @@ Public Class CommentLine
         End Set
     End Property
 
-    ReadOnly Property TextBox As TextBoxMark Implements IPointStreamCommentObject.TextBox
+    ReadOnly Property TextBox As MarkTextBox Implements IPointStreamCommentObject.TextBox
         Get
             Return _TextBox
         End Get

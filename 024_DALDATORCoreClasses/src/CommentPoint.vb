@@ -13,7 +13,7 @@ Public Class CommentPoint
     Inherits Classes.DrawPoint
     Implements IPointStreamCommentObject
 
-    Private WithEvents _TextBox As New TextBoxMark()
+    Private WithEvents _TextBox As New MarkTextBox()
     Private WithEvents _AcceptButton As New System.Windows.Forms.Button()
     Private WithEvents _CancelButton As New System.Windows.Forms.Button()
     Private WithEvents _ColorButton As New System.Windows.Forms.Button()
@@ -155,7 +155,7 @@ Public Class CommentPoint
         End Set
     End Property
 
-    ReadOnly Property TextBox As TextBoxMark Implements IPointStreamCommentObject.TextBox
+    ReadOnly Property TextBox As MarkTextBox Implements IPointStreamCommentObject.TextBox
         Get
             Return _TextBox
         End Get
