@@ -16,6 +16,9 @@ Imports DALDATOR.Core.EventArgs
 ''' below the zoom net.
 ''' </summary>
 Public Class DaldatorTrendControl : Inherits DaldatorOsiControl : Implements ITrendControl
+    Private _TotalBitmap As Bitmap
+    Private _PaintStopwatch As Stopwatch
+    Private _IsBusy_Refresh As Boolean
 
 #Region " Declarations "
 
