@@ -65,7 +65,7 @@ Public Class ToolMenuItemCarSystemFileViewHistoryForTemperatureCorrection
 
     Public Overrides ReadOnly Property ItemImage() As System.Drawing.Bitmap
         Get
-            Return My.Resources.ScaleDiff_16
+            Return Global.My.Resources.ScaleDiff_16
         End Get
     End Property
 
