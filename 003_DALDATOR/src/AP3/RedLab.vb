@@ -949,7 +949,7 @@ Namespace AP3
             End Property
 
             Private Sub ctr()
-                For index = 0 To _ai_range.Length - 1
+                For index As Integer = 0 To _ai_range.Length - 1
                     _ai_range(index) = Range.Bip10Volts
                 Next
             End Sub

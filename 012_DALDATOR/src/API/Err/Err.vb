@@ -86,6 +86,14 @@ Public Module Err
     Public Const FLAG_REQ As Int32 = 10100
 
     ''' <summary>
+    ''' Results of the backup functions (API.Pyr) as PyrSaveLoadEventArgs.hresult carries them.
+    ''' </summary>
+    Public Enum ERR
+        ERR_SUCCESS = NO_ERROR
+        ERR_O_CANCELED = ERROR_CANCELED
+    End Enum
+
+    ''' <summary>
     ''' result is ByRef, so a handler can supply the message text in place of the driver.
     ''' </summary>
     Public Delegate Sub AP3DLL_ReadLastErrorMessageEventHandler(ByRef result As String, port As String)
