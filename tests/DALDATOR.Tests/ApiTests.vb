@@ -73,7 +73,7 @@ Public Class ApiTests
         found.Clear()
         Dim result = DiscoverDriver("COM1", DISC_ADR_ALL, found, Sub(ByRef e) e.CancelDiscover = True)
         Assert.AreEqual(0, found.Count)
-        Assert.AreEqual(DALDATOR.API.Err.Err.ReadErrorMessage(DALDATOR.API.Err.Err.ERR.ERR_O_CANCELED), result)
+        Assert.AreEqual("canceled", result)
     End Sub
 
     <Test>
@@ -183,7 +183,7 @@ Public Class ApiTests
         StringAssert.Contains("[S2]", pyr)
 
         Dim canceled = DALDATOR.API.Pyr.Pyr.LoadPyrs(-1, 0, Nothing, Sub(ByRef e) e.bcancel = True)
-        Assert.AreEqual(DALDATOR.API.Err.Err.ReadErrorMessage(DALDATOR.API.Err.Err.ERR.ERR_O_CANCELED), canceled)
+        Assert.AreEqual("canceled", canceled)
     End Sub
 
     <Test>
