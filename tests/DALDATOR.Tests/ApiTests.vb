@@ -87,10 +87,11 @@ Public Class ApiTests
 
         ClosePort("COM3", Sub(ByRef e) e.CancelClosingThisPort = True, Nothing, 0)
         Assert.IsTrue(PortOpened("COM3"))
-        Dim closed As String = Nothing
-        ClosePort("COM3", Nothing, Sub(ByRef e) closed = e.PortName, 0)
+        Dim closed As PortClosedEventArgs = Nothing
+        ClosePort("COM3", Nothing, Sub(ByRef e) closed = e, 0)
         Assert.IsFalse(PortOpened("COM3"))
-        Assert.AreEqual("COM3", closed)
+        Assert.AreEqual("COM3", closed.PortName)
+        Assert.AreEqual("", closed.ErrorMessage)
         Assert.AreEqual("no port found", OpenPort("COM9", 0))
     End Sub
 

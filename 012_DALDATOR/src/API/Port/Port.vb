@@ -56,12 +56,17 @@ Namespace API.Port
 
     <DebuggerDisplay("{ToString}")>
     Public Class PortClosedEventArgs
-      Public Sub New(portname As String)
+      Public Sub New(portname As String, errormessage As String)
         Me.PortName = portname
+        Me.ErrorMessage = If(errormessage, "")
       End Sub
       Public ReadOnly Property PortName As String
+      ''' <summary>
+      ''' The error of closing, or "".
+      ''' </summary>
+      Public ReadOnly Property ErrorMessage As String
       Public Overrides Function ToString() As String
-        Return String.Format("{0} closed", PortName)
+        Return String.Format("{0} closed {1}", PortName, ErrorMessage)
       End Function
     End Class
 
@@ -157,7 +162,7 @@ Namespace API.Port
       Dim result As String = Nothing
       RaiseEvent AP3DLL_ClosePort(result, port, onportclosing, onportclosed, checkwasopened)
       If Not Parameter.Parameter.Is3partHandled(result) Then result = Err.hresultToErrorMessage(pClosePort(port))
-      If onportclosed IsNot Nothing Then onportclosed(New PortClosedEventArgs(port))
+      If onportclosed IsNot Nothing Then onportclosed(New PortClosedEventArgs(port, result))
       Return result
     End Function
 
