@@ -111,14 +111,13 @@ Friend Class DeviceManagerNotifyWindow__WaitSignal__Wrapper
                     End Select
                 Case ExeWrapperType.DPInst
                     Select Case command
-                        ' For DPInst only Delete and Install are supported, and Delete shows the
-                        ' removing verb.
-                        Case ExeDPInstCommand.Delete, _
+                        ' For DPInst only Remove and Install are supported.
+                        Case ExeDPInstCommand.Remove, _
                              ExeDPInstCommand.Install
                             enum_dpinst_command = command
                             Me._command = enum_dpinst_command.ToString
                             Select Case command
-                                Case ExeDPInstCommand.Delete
+                                Case ExeDPInstCommand.Remove
                                     Me._commandText = removing
                                 Case ExeDPInstCommand.Install
                                     Me._commandText = installing

@@ -283,7 +283,7 @@ Public Class DriverFile : Inherits Driverbase : Implements DALDATOR.Core.INTERFA
         Public Overridable Function DPInstRemoveDriverFile() As DALDATOR.Core.Structures.ExeResponse Implements DALDATOR.Core.INTERFACEs.IDriverFile.DPInstRemoveDriverFile
             ' This file is set on the device manager's DPInst before the command runs, so removals
             ' for different files must not overlap on the same device manager.
-            DeviceManager.DPInst._T = Me
+            CType(DeviceManager.DPInst, ExeWrapper)._T = Me
             Return DeviceManager.DPInst.RunCommand(2, Me.Argument(Enums.ExeDPInstCommand.Remove))
         End Function
 
@@ -331,10 +331,10 @@ Public Class DriverFile : Inherits Driverbase : Implements DALDATOR.Core.INTERFA
                 Dim Result As String
                 Select Case command
                     Case ExeDPInstCommand.Remove
-                        Result = String.Format(Me.DeviceManager.DPInst.Argument_overview(CInt(command)), Me.infFilefullname)
+                        Result = String.Format(Me.DeviceManager.DPInst.CommandFormattedLine(CInt(command)), Me.infFilefullname)
 
                     Case ExeDPInstCommand.Install
-                        Result = String.Format(Me.DeviceManager.DPInst.Argument_overview(CInt(command)), Me.infFilefullname)
+                        Result = String.Format(Me.DeviceManager.DPInst.CommandFormattedLine(CInt(command)), Me.infFilefullname)
                     Case Else
                         Result = CStr(Functions.DeviceManger.ThrowNotImplementedException(System.Reflection.MethodBase.GetCurrentMethod.Name))
 

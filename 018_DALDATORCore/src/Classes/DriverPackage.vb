@@ -67,16 +67,16 @@ Namespace Classes
                 userNotifyList.Add(New Common.DeviceManager.Notify.DriverPackage__setup.DriverPackage__setup.EquivalentDriverPackageInUse)
                 userNotifyList.Add(New Common.DeviceManager.Notify.DriverPackage__setup.DriverPackage__setup.ReadyToInstall__singleInstall)
                 userNotifyList.Add(New Common.DeviceManager.Notify.DriverPackage__setup.DriverPackage__setup.ReadyToInstall__coreInstall)
-                ' DeviceManager must be a TDeviceManager here, or the cast throws
+                ' DeviceManager must be a DeviceManager here, or the cast throws
                 ' InvalidCastException.
-                For Each item In DirectCast(DeviceManager, TDeviceManager)._userNotifyList_DRV__setup
+                For Each item In DirectCast(DeviceManager, Classes.DeviceManager)._userNotifyList_DRV__setup
                     userNotifyList.Add(item.Copy)
                 Next
             ElseIf Me.IsOemPackage Then
                 userNotifyList.Add(New Common.DeviceManager.Notify.DriverPackage__installed.DriverPackage__installed.DriverPackageNotFound)
                 userNotifyList.Add(New Common.DeviceManager.Notify.DriverPackage__installed.DriverPackage__installed.DriverPackageInfFilePartNotInstalled)
                 userNotifyList.Add(New Common.DeviceManager.Notify.DriverPackage__installed.DriverPackage__installed.DriverPackageUsingDifferentInfFiles)
-                For Each item In DirectCast(DeviceManager, TDeviceManager)._userNotifyList_DRV__installed
+                For Each item In DirectCast(DeviceManager, Classes.DeviceManager)._userNotifyList_DRV__installed
                     userNotifyList.Add(item.Copy)
                 Next
             End If
@@ -670,8 +670,8 @@ Namespace Classes
                 If DeviceManager Is Nothing Then Return Nothing
                 If DeviceManager.DPInst Is Nothing Then Return Nothing
                 Select Case command
-                    Case Enums.ExeDPInstCommand.Remove : Return String.Format(DeviceManager.DPInst.Command(command), Folder)
-                    Case Enums.ExeDPInstCommand.Install : Return String.Format(DeviceManager.DPInst.Command(command), Folder)
+                    Case Enums.ExeDPInstCommand.Remove : Return String.Format(DeviceManager.DPInst.CommandFormattedLine(command), Folder)
+                    Case Enums.ExeDPInstCommand.Install : Return String.Format(DeviceManager.DPInst.CommandFormattedLine(command), Folder)
                     Case Else : Return CStr(Common.DeviceManager.Functions.DeviceManger.ThrowNotImplementedException(System.Reflection.MethodBase.GetCurrentMethod.Name))
                 End Select
             End Get

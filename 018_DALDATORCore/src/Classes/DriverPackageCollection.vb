@@ -130,6 +130,7 @@ Namespace Classes
 
 #Region " Filewatcher events "
     Private WithEvents _monitor As System.IO.FileSystemWatcher
+    Private _monitors As List(Of System.IO.FileSystemWatcher)
     Private Sub _monitor_Error(ByVal sender As Object, ByVal e As System.IO.ErrorEventArgs) Handles _monitor.Error
     End Sub
     Private Sub _monitor_Changed(ByVal sender As Object, ByVal e As System.IO.FileSystemEventArgs) Handles _monitor.Changed

@@ -248,9 +248,9 @@ Namespace Classes
             End Get
         End Property
         ''' <summary>
-        ''' Exposes the same object as DriverPackages under IPrioCollectionNotification.
+        ''' Exposes the same object as DriverPackages under ITCollectionNoitification.
         ''' </summary>
-        Public ReadOnly Property Collection As INTERFACEs.ITCollection Implements INTERFACEs.IPrioCollectionNotification.Collection
+        Public ReadOnly Property Collection As INTERFACEs.ITCollection Implements INTERFACEs.ITCollectionNoitification.Collection
             Get
                 Return _driverPackages
             End Get
@@ -260,7 +260,7 @@ Namespace Classes
                 ' _helper is cleared by Dispose, so a disposed object never requires a solution.
                 If _helper Is Nothing Then Return False
                 If MyBase.FindSolutionRequired Then Return True
-                If _helper.IsUseable(DriverPackages) Then Return True
+                If _helper(DriverPackages) Then Return True
                 Return False
             End Get
         End Property

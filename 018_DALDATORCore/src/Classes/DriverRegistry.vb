@@ -32,7 +32,7 @@ Namespace Classes
 
 #Region "Public Properties"
 
-        Public ReadOnly Property RegUsbDriverInfo() As UsbRegistryDriverInfo
+        Public ReadOnly Property RegUsbDriverInfo() As UsbRegistryDriverInfo Implements DALDATOR.Core.INTERFACEs.IDriverRegistry.RegUsbDriverInfo
             Get
                 Return Me._regUsbDriverInfo
             End Get

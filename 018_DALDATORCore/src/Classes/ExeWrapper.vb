@@ -53,6 +53,13 @@ Partial Public MustInherit Class ExeWrapper
 
     Protected MustOverride ReadOnly Property AppPath As String
 
+    Public MustOverride ReadOnly Property Type As Enums.ExeWrapperType Implements IExeWrapper.Type
+
+    ''' <summary>
+    ''' The argument line of a wrapper command, with {0} for the caller's value.
+    ''' </summary>
+    Public MustOverride ReadOnly Property CommandFormattedLine(ByVal cmd As Int32) As String Implements IExeWrapper.CommandFormattedLine
+
     ''' <summary>
     ''' A result of 0 means nothing is supported. It is returned in design mode or when the
     ''' executable is missing, without starting a process.

@@ -33,7 +33,7 @@ Partial Public Class FazitInfoScreen : Inherits TInfoScreen
         Return Nothing
 
     End Function
-    Private Sub _timer_Tick(sender As Object, e As EventArgs) Handles _timer.Tick
+    Private Sub _timer_Tick(sender As Object, e As System.EventArgs) Handles _timer.Tick
 
 
     End Sub

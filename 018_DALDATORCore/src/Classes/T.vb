@@ -10,7 +10,7 @@ Partial Public MustInherit Class T
 	Protected Overridable Function OnFindSolutionBegin(ByVal sender As Object, ByVal e As EventArgs.TFindSolutionEventArgs) As CancelEventArgs
 		If Me.IsDisposed Then Return e
 		_isBusy__findSolution = True
-		CType(Me.DeviceManager, TDeviceManager).setStateThread__start(e.ID)
+		CType(Me.DeviceManager, Classes.DeviceManager).setStateThread__start(e.ID)
 		' Only the first unfinished args are remembered, so Dispose can close that run. A nested
 		' Begin does not replace them.
 		If _findSolutionBegin__e Is Nothing Then _findSolutionBegin__e = e
@@ -22,7 +22,7 @@ Partial Public MustInherit Class T
 	Protected Overridable Sub OnFindSolutionEnd(ByVal sender As Object, ByVal e As EventArgs.TFindSolutionEventArgs)
 		If Me.IsDisposed Then Return
 		_isBusy__findSolution = False
-		CType(Me.DeviceManager, TDeviceManager).setStateThread__end(e.ID)
+		CType(Me.DeviceManager, Classes.DeviceManager).setStateThread__end(e.ID)
 
 		' The args are compared by reference, so ending a nested run leaves the outer run's args
 		' in place.
@@ -141,6 +141,54 @@ Partial Public MustInherit Class T
 	Public Overrides Function ToString() As String
 		Return ToStringBase()
 	End Function
+
+	Protected Function ToStringBase() As String
+		Return String.Format("{0} :: ({1})Err, ({2})Warning, ({3})Info", TypeName(Me), Errors.Count, Warnings.Count, Infos.Count)
+	End Function
+
+	''' <summary>
+	''' Runs the solutions of the current errors, then warnings, then infos; the first Cancel stops.
+	''' </summary>
+	Public Overridable Function FindSolution() As Enums.FindSolutionResult Implements INTERFACEs.IT.FindSolution
+		If Me.IsDisposed Then Return Enums.FindSolutionResult.NextStep
+		For Each col As TNotifyCollection In New TNotifyCollection() {Errors, Warnings, Infos}
+			If findSolutionForNotifyCollection(col) = Enums.FindSolutionResult.Cancel Then Return Enums.FindSolutionResult.Cancel
+		Next
+		Return Enums.FindSolutionResult.NextStep
+	End Function
+
+	Public Overridable ReadOnly Property FindSolutionRequired() As Boolean Implements INTERFACEs.IT.FindSolutionRequired
+		Get
+			If Me.IsDisposed Then Return False
+			Return Errors.FindSolutionRequired(Me) OrElse Warnings.FindSolutionRequired(Me) OrElse Infos.FindSolutionRequired(Me)
+		End Get
+	End Property
+
+	Public Overridable ReadOnly Property IsTemplate() As Boolean Implements INTERFACEs.IT.IsTemplate
+		Get
+			Return False
+		End Get
+	End Property
+
+	Public Overridable ReadOnly Property Installed() As Boolean
+		Get
+			Return False
+		End Get
+	End Property
+
+	''' <summary>
+	''' All current notifies: errors, warnings and infos.
+	''' </summary>
+	Public ReadOnly Property Notifies() As TNotifyCollection Implements INTERFACEs.IT.Notifies
+		Get
+			_notifies.Clear()
+			If Me.IsDisposed Then Return _notifies
+			_notifies.AddRange(Errors)
+			_notifies.AddRange(Warnings)
+			_notifies.AddRange(Infos)
+			Return _notifies
+		End Get
+	End Property
 
 	Public Sub New()
 	End Sub
@@ -372,6 +420,22 @@ restartDispose:
 		Return True
 	End Function
 
+	''' <summary>
+	''' Sets or clears every supported notify as it applies now; True when any notify is set.
+	''' </summary>
+	Protected Friend Overridable Function RefreshNotifies() As Boolean Implements INTERFACEs.IT.RefreshNotifies
+		If Me.IsDisposed Then Return False
+		Dim previousRefreshing As Boolean = _isBusy__refreshingNotifies
+		Dim found As Boolean = False
+		Try
+			_isBusy__refreshingNotifies = True
+			RefreshNotifies(found)
+		Finally
+			_isBusy__refreshingNotifies = previousRefreshing
+		End Try
+		Return found
+	End Function
+
 	Protected Overridable Sub RefreshNotifies(ByRef previousNotifyFound As Boolean)
 		For Each notify As UserNotify In SupportedNotifies
 			' previousNotifyFound only accumulates: once True it stays True. Every supported
@@ -489,6 +553,29 @@ restartDispose:
 		End If
 		Return addCase
 	End Function
+
+	Protected Overridable Function addInfo(ByVal notify As UserNotify) As Boolean
+		Dim col As TNotifyCollection = Infos
+		Dim changed As Boolean = Not col.Contains(notify)
+		If changed Then col.Add(notify)
+		If changed Then joinInfosNodes()
+		Return changed
+	End Function
+
+	Protected Overridable Function removeInfo(ByVal notify As UserNotify) As Boolean
+		Dim col As TNotifyCollection = Infos
+		Dim changed As Boolean = col.Contains(notify)
+		If changed Then col.Remove(notify)
+		If changed Then joinInfosNodes()
+		Return changed
+	End Function
+
+	Private Sub joinInfosNodes()
+		For Each n As node In _nodes
+			n.clear(Enums.TNotifyType.Info)
+		Next
+		joinNodes(Infos)
+	End Sub
 
 	Private Sub joinErrorsNodes()
 		For Each n As node In _nodes

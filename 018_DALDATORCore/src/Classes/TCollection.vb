@@ -14,7 +14,7 @@ Namespace Classes
     ''' <typeparam name="T"></typeparam>
     ''' <remarks></remarks>
     <DebuggerDisplay("{ToString}")> _
-    Partial Public MustInherit Class TCollection(Of T As {New, INTERFACEs.IT})
+    Partial Public MustInherit Class TCollection(Of T As INTERFACEs.IT)
         Inherits List(Of T)
         Implements INTERFACEs.ITCollection(Of T)
 
@@ -177,7 +177,7 @@ Namespace Classes
 
 #Region "IDisposable Support"
         Private _isDisposed As Boolean
-        ReadOnly Property IsDisposed() As Boolean Implements INTERFACEs.IT.IsDisposed
+        ReadOnly Property IsDisposed() As Boolean Implements INTERFACEs.ITCollection.IsDisposed
             Get
                 Return _isDisposed
             End Get
@@ -230,7 +230,7 @@ NEXTMENUITEM:
             ' Set even when disposing is False, so a later Dispose(True) does nothing.
             Me._isDisposed = True
         End Sub
-        Public Sub Dispose() Implements INTERFACEs.IT.Dispose, IDisposable.Dispose
+        Public Overloads Sub Dispose() Implements IDisposable.Dispose
             ' dispose managed state (EventArg-class and managed objects).
             Dispose(True)
 
@@ -248,7 +248,7 @@ NEXTMENUITEM:
         ''' </summary>
         ''' <returns></returns>
         ''' <remarks></remarks>
-        Public Overridable Function Copy() As List(Of INTERFACEs.IT)
+        Public Overridable Function Copy() As List(Of INTERFACEs.IT) Implements INTERFACEs.ITCollection.Copy
             Dim l As New List(Of INTERFACEs.IT)
 
             Try
@@ -308,7 +308,7 @@ NEXTMENUITEM:
         End Sub
 
         Private _isBusy__refreshing As Boolean
-        Public ReadOnly Property IsBusy As Boolean Implements INTERFACEs.IT.IsBusy
+        Public ReadOnly Property IsBusy As Boolean Implements INTERFACEs.ITCollection.IsBusy
             Get
                 If _isBusy__refreshing Then Return True
                 ' Requires NotificationsObject to be set. Dispose sets it to Nothing.
@@ -328,7 +328,7 @@ NEXTMENUITEM:
         ''' </summary>
         ''' <param name="dispose"></param>
         ''' <remarks></remarks>
-        Public Overridable Overloads Sub Clear(ByVal dispose As Boolean)
+        Public Overridable Overloads Sub Clear(ByVal dispose As Boolean) Implements INTERFACEs.ITCollection.Clear
 
             If dispose Then
                 releaseItems(Me)
@@ -400,21 +400,45 @@ NEXTLIST:
 
 #Region " properties "
 
-        Public Overridable Property Templates As New List(Of T)
+        Protected MustOverride Function CreateNotificationsObject() As INTERFACEs.IT Implements INTERFACEs.ITCollection.CreateNotificationsObject
+        Protected MustOverride Function createToolContextMenu() As ToolContextMenuBase
+        ''' <summary>
+        ''' A snapshot of the items (TCacheCollection), compared with the list by setStateCache.
+        ''' </summary>
+        Protected MustOverride Function createCaches() As IList
+        Protected MustOverride Function refreshMethod() As Boolean
+        Private _caches As IList
 
-        Public Overridable ReadOnly Property Progress As AsyncProgress
+        Public MustOverride ReadOnly Property Installed As Boolean Implements INTERFACEs.ITCollection.Installed
+
+        Protected _monitored As Boolean
+        ''' <summary>
+        ''' Whether the collection watches its source; the collections start their watchers here.
+        ''' </summary>
+        Public Overridable Property Monitored As Boolean Implements INTERFACEs.ITCollection.Monitored
+            Get
+                Return _monitored
+            End Get
+            Set(value As Boolean)
+                _monitored = value
+            End Set
+        End Property
+
+        Public Overridable Property Templates As New List(Of T) Implements INTERFACEs.ITCollection(Of T).Templates
+
+        Public Overridable ReadOnly Property Progress As AsyncProgress Implements INTERFACEs.ITCollection.Progress
             Get
                 Return _asyncProgress
             End Get
         End Property
 
-        Private WithEvents _deviceManager As c
+        Private WithEvents _deviceManager As INTERFACEs.IDeviceManager
         Public Overridable Property DeviceManager As INTERFACEs.IDeviceManager Implements INTERFACEs.ITCollection.DeviceManager
             Get
                 Return _deviceManager
             End Get
             Set(value As INTERFACEs.IDeviceManager)
-                Me._deviceManager = DirectCast(value, c)
+                Me._deviceManager = value
             End Set
         End Property
 

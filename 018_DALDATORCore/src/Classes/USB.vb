@@ -55,8 +55,8 @@ Namespace Classes
 
 
             ' Each device gets copies of the manager's USB notifications, so state in one device's
-            ' list is not shared. The cast throws if the manager is not a TDeviceManager.
-            For Each item In DirectCast(DeviceManager, TDeviceManager)._userNotifyList_USB
+            ' list is not shared. The cast throws if the manager is not a DeviceManager.
+            For Each item In DirectCast(DeviceManager, Classes.DeviceManager)._userNotifyList_USB
                 list.Add(item.Copy())
             Next
 
@@ -235,6 +235,32 @@ Namespace Classes
         ''' <summary>
         ''' devcon update via 'BestSupportedDriverPackage'
         ''' </summary>
+        Public Overridable Function DevconUpdate(ByVal infFileArray() As String) As ExeResponse Implements IUSB.DevconUpdate
+            ' Each part is updated with the .inf files in turn, under the part's hardware id, until
+            ' one file succeeds for that part.
+            Dim respList As New List(Of ExeResponse)
+            For Each part In PartArray
+                Dim hwid As String = Nothing
+                DevconHwids(part, hwid)
+                For Each inf In infFileArray
+                    Dim resp As ExeResponse = DeviceManager.Devcon.RunCommand(Me, ExeDevconCommand.Update, inf, hwid)
+                    respList.Add(resp)
+                    If resp.IsSuccess Then Exit For
+                Next
+            Next
+            Return DeviceManger.getResponseFromResponses(respList, Installed, ExeWrapperType.Devcon)
+        End Function
+
+        ''' <summary>
+        ''' The device is removed and found again by a rescan, so Windows installs it with the
+        ''' driver it chooses itself.
+        ''' </summary>
+        Public Overridable Function DevconUndoUpdate() As ExeResponse Implements IUSB.DevconUndoUpdate
+            Dim resp As ExeResponse = DevconRemove()
+            If Not resp.IsSuccess Then Return resp
+            Return DeviceManager.Rescan
+        End Function
+
         Public Overridable Function DevconUpdateByBestDriverPackage() As ExeResponse Implements IUSB.DevconUpdateByBestDriverPackage
             Return DevconUpdateByDriverPackage(BestSupportedDriverPackage)
         End Function
@@ -561,6 +587,13 @@ Namespace Classes
             End Get
         End Property
 
+        Public Overridable ReadOnly Property DeviceDesc As String
+            Get
+                If Registries Is Nothing OrElse Registries.RegUSB Is Nothing OrElse Not Registries.RegUSB.HKeyExists Then Return Nothing
+                Return Registries.RegUSB.DeviceDesc
+            End Get
+        End Property
+
         Public Overridable ReadOnly Property Exists As Boolean
             Get
                 If Registries Is Nothing Then Return False
@@ -615,7 +648,7 @@ Namespace Classes
 #End Region
 
 #Region "Devcon members"
-        Public Overridable ReadOnly Property Argument(ByVal devconCommand As ExeDevconCommand, ByVal ParamArray commandParam() As String) As String
+        Default Public Overridable ReadOnly Property Argument(ByVal devconCommand As ExeDevconCommand, ByVal ParamArray commandParam() As String) As String Implements IUSB.Argument
             Get
                 ' A template matches by wildcard hardware ID, e.g. VID "04D8" and PID "000A" give
                 ' "<command> *VID_04D8&PID_000A*". Without a PID it matches by vendor only, and

@@ -192,12 +192,13 @@ Namespace Classes
       End Get
     End Property
 
+    Private _monitors As List(Of RegistryMonitor)
     Private WithEvents _monitor1 As RegistryMonitor
     Private WithEvents _monitor2 As UsbWatcher
     Private Sub _regWatcher__Error(ByVal sender As Object, ByVal e As System.IO.ErrorEventArgs) Handles _monitor1._Error
 
     End Sub
-    Private Sub _regWatcher__RegChanged(ByVal sender As Object, ByVal e As System.IO.ErrorEventArgs) Handles _monitor1._RegChanged
+    Private Sub _regWatcher__RegChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _monitor1._RegChanged
       OnMonitoredContentChanged(New EventArgs.MonitorContentChangedEventArgs(Me, EventArgs.MonitorContentChangedEventArgs.Monitored.USB__registry))
     End Sub
     Private Sub _monitor2__UsbAdd(ByVal sender As Object, ByVal e As UsbWatcher.UsbWatcherEventArgs) Handles _monitor2._UsbAdd

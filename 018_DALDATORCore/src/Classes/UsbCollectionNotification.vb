@@ -94,7 +94,7 @@ Namespace Classes
 #End Region
 
 #Region "FindSolution"
-    Private _helper As ITCollectionNotification
+    Private _helper As TCollectionNotification
     Public Overrides Function FindSolution() As Enums.FindSolutionResult
       Dim e As New EventArgs.TFindSolutionEventArgs(Me, String.Format(Common.DeviceManager.Strings.DeviceManger.FindSolution__0__1, TypeName(Me), GetHashCode))
       Try
@@ -137,7 +137,7 @@ Namespace Classes
       Get
         If Me._helper Is Nothing Then Return False
         If MyBase.FindSolutionRequired Then Return True
-        If Me._helper.Item(USBs) Then Return True
+        If Me._helper(USBs) Then Return True
         Return False
       End Get
     End Property

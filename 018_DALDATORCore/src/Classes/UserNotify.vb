@@ -46,7 +46,7 @@ Partial Public MustInherit Class UserNotify
     System.GC.SuppressFinalize(Me)
   End Sub
 
-  Public Overridable ReadOnly Property InfluencedNodeArray() As Enums.TNotifyType()
+  Public Overridable ReadOnly Property InfluencedNodeArray() As Enums.TNotifyType() Implements INTERFACEs.IUserNotify.InfluencedNodeArray
     Get
       Return Nothing
     End Get
@@ -110,6 +110,21 @@ Partial Public MustInherit Class UserNotify
   End Function
 
   Public MustOverride Function Copy() As INTERFACEs.IUserNotify Implements INTERFACEs.IUserNotify.Copy
+
+  Public MustOverride ReadOnly Property Owner() As Enums.TNotifyOwner Implements INTERFACEs.IUserNotify.Owner
+  Public MustOverride ReadOnly Property Type() As Enums.TNotifyType Implements INTERFACEs.IUserNotify.Type
+  Public MustOverride ReadOnly Property Message() As String Implements INTERFACEs.IUserNotify.Message
+  Public MustOverride ReadOnly Property CanFindSolution() As Boolean Implements INTERFACEs.IUserNotify.CanFindSolution
+  Public Overridable ReadOnly Property FindSolutionUses__singleInstallation() As Boolean
+    Get
+      Return False
+    End Get
+  End Property
+  Public Overridable ReadOnly Property FindSolutionUses__coreInstallation() As Boolean
+    Get
+      Return False
+    End Get
+  End Property
 
 
 End Class

@@ -46,5 +46,15 @@ Namespace INTERFACEs
 
         Function DPInstRemoveDriverFile() As DALDATOR.Core.Structures.ExeResponse
 
+        ReadOnly Property ClassGUID() As String
+        ReadOnly Property ClassNode() As String
+        ReadOnly Property VID() As String
+        ReadOnly Property SopportedDevices() As List(Of String)
+        ReadOnly Property SopportedDevicesPIDs() As List(Of String)
+        ReadOnly Property PIDs() As List(Of String)
+        ReadOnly Property Argument(ByVal command As Enums.ExeDPInstCommand, ByVal ParamArray commandParam() As String) As String
+        ReadOnly Property IsOemAndCanBeFoundInSetupDrivers() As Boolean
+        ReadOnly Property Installed() As Boolean
+
     End Interface
 End Namespace

@@ -53,7 +53,17 @@ Namespace INTERFACEs
         Delegate Sub _OpModeChangedEventHandler(sender As Object, e As System.EventArgs)
         Delegate Sub _StatusChangedEventHandler(sender As Object, e As System.EventArgs)
 
+        Event _Refreshed As _RefreshedEventHandler
+        Event _RefreshBlockedChanged As _RefreshBlockedChangedEventHandler
+        Event _OpModeChanged As _OpModeChangedEventHandler
+        Event _StatusChanged As _StatusChangedEventHandler
+
 #End Region
+
+        Property RefreshBlocked() As Boolean
+        Property Monitored() As Boolean
+        ReadOnly Property Progress() As DALDATOR.Core.Classes.AsyncProgress
+        Overloads ReadOnly Property IsBusy() As Boolean
 
 
         ''' <summary>
@@ -79,6 +89,14 @@ Namespace INTERFACEs
 
 #End Region
 
+        Property OpMode() As Enums.DeviceManagerOpMode
+        ReadOnly Property TestProgramShown() As Boolean
+        Property Devcon() As IExeDevconWrapper
+        Property DPInst() As IExeDPInstWrapper
+        Property USBs() As IUSBCollection
+        ReadOnly Property DriverPackages__setup() As IDriverPackageCollection__setup
+        ReadOnly Property DriverPackages__installed() As IDriverPackageCollection__installed
+
 #Region "ExeWrapper_Events"
 
 #Region "Events"
@@ -90,6 +108,13 @@ Namespace INTERFACEs
         Delegate Sub _ClosedEventHandler(sender As Object, e As System.EventArgs)
 
         Delegate Sub _MonitoredContentChangedEventHandler(sender As Object, e As System.EventArgs)
+
+        Event _ShowMessageRequired As _ShowMessageRequiredEventHandler
+        Event _ProcessStarting As _ProcessStartingEventHandler
+        Event _ProcessCompleted As _ProcessCompletedEventHandler
+        Event _ExitRequired As _ExitRequiredEventHandler
+        Event _Closed As _ClosedEventHandler
+        Event _MonitoredContentChanged As _MonitoredContentChangedEventHandler
 
 #End Region
 

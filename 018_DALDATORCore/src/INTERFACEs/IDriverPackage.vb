@@ -29,6 +29,24 @@ Namespace INTERFACEs
         ''' </summary>
         ReadOnly Property DriverVersion As Version
 
+        ReadOnly Property DriverFiles As List(Of IDriverFile)
+        ReadOnly Property Provider As String
+        ReadOnly Property Folder As String
+        ReadOnly Property SetupPackageFolder As String
+        ReadOnly Property SetupPackageFullFilename As String
+        ReadOnly Property DriverDate As Date
+        ReadOnly Property VID As String
+        ReadOnly Property IsSetupPackage As Boolean
+        ReadOnly Property InstalledUsbDevicesByThisDriverPackage As List(Of IUSB)
+        ReadOnly Property IsOemAndCanBeFoundInSetupDrivers As Boolean
+        ReadOnly Property EquivalentDriverPackages As List(Of IDriverPackage)
+        ReadOnly Property IsOemPackage As Boolean
+        ReadOnly Property ProviderOrVersionOrDateMismatched As Boolean
+        ReadOnly Property ExpectedDriverFileCount As Integer
+        ReadOnly Property DriverDateText As String
+        ReadOnly Property DriverVersionText As String
+        ReadOnly Property Argument(ByVal command As Enums.ExeDPInstCommand, ByVal ParamArray commandParam() As String) As String
+
 #End Region
 
 #Region "Comparesupport and Sort"

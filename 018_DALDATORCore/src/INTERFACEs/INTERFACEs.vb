@@ -54,6 +54,17 @@ Namespace INTERFACEs
         ''' command is an Integer command value of this wrapper's own enum.
         ''' </summary>
         Function IsSupported(ByVal command As Integer) As Boolean
+
+        Event _ProcessStarting As _ProcessStartingEventHandler
+        Event _ProcessCompleted As _ProcessCompletedEventHandler
+        ReadOnly Property Response As DALDATOR.Core.Structures.ExeResponse
+        Property SupportedCommands As Integer
+        ReadOnly Property DeviceManager As IDeviceManager
+        ReadOnly Property CanLaunch As Boolean
+        ReadOnly Property IsBusy As Boolean
+        ReadOnly Property CurDirectory As String
+        ReadOnly Property Type As Enums.ExeWrapperType
+        ReadOnly Property CommandFormattedLine(ByVal cmd As Integer) As String
     End Interface
 
     Public Interface IExeDevconWrapper : Inherits IExeWrapper

@@ -16,6 +16,9 @@ Namespace INTERFACEs
 
 #End Region
 
+        Event _FindSolutionBegin As _FindSolutionBeginEventHandler
+        Event _FindSolutionEnd As _FindSolutionEndEventHandler
+
         Function FindSolution() As Enums.FindSolutionResult
         Function FindSolution(ByVal notify As IUserNotify) As Enums.FindSolutionResult
 
@@ -30,6 +33,8 @@ Namespace INTERFACEs
 
         Function RefreshNotifies() As Boolean
 
+        ReadOnly Property FindSolutionRequired As Boolean
+
 #End Region
 
 #Region "INFOs"
@@ -37,7 +42,13 @@ Namespace INTERFACEs
         ''' <summary>
         ''' This is the default property, so obj(owner) returns the infos for that owner.
         ''' </summary>
-        Default ReadOnly Property Infos(ByVal item As Enums.TNotifyOwner) As DALDATOR.Core.Classes.TNotifyCollection
+        Default ReadOnly Property Item(ByVal owner As Enums.TNotifyOwner) As DALDATOR.Core.Classes.TNotifyCollection
+
+        ReadOnly Property Infos() As DALDATOR.Core.Classes.TNotifyCollection
+        ReadOnly Property Warnings() As DALDATOR.Core.Classes.TNotifyCollection
+        ReadOnly Property Errors() As DALDATOR.Core.Classes.TNotifyCollection
+        ReadOnly Property Notifies() As DALDATOR.Core.Classes.TNotifyCollection
+        ReadOnly Property SupportedNotifies() As DALDATOR.Core.Classes.TNotifyCollection
 
         ReadOnly Property Warnings(ByVal item As Enums.TNotifyOwner) As DALDATOR.Core.Classes.TNotifyCollection
         ReadOnly Property Errors(ByVal item As Enums.TNotifyOwner) As DALDATOR.Core.Classes.TNotifyCollection
@@ -48,6 +59,19 @@ Namespace INTERFACEs
         ''' </summary>
         ReadOnly Property StatusImage(Optional ByVal considerInfo As Boolean = False) As Bitmap
         ReadOnly Property StatusMessage(Optional ByVal considerInfo As Boolean = False) As String
+
+        Property Tag() As Object
+        ReadOnly Property InvokableControl() As System.Windows.Forms.Control
+        ReadOnly Property InfoScreen() As DALDATOR.Core.Classes.TInfoScreen
+        ReadOnly Property DeviceManager() As IDeviceManager
+        Property ContextMenu() As DALDATOR.Core.Classes.ToolContextMenuBase
+        ReadOnly Property IsBusy() As Boolean
+        ReadOnly Property IsEmpty() As Boolean
+        ReadOnly Property IsBusyRefreshing() As Boolean
+        ReadOnly Property IsBusyFindSolution() As Boolean
+        ReadOnly Property IsCache() As Boolean
+        ReadOnly Property IsTemplate() As Boolean
+        ReadOnly Property ToolTipText() As String
 
 #End Region
 

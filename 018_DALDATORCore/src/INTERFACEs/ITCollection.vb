@@ -39,7 +39,7 @@ Namespace INTERFACEs
 #Region "Events"
 
         Delegate Sub _RefreshedEventHandler(sender As Object, e As System.EventArgs)
-        Delegate Sub _MonitoredContentChangedEventHandler(sender As Object, e As System.EventArgs)
+        Delegate Sub _MonitoredContentChangedEventHandler(sender As Object, e As EventArgs.MonitorContentChangedEventArgs)
 
 
         Event _Refreshed As _RefreshedEventHandler

@@ -62,5 +62,10 @@ Namespace INTERFACEs
         ReadOnly Property PartPath(ByVal devconCommand As ExeDevconCommand, ByVal ParamArray commandArray() As String) As String
         ReadOnly Property PartPath(ByVal devconCommand As ExeDevconCommand, ByVal part As String) As String
 
+        ''' <summary>
+        ''' The devcon argument line for this device; the wrapper reads it as usb(command, params).
+        ''' </summary>
+        Default ReadOnly Property Argument(ByVal devconCommand As ExeDevconCommand, ByVal ParamArray commandParam() As String) As String
+
     End Interface
 End Namespace

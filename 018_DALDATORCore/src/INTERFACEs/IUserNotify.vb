@@ -22,5 +22,11 @@ Namespace INTERFACEs
         ''' Returns a separate IUserNotify object.
         ''' </summary>
         Function Copy() As IUserNotify
+
+        ReadOnly Property Owner() As Enums.TNotifyOwner
+        ReadOnly Property Type() As Enums.TNotifyType
+        ReadOnly Property Message() As String
+        ReadOnly Property CanFindSolution() As Boolean
+        ReadOnly Property InfluencedNodeArray() As Enums.TNotifyType()
     End Interface
 End Namespace

@@ -3,7 +3,7 @@ Namespace Common.DeviceManager.Notify.USB.FTDI
 		''' <summary>
 		''' Only a container for the nested variants.
 		''' </summary>
-		Public MustInherit Class UsbDriverUpdateRecommended
+		Partial Public MustInherit Class UsbDriverUpdateRecommended
 			Public Class Warning
 				Inherits USB.UsbDriverUpdateAvailable.Warning
 				Public Sub New()
