@@ -15,7 +15,7 @@ Public Class HauptForm
         End Set
     End Property
 #End Region
-    Private Sub Form_DeviceParamUPP_Load(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Form_DeviceParamUPP_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Me.DeviceControl1.Discover()
     End Sub
 

@@ -137,4 +137,16 @@ Namespace My
             End Set
         End Property
     End Class
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute(),  _
+     Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+     Global.System.Runtime.CompilerServices.CompilerGeneratedAttribute()>  _
+    Friend Module MySettingsProperty
+        
+        <Global.System.ComponentModel.Design.HelpKeywordAttribute("My.Settings")>  _
+        Friend ReadOnly Property Settings() As Global.DALDATOR.My.MySettings
+            Get
+                Return Global.DALDATOR.My.MySettings.Default
+            End Get
+        End Property
+    End Module
 End Namespace

@@ -189,7 +189,7 @@ Public Class ComPort
     ''' </summary>
     Private Function getResponse(ByVal readTo As String, ByVal timeout As Integer) As PortResponse
         Try
-            Return New PortResponse(ReadTo(readTo, timeout), PortRequestResult.SUCCESS)
+            Return New PortResponse(Me.ReadTo(readTo, timeout), PortRequestResult.SUCCESS)
         Catch ex As Exception
             Return New PortResponse(ex.Message, PortRequestResult.FAILED)
         End Try
@@ -274,7 +274,7 @@ Public Class ComPort
     Public Overrides ReadOnly Property AvailablePorts() As PortCollection
         Get
             _portCollection.Clear()
-            For Each port As String In My.Computer.Ports.SerialPortNames
+            For Each port As String In Global.DALDATOR.Core.My.Computer.Ports.SerialPortNames
                 _portCollection.Add(CType(Activator.CreateInstance(Me.GetType, port), IPORT))
             Next
             Return _portCollection
@@ -287,7 +287,7 @@ Public Class ComPort
     Public Shared ReadOnly Property SerialPortNames() As String()
         Get
             Dim listComPorts As New List(Of String)
-            listComPorts.AddRange(My.Computer.Ports.SerialPortNames)
+            listComPorts.AddRange(Global.DALDATOR.Core.My.Computer.Ports.SerialPortNames)
             Return listComPorts.ToArray
         End Get
     End Property
@@ -312,17 +312,17 @@ Public Class ComPort
 
         ' With no ports present the box stays empty; otherwise a missing default falls back to the
         ' first port.
-        If My.Computer.Ports.SerialPortNames.Count > 0 Then
-            For Each availablePort As String In My.Computer.Ports.SerialPortNames
+        If Global.DALDATOR.Core.My.Computer.Ports.SerialPortNames.Count > 0 Then
+            For Each availablePort As String In Global.DALDATOR.Core.My.Computer.Ports.SerialPortNames
                 combobox.Items.Add(availablePort)
             Next
 
             Try
                 bEventRaised = True
-                If My.Computer.Ports.SerialPortNames.Contains(defaultCOM) Then
+                If Global.DALDATOR.Core.My.Computer.Ports.SerialPortNames.Contains(defaultCOM) Then
                     combobox.Text = defaultCOM
                 Else
-                    combobox.Text = My.Computer.Ports.SerialPortNames.Item(0)
+                    combobox.Text = Global.DALDATOR.Core.My.Computer.Ports.SerialPortNames.Item(0)
                 End If
             Finally
                 bEventRaised = False

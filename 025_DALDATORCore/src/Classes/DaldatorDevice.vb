@@ -272,7 +272,7 @@ Namespace Classes
 			If Not PORT.IsOpen Then PORT.Open()
 			For Each p In ParamList
 				If p.ParamSupported Then
-					Dim retVal = LoadParam(p)
+					Dim retVal = p.LoadParam()
 				End If
 			Next
 		End Function
@@ -315,8 +315,27 @@ Namespace Classes
 		End Function
 
 		Protected Overrides Function doUploadParam(param As INTERFACEs.IPARAM) As Structures.PortResponse
-			Return Me.SendRequest(param, True)
+			Statemachine.DeviceStateIsUpload = True
+			Try
+				Return Me.SendRequest(param, True)
+			Finally
+				Statemachine.DeviceStateIsUpload = False
+			End Try
 		End Function
+
+		''' <summary>
+		''' State of the device: DeviceStateIsUpload is True while an upload is sent.
+		''' </summary>
+		Public ReadOnly Statemachine As New DaldatorDeviceStatemachine
+
+		''' <summary>
+		''' The device ID read from the device ("ve").
+		''' </summary>
+		Public ReadOnly Property ID As Integer
+			Get
+				Return DeviceID.ID
+			End Get
+		End Property
 		Protected Overrides Function doLoadParam(param As INTERFACEs.IPARAM) As Structures.PortResponse
 			Return Me.SendRequest(param, False)
 		End Function
@@ -355,7 +374,8 @@ Namespace Classes
 						End If
 					End If
 				End If
-				Return retVal
+				' An upload not answered "ok", or a read answered "no"/"ok", is a failed request.
+				Return New Structures.PortResponse(retVal.Answer, Enums.PortRequestResult.FAILED)
 
 			End SyncLock
 		End Function
@@ -405,16 +425,16 @@ Namespace Classes
 					' With no DeviceID the base value, which is Nothing here, is returned.
 					If Not Me.DeviceID Is Nothing Then
 						Select Case Me.DeviceID.ID
-							Case UPP.Enums.E_daldator_ID.p4, UPP.Enums.E_daldator_ID.p4a
-								Return My.Resources.Pulsar4_x80
-							Case UPP.Enums.E_daldator_ID.p140, UPP.Enums.E_daldator_ID.p140_2step
-								Return My.Resources.Serie140_x80
-							Case UPP.Enums.E_daldator_ID.p12, UPP.Enums.E_daldator_ID.p12a
-								Return My.Resources.Serie12_x80
-							Case UPP.Enums.E_daldator_ID.p561
-								Return My.Resources.Serie600_x80
+							Case Enums.E_daldator_ID.p4, Enums.E_daldator_ID.p4a
+								Return Global.DALDATOR.Core.My.Resources.Pulsar4_x80
+							Case Enums.E_daldator_ID.p140, Enums.E_daldator_ID.p140_2step
+								Return Global.DALDATOR.Core.My.Resources.Serie140_x80
+							Case Enums.E_daldator_ID.p12, Enums.E_daldator_ID.p12a
+								Return Global.DALDATOR.Core.My.Resources.Serie12_x80
+							Case Enums.E_daldator_ID.p561
+								Return Global.DALDATOR.Core.My.Resources.Serie600_x80
 							Case Else
-								Return My.Resources.unknown_x78
+								Return Global.DALDATOR.Core.My.Resources.unknown_x78
 						End Select
 					End If
 				End If
@@ -464,7 +484,7 @@ Namespace Classes
 #Region "Device Shorts"
 		Public ReadOnly Property IsDA6000 As Boolean
 			Get
-				Return Me.DeviceID.DeviceID = UPP.Enums.E_daldator_ID.DA6000
+				Return Me.DeviceID.DeviceID = Enums.E_daldator_ID.DA6000
 			End Get
 		End Property
 		Public ReadOnly Property IsDA6000T As Boolean
@@ -487,7 +507,7 @@ Namespace Classes
 		Public ReadOnly Property IsPIController As Boolean
 			Get
 				Select Case Me.DeviceID.DeviceID
-					Case UPP.Enums.E_daldator_ID.PI6000, UPP.Enums.E_daldator_ID.PI6000N
+					Case Enums.E_daldator_ID.PI6000, Enums.E_daldator_ID.PI6000N
 						Return True
 					Case Else
 						Return False
@@ -497,7 +517,7 @@ Namespace Classes
 		Public ReadOnly Property IsPI6000 As Boolean
 			Get
 				Select Case Me.DeviceID.DeviceID
-					Case UPP.Enums.E_daldator_ID.PI6000
+					Case Enums.E_daldator_ID.PI6000
 						Return True
 					Case Else
 						Return False
@@ -507,7 +527,7 @@ Namespace Classes
 		Public ReadOnly Property IsPI6000N As Boolean
 			Get
 				Select Case Me.DeviceID.DeviceID
-					Case UPP.Enums.E_daldator_ID.PI6000N
+					Case Enums.E_daldator_ID.PI6000N
 						Return True
 					Case Else
 						Return False
@@ -527,4 +547,8 @@ Namespace Classes
 
 	End Class
 
+
+	Public Class DaldatorDeviceStatemachine
+		Public DeviceStateIsUpload As Boolean
+	End Class
 End Namespace

@@ -111,7 +111,7 @@ Public Class DaldatorParamMaskContainer
                 SetState()
             Case ParamSettingName.VisibilityChanged
                 SetState()
-            Case ParamSettingName.ParamImage
+            Case ParamSettingName.Image
                 Me.Label_paramImage.Image = Me._param.ParamImage
                 SetState()
         End Select

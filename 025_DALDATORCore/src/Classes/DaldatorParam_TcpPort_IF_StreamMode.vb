@@ -33,14 +33,14 @@ Namespace Classes
         Friend _ignoreEx As Boolean
         Public Overrides Function doUploadParam(e As ParamUploadData) As PortResponse
             Select Case CInt(Val(e.Value))
-                Case DaldatorTcpPortStreamMode.normalmode
+                Case DaldatorTcpPortStreamMode.Polling
                     ' The value is sent twice with a 100 ms pause. Only the second response is
                     ' returned, and the first is discarded.
                     MyBase.doUploadParam(e)
                     Sleep(100)
                     Return MyBase.doUploadParam(e)
 
-                Case DaldatorTcpPortStreamMode.syncdataoutmode
+                Case DaldatorTcpPortStreamMode.Burst
                     Try
                         _ignoreEx = True
                         Dim resp As PortResponse = MyBase.doUploadParam(e)

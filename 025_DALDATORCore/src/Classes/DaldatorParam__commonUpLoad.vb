@@ -25,7 +25,7 @@ Public MustInherit Class DaldatorParam__commonUpLoad
         Return doUploadParam(e, Me._uppData)
     End Function
 
-    Public Overridable Function doUploadParam(ByVal e As ParamUploadData, ByVal uppData_upload As UPP.UppData) As Core.Structures.PortResponse
+    Public Overridable Overloads Function doUploadParam(ByVal e As ParamUploadData, ByVal uppData_upload As UPP.UppData) As Core.Structures.PortResponse
         Me.UppData = Initialize_pre_post_add(uppData_upload, e.Sensornumber, e.Value)
         Dim xResp = Me.Device.UploadParam(Me)
         If xResp.Result = Enums.PortRequestResult.SUCCESS Then
@@ -42,6 +42,28 @@ Public MustInherit Class DaldatorParam__commonUpLoad
         Return xResp
     End Function
 
+
+    ''' <summary>
+    ''' Loads the value for the addressed sensor; with bLoadRange its range ("CMD?") first. The
+    ''' default command is restored after each request.
+    ''' </summary>
+    Protected Overloads Function doLoadParam(ByVal e As ParamLoadData, ByVal bLoadRange As Boolean) As Core.Structures.PortResponse
+        Dim xResp As Core.Structures.PortResponse
+        If bLoadRange AndAlso Me._uppData.RangeUpp IsNot Nothing Then
+            Me.UppData = Initialize_pre_post(Me._uppData.RangeUpp, e.Sensornumber)
+            xResp = e.LoadParam
+            Me.UppData = Me._uppData
+        End If
+        Me.UppData = Initialize_pre_post(Me._uppData, e.Sensornumber)
+        xResp = e.LoadParam
+        Me.UppData = Me._uppData
+        If xResp.Result = Enums.PortRequestResult.SUCCESS AndAlso Me._uppData.TryParse(xResp.Answer) Then
+            e.SetLoadedParam(Me._uppData.CurValue)
+        Else
+            e.SetParamNotLoaded()
+        End If
+        Return xResp
+    End Function
 
     Public Overrides ReadOnly Property ParamRangeF As Structures.RangeF
         Get

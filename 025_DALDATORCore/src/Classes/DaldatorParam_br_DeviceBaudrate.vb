@@ -24,7 +24,7 @@ Namespace Classes
         ''' <summary>
         ''' Owned by this instance and released in Dispose after the base class has disposed.
         ''' </summary>
-        Private _image_locked As Bitmap = My.Resources.locked_x16
+        Private _image_locked As Bitmap = Global.DALDATOR.Core.My.Resources.locked_x16
 
 #Region "constructor/destructor"
 

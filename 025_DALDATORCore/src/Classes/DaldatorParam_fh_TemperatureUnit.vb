@@ -26,7 +26,7 @@ Namespace Classes
         Sub New(ByVal device As DaldatorDevice)
             MyBase.New(device)
             ParamText = "Unit"
-            ParamImage = My.Resources.unit_x16
+            ParamImage = Global.DALDATOR.Core.My.Resources.unit_x16
         End Sub
 
 #End Region 'constructor/destructor
@@ -36,6 +36,19 @@ Namespace Classes
         ''' The whole command travels in CMD_add with empty pre and post parts. UppData must point
         ''' at _fhData before Device.UploadParam sends it.
         ''' </summary>
+        Protected Overrides Function doLoadParam(ByVal e As ParamLoadData) As PortResponse
+            _fhData.CMD_pre = ""
+            _fhData.CMD_post = ""
+            Me.UppData = _fhData
+            Dim response As PortResponse = e.LoadParam
+            If response.Result = PortRequestResult.SUCCESS AndAlso _fhData.TryParse(response.Answer) Then
+                e.SetLoadedParam(response.Answer)
+            Else
+                e.SetParamNotLoaded()
+            End If
+            Return response
+        End Function
+
         Public Overrides Function doUploadParam(ByVal e As ParamUploadData) As PortResponse
 
             'cmd aufbereiten --> ToSend()

@@ -18,7 +18,7 @@ Namespace Classes
         Public Sub New(ByVal device As DaldatorDevice)
             MyBase.New(device, New gtData)
             Me.ParamText = "Tint"
-            Me.ParamImage = My.Resources.temp_x16
+            Me.ParamImage = Global.DALDATOR.Core.My.Resources.temp_x16
         End Sub
 
         Public Overrides Property ParamText() As String

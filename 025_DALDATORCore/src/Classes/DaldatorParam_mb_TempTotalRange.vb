@@ -18,7 +18,7 @@ Namespace Classes
         Public Sub New(ByVal device As DaldatorDevice)
             MyBase.New(device, New mbData)
             Me.ParamText = "Total Range"
-            Me.ParamImage = My.Resources.range_x16
+            Me.ParamImage = Global.DALDATOR.Core.My.Resources.range_x16
         End Sub
 
         Protected Overrides Sub OnDeviceParamUploaded(ByVal sender As Object, ByVal e As DALDATOR.Core.EventArgs.ParamLoadEventArgs)

@@ -23,7 +23,7 @@ Namespace Classes
         Public Sub New(ByVal device As DaldatorDevice)
             MyBase.New(device, New meData)
             Me.ParamText = "Sub Range"
-            Me.ParamImage = My.Resources.subrange_x16
+            Me.ParamImage = Global.DALDATOR.Core.My.Resources.subrange_x16
         End Sub
 
         Protected Overrides Sub OnDeviceParamUploaded(ByVal sender As Object, ByVal e As DALDATOR.Core.EventArgs.ParamLoadEventArgs)

@@ -24,7 +24,7 @@ Namespace Classes
         Public Sub New(ByVal device As DaldatorDevice)
             MyBase.New(device, New msData)
             Me.ParamText = "Temperature"
-            Me.ParamImage = My.Resources.temp_x16
+            Me.ParamImage = Global.DALDATOR.Core.My.Resources.temp_x16
         End Sub
 
         Friend Sub New(ByVal device As DaldatorDevice, ByVal uppData As DALDATOR.Core.UPP.UppData)

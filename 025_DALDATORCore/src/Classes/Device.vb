@@ -37,14 +37,14 @@ Partial Public MustInherit Class Device
 #Region "Events"
 
     Public Event SettingsChanged(sender As Object, e As System.EventArgs)
-    Public Event ParamLoaded As IDevice.ParamLoadedEventHandler
-    Public Event ParamUploaded As IDevice.ParamUploadedEventHandler
+    Public Event ParamLoaded As IDevice.ParamLoadedEventHandler Implements IDevice.ParamLoaded
+    Public Event ParamUploaded As IDevice.ParamUploadedEventHandler Implements IDevice.ParamUploaded
     ''' <summary>
     ''' Unlike the other parameter events, this one is not wired to Param in the constructors. It
     ''' fires only when OnParamSettingChanged is called.
     ''' </summary>
-    Public Event ParamSettingChanged As IDevice.ParamSettingChangedEventHandler
-    Public Event ParamMaskRefreshRequired As IDevice.ParamMaskRefreshRequiredEventHandler
+    Public Event ParamSettingChanged As IDevice.ParamSettingChangedEventHandler Implements IDevice.ParamSettingChanged
+    Public Event ParamMaskRefreshRequired As IDevice.ParamMaskRefreshRequiredEventHandler Implements IDevice.ParamMaskRefreshRequired
 
 #End Region
 
@@ -70,6 +70,10 @@ Partial Public MustInherit Class Device
     Public MustOverride Function GetDiscoverSubPorts(asyncProgress As DiscoverAsyncProgress, mainPort As IPORT, devices As DeviceCollection) As IPORT() Implements Core.INTERFACEs.IDevice.GetDiscoverSubPorts
 
     Public MustOverride Function ConnectDevice() As PortResponse Implements Core.INTERFACEs.IDevice.ConnectDevice
+
+    Public MustOverride ReadOnly Property PortTemplates As IPORT() Implements IDevice.PortTemplates
+    Public MustOverride ReadOnly Property DisplayText As String Implements IDevice.DisplayText
+    Public MustOverride ReadOnly Property DeviceSensors As IPARAM Implements IDevice.DeviceSensors
 
 #End Region
 
@@ -136,7 +140,7 @@ Partial Public MustInherit Class Device
 
 #Region "Dispose Ctor+Dtor"
 
-    Public ReadOnly Property IsDisposed As Boolean
+    Public ReadOnly Property IsDisposed As Boolean Implements IDisposableEx.IsDisposed
         Get
             Return _isDisposed
         End Get
@@ -402,7 +406,7 @@ Partial Public MustInherit Class Device
 #Region "Properties"
 
 
-    Public Property PORT As IPORT
+    Public Property PORT As IPORT Implements IDevice.PORT
         Get
             Return _port
         End Get
@@ -436,7 +440,7 @@ Partial Public MustInherit Class Device
     ''' Object for holding extra information.
     ''' </summary>
     ''' <remarks></remarks>
-    Public Property Node As Object
+    Public Property Node As Object Implements IDevice.Node
         Get
             Return _node
         End Get
@@ -452,7 +456,7 @@ Partial Public MustInherit Class Device
     End Property
 
 
-    Public ReadOnly Property ToDaldatorDevice As DaldatorDevice
+    Public ReadOnly Property ToDaldatorDevice As DaldatorDevice Implements IDevice.ToDaldatorDevice
         Get
             ' Throws InvalidCastException for other device types. Check IsDaldatorDevice first.
             Return DirectCast(Me, DaldatorDevice)
@@ -463,7 +467,7 @@ Partial Public MustInherit Class Device
     ''' Gives access to all parameters.
     ''' </summary>
     ''' <remarks></remarks>
-    Public ReadOnly Property ParamList As ParamCollection
+    Public ReadOnly Property ParamList As ParamCollection Implements IDevice.ParamList
         Get
             Return _paramCollection
         End Get
@@ -496,7 +500,7 @@ Partial Public MustInherit Class Device
     Private _sensorNumber As Integer
     Private _selectedSensornumber As Integer
 
-    Public Property Sensornumber As Integer
+    Public Property Sensornumber As Integer Implements IDevice.Sensornumber
         Get
             Return _sensorNumber
         End Get
@@ -507,7 +511,7 @@ Partial Public MustInherit Class Device
             _sensorNumber = value
         End Set
     End Property
-    Public Property SelectedSensornumber As Integer
+    Public Property SelectedSensornumber As Integer Implements IDevice.SelectedSensornumber
         Get
             Return _selectedSensornumber
         End Get
@@ -524,7 +528,7 @@ Partial Public MustInherit Class Device
     End Property
 
 
-    Public ReadOnly Property DeviceSensorsIsNotNothing As Boolean
+    Public ReadOnly Property DeviceSensorsIsNotNothing As Boolean Implements IDevice.DeviceSensorsIsNotNothing
         Get
             Return Not Me.DeviceSensors Is Nothing
         End Get
@@ -532,7 +536,7 @@ Partial Public MustInherit Class Device
 
     Private _paramPanel As IParamPanel
 
-    Public Overridable ReadOnly Property ParamPanel As IParamPanel
+    Public Overridable ReadOnly Property ParamPanel As IParamPanel Implements IDevice.ParamPanel
         Get
             ' Created once on first access and reused, so every dialog opened by ShowParamDialog
             ' gets the same panel instance.
@@ -547,7 +551,7 @@ Partial Public MustInherit Class Device
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Protected ReadOnly Property InvokableForm As Form
+    Protected ReadOnly Property InvokableForm As Form Implements IDevice.InvokableForm
         Get
             Return FormEx.InvokableForm
         End Get
@@ -555,7 +559,7 @@ Partial Public MustInherit Class Device
 
     Private _measurement As IPointStreamMeasurement
 
-    Public Property Measurement As IPointStreamMeasurement
+    Public Property Measurement As IPointStreamMeasurement Implements IDevice.Measurement
         Get
             Return _measurement
         End Get
@@ -566,7 +570,7 @@ Partial Public MustInherit Class Device
 
 
     Friend _deviceImage As Drawing.Bitmap
-    Public Overridable Property DeviceImage As Drawing.Bitmap
+    Public Overridable Property DeviceImage As Drawing.Bitmap Implements IDevice.DeviceImage
         Get
             Return _deviceImage
         End Get
@@ -594,7 +598,7 @@ Partial Public MustInherit Class Device
     Private _discoverTreeNode As New DiscoverTreeNode
 
 
-    Public Property TreeNodeTemplate As DiscoverTreeNode
+    Public Property TreeNodeTemplate As DiscoverTreeNode Implements IDevice.TreeNodeTemplate
         Get
             Return _discoverTreeNode
         End Get

@@ -13,7 +13,7 @@ Namespace Classes
 #Region "constructor/destructor"
         Public Sub New()
             InitializeComponent()
-            Image = My.Resources.add_x16
+            Image = Global.DALDATOR.Core.My.Resources.add_x16
             ImageAlign = ContentAlignment.MiddleCenter
             Cursor = Cursors.Hand
             setState()

@@ -11,7 +11,7 @@ Public Class DeviceAddDialog
     ''' </summary>
     Sub New()
         InitializeComponent()
-        Me.Icon = My.Resources.add_icon
+        Me.Icon = Global.DALDATOR.Core.My.Resources.add_icon
         Me.AcceptButton = Me.Button_add
         Me.CancelButton = Me.Button_cancel
         ComboBox_port.DropDownStyle = ComboBoxStyle.DropDownList

@@ -17,7 +17,7 @@ Public Class DiscoverButton
         ' Add any initialization after the InitializeComponent() call.
         setState()
         Me.Cursor = System.Windows.Forms.Cursors.Hand
-        Me.Image = My.Resources.discover_x32
+        Me.Image = Global.DALDATOR.Core.My.Resources.discover_x32
         Me.TextImageRelation = Windows.Forms.TextImageRelation.ImageBeforeText
         Me.ImageAlign = System.Drawing.ContentAlignment.MiddleRight
     End Sub

@@ -24,7 +24,7 @@ Partial Class MeasurementControl
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub InitializeComponent()
         Me.components = New System.ComponentModel.Container
-        Me.ExplorerEx1 = New DALDATOR.ExplorerEx.ExplorerEx
+        Me.ExplorerEx1 = New DALDATOR.Core.Classes.ExplorerEx
         Me.MenuStrip1 = New System.Windows.Forms.MenuStrip
         Me.Button_start = New System.Windows.Forms.ToolStripMenuItem
         Me.Button_pause = New System.Windows.Forms.ToolStripMenuItem
@@ -132,7 +132,7 @@ Partial Class MeasurementControl
     Friend WithEvents Button_pause As System.Windows.Forms.ToolStripMenuItem
     Friend WithEvents ErrorProvider1 As System.Windows.Forms.ErrorProvider
     Friend WithEvents Button_history As System.Windows.Forms.ToolStripMenuItem
-    Public WithEvents ExplorerEx1 As DALDATOR.ExplorerEx.ExplorerEx
+    Public WithEvents ExplorerEx1 As DALDATOR.Core.Classes.ExplorerEx
     Friend WithEvents Button_open As System.Windows.Forms.ToolStripMenuItem
 
 End Class

@@ -77,11 +77,11 @@ Public Class MeasurementControl
     Public Sub New()
         '/// This call is required by the designer.
         InitializeComponent()
-        Me.Button_start.Image = My.Resources.play_x32
-        Me.Button_pause.Image = My.Resources.pause_x32
-        Me.Button_stop.Image = My.Resources.stop_x32
-        Me.Button_history.Image = My.Resources.discover_x32
-        Me.Button_open.Image = My.Resources.open_32
+        Me.Button_start.Image = Global.DALDATOR.Core.My.Resources.play_x32
+        Me.Button_pause.Image = Global.DALDATOR.Core.My.Resources.pause_x32
+        Me.Button_stop.Image = Global.DALDATOR.Core.My.Resources.stop_x32
+        Me.Button_history.Image = Global.DALDATOR.Core.My.Resources.discover_x32
+        Me.Button_open.Image = Global.DALDATOR.Core.My.Resources.open_32
         Me.ExplorerEx1.HideMenuItemComment()
         Me.ExplorerEx1.HideDataGridView()
         Me.ExplorerEx1.HideMenuStrip()
@@ -397,7 +397,7 @@ Public Class MeasurementControl
                 ' and the user is asked once more.
                 If (FileEx.IsFileProtected(Me.OfflineFilename)) Then
                     FileEx.RemoveFileProtection(Me.OfflineFilename)
-                    If (MessageBox.Show("Save previous measurement before starting a new measurement?", My.Application.Info.ProductName, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = DialogResult.Yes) Then
+                    If (MessageBox.Show("Save previous measurement before starting a new measurement?", Global.DALDATOR.Core.My.Application.Info.ProductName, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1) = DialogResult.Yes) Then
                         Me.ShowSaveFileDialog()
                     End If
                 End If

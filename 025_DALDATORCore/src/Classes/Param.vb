@@ -138,7 +138,7 @@ Partial Public MustInherit Class Param
 
 #Region "Implemets of IPARAM.ParamSettingChanged"
     ''' <summary><see cref="IPARAM.ParamSettingChangedEventHandler">IPARAM.ParamSettingChangedEventHandler</see></summary>
-    Public Event ParamSettingChanged As IPARAM.ParamSettingChangedEventHandler
+    Public Event ParamSettingChanged As IPARAM.ParamSettingChangedEventHandler Implements IPARAM.ParamSettingChanged
 #End Region
 
 #End Region
@@ -184,6 +184,23 @@ Partial Public MustInherit Class Param
 #Region "Param Measure"
     Public Overridable Sub Measure(e As DALDATOR.Core.EventArgs.ParamMeasureEventArgs) Implements IPARAM.Measure
         MeasureMethod(e)
+    End Sub
+
+    ''' <summary>
+    ''' Measures the sensor at most once every ms milliseconds; in between, the last value is given.
+    ''' </summary>
+    Public Sub MeasureEach(e As ParamMeasureEventArgs, ms As Integer) Implements IPARAM.MeasureEach
+        If timeoutArray Is Nothing OrElse timeoutArray.Length <= e.Sensornumber Then
+            ReDim Preserve timeoutArray(e.Sensornumber) : ReDim Preserve oldMeasuredValueArray(e.Sensornumber)
+        End If
+        If Now < timeoutArray(e.Sensornumber) Then
+            e.PortResponse = New PortResponse(CStr(oldMeasuredValueArray(e.Sensornumber)), PortRequestResult.SUCCESS)
+            e.MeasuredValue = oldMeasuredValueArray(e.Sensornumber)
+            Return
+        End If
+        MeasureMethod(e)
+        timeoutArray(e.Sensornumber) = Now.AddMilliseconds(ms)
+        oldMeasuredValueArray(e.Sensornumber) = e.MeasuredValue
     End Sub
 
 
@@ -280,13 +297,36 @@ Partial Public MustInherit Class Param
     Protected MustOverride Function doLoadParam(e As ParamLoadData) As PortResponse
     Public MustOverride Function doUploadParam(e As ParamUploadData) As PortResponse
 
+    Public Sub New(device As IDevice)
+        Me.Device = device
+        Const_PortResponse_notSupported = New PortResponse(New NotSupportedException().Message, PortRequestResult.FAILED)
+    End Sub
+
+    Public MustOverride ReadOnly Property ParamSupported As Boolean Implements IPARAM.ParamSupported
+    Public MustOverride ReadOnly Property ParamValueIsReadOnly As Boolean Implements IPARAM.ParamValueIsReadOnly
+    Public MustOverride ReadOnly Property ParamValueIsMeasurable As Boolean Implements IPARAM.ParamValueIsMeasurable
+    Public MustOverride ReadOnly Property ParamUnit As String Implements IPARAM.ParamUnit
+    Protected MustOverride Function GetValueDisplayText(value As Object) As String Implements IPARAM.GetValueDisplayText
+    Protected MustOverride Function GetValueMaskObject(value As Object) As Object
+
+    Public Overridable ReadOnly Property ParamRangeF As RangeF Implements IPARAM.ParamRangeF
+        Get
+            Return Const_EmptyRange
+        End Get
+    End Property
+    Public Overridable ReadOnly Property ParamMaskEnabled As Boolean Implements IPARAM.ParamMaskEnabled
+        Get
+            Return True
+        End Get
+    End Property
+
 #End Region
 
 #Region "Param Value Property    "
 
     Dim timeoutArray As Date(), oldMeasuredValueArray As Single()
     Friend _paramValue As Object
-    Public Overridable Property ParamValue As Object
+    Public Overridable Property ParamValue As Object Implements IPARAM.ParamValue
         Get
             Return _paramValue
         End Get
@@ -352,14 +392,14 @@ Partial Public MustInherit Class Param
             Return ParamValue Is Nothing
         End Get
     End Property
-    Public ReadOnly Property ParamValueIsNotNull As Boolean
+    Public ReadOnly Property ParamValueIsNotNull As Boolean Implements IPARAM.ParamValueIsNotNull
         Get
             Return ParamValue IsNot Nothing
         End Get
     End Property
 
     Dim _sensorNumber As Integer
-    Public Property Sensornumber As Integer
+    Public Property Sensornumber As Integer Implements IPARAM.Sensornumber
         Get
             ' With a device attached, the device's number wins; _sensorNumber is only read and
             ' written while Device is Nothing.
@@ -387,7 +427,7 @@ Partial Public MustInherit Class Param
     End Property
 
     Dim _selectedSensornumber As Integer
-    Public Property SelectedSensornumber As Integer
+    Public Property SelectedSensornumber As Integer Implements IPARAM.SelectedSensornumber
         Get
             Return _selectedSensornumber
         End Get
@@ -401,8 +441,9 @@ Partial Public MustInherit Class Param
 
 #Region "Param Mask Property"
     Dim _paramMask As Control
-    Public Property ParamMask As Control
+    Public Property ParamMask As Control Implements IPARAM.ParamMask
         Get
+            If _paramMask Is Nothing Then ctrParamMask()
             Return _paramMask
         End Get
         Set(value As Control)
@@ -412,7 +453,7 @@ Partial Public MustInherit Class Param
     End Property
 
 
-    Protected ReadOnly Property InvokableForm As Form
+    Protected ReadOnly Property InvokableForm As Form Implements IPARAM.InvokableForm
         Get
             Return FormEx.InvokableForm
         End Get
@@ -422,7 +463,7 @@ Partial Public MustInherit Class Param
 #Region "Param Measurement Property"
     Dim _measurement As DALDATOR.Core.INTERFACEs.IPointStreamMeasurement
 
-    Public Property Measurement As IPointStreamMeasurement
+    Public Property Measurement As IPointStreamMeasurement Implements IPARAM.Measurement
         Get
             Return _measurement
         End Get
@@ -435,7 +476,7 @@ Partial Public MustInherit Class Param
 #Region "Param Image Property"
     Dim _paramImage As Bitmap
 
-    Public Overridable Property ParamImage As System.Drawing.Bitmap
+    Public Overridable Property ParamImage As System.Drawing.Bitmap Implements IPARAM.ParamImage
         Get
             Return _paramImage
         End Get
@@ -448,12 +489,12 @@ Partial Public MustInherit Class Param
 
 #Region "Param Events"
     ''' <summary>Raised after Param is loaded from the DALDATOR Device (automatically, or by calling LoadParam)</summary>
-    Public Event ParamLoaded As IPARAM.ParamLoadedEventHandler
+    Public Event ParamLoaded As IPARAM.ParamLoadedEventHandler Implements IPARAM.ParamLoaded
 
     ''' <summary>Raised after Param is uploaded to the DALDATOR Device by setting the ParamValue Property if the Param <hr/> 
     ''' - IS <b>not readonly</b><hr/>
     ''' - does have a non-empty value</summary>
-    Public Event ParamUploaded As IPARAM.ParamUploadedEventHandler
+    Public Event ParamUploaded As IPARAM.ParamUploadedEventHandler Implements IPARAM.ParamUploaded
 
     ''' <summary>Raised if a refresh of the Param Mask is required.
     ''' This includes the following possible changes
@@ -462,7 +503,7 @@ Partial Public MustInherit Class Param
     ''' - ParamSupported Changed
     ''' - Paramreadonly Changed
     ''' </summary>
-    Public Event ParamMaskRefreshRequired As IPARAM.ParamMaskRefreshRequiredEventHandler
+    Public Event ParamMaskRefreshRequired As IPARAM.ParamMaskRefreshRequiredEventHandler Implements IPARAM.ParamMaskRefreshRequired
 
 #Region "Param ExEvents"
 
@@ -574,7 +615,7 @@ Partial Public MustInherit Class Param
 
 #Region "LoadRequired Property:Load required by Param Mask"
     Dim _loadRequired As Boolean
-    Public Overridable Property LoadRequired As Boolean
+    Public Overridable Property LoadRequired As Boolean Implements IPARAM.LoadRequired
         Get
             Return _loadRequired
         End Get
@@ -613,7 +654,7 @@ Partial Public MustInherit Class Param
         End Set
     End Property
 
-    Public ReadOnly Property ParamValueToDisplayText As String
+    Public ReadOnly Property ParamValueToDisplayText As String Implements IPARAM.ParamValueToDisplayText
         Get
             Return GetValueDisplayText(ParamValue)
         End Get
@@ -691,7 +732,7 @@ Partial Public MustInherit Class Param
         End Get
     End Property
 
-    Public Overridable Property ParamValueToRangeF As RangeF
+    Public Overridable Property ParamValueToRangeF As RangeF Implements IPARAM.ParamValueToRangeF
         Get
             Return ParamValueToObject
         End Get
@@ -700,7 +741,7 @@ Partial Public MustInherit Class Param
         End Set
     End Property
 
-    Public ReadOnly Property ParamValueIsStringArray As Boolean
+    Public ReadOnly Property ParamValueIsStringArray As Boolean Implements IPARAM.ParamValueIsStringArray
         Get
             ' True for any IEnumerable(Of String), which is wider than the String() that
             ' ParamValueToStringArray returns.
@@ -708,7 +749,7 @@ Partial Public MustInherit Class Param
         End Get
     End Property
 
-    Public Property ParamValueToStringArray As String()
+    Public Property ParamValueToStringArray As String() Implements IPARAM.ParamValueToStringArray
         Get
             Return ParamValueToObject
         End Get
@@ -725,7 +766,7 @@ Partial Public MustInherit Class Param
 #Region "Param Text Property"
     ''' <summary>Holds the Text of this Param</summary>
     Dim _paramText As String
-    Public Overridable Property ParamText As String
+    Public Overridable Property ParamText As String Implements IPARAM.ParamText
         Get
             Return _paramText
         End Get
@@ -752,7 +793,7 @@ Partial Public MustInherit Class Param
 #Region "Param Device Property"
     ''' <summary>Reference to Device</summary>
     Dim WithEvents _device As IDevice
-    Public Property Device As IDevice
+    Public Property Device As IDevice Implements IPARAM.Device
         Get
             Return _device
         End Get
@@ -778,7 +819,7 @@ Partial Public MustInherit Class Param
 #Region "Param Node Property"
     ''' <summary>to hold a TreeNode or other GUI elements</summary>
     Dim _node As Object
-    Public Property Node As Object
+    Public Property Node As Object Implements IPARAM.Node
         Get
             Return _node
         End Get
@@ -805,7 +846,7 @@ Partial Public MustInherit Class Param
 #Region "Param ToolTipText Property"
     ''' <summary>gets/sets a ToolTipText for this Param, e.g. a few Text describing this Param more in detail</summary>
     Dim _toolTipText As String
-    Public Overridable Property ToolTipText As String
+    Public Overridable Property ToolTipText As String Implements IPARAM.ToolTipText
         Get
             Return _toolTipText
         End Get

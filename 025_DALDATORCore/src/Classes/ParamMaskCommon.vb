@@ -28,7 +28,7 @@ Public Class ParamMaskCommon
             ByVal control_setStateAddress As WaitCallback,
             ByVal control_accept As WaitCallback,
             ByVal control_ElementUploadEvent As ElementUploadEvent)
-        _info_icon = My.Resources.info_icon
+        _info_icon = Global.DALDATOR.Core.My.Resources.info_icon
         _errorProvider = errorProvider
         ' Keeps the provider's own icon so SetState can switch back to it after showing the info
         ' icon.
@@ -104,7 +104,7 @@ Public Class ParamMaskCommon
         End If
         ' Only settings that change what SetState shows trigger a refresh.
         Select Case e.SettingName
-            Case ParamSettingName.ParamImage,
+            Case ParamSettingName.Image,
                  ParamSettingName.ParamReadOnly,
                  ParamSettingName.ParamSupported,
                  ParamSettingName.ValueIsMeasurable

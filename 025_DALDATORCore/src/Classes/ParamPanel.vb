@@ -23,7 +23,7 @@ Partial Public Class ParamPanel
         ' Moved off screen instead of hidden, because a hidden button cannot take focus;
         ' ParamUploaded moves the focus here.
         Me.Button_focus.Location = New System.Drawing.Point(-1000, -1000)
-        Me.Button_load.Image = My.Resources.refresh_x32
+        Me.Button_load.Image = Global.DALDATOR.Core.My.Resources.refresh_x32
         Me.Button_load.Text = ""
         Me.ProgressBar1.Visible = False
         Me.ProgressBar1.Dock = DockStyle.Fill

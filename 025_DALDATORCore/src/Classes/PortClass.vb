@@ -34,6 +34,12 @@ Namespace Classes
 
         Public MustOverride Function ReadExisting(timeout As Integer) As String Implements INTERFACEs.IPORT.ReadExisting
 
+        Public MustOverride ReadOnly Property CommObject As Object
+        Public MustOverride ReadOnly Property IsOpen As Boolean Implements IPORT.IsOpen
+        Public MustOverride ReadOnly Property BytesToRead As Integer
+        Public MustOverride ReadOnly Property AvailablePorts As PortCollection Implements IPORT.AvailablePorts
+        Public MustOverride ReadOnly Property DisplayText As String Implements IPORT.DisplayText
+
         Public Overrides Function ToString() As String
             If Me.IsOpen Then
                 If IsCOM Then Return "COM, Opened"
@@ -50,11 +56,11 @@ Namespace Classes
 
         Private _isDisposed As Boolean
         Protected _portCollection As New PortCollection
-        Public Event _Lost As INTERFACEs.IPORT._LostEventHandler
+        Public Event _Lost As INTERFACEs.IPORT._LostEventHandler Implements INTERFACEs.IPORT._Lost
         Protected Overridable Sub OnLost(e As System.EventArgs)
             RaiseEvent _Lost(Me, e)
         End Sub
-        ReadOnly Property IsDisposed As Boolean
+        ReadOnly Property IsDisposed As Boolean Implements IDisposableEx.IsDisposed
             Get
                 Return _isDisposed
             End Get
@@ -138,7 +144,7 @@ Namespace Classes
             Try
                 ' Baud rates not listed fall to Case Else and get the same values as BR115200.
                 Select Case bd
-                    Case Baudrate.BR1200
+                    Case Baudrate.Bd1200
                         ' The comparison is case-sensitive. Any other upp, including Nothing,
                         ' takes the second value and is returned without scaling.
                         If upp = "ve" OrElse upp = "ms" Then
@@ -148,7 +154,7 @@ Namespace Classes
                             rest = 708
                             Exit Function
                         End If
-                    Case Baudrate.BR2400
+                    Case Baudrate.Bd2400
                         If upp = "ve" OrElse upp = "ms" Then
                             rest = 80
                             Exit Function
@@ -156,7 +162,7 @@ Namespace Classes
                             rest = 425
                             Exit Function
                         End If
-                    Case Baudrate.BR4800
+                    Case Baudrate.Bd4800
                         If upp = "ve" OrElse upp = "ms" Then
                             rest = 40
                             Exit Function
@@ -164,7 +170,7 @@ Namespace Classes
                             rest = 255
                             Exit Function
                         End If
-                    Case Baudrate.BR9600
+                    Case Baudrate.Bd9600
                         If upp = "ve" OrElse upp = "ms" Then
                             rest = 21
                             Exit Function
@@ -172,7 +178,7 @@ Namespace Classes
                             rest = 153
                             Exit Function
                         End If
-                    Case Baudrate.BR19200
+                    Case Baudrate.Bd19200
                         If upp = "ve" OrElse upp = "ms" Then
                             rest = 11
                             Exit Function
@@ -180,7 +186,7 @@ Namespace Classes
                             rest = 153
                             Exit Function
                         End If
-                    Case Baudrate.BR38400
+                    Case Baudrate.Bd38400
                         If upp = "ve" OrElse upp = "ms" Then
                             rest = 6
                             Exit Function
@@ -188,7 +194,7 @@ Namespace Classes
                             rest = 55
                             Exit Function
                         End If
-                    Case Baudrate.BR57600
+                    Case Baudrate.Bd57600
                         If upp = "ve" OrElse upp = "ms" Then
                             rest = 4
                             Exit Function
@@ -196,7 +202,7 @@ Namespace Classes
                             rest = 33
                             Exit Function
                         End If
-                    Case Baudrate.BR115200
+                    Case Baudrate.Bd115200
                         If upp = "ve" OrElse upp = "ms" Then
                             rest = 3
                             Exit Function
@@ -237,25 +243,25 @@ Namespace Classes
         End Function
 
 
-        Public Event _SettingsChanged As INTERFACEs.IPORT._SettingsChangedEventHandler
+        Public Event _SettingsChanged As INTERFACEs.IPORT._SettingsChangedEventHandler Implements INTERFACEs.IPORT._SettingsChanged
         Protected Overridable Sub OnSettingsChanged(e As System.EventArgs)
             RaiseEvent _SettingsChanged(Me, e)
         End Sub
         Public Property Tag As Object
-        Public Property Node As Object
-        Public Property Device As DALDATOR.Core.INTERFACEs.IDevice
-        Public Property Devices As New DeviceCollection
-        ReadOnly Property IsCOM As Boolean
+        Public Property Node As Object Implements IPORT.Node
+        Public Property Device As DALDATOR.Core.INTERFACEs.IDevice Implements IPORT.Device
+        Public Property Devices As New DeviceCollection Implements IPORT.Devices
+        ReadOnly Property IsCOM As Boolean Implements IPORT.IsCOM
             Get
                 Return (TypeOf Me Is IComPort)
             End Get
         End Property
-        ReadOnly Property IsTCP As Boolean
+        ReadOnly Property IsTCP As Boolean Implements IPORT.IsTCP
             Get
                 Return (TypeOf Me Is ITcpPort)
             End Get
         End Property
-        Public ReadOnly Property IsTCP_DALDATOR As Boolean
+        Public ReadOnly Property IsTCP_DALDATOR As Boolean Implements IPORT.IsTCP_DALDATOR
             Get
                 Return (TypeOf Me Is DaldatorTcpPort)
             End Get
@@ -264,7 +270,7 @@ Namespace Classes
         ''' Return Me is a run-time conversion, so check IsCOM first or the cast fails with
         ''' InvalidCastException.
         ''' </summary>
-        Public ReadOnly Property ToCOM As IComPort
+        Public ReadOnly Property ToCOM As IComPort Implements IPORT.ToCOM
             Get
                 Return Me
             End Get
@@ -272,7 +278,7 @@ Namespace Classes
         ''' <summary>
         ''' Check IsTCP first, or the conversion fails at run time.
         ''' </summary>
-        Public ReadOnly Property ToTCP As ITcpPort
+        Public ReadOnly Property ToTCP As ITcpPort Implements IPORT.ToTCP
             Get
                 Return Me
             End Get
@@ -280,13 +286,13 @@ Namespace Classes
         ''' <summary>
         ''' Check IsTCP_DALDATOR first, or the conversion fails at run time.
         ''' </summary>
-        Public ReadOnly Property ToTCP_DALDATOR As DaldatorTcpPort
+        Public ReadOnly Property ToTCP_DALDATOR As DaldatorTcpPort Implements IPORT.ToTCP_DALDATOR
             Get
                 Return Me
             End Get
         End Property
         Friend _treeNodeTemplate As New DiscoverTreeNode
-        Public Property TreeNodeTemplate As DiscoverTreeNode
+        Public Property TreeNodeTemplate As DiscoverTreeNode Implements IPORT.TreeNodeTemplate
             Get
                 Return _treeNodeTemplate
             End Get
@@ -296,7 +302,7 @@ Namespace Classes
         End Property
 
 
-        Public Property ParamDevice As IDevice
+        Public Property ParamDevice As IDevice Implements IPORT.ParamDevice
         Protected _bBurst As Boolean
         ''' <summary>
         ''' The base type has no burst support. Ports that offer it must override this, or callers
@@ -306,7 +312,7 @@ Namespace Classes
             Throw New NotImplementedException("no burst object is defined for this kind of ports")
         End Function
 
-        Public Event _DataReceived As INTERFACEs.IPORT._DataReceivedEventHandler
+        Public Event _DataReceived As INTERFACEs.IPORT._DataReceivedEventHandler Implements INTERFACEs.IPORT._DataReceived
         Protected Overridable Sub OnDataReceived(e As DALDATOR.Core.EventArgs.PortDataReceivedEventArgs)
             raisDataReceived(e)
 

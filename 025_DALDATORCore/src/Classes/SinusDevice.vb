@@ -88,6 +88,10 @@ Namespace Classes
 	''' </summary>
 	Public Class SinusDeviceRangeParam : Inherits Param
 
+		Public Sub New(ByVal device As IDevice)
+			MyBase.New(device)
+		End Sub
+
 		Friend _rangeF_def As RangeF
 		Friend _rangeF As RangeF
 
@@ -263,6 +267,10 @@ Namespace Classes
 	''' _value is the pause in milliseconds between signal steps.
 	''' </summary>
 	Public Class SinusDeviceIntervalParam : Inherits Param
+
+		Public Sub New(ByVal device As IDevice)
+			MyBase.New(device)
+		End Sub
 		Friend _value As Integer
 		Friend _range_intervall As RangeF
 		Protected Overrides Function CreateParamMask() As Control

@@ -238,13 +238,13 @@ Namespace Classes
 
         Public Sub WriteToPORT(ByVal s As String)
             PORT.Write(s)
-            My.Application.Log.WriteEntry(String.Format("T: {0}+CR", s.Replace(vbCr, String.Empty)))
+            Global.DALDATOR.Core.My.Application.Log.WriteEntry(String.Format("T: {0}+CR", s.Replace(vbCr, String.Empty)))
         End Sub
         Public Function ReadFromPORT() As String
             ' ReadTo strips the CR terminator, so callers get the bare answer.
             Dim s As String = PORT.ReadTo(vbCr)
-            My.Application.Log.WriteEntry(String.Format("R: {0}+CR", s))
-            My.Application.Log.WriteEntry(" ")
+            Global.DALDATOR.Core.My.Application.Log.WriteEntry(String.Format("R: {0}+CR", s))
+            Global.DALDATOR.Core.My.Application.Log.WriteEntry(" ")
             Return s
         End Function
 

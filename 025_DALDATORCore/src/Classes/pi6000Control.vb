@@ -52,14 +52,14 @@ Public Class pi6000Control
         Me._pi6000Param = New Pi6000ParametersClass(Me._pi6000)
         Me._pi6000Controlling = New Pi6000ControllingClass
 
-        Me._image_stop = My.Resources.Resources.stop_x32
-        Me._image_start = My.Resources.Resources.play_x32
-        Me._image_laserOn_16 = My.Resources.Resources.laserOn_16
-        Me._image_laserOff_16 = My.Resources.Resources.laserOff_16
+        Me._image_stop = Global.DALDATOR.Core.My.Resources.Resources.stop_x32
+        Me._image_start = Global.DALDATOR.Core.My.Resources.Resources.play_x32
+        Me._image_laserOn_16 = Global.DALDATOR.Core.My.Resources.Resources.laserOn_16
+        Me._image_laserOff_16 = Global.DALDATOR.Core.My.Resources.Resources.laserOff_16
 
         InitializeComponent()
 
-        Me._button_refresh.Image = My.Resources.Resources.refresh12x12
+        Me._button_refresh.Image = Global.DALDATOR.Core.My.Resources.Resources.refresh12x12
 
         Me._label_Kp_range.Text = String.Format("Kp  ({0}..{1})", Me.pi6000.KpRange.Min, Me.pi6000.KpRange.Max)
         Me._label_Ti_range.Text = String.Format("Ti  ({0}..{1})", Me.pi6000.TiRange.Min, Me.pi6000.TiRange.Max)
@@ -96,7 +96,7 @@ Public Class pi6000Control
         Me._button_focus.Focus()
     End Sub
 
-    Private Sub eventHanding(sender As Object, e As EventArgs) Handles _
+    Private Sub eventHanding(sender As Object, e As System.EventArgs) Handles _
             _button_startStop.Click, _
             _button_refresh.Click, _
             _button_connection.Click, _
@@ -518,7 +518,7 @@ Public Class pi6000Control
     End Class
     <System.Diagnostics.DebuggerNonUserCode()> _
     Public Class MySettingsEventArgs
-        Inherits EventArgs
+        Inherits System.EventArgs
         Private _pi6000Param As Pi6000ParametersClass
 
         Public Sub New(pi6000Param As Pi6000ParametersClass)

@@ -10,15 +10,15 @@ Namespace Classes
 ''' </summary>
 Public Class pi6000ManualOperating
 
-    Public Event _ManualOperatingStarted(ByVal sender As Object, ByVal e As EventArgs)
-    Public Event _ManualOperatingStopped(ByVal sender As Object, ByVal e As EventArgs)
-    Public Event _Connected(ByVal sender As Object, ByVal e As EventArgs)
-    Public Event _Disconnected(ByVal sender As Object, ByVal e As EventArgs)
-    Public Event _LoadMySettingsRequired(ByVal sender As Object, ByVal e As EventArgs)
-    Public Event _SaveMySettingsRequired(ByVal sender As Object, ByVal e As EventArgs)
-    Public Event _Closed(ByVal sender As Object, ByVal e As EventArgs)
-    Public Event _SetState(ByVal sender As Object, ByVal e As EventArgs)
-    Public Event _ActualTempAvailable(ByVal sender As Object, ByVal e As EventArgs)
+    Public Event _ManualOperatingStarted(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Event _ManualOperatingStopped(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Event _Connected(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Event _Disconnected(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Event _LoadMySettingsRequired(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Event _SaveMySettingsRequired(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Event _Closed(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Event _SetState(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Event _ActualTempAvailable(ByVal sender As Object, ByVal e As System.EventArgs)
 
     Private WithEvents _bgw As New BackgroundWorker With {.WorkerSupportsCancellation = True}
     Friend WithEvents _carSystem As New DaldatorCarSystemControl
@@ -29,8 +29,8 @@ Public Class pi6000ManualOperating
     Private _sTi As String = "0"
     Private _sKp As String = "0"
     Private _sYmax As String = "0"
-    Private _image_laserOn_16 As Bitmap = My.Resources.laserOn_16
-    Private _image_laserOff_16 As Bitmap = My.Resources.laserOff_16
+    Private _image_laserOn_16 As Bitmap = Global.DALDATOR.Core.My.Resources.laserOn_16
+    Private _image_laserOff_16 As Bitmap = Global.DALDATOR.Core.My.Resources.laserOff_16
     Friend WithEvents _toolTip As ToolTip
     ''' <summary>
     ''' Command flags: set by UI handlers, read and cleared by the worker loop.
@@ -40,18 +40,18 @@ Public Class pi6000ManualOperating
     Private _bClose As Boolean
     Private _dSetStateTemp, _dNow As DateTime
     Private _pyrometerRange As Range
-    Private _image_start As Bitmap = My.Resources.play_x32
-    Private _image_stop As Bitmap = My.Resources.stop_x32
+    Private _image_start As Bitmap = Global.DALDATOR.Core.My.Resources.play_x32
+    Private _image_stop As Bitmap = Global.DALDATOR.Core.My.Resources.stop_x32
     Private _avgBuilder As New AvgBuilder(AvgMode.FIFO, 500)
 
     Public Sub New()
         Me.InitializeComponent()
-        Me.Text = String.Format("{0}   {1}", My.Application.Info.ProductName, My.Application.Info.Version.ToString)
+        Me.Text = String.Format("{0}   {1}", Global.DALDATOR.Core.My.Application.Info.ProductName, Global.DALDATOR.Core.My.Application.Info.Version.ToString)
         ' The designer texts hold a {0} placeholder, which is filled once with the unit here.
         Me._label_Kp.Text = String.Format(Me._label_Kp.Text, Me._pi6000.KpUnit)
         Me._label_Ti.Text = String.Format(Me._label_Ti.Text, Me._pi6000.TiUnit)
         Me._label_Ymax.Text = String.Format(Me._label_Ymax.Text, Me._pi6000.YmaxUnit)
-        Me._button_refresh.Image = My.Resources.refresh12x12
+        Me._button_refresh.Image = Global.DALDATOR.Core.My.Resources.refresh12x12
         Me._carSystem.SetRangeX(New Range(0, 1))
         Me._carSystem.SetRangeY(New Range(0, 100))
         Me._carSystem.Parent = Me._pictureBox_Ycur
@@ -414,7 +414,7 @@ Public Class pi6000ManualOperating
 
         Me._comboBox_comport.Items.Clear()
         Me._comboBox_comport.DropDownStyle = ComboBoxStyle.DropDownList
-        For Each comportName As String In My.Computer.Ports.SerialPortNames
+        For Each comportName As String In Global.DALDATOR.Core.My.Computer.Ports.SerialPortNames
             Me._comboBox_comport.Items.Add(String.Format("{0}", comportName))
         Next
         ' IndexOf gives -1 when the stored port is not present. With exactly one port available,

@@ -24,5 +24,11 @@ Public Enum ParamSettingName
     DALDATOR_PortWriteAtEnd
     DALDATOR_PortReadTo
     DALDATOR_PortReadTimeout
+    DisplayName
+    Validator
+    VisibilityChanged
+    ParamReadOnly
+    ParamSupported
+    ValueIsMeasurable
 End Enum
 End Namespace

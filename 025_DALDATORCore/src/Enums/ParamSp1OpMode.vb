@@ -6,5 +6,7 @@ Public Enum ParamSp1OpMode
     OFF
     ABOVE
     UNDER
+    D2_or_Sp1_Temperatur
+    Sp1_Object_Digital_Output
 End Enum
 End Namespace

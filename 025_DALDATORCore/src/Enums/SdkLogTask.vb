@@ -10,5 +10,6 @@ Public Enum SdkLogTask
     PortReadBurst = 8
     ParamMaskSetState = 16
     adc600Test = 32
+    Gui = 64
 End Enum
 End Namespace

@@ -36,5 +36,29 @@ Public Interface IDevice
     Event ParamMaskRefreshRequired(ByVal sender As Object, ByVal e As ParamEventArgs)
 #End Region
 
+
+#Region " Members callers reach through the interface "
+    Property DeviceImage As Drawing.Bitmap
+    ReadOnly Property DeviceSensors As IPARAM
+    ReadOnly Property DeviceSensorsIsNotNothing As Boolean
+    ReadOnly Property DisplayText As String
+    ReadOnly Property InvokableForm As Form
+    Property Measurement As IPointStreamMeasurement
+    Property Node As Object
+    ReadOnly Property ParamList As ParamCollection
+    ReadOnly Property ParamPanel As IParamPanel
+    Property PORT As IPORT
+    ReadOnly Property PortTemplates As IPORT()
+    Property SelectedSensornumber As Integer
+    Property Sensornumber As Integer
+    ReadOnly Property ToDaldatorDevice As DaldatorDevice
+    Property TreeNodeTemplate As DiscoverTreeNode
+#End Region
+
+
+#Region " Members of the implementing class "
+
+#End Region
+
 End Interface
 End Namespace

@@ -12,5 +12,14 @@ Public Interface IDeviceManager
     ''' Returns a progress object, not the discovered devices.
     ''' </summary>
     Function Discover() As DiscoverAsyncProgress
+
+    Property DevicesTemplates As DeviceCollection
+    ReadOnly Property FoundPorts As PortCollection
+    Property FoundDevices As DeviceCollection
+    Property SelectedParams As ParamSelection
+    ReadOnly Property AvailablePorts As PortCollection
+    ReadOnly Property DiscoverAsyncProgress As DiscoverAsyncProgress
+    ReadOnly Property InvokableForm As System.Windows.Forms.Form
+    Property Measurement As IPointStreamMeasurement
 End Interface
 End Namespace

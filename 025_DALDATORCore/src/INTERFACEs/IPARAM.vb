@@ -39,5 +39,37 @@ Public Interface IPARAM
 
 #End Region
 
+
+#Region " Members callers reach through the interface "
+    Property Device As IDevice
+    Function GetValueDisplayText(value As Object) As String
+    ReadOnly Property InvokableForm As Form
+    Property LoadRequired As Boolean
+    Property Measurement As IPointStreamMeasurement
+    Property Node As Object
+    Property ParamImage As System.Drawing.Bitmap
+    Property ParamMask As Control
+    ReadOnly Property ParamMaskEnabled As Boolean
+    ReadOnly Property ParamRangeF As RangeF
+    ReadOnly Property ParamSupported As Boolean
+    Property ParamText As String
+    ReadOnly Property ParamUnit As String
+    Property ParamValue As Object
+    ReadOnly Property ParamValueIsMeasurable As Boolean
+    ReadOnly Property ParamValueIsReadOnly As Boolean
+    ReadOnly Property ParamValueToDisplayText As String
+    Property ParamValueToRangeF As RangeF
+    Property ParamValueToStringArray As String()
+    Property SelectedSensornumber As Integer
+    Property Sensornumber As Integer
+    Property ToolTipText As String
+#End Region
+
+
+#Region " Members of the implementing class "
+    ReadOnly Property ParamValueIsNotNull As Boolean
+    ReadOnly Property ParamValueIsStringArray As Boolean
+#End Region
+
 End Interface
 End Namespace

@@ -39,5 +39,23 @@ Public Interface IPORT
     Event _DataReceived(ByVal sender As Object, ByVal e As PortDataReceivedEventArgs)
 #End Region
 
+
+#Region " Members callers reach through the interface "
+    ReadOnly Property AvailablePorts As PortCollection
+    Property Device As DALDATOR.Core.INTERFACEs.IDevice
+    Property Devices As DeviceCollection
+    ReadOnly Property DisplayText As String
+    ReadOnly Property IsCOM As Boolean
+    ReadOnly Property IsOpen As Boolean
+    ReadOnly Property IsTCP As Boolean
+    ReadOnly Property IsTCP_DALDATOR As Boolean
+    Property Node As Object
+    Property ParamDevice As IDevice
+    ReadOnly Property ToCOM As IComPort
+    ReadOnly Property ToTCP As ITcpPort
+    ReadOnly Property ToTCP_DALDATOR As DaldatorTcpPort
+    Property TreeNodeTemplate As DiscoverTreeNode
+#End Region
+
 End Interface
 End Namespace

@@ -13,6 +13,10 @@ Public Interface IPointStreamMeasurement
     Sub MeasuringStop()
     Sub MeasuringPause()
 
+    ReadOnly Property MeasuringRunning As Boolean
+    ReadOnly Property MeasuringPaused As Boolean
+    ReadOnly Property DeviceManager As IDeviceManager
+
 #Region " EVENTs "
     Event MeasurementStarted(ByVal sender As Object, ByVal e As System.EventArgs)
     Event MeasurementStopped(ByVal sender As Object, ByVal e As System.EventArgs)

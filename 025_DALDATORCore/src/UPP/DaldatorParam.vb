@@ -234,7 +234,7 @@ Public MustInherit Class DaldatorParam
 #End Region
 
 #Region "ParamMaskEnabled_SP1"
-    Protected ReadOnly Property ParamMaskEnabled_SP1(ByVal nSP As Integer) As Boolean
+    Default Protected ReadOnly Property ParamMaskEnabled_SP1(ByVal nSP As Integer) As Boolean
         Get
             Select Case Me.DeviceID
                 Case Enums.ControlerDevices.LUMA

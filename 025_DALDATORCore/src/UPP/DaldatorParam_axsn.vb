@@ -21,7 +21,7 @@ Namespace UPP
         Public Overrides ReadOnly Property ParamSupported() As Boolean
             Get
                 Select Case DeviceID
-                    Case Classes.DaldatorDevice.ID
+                    Case DaldatorDevice.ID
                         If Me.Sensornumber = 0 Then
                             With DaldatorDevice.DeviceHwSate.uppData_sc
                                 ' Output N appears only on ANALOG8 hardware reporting at least N

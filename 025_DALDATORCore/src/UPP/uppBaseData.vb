@@ -769,6 +769,18 @@ Namespace UPP
             Else
             End If
         End Function
+        ''' <summary>
+        ''' "01.02.03 12.21" gives version 1.2.3 and release date December 2021; a date that is no
+        ''' month and year stays Date.MinValue.
+        ''' </summary>
+        Protected Friend Overrides Function doParse(answer As String, sLength As Integer) As Object
+            Dim v As String() = Mid(answer, 1, 8).Split("."c)
+            Dim d As String() = Mid(answer, 10, 5).Split("."c)
+            FirmwareVersion = New Version(CInt(v(0)), CInt(v(1)), CInt(v(2)))
+            ReleaseDate = Date.MinValue
+            If CInt(d(0)) >= 1 AndAlso CInt(d(0)) <= 12 Then ReleaseDate = New Date(2000 + CInt(d(1)), CInt(d(0)), 1)
+            Return FirmwareVersion
+        End Function
         Public Overrides ReadOnly Property CMD() As String
             Get
                 Return "vs"
