@@ -12,7 +12,12 @@ Imports System.Drawing.Drawing2D
 <Serializable(), DebuggerDisplay("{ToString}"), ToolboxBitmap("C:\DALDATOR\FrameWork\CarSystemControl\Control\Resources\OsiChannel16x16.png")>
 Partial Public Class OsiChannel
     Inherits DaldatorZoomControl
-    Implements IOsiChannel
+    Implements IOsiChannel, IChannelCarSystem
+    Private _curSample As OsiPointF
+    Private _iSample As Integer
+    Private _xMouseShift As Double
+    Private _xCcRequired As Boolean
+    Private _yCcRequired As Boolean
 
 #Region " Construction "
 
