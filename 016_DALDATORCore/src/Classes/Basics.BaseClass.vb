@@ -115,6 +115,13 @@ Namespace Classes
             If IsNullOrEmpty(value) Then Throw New ExNullParamException(If(value Is Nothing, "value", value.GetType.Name))
         End Sub
 
+        ''' <summary>
+        ''' Throws ExNullParamException naming the parameter when the value is null or empty.
+        ''' </summary>
+        Public Shared Sub CheckIfNullOrEmpty(ByVal value As Object, ByVal vParamName As String)
+            If IsNullOrEmpty(value) Then Throw New ExNullParamException(vParamName)
+        End Sub
+
 #End Region
 
 #Region "Cursor"
@@ -126,6 +133,18 @@ Namespace Classes
         Public Shared Sub SetSystemCursor(ByVal value As Cursor)
             Cursor.Current = value
         End Sub
+
+        ''' <summary>
+        ''' The cursor drawn on a bitmap of its size, filled with the given background first.
+        ''' </summary>
+        Public Shared Function GetImageFromCursor(ByVal vCursor As Cursor, ByVal vBackground As Brush) As Bitmap
+            Dim bmp As New Bitmap(vCursor.Size.Width, vCursor.Size.Height)
+            Using g As Graphics = Graphics.FromImage(bmp)
+                g.FillRectangle(vBackground, 0, 0, bmp.Width, bmp.Height)
+                vCursor.Draw(g, New Rectangle(Point.Empty, vCursor.Size))
+            End Using
+            Return bmp
+        End Function
 
 #End Region
 

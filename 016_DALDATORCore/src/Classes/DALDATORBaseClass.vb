@@ -1451,6 +1451,15 @@ Namespace Classes
 
 #End Region
 
+        ''' <summary>
+        ''' True while this base class stands for a live object: it is not disposed.
+        ''' </summary>
+        Public ReadOnly Property IsNotNullOrEmpty As Boolean
+            Get
+                Return Not IsDisposed
+            End Get
+        End Property
+
 #Region "IBaseClassEvent"
         ''' <summary>
         ''' Raised after SetClassName or SetClassType gave this class another name or type.

@@ -18,7 +18,7 @@ Public Class OsiChannelPointCollection
         MyBase.New()
         Me.AddRange(collection)
     End Sub
-    Public Overloads Property Item(ByVal index As Integer, ByVal rangeXcounted As Boolean, ByVal rangeXshift As Double) As DALDATOR.Core.Structures.OsiPointF
+    Default Public Overloads Property Item(ByVal index As Integer, ByVal rangeXcounted As Boolean, ByVal rangeXshift As Double) As DALDATOR.Core.Structures.OsiPointF
         Get
             Dim result As OsiPointF = MyBase.Item(index)
             ' When rangeXcounted is True, X becomes index plus shift, so index 5 with shift 100.5

@@ -158,6 +158,23 @@ Namespace Classes
 
     End Sub
 
+    ''' <summary>
+    ''' Records the form's window state and, in Normal state, its bounds; ignored while RestoreForm
+    ''' runs. Minimized is never recorded, so a restored form never reopens minimized.
+    ''' </summary>
+    Friend Sub setState()
+      If Me._resorting Then Return
+      If Me._form Is Nothing Then
+        Throw New ExNullParamException("form")
+      End If
+      If Me._form.WindowState = FormWindowState.Minimized Then Exit Sub
+
+      Me._restoreWindowState = Me._form.WindowState
+      If Not Me._form.WindowState = FormWindowState.Normal Then Exit Sub
+
+      Me._restoreBounds = New Rectangle(Me._form.Location.X, Me._form.Location.Y, Me._form.Width, Me._form.Height)
+    End Sub
+
     Public Sub RestoreForm()
       Try
         ' Raised only while the form is being restored. Finally clears it even if a setter throws.

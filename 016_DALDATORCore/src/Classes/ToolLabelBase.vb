@@ -44,7 +44,7 @@ Partial Public MustInherit Class ToolLabelBase
         _Timer = New ToolTimer(Me)
         _Timer.Interval = vInterval
         _Timer.Enabled = True
-        _ToolTip = _ToolTip.InitToolTip
+        _ToolTip = InitToolTip(_ToolTip)
 
         ' Name, Text and tooltip all start as the concrete type name.
         Me.Name = Me.GetType.Name

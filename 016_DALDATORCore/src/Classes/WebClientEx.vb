@@ -85,6 +85,41 @@ Namespace Classes
             Me.SetStateEstimatedTimeLeft()
         End Sub
 
+        ''' <summary>
+        ''' Bytes per second since the download started; -1 while idle or before the first timed
+        ''' event (the stopwatch starts on the first busy call).
+        ''' </summary>
+        Friend Sub SetStateTransferRate()
+            If IsBusy = False Then
+                _TransferRate = -1
+                _Stopwatch.Stop()
+                _Stopwatch.Reset()
+            Else
+                If _Stopwatch.IsRunning = False Then
+                    _Stopwatch.Start()
+                Else
+                    If _Stopwatch.ElapsedMilliseconds = 0 Then Exit Sub
+                    _TransferRate = CLng(CDbl(_BytesReceived / (_Stopwatch.ElapsedMilliseconds / 1000)).ToString("0.0"))
+                    _EstimatedTimeLeft = New TimeSpan(CDbl(_TotalBytesToReceive - _BytesReceived) / _TransferRate * 10000000)
+                End If
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' Time left at the current rate; zero while idle or while the rate is unknown.
+        ''' </summary>
+        Friend Sub SetStateEstimatedTimeLeft()
+            If IsBusy = False Then
+                _EstimatedTimeLeft = Nothing
+            Else
+                If _TransferRate = -1 Then
+                    _EstimatedTimeLeft = Nothing
+                Else
+                    _EstimatedTimeLeft = New TimeSpan(CDbl(_TotalBytesToReceive - _BytesReceived) / _TransferRate * 10000000)
+                End If
+            End If
+        End Sub
+
 #End Region
 
 #Region "Events"

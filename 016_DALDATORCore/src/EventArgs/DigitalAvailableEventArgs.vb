@@ -68,7 +68,7 @@ Namespace EventArgs
         ''' This property is not part of IDigitalDisplayProperty, so it can only be reached through
         ''' this concrete type.
         ''' </summary>
-        Public Overridable ReadOnly Property SwitchContactCollection As Classes.DALDATORSwitchContactCollection
+        Public Overridable ReadOnly Property SwitchContactCollection As Classes.DALDATORSwitchContactCollection Implements DALDATOR.Core.INTERFACEs.IDigitalDisplayProperty.SwitchContactCollection
             Get
                 Return _vDigitalDisplay.SwitchContactCollection
             End Get

@@ -76,6 +76,7 @@ Namespace INTERFACEs
         ReadOnly Property DisplayBackColor() As Color
         ReadOnly Property Filter() As IAvgBuilder
         ReadOnly Property ActiveSwitchContact() As ISwitchContact
+        ReadOnly Property SwitchContactCollection() As Classes.DALDATORSwitchContactCollection
         ReadOnly Property ActiveColor() As Color
 
     End Interface

@@ -13,6 +13,11 @@ Public Interface IPalette
     Sub SetInverted(ByVal vInverted As Boolean)
 
     ''' <summary>
+    ''' Colour of the palette at an index (0 to 255).
+    ''' </summary>
+    Default ReadOnly Property Color(ByVal vIndex As Integer) As System.Drawing.Color
+
+    ''' <summary>
     ''' Also declared by IPaletteProperty.
     ''' </summary>
     ReadOnly Property IsDisposed() As Boolean

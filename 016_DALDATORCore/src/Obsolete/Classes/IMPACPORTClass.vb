@@ -294,6 +294,7 @@ Namespace Obsolete.Classes
 
     MustOverride ReadOnly Property ReadError() As System.IO.Ports.SerialError Implements INTERFACEs.IPORT.ReadError
     MustOverride ReadOnly Property BytesToRead() As Integer Implements INTERFACEs.IPORT.BytesToRead
+    MustOverride ReadOnly Property IsOpen() As Boolean Implements INTERFACEs.IPORT.IsOpen
     MustOverride ReadOnly Property ClassDevice() As Object Implements INTERFACEs.IPORT.ClassDevice
 
     Private _vReadWaittime As Integer

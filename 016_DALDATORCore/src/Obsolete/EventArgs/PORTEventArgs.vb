@@ -19,7 +19,7 @@ Public Class PORTEventArgs : Inherits System.EventArgs : Implements INTERFACEs.I
   ''' IsOpen belongs to none of the implemented interfaces, so it is reachable only through
   ''' PORTEventArgs.
   ''' </summary>
-  Public ReadOnly Property IsOpen As Boolean
+  Public ReadOnly Property IsOpen As Boolean Implements DALDATOR.Core.Obsolete.INTERFACEs.IPORTProperty.IsOpen
     Get
       Return _vPORTImpl.IsOpen
     End Get

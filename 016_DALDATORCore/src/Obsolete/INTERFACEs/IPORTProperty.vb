@@ -2,6 +2,7 @@ Namespace Obsolete.INTERFACEs
     Public Interface IPORTProperty
         ReadOnly Property ClassDevice() As Object
         ReadOnly Property BytesToRead() As Integer
+        ReadOnly Property IsOpen() As Boolean
         ReadOnly Property ReadTimeOut() As Integer
         ''' <summary>
         ''' The type is SerialError, even though ports can also be Ethernet.
