@@ -148,6 +148,40 @@ Namespace Classes
 
 #End Region
 
+#Region "Device values"
+
+        ''' <summary>
+        ''' The value a device answer holds at a position: decimal or hexadecimal digits divided by
+        ''' vFactor and formatted with vFormat, or the text itself for String coding.
+        ''' </summary>
+        Public Shared Function DecodeValue(ByVal vAnswer As String, ByVal vPosition As Position, ByVal vCoding As Enums.CODING, ByVal vFactor As Integer, ByVal vFlags As Enums.FLAGs, ByVal vFormat As String) As Object
+            Dim text As String = Mid(vAnswer, vPosition.Start, vPosition.Length)
+            Select Case vCoding
+                Case Enums.CODING.Dec
+                    Return Format(Val(text) / vFactor, vFormat)
+                Case Enums.CODING.Hex
+                    Return Format(Convert.ToInt32(text, 16) / vFactor, vFormat)
+                Case Else
+                    Return text
+            End Select
+        End Function
+
+        ''' <summary>
+        ''' The text a device command carries for a value: value times vFactor as decimal or
+        ''' hexadecimal digits, padded with zeros to vDigits (e.g. 95, 10, Dec, 4 gives "0950").
+        ''' </summary>
+        Public Shared Function EncodeValue(ByVal value As Object, ByVal vFactor As Integer, ByVal vCoding As Enums.CODING, ByVal vDigits As Integer) As String
+            Dim number As Long = CLng(Val(value) * vFactor)
+            Select Case vCoding
+                Case Enums.CODING.Hex
+                    Return Hex(number).PadLeft(vDigits, "0"c)
+                Case Else
+                    Return number.ToString.PadLeft(vDigits, "0"c)
+            End Select
+        End Function
+
+#End Region
+
 #Region "Answers"
 
         ''' <summary>

@@ -61,6 +61,20 @@ Namespace Classes
     End Sub
 
     '''<Note>This property must be supported by each inheriting class! </Note>
+    ''' <summary>
+    ''' Records an error on the wrapped base class (see DALDATORErrorClass.SetError).
+    ''' </summary>
+    Protected Friend Sub SetError(ByVal exception As Exception, Optional ByVal vThrowException As Boolean = True)
+      Me.BaseClass.SetError(exception, vThrowException)
+    End Sub
+
+    ''' <summary>
+    ''' Gives the wrapped base class the type it stands for.
+    ''' </summary>
+    Protected Friend Sub SetClassType(ByVal value As System.Type)
+      Me.BaseClass.SetClassType(value)
+    End Sub
+
     Protected Friend ReadOnly Property BaseClassEx As IBaseClassEx Implements IBaseClassEx.BaseClassEx
       Get
         ' Always this object itself.

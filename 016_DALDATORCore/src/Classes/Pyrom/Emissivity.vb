@@ -16,7 +16,7 @@ Namespace Classes.Pyrom
 
 
     Public Sub New(ByVal vDeviceImpl As IDevice)
-      MyBase.New(vDeviceImpl, ParamName.Emissivity, ParamGroup.PyromFunc)
+      MyBase.New(vDeviceImpl, Enums.ParamName.Emissivity, Enums.ParamGroup.PyromFunc)
       SetClassType(GetType(Emissivity))
     End Sub
 

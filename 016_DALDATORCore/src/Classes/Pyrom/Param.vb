@@ -41,6 +41,19 @@ Namespace Classes.Pyrom
 #End Region
 
 
+    ''' <summary>
+    ''' Device, name and group are set first. The value starts as Nothing (never read or written)
+    ''' and the range as -9999..-9999, so the first read raises the change events.
+    ''' </summary>
+    Protected Sub New(ByVal vDeviceImpl As IDevice, ByVal vParamName As ParamName, ByVal vParamGroup As ParamGroup)
+      MyBase.New(True)
+      SetDeviceImpl(vDeviceImpl)
+      SetParamName(vParamName)
+      SetParamGroup(vParamGroup)
+      _value = Nothing
+      _vRange = New Range(-9999, -9999)
+    End Sub
+
 #Region "Subs"
 
 #Region "Events"

@@ -16,7 +16,7 @@ Namespace Classes.Pyrom
 
 
     Public Sub New(ByVal vDeviceImpl As IDevice)
-      MyBase.New(vDeviceImpl, ParamName.Temperature, ParamGroup.PyromFunc)
+      MyBase.New(vDeviceImpl, Enums.ParamName.Temperature, Enums.ParamGroup.PyromFunc)
       SetClassType(GetType(Temperature))
 
     End Sub

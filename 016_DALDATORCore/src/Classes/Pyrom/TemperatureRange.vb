@@ -14,7 +14,7 @@ Namespace Classes.Pyrom
 
 
     Public Sub New(ByVal vDeviceImpl As Obsolete.INTERFACEs.IDevice)
-      MyBase.New(vDeviceImpl, ParamName.TemperatureRange, ParamGroup.Properties)
+      MyBase.New(vDeviceImpl, Enums.ParamName.TemperatureRange, Enums.ParamGroup.Properties)
       SetClassType(GetType(TemperatureRange))
     End Sub
 

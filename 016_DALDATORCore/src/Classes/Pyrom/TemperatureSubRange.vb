@@ -14,7 +14,7 @@ Namespace Classes.Pyrom
 
 
     Public Sub New(ByVal vDeviceImpl As Obsolete.INTERFACEs.IDevice)
-      MyBase.New(vDeviceImpl, ParamName.TemperatureSubRange, ParamGroup.PyromFunc)
+      MyBase.New(vDeviceImpl, Enums.ParamName.TemperatureSubRange, Enums.ParamGroup.PyromFunc)
       SetClassType(GetType(TemperatureRange))
 
     End Sub

@@ -11,6 +11,19 @@ Namespace Obsolete.Classes
 
 #Region "Param"
 
+        ''' <summary>
+        ''' Device, name and group are set first. The value starts as Nothing (never read or written)
+        ''' and the range as -9999..-9999, so the first read raises the change events.
+        ''' </summary>
+        Protected Sub New(ByVal vDeviceImpl As INTERFACEs.IDevice, ByVal vParamName As Enums.ParamName, ByVal vParamGroup As Enums.ParamGroup)
+            MyBase.New(True)
+            SetDeviceImpl(vDeviceImpl)
+            SetParamName(vParamName)
+            SetParamGroup(vParamGroup)
+            _value = Nothing
+            _vRange = New Structures.Range(-9999, -9999)
+        End Sub
+
 #Region "Param DEVICE"
 
         ''' <summary>

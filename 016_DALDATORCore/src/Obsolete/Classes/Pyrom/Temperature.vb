@@ -17,7 +17,7 @@ Public Class Temperature
     ''' Constructor for Temperature class
     ''' </summary>
     Sub New(ByVal vDeviceImpl As Obsolete.INTERFACEs.IDevice)
-        MyBase.New(vDeviceImpl, ParamName.Temperature, ParamGroup.PyromFunc)
+        MyBase.New(vDeviceImpl, Enums.ParamName.Temperature, Enums.ParamGroup.PyromFunc)
         BaseClass.SetClassType(GetType(Temperature))
     End Sub
 

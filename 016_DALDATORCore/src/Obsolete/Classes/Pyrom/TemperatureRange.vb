@@ -18,7 +18,7 @@ Public Class TemperatureRange
     ''' </summary>
     Sub New(ByVal vDeviceImpl As Obsolete.INTERFACEs.IDevice)
         ' Registered in the Properties group, while TemperatureSubRange uses PyromFunc.
-        MyBase.New(vDeviceImpl, ParamName.TemperatureRange, ParamGroup.Properties)
+        MyBase.New(vDeviceImpl, Enums.ParamName.TemperatureRange, Enums.ParamGroup.Properties)
         BaseClass.SetClassType(GetType(TemperatureRange))
     End Sub
 

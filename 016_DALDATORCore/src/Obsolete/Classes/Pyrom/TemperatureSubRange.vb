@@ -18,7 +18,7 @@ Public Class TemperatureSubRange
     ''' </summary>
     Sub New(ByVal vDeviceImpl As Obsolete.INTERFACEs.IDevice)
         ' Registered in the PyromFunc group, while TemperatureRange uses Properties.
-        MyBase.New(vDeviceImpl, ParamName.TemperatureSubRange, ParamGroup.PyromFunc)
+        MyBase.New(vDeviceImpl, Enums.ParamName.TemperatureSubRange, Enums.ParamGroup.PyromFunc)
         BaseClass.SetClassType(GetType(TemperatureRange))
     End Sub
 

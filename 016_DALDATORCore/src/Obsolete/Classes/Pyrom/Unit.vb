@@ -17,7 +17,7 @@ Public Class Unit
     ''' Constructor for Unit class
     ''' </summary>
     Sub New(ByVal vDeviceImpl As Obsolete.INTERFACEs.IDevice)
-        MyBase.New(vDeviceImpl, ParamName.Unit, ParamGroup.PyromFunc)
+        MyBase.New(vDeviceImpl, Enums.ParamName.Unit, Enums.ParamGroup.PyromFunc)
         BaseClass.SetClassType(GetType(Temperature))
     End Sub
 
