@@ -14,5 +14,30 @@ Public Enum DrawToolType
     Polygon
     Point
     Label
+
+    ''' <summary>
+    ''' No tool; below Pointer, so "Value > _Unknow" means a real tool.
+    ''' </summary>
+    None = -1
+    [nothing] = None
+    _Unknow = -2
+    ''' <summary>
+    ''' Names the drawing, comment and menu code use for the tools above.
+    ''' </summary>
+    PLAIN = Pointer
+    DrawRect = Rectangle
+    DrawRectangle = Rectangle
+    DrawEllipse = Ellipse
+    DrawLine = Line
+    DrawPolygon = Polygon
+    DrawPoint = Point
+    DrawTool_CrossCursor = Point
+    ReferencePoint = Point
+    DrawCaption = Label
+    CommentLabel = Label
+    CommentRectangle = Rectangle
+    CommentEllipse = Ellipse
+    InputField = 7
+    All = 8
 End Enum
 End Namespace

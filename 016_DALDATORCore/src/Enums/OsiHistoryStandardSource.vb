@@ -6,5 +6,9 @@ Public Enum OsiHistoryStandardSource
     ''' </summary>
     RAM
     Auto
+    File
+    Permanent
+    NotSet
+    HistoryOnlineLoaded
 End Enum
 End Namespace

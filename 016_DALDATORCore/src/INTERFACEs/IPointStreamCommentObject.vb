@@ -19,7 +19,7 @@ Public Interface IPointStreamCommentObject
     Property PointToCarSystem2() As PointF
     Property Unique() As Boolean
 
-    ReadOnly Property TextBox() As TextBoxMark
+    ReadOnly Property TextBox() As MarkTextBox
     ReadOnly Property AcceptButton() As Button
     ReadOnly Property CancelButton() As Button
     ReadOnly Property ColorButton() As Button
