@@ -1,12 +1,11 @@
 Namespace INTERFACEs
 
     ''' <summary>
-    ''' Control that shows and selects colour palettes.
+    ''' Control that shows and selects colour palettes: the palettes' own members (SetPalettesImpl,
+    ''' PalettesImpl, User3ColorPalette, …) as a control.
     ''' </summary>
     Public Interface IPalettesControl
-        Sub SetPalettesImpl(ByVal vPalettesImpl As IPalettes)
-        ReadOnly Property PalettesImpl() As IPalettes
-        ReadOnly Property User3ColorPalette() As IUser3ColorPalette
+        Inherits IPalettes
     End Interface
 
 End Namespace
