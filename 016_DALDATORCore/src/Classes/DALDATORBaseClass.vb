@@ -61,15 +61,17 @@ Namespace Classes
         ''' <param name="e"></param>
         ''' <remarks></remarks>
         Private Sub DALDATORBaseClass_OnCreated9(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me._ENew
-            ' Each instance owns its thread collection; it is disposed with the instance.
-            _vThreadExCollection = New DALDATORThreadExCollection(Me)
+            ' Each instance owns its thread collection; it is disposed with the instance. It is the
+            ' plain _vThreadExCollection: a DALDATORThreadExCollection carries a base class of its own,
+            ' which would create another collection in turn.
+            _vThreadExCollection = New _vThreadExCollection(Me)
         End Sub
-        Private _vThreadExCollection As DALDATORThreadExCollection
+        Private _vThreadExCollection As _vThreadExCollection
 
         ''' <summary>
         ''' Returns the internal ClassThreadExCollection
         ''' </summary>
-        Public ReadOnly Property ClassThreadExCollection As DALDATORThreadExCollection Implements IBaseClass.ClassThreadExCollection
+        Public ReadOnly Property ClassThreadExCollection As IThreadExCollection Implements IBaseClass.ClassThreadExCollection
 
             Get
                 Return _vThreadExCollection

@@ -18,7 +18,7 @@ Namespace INTERFACEs
         ReadOnly Property ToForm As Form
         ReadOnly Property ClassChilds As DALDATORChildColloction
         ReadOnly Property ClassTopForm As IBaseForm
-        ReadOnly Property ClassThreadExCollection As DALDATORThreadExCollection
+        ReadOnly Property ClassThreadExCollection As IThreadExCollection
         ReadOnly Property BaseSettings As DALDATORBaseSettings
         ReadOnly Property StopwatchID As IStopwatchID
     End Interface

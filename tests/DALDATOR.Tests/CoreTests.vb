@@ -1,0 +1,199 @@
+Imports DALDATOR.Core.Classes
+Imports DALDATOR.Core.Classes.Pyrometry
+Imports DALDATOR.Core.Enums
+Imports DALDATOR.Core.Structures
+Imports NUnit.Framework
+
+''' <summary>DALDATOR.Core's jobs through its own classes, as the other parts call them.</summary>
+<TestFixture>
+Public Class CoreTests
+
+#Region "Averaging, rate and time left (005)"
+
+    <Test>
+    Public Sub AvgBuilder_NormalModeAveragesEverySampleOfTheWindow()
+        Using b As New AvgBuilder(AvgMode.AMnormal, 60000)
+            Assert.AreEqual(3.0, b.GetAvg(3.0))
+            Assert.AreEqual(4.0, b.GetAvg(5.0))
+            Assert.AreEqual(5.0, b.GetAvg(7.0))
+            Assert.AreEqual(60000, b.Interval)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub AvgBuilder_FilterModesRunAMovingTwelveSampleMean()
+        ' Moving/FIFO/default go to DALDATORFilterClass as its plain 12-sample mean.
+        Using b As New AvgBuilder(AvgMode.Moving, 210)
+            Assert.AreEqual(12.0, b.GetAvg(12.0))
+            For i As Integer = 1 To 11
+                b.GetAvg(0.0)
+            Next
+            Assert.AreEqual(0.0, b.GetAvg(0.0), 0.000001)
+            Assert.Throws(Of ExParamNotSupportedException)(Sub()
+                                                               Dim i = b.Interval
+                                                           End Sub)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub AvgBuilder_TimedModeReturnsThePreviousWindowsMean()
+        Using b As New AvgBuilder(AvgMode.AMtimed, 100000)
+            ' The first call opens the window with its own value; later values are collected.
+            Assert.AreEqual(2.0, b.GetAvg(2.0))
+            Assert.AreEqual(2.0, b.GetAvg(8.0))
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub AvgBuilder_DisposedBuilderRefusesValues()
+        Dim b As New AvgBuilder(AvgMode.AMnormal, 100)
+        b.Dispose()
+        Assert.IsTrue(b.IsDisposed)
+        Assert.Throws(Of ObjectDisposedException)(Sub() b.GetAvg(1.0))
+    End Sub
+
+    <Test>
+    Public Sub Rate_CountsCallsPerSecondAndEstimatesTimeLeft()
+        Using r As New Rate(AvgMode.AMnormal, 60000)
+            Assert.AreEqual(1.0, r.GetRate())
+            Assert.AreEqual(1.0, r.GetRate())
+        End Using
+        ' 5,000,000 bytes left at 2,500,000 B/s is 2 seconds; no rate gives no estimate.
+        Assert.AreEqual("2 sec", Rate.EstimatedTimeToString(6000000, 1000000, 2500000))
+        Assert.AreEqual("2 min 30 sec", Rate.EstimatedTimeToString(1500, 0, 10))
+        Assert.AreEqual("0ms", Rate.EstimatedTimeToString(100, 0, 0))
+    End Sub
+
+#End Region
+
+#Region "Pyrometry: temperature flags, unit, emissivity"
+
+    <Test>
+    Public Sub Temperature_DeviceCodesAreFlags()
+        Assert.AreEqual(TemperatureFlag.Err1, Temperature.GetTemperatureFlag("7555"))
+        Assert.AreEqual(TemperatureFlag.OVER, Temperature.GetTemperatureFlag("8888"))
+        Assert.AreEqual(TemperatureFlag.Empty, Temperature.GetTemperatureFlag(""))
+        Assert.AreEqual(TemperatureFlag.Unknown, Temperature.GetTemperatureFlag("812"))
+        Assert.AreEqual(7555, Temperature.GetTemperature("7555"))
+        Assert.AreEqual(812, Temperature.GetTemperature("812"))
+        Assert.Throws(Of Exception)(Sub() Temperature.GetTemperatureFlag("hot"))
+    End Sub
+
+    <Test>
+    Public Sub Temperature_RangeGivesOverLowAndBadRange()
+        Dim range As New Range(600, 1400)
+        Assert.AreEqual(TemperatureFlag.OVER, Temperature.GetTemperatureFlag("1500", range))
+        Assert.AreEqual(TemperatureFlag.LOW, Temperature.GetTemperatureFlag("500", range))
+        Assert.AreEqual(TemperatureFlag.Unknown, Temperature.GetTemperatureFlag("900", range))
+        Assert.AreEqual(TemperatureFlag.BadRng, Temperature.GetTemperatureFlag("900", New Range(600, 600)))
+    End Sub
+
+    <Test>
+    Public Sub Unit_ConvertsCelsiusAndFahrenheit()
+        Assert.AreEqual(98.6F, Unit.GetF(37.0F), 0.001F)
+        Assert.AreEqual(37.8F, Unit.GetC(100.0F), 0.001F)
+        Assert.AreEqual(TempUnit.F, Unit.GetEnumFromUnit("°F"))
+        Assert.AreEqual(TempUnit.C, Unit.GetEnumFromUnit("K"))
+        Assert.AreEqual(212.0F, Unit.GetCF(100.0F, TempUnit.F), 0.001F)
+    End Sub
+
+    <Test>
+    Public Sub Emissivity_TextShowsThousandthsAndSpecialCodes()
+        Dim sep As String = Globalization.CultureInfo.CurrentCulture.NumberFormat.NumberDecimalSeparator
+        Assert.AreEqual("0" & sep & "950", Pyrometry.Basics.FromEmissivityToText(950))
+        Assert.AreEqual("0" & sep & "950 (K)", Pyrometry.Basics.FromEmissivityToText(2950))
+        Assert.AreEqual("--", Pyrometry.Basics.FromEmissivityToText(-2))
+    End Sub
+
+    <Test>
+    Public Sub DeviceValues_AreDecodedFromAndEncodedIntoAnswers()
+        Assert.AreEqual(950, CInt(DALDATOR.Core.Classes.Basics.DecodeValue("09500100", New Position(1, 4), CODING.Dec, 1, FLAGs.None, "0")))
+        Assert.AreEqual(100, CInt(DALDATOR.Core.Classes.Basics.DecodeValue("09500100", New Position(5, 4), CODING.Dec, 1, FLAGs.None, "0")))
+        Assert.AreEqual("0950", DALDATOR.Core.Classes.Basics.EncodeValue(95, 10, CODING.Dec, 4))
+        Assert.AreEqual(CHECKRESULT.Ok, DALDATOR.Core.Classes.Basics.CheckWriteAnswer("ok" & vbCr))
+        Assert.AreEqual(CHECKRESULT.Err, DALDATOR.Core.Classes.Basics.GetAnswerResult("no"))
+    End Sub
+
+#End Region
+
+#Region "Math"
+
+    <Test>
+    Public Sub LinearEq_MapsBetweenRangesBothWays()
+        Dim eq As New LinearEq()
+        Assert.AreEqual(150.0, eq.GetY(5, New RangeF(0, 10), New RangeF(100, 200)), 0.000001)
+        Assert.AreEqual(250.0, eq.GetY(15, New RangeF(0, 10), New RangeF(100, 200)), 0.000001)
+        Assert.AreEqual(200.0, eq.GetY(15, New RangeF(0, 10), New RangeF(100, 200), True), 0.000001)
+        Assert.AreEqual(100.0, eq.GetY(5, New RangeF(0, 0), New RangeF(100, 200)), 0.000001)
+    End Sub
+
+    <Test>
+    Public Sub CHSL_ClampsToZeroToOne()
+        Dim c As New CHSL()
+        c.H = 1.3 : c.S = -0.2 : c.L = 0.4
+        Assert.AreEqual(1.0, c.H)
+        Assert.AreEqual(0.0, c.S)
+        Assert.AreEqual(0.4, c.L)
+    End Sub
+
+#End Region
+
+#Region "Switch contacts"
+
+    <Test>
+    Public Sub SwitchContacts_FindTheHighestThresholdReached()
+        Using contacts As New DALDATORSwitchContactCollection()
+            contacts.Add(New DALDATORSwitchContact("cold", 0, Color.Blue))
+            contacts.Add(New DALDATORSwitchContact("hot", 20, Color.Red))
+            contacts.Add(New DALDATORSwitchContact("warm", 10, Color.Yellow))
+            Assert.AreEqual("warm", contacts.Find(15).Name)
+            Assert.AreEqual("hot", contacts.Find(20).Name)
+            Assert.IsNull(contacts.Find(-5))
+        End Using
+    End Sub
+
+#End Region
+
+#Region "Bitmaps"
+
+    <Test>
+    Public Sub BitmapEx_BytesGoInAndComeBackOut()
+        Using bmp As New BitmapEx(4, 2, Imaging.PixelFormat.Format24bppRgb)
+            Dim stride As Integer = 12
+            Dim bytes(stride * 2 - 1) As Byte
+            For i As Integer = 0 To bytes.Length - 1
+                bytes(i) = CByte(i * 7 Mod 256)
+            Next
+            bmp.SetBitmapByteArray(bytes, False)
+            Dim back() As Byte = Nothing
+            bmp.GetBimapByteArray(back)
+            Assert.AreEqual(bytes, back)
+            Assert.AreEqual(Color.FromArgb(14, 7, 0).ToArgb, bmp.Bitmap.GetPixel(0, 0).ToArgb)
+        End Using
+    End Sub
+
+#End Region
+
+#Region "Windows calls through the stand-in (stubs/win)"
+
+    <Test>
+    Public Sub MemoryEx_ReadsTheMachinesMemory()
+        MemoryEx.Refresh()
+        Assert.Greater(MemoryEx.TotalPhysical, 0UL)
+        Assert.LessOrEqual(MemoryEx.AvaliablePhysical, MemoryEx.TotalPhysical)
+        Assert.That(MemoryEx.MemoryLoad, NUnit.Framework.Is.InRange(0, 100))
+    End Sub
+
+    <Test>
+    Public Sub FileEx_ShortensLongPathsForDisplay()
+        Dim path As String = "/home/user/measurements/2026/december/furnace/run.dl.txt"
+        Dim shortName As String = FileEx.GetFilenameShortCut(path, 30)
+        Assert.LessOrEqual(shortName.Length, 30)
+        Assert.IsTrue(shortName.EndsWith("run.dl.txt"))
+        Assert.IsTrue(shortName.Contains("..."))
+        Assert.AreEqual("/a/b.txt", FileEx.GetFilenameShortCut("/a/b.txt", 30))
+    End Sub
+
+#End Region
+
+End Class
