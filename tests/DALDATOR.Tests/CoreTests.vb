@@ -174,6 +174,85 @@ Public Class CoreTests
 
 #End Region
 
+#Region "Languages"
+
+    <Test>
+    Public Sub LanguageManager_LoadsTheLanguagesOfAFolder()
+        Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "daldator-lang-" & Guid.NewGuid.ToString("N"))
+        IO.Directory.CreateDirectory(dir)
+        Try
+            IO.File.WriteAllText(IO.Path.Combine(dir, "Language_EN.txt"), "LanguageName" & vbTab & "English" & vbLf & "LanguageCulture" & vbTab & "en-US" & vbLf & "File" & vbTab & "File" & vbLf)
+            IO.File.WriteAllText(IO.Path.Combine(dir, "Language_DE.txt"), "LanguageName" & vbTab & "Deutsch" & vbLf & "LanguageCulture" & vbTab & "de-DE" & vbLf & "File" & vbTab & "Datei" & vbLf)
+            IO.File.WriteAllText(IO.Path.Combine(dir, "readme.txt"), "not a language")
+            Using manager As New LanguageManager(dir)
+                Assert.AreEqual(2, manager.Count)
+                Dim german As DALDATOR.Core.INTERFACEs.ILanguage = manager.Language("deutsch")
+                Assert.AreEqual("de-DE", german.CultureInfo.Name)
+                Assert.AreEqual("Datei", german.Get(Translate.File, "File"))
+                Assert.AreEqual("Open", german.Get(Translate.Open, "Open"))
+                Dim changed As Integer = 0
+                AddHandler manager._SelectedLanguageChanged, Sub(sender, e) changed += 1
+                manager.SelectLanguage(german)
+                manager.SelectLanguage(german)
+                Assert.AreSame(german, manager.SelectedLanguage)
+                Assert.AreEqual(1, changed)
+            End Using
+            Assert.Throws(Of IO.DirectoryNotFoundException)(Sub() Call New LanguageManager(IO.Path.Combine(dir, "missing")).Dispose())
+        Finally
+            IO.Directory.Delete(dir, True)
+        End Try
+    End Sub
+
+#End Region
+
+#Region "Threading"
+
+    <Test>
+    Public Sub ThreadEx_RunsTheWorkAndReportsTheResult()
+        Dim owner As New DALDATORBaseClass(False)
+        Dim done As New Threading.ManualResetEvent(False)
+        Using worker As New ThreadEx(owner,
+                                     Sub(sender, e) e.Result = CInt(e.Argument) * 2,
+                                     Sub(sender, e) done.Set(),
+                                     Nothing)
+            worker.RunWorkerAsync(21)
+            Assert.IsTrue(done.WaitOne(10000))
+            Assert.AreEqual(42, worker.Result)
+            Assert.IsFalse(worker.IsError)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub TimeOut_StartsRunsAndIsIgnored()
+        Using t As New DALDATOR.TimeOutClass()
+            Assert.IsFalse(t.Start())
+            Assert.IsTrue(t.Start(60000))
+            Assert.IsTrue(t.IsRunning)
+            Assert.Throws(Of Exception)(Sub() t.SetTimeOut(10))
+            Assert.IsTrue(t.Exceed(False))
+            t.Ignore()
+            Assert.IsFalse(t.IsRunning)
+        End Using
+    End Sub
+
+#End Region
+
+#Region "Input controls"
+
+    <Test>
+    Public Sub TextBoxInput_AcceptsAValueUnlessTheHandlerCancels()
+        Using box As New TextBoxInput()
+            box.SetRange(New Range(0, 100))
+            AddHandler box._EAccepting, Sub(sender, e) e.Cancel = e.NewValueOutOfRange
+            Assert.IsTrue(box.Setvalue(50))
+            Assert.AreEqual(50.0, box.value)
+            Assert.IsFalse(box.Setvalue(500))
+            Assert.AreEqual(50.0, box.value)
+        End Using
+    End Sub
+
+#End Region
+
 #Region "Windows calls through the stand-in (stubs/win)"
 
     <Test>
