@@ -253,6 +253,72 @@ Public Class CoreTests
 
 #End Region
 
+#Region "File helpers and web download"
+
+    <Test>
+    Public Sub FileManagerData_KeepsRecentFilesNewestFirstWithinTheMaximum()
+        Using data As New FileManagerData("run.dl.txt", "DataLogger|*.dl.txt", "/tmp", New String() {"a.dl.txt", "b.dl.txt"}, False, 3UI)
+            data.AddFileToLastUsedFiles("c.dl.txt")
+            data.AddFileToLastUsedFiles("a.dl.txt")
+            data.AddFileToLastUsedFiles("d.dl.txt")
+            Assert.AreEqual(New String() {"d.dl.txt", "a.dl.txt", "c.dl.txt"}, data.LastUsedFiles)
+            data.RemoveFileFromLastUsedFiles("a.dl.txt")
+            Assert.AreEqual(New String() {"d.dl.txt", "c.dl.txt"}, data.LastUsedFiles)
+            Assert.AreEqual("DataLogger|*.dl.txt", data.DialogFilter)
+            Assert.AreEqual("run.dl.txt", data.DefaultSaveShortFilename)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub FileEx_SetsAndClearsTheReadOnlyProtection()
+        Dim file As String = IO.Path.GetTempFileName()
+        Try
+            Assert.IsFalse(FileEx.IsFileProtected(file))
+            Assert.IsTrue(FileEx.AddFileProtection(file))
+            Assert.IsTrue(FileEx.IsFileProtected(file))
+            Assert.IsTrue(FileEx.RemoveFileProtection(file))
+            Assert.IsFalse(FileEx.IsFileProtected(file))
+            Assert.IsFalse(FileEx.AddFileProtection(file & ".missing"))
+        Finally
+            IO.File.SetAttributes(file, IO.FileAttributes.Normal)
+            IO.File.Delete(file)
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub WebClientEx_DownloadsAFileFromTheLocalServer()
+        Dim port As Integer = New Random().Next(20000, 40000)
+        Dim content As Byte() = Text.Encoding.ASCII.GetBytes(New String("x"c, 20000))
+        Using listener As New Net.HttpListener()
+            listener.Prefixes.Add("http://127.0.0.1:" & port & "/")
+            listener.Start()
+            Dim server = Threading.Tasks.Task.Run(Sub()
+                                                      Dim ctx = listener.GetContext()
+                                                      ctx.Response.ContentLength64 = content.Length
+                                                      ctx.Response.OutputStream.Write(content, 0, content.Length)
+                                                      ctx.Response.Close()
+                                                  End Sub)
+            Dim target As String = IO.Path.GetTempFileName()
+            Try
+                Dim done As New Threading.ManualResetEvent(False)
+                Using client As New WebClientEx()
+                    AddHandler client.DownloadFileCompleted, Sub(sender, e) done.Set()
+                    client.DownloadFileAsync(New Uri("http://127.0.0.1:" & port & "/firmware.bin"), target)
+                    Assert.IsTrue(done.WaitOne(20000))
+                    Assert.IsTrue(client.DownloadFileSucceed)
+                    Assert.AreEqual(content.Length, client.BytesReceived)
+                    Assert.AreEqual("/firmware.bin", client.Uri.AbsolutePath)
+                End Using
+                Assert.AreEqual(content.Length, New IO.FileInfo(target).Length)
+            Finally
+                IO.File.Delete(target)
+            End Try
+            server.Wait(5000)
+        End Using
+    End Sub
+
+#End Region
+
 #Region "Windows calls through the stand-in (stubs/win)"
 
     <Test>
