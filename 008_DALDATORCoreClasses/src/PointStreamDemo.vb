@@ -182,7 +182,7 @@ Public Class PointStreamDemo
                     ' second, for every total channel
                     For j As Integer = 1 To Me._offlineData.ChannelCount
                         ' to read the next sample for the specific channel
-                        Me._reader.ReadStreamSample(Me._sender, j, i, thisTime, p)
+                        Me._reader.ReadStreamSample(Me._sender, j, i, thisTime, p, Nothing)
 
                         ' While a handler runs, Close only sets _closeRquired instead of
                         ' aborting this thread.

@@ -128,7 +128,7 @@ Public Class i12Demo
     Dim t As Date = Date.Now.AddMilliseconds(5000)
     Do While IsBusy AndAlso t > Date.Now
     Loop
-    RaiseEvent _End(Me, EventArgs.Empty)
+    RaiseEvent _End(Me, System.EventArgs.Empty)
   End Sub
   Public ReadOnly Property IsBusy() As Boolean
     Get

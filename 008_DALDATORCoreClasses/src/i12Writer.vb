@@ -39,7 +39,7 @@ Partial Public Class i12Writer
   ''' <summary>
   ''' Opens the file for writing in binary mode; the record positions passed to Seek start at 1.
   ''' </summary>
-  Public Sub Open(ByVal fullFilename As String)
+  Public Sub Open(ByVal fullFilename As String) Implements INTERFACEs.Ii12Writer.Open
     Close()
     _FileNr = FreeFile()
     FileOpen(_FileNr, fullFilename, OpenMode.Binary, OpenAccess.Write, OpenShare.LockWrite)
@@ -48,13 +48,13 @@ Partial Public Class i12Writer
   ''' <summary>
   ''' Does nothing when _FileNr is -1 or when the file no longer exists on disk.
   ''' </summary>
-  Public Sub Close()
+  Public Sub Close() Implements INTERFACEs.Ii12Writer.Close
     If Not IsOpend Then Return
     FileClose(_FileNr)
     _FileNr = -1
     _FullFilename = Nothing
   End Sub
-  Public ReadOnly Property IsOpend() As Boolean
+  Public ReadOnly Property IsOpend() As Boolean Implements INTERFACEs.Ii12Writer.IsOpend
     Get
       If _FileNr = -1 Then Return False
       If Not System.IO.File.Exists(Me._FullFilename) Then Return False
@@ -69,7 +69,7 @@ Partial Public Class i12Writer
   ''' and offset clamp reads. UseCC is off while the fields are read, and the caller's setting is
   ''' restored even if a write throws.
   ''' </summary>
-  Public Sub WriteHeader(ByVal header As i12HeaderData)
+  Public Sub WriteHeader(ByVal header As i12HeaderData) Implements INTERFACEs.Ii12Writer.WriteHeader
     Dim useCC As Boolean = header.UseCC : header.SetUseCC(False)
     Try
       ' Standard Kopfdatensätze schreiben
@@ -103,7 +103,7 @@ Partial Public Class i12Writer
     Seek(_FileNr, 1)
     FilePut(_FileNr, devicesNrs, StringIsFixedLength:=False)
   End Sub
-  Public ReadOnly Property Channel2Flag() As Enums.i12Channel2Flag
+  Public ReadOnly Property Channel2Flag() As Enums.i12Channel2Flag Implements INTERFACEs.Ii12Writer.Channel2Flag
     Get
       Return _Channel2Flag
     End Get
