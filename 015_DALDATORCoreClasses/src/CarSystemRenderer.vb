@@ -3325,7 +3325,7 @@ nxi:
         '' ############################################################################ ##############################################################################################
         '' p1 und p2 sind schon in Point Format gebracht.
         '' ############################################################################ ##############################################################################################
-        Dim rectZoom As Rectangle = Basics.GetNormalizedRectangle(pF1, pF2)
+        Dim rectZoom As Rectangle = DrawingEx.GetNormalizedRectangle(pF1, pF2)
         ControlPaint.DrawFocusRectangle(g, rectZoom, foreColor, backColor)
 
 

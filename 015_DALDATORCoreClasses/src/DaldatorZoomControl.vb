@@ -55,7 +55,7 @@ Partial Public Class DaldatorZoomControl
 
   Public ReadOnly Property ZoomNetRectangle() As System.Drawing.RectangleF
     Get
-      Return Basics.GetNormalizedRectangle(ZoomNetStartPoint, ZoomNetCurPoint)
+      Return DrawingEx.GetNormalizedRectangle(ZoomNetStartPoint, ZoomNetCurPoint)
     End Get
   End Property
 
@@ -549,7 +549,7 @@ Partial Public Class DaldatorZoomControl
 
   Public ReadOnly Property ZoomPxlRectangle() As System.Drawing.Rectangle Implements IZoomControl.ZoomPxlRectangle
     Get
-      Return Basics.GetNormalizedRectangle(ZoomPxlStartPoint, ZoomPxlCurPoint)
+      Return DrawingEx.GetNormalizedRectangle(ZoomPxlStartPoint, ZoomPxlCurPoint)
     End Get
   End Property
 

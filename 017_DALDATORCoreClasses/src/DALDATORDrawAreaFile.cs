@@ -41,7 +41,7 @@ namespace DALDATOR.Core.Classes
             if (FileManager == null)
                 return false;
 
-            if (FileManager.NewFile(this, vCheckChanges) == -1)
+            if (FileManager.NewFile(this, vCheckChanges) == DALDATOR.Core.Enums.FileRequestResult.Ok)
                 return true;
 
             return false;

@@ -572,7 +572,7 @@ namespace DALDATOR.Core.Classes
             // DrawArea
             // 
             this.BackgroundImageLayout = ImageLayout.Stretch;
-            this.Name = DALDATOR.Core.Basics.GetNextAvailableClassName(GetType());
+            this.Name = DALDATOR.Core.Classes.DALDATORClassInfo.GetNextAvailableClassName(GetType());
             this.Paint += new PaintEventHandler(this.DrawArea_Paint);
             this.MouseMove += new MouseEventHandler(this.DrawArea_MouseMove);
             this.MouseDown += new MouseEventHandler(this.DrawArea_MouseDown);

@@ -415,7 +415,7 @@ namespace DALDATOR.Core.Classes
         public override Rectangle Bounds
         {
             // The rectangle is normalized, so its size is the same whichever end is the start.
-            get { return Basics.GetNormalizedRectangle(_startPoint, _endPoint); }
+            get { return DrawingEx.GetNormalizedRectangle(_startPoint, _endPoint); }
         }
 
         /// <summary>

@@ -717,7 +717,7 @@ namespace DALDATOR.Core.Classes
                     _vPixelPntArray = null;
 
                     if (_EDisposed != null)
-                        _EDisposed(this, EventArgs.Empty);
+                        _EDisposed(this, System.EventArgs.Empty);
                 }
             }
             _IsDisposed = true;

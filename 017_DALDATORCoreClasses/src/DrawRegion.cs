@@ -1,7 +1,6 @@
 #region NameSpaces
 
 using DALDATOR.Core;
-using DALDATOR.Core.CustomCollections;
 using DALDATOR.Core.Enums;
 using DALDATOR.Core.Helper;
 using DALDATOR.Core.INTERFACEs;

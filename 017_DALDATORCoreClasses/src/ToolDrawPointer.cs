@@ -58,13 +58,13 @@ namespace DALDATOR.Core.Classes
 				{
 					if(vDrawArea.DrawList[i].PointInObject(tmpPoint) == true)
 					{
-						dm_Obj = vDrawArea.DrawList[i];
+						dm_Obj = (DrawObject)vDrawArea.DrawList[i];
 						break;
 					}
 				}
 				else if(vDrawArea.DrawList[i].HitTest(tmpPoint) == 0)
 				{
-					dm_Obj = vDrawArea.DrawList[i];
+					dm_Obj = (DrawObject)vDrawArea.DrawList[i];
 					break;
 				}
 			}
@@ -84,7 +84,7 @@ namespace DALDATOR.Core.Classes
 			int nSelectionCount = vDrawArea.DrawList.SelectionCount;
 			for(int i = 0; i < nSelectionCount; i++)
 			{
-				dm_Obj = vDrawArea.DrawList.GetSelectedObject(i);
+				dm_Obj = (DrawObject)vDrawArea.DrawList.GetSelectedObject(i);
 				if(dm_Obj.HandleCount > 1)
 				{
 					vHandleNr = dm_Obj.HitTest(tmpPoint);
