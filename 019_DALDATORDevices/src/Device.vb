@@ -46,7 +46,8 @@ Public Class Device : Inherits Py
                              onportopened As API.Port.Port.OnPortOpenedDelegate, onportclosing As API.Port.Port.OnPortClosingDelegate, onportclosed As API.Port.Port.OnPortClosedDelegate,
                              ondiscbegin As API.Discover.DiscoverModule.OnDiscoverBeginDelegate, ondiscprogressed As API.Discover.DiscoverModule.OnDiscoverProgressedDelegate,
                              ondiscfound As API.Discover.DiscoverModule.OnDiscoverFoundDelegate, ondisccompleted As API.Discover.DiscoverModule.OnDiscoverCompletedDelegate)
-    Dim errmsg As String = API.Discover.DiscoverModule.Discover(devmax, discport, porttype, brefreshSensorCount, b7BITS, discAdr, discbaud, onportopened, onportclosing, onportclosed, ondiscbegin, ondiscprogressed, ondiscfound, ondisccompleted)
+    Dim devcnt As Integer = 0
+    Dim errmsg As String = API.Discover.DiscoverModule.Discover(devcnt, devmax, discport, porttype, CInt(discAdr), discbaud, brefreshSensorCount, If(b7BITS, 1, 0), ondiscbegin, ondiscprogressed, ondiscfound, ondisccompleted, onportopened, onportclosing, onportclosed)
     If Not String.IsNullOrEmpty(errmsg) Then Throw New Exception(errmsg)
   End Sub
 #End Region

@@ -133,13 +133,14 @@ Partial Public Class DeviceCollection
     Public Event DiscoverFound As DiscoverFoundEventHandler
 
     ''' <summary>
-    ''' Discovery results are dropped while a file load is running or about to be suspended, or
-    ''' while a cancel is pending, so a load or cancel never gets devices added behind its back.
+    ''' Discovery results are dropped while a file load is running (except the stored devices its
+    ''' stream brings) or about to be cancelled, or while a cancel is pending.
     ''' </summary>
     Protected Overridable Sub OnDiscoverFound(ByRef e As DALDATOR.API.Discover.DiscoverModule.DiscoverFoundEventArgs)
-        If IsLoadFromFileSuspendPending Then Exit Sub
+        If CancelLoadFromFilePending Then Exit Sub
 
-        If DeviceCollection.LoadFromFileRunning Then Exit Sub
+        ' The stored devices of a configuration file come through here while it loads.
+        If DeviceCollection.LoadFromFileRunning AndAlso Not Me.LoadFromStreamRunning Then Exit Sub
 
         If CancelDiscoverPending Then Exit Sub
 

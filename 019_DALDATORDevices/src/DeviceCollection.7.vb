@@ -43,7 +43,7 @@ Partial Public Class DeviceCollection
 
             ' When ports are kept open, they are closed and reopened before any device is
             ' re-discovered.
-            If Device.__keepportopened OrElse DeviceCollection.__keepportopened Then
+            If DALDATOR.Devices.Device.__keepportopened OrElse DeviceCollection.__keepportopened Then
                 Me.ClosePorts("", Nothing)
                 Me.OpenPorts("", Nothing)
             End If

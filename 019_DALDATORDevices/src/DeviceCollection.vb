@@ -150,7 +150,7 @@ Partial Public Class DeviceCollection
         ' rejecting new calls because DiscoverRunning is now true.
         _discoverpending = False
 
-        Me.SelectedSourceObject = False
+        Me.SelectedSourceObject = Nothing
 
         DllApiDebugger.WriteLine(DllApiDebugger.Filter.DiscoverModule, "{0}: Me.Clear(True) PRE ...", ToString)
         ' Emptying the collection first means the array returned below holds only what this

@@ -1,0 +1,118 @@
+Imports DALDATOR.Devices
+Imports NUnit.Framework
+
+''' <summary>019's device collection on the stand-in driver (stubs/pyapi): COM1 holds PYRO 10 (00)
+''' and PYRO 20M (01) with two sensors, COM2 holds PYRO 11 (05).</summary>
+<TestFixture>
+Public Class DevicesTests
+
+    Private _devs As DeviceCollection
+    Private _errors As List(Of Exception)
+
+    <SetUp>
+    Public Sub Open()
+        _errors = New List(Of Exception)
+        AddHandler Py.UnhandledException, AddressOf OnError
+        _devs = New DeviceCollection(True)
+        AddHandler _devs.Exception, AddressOf OnError
+    End Sub
+
+    ''' <summary>Errors are collected instead of shown in a message box.</summary>
+    Private Sub OnError(sender As Object, e As ExceptionEventArgs)
+        _errors.Add(e.Exception)
+        e.Handled = True
+    End Sub
+
+    ''' <summary>The stand-in's pyrometers; RedLab boards join when the MccDaq gate is set.</summary>
+    Private Shared Function OnComPorts(devs As Device()) As Device()
+        Return devs.Where(Function(d) d.Settings.PortName.StartsWith("COM")).ToArray()
+    End Function
+
+    <TearDown>
+    Public Sub Close()
+        _devs.Dispose()
+        RemoveHandler Py.UnhandledException, AddressOf OnError
+    End Sub
+
+    <Test>
+    Public Sub Discover_FindsTheDevicesWithTheirSensorsAndConnectsThem()
+        Dim found As Device() = OnComPorts(_devs.Discover())
+        Assert.AreEqual(3, found.Length)
+        Assert.AreEqual(2, found(1).Sensors.Count)
+        Assert.IsTrue(_devs.AllConnected)
+        Assert.IsTrue(found(1).Sensors(0).IsConnected)
+        Assert.AreEqual(0, _errors.Count)
+    End Sub
+
+    <Test>
+    Public Sub WriteParameter_TakesTheValueAndReadsItBackMaskedAndUnmasked()
+        _devs.Discover()
+        Dim dev As Device = _devs(0)
+        Dim changed As ParameterValueChangedEventArgs = Nothing
+        AddHandler _devs.ParameterValueChanged, Sub(s, e) changed = e
+        dev.WriteParameterValue("t90", "3")
+        Assert.AreEqual("", dev.WriteParameterLastErrorMessage)
+        Assert.IsFalse(changed.WriteParameterFailed)
+        Assert.AreEqual("3", dev.ReadParameterPropertyUnmasked("t90"))
+        Assert.AreEqual("0.25 s", dev.ReadParameterProperty("t90", API.Parameter.Parameter.ParameterProperty.ItemValu, True))
+    End Sub
+
+    <Test>
+    Public Sub WriteParameter_ARefusedWriteKeepsTheOldValueAndTellsWhy()
+        _devs.Discover()
+        Dim dev As Device = _devs(0)
+        Dim changed As ParameterValueChangedEventArgs = Nothing
+        AddHandler _devs.ParameterValueChanged, Sub(s, e) changed = e
+        Dim before As String = dev.ReadParameterPropertyUnmasked("emi")
+        dev.WriteParameterValue("emi", "5")
+        Assert.AreEqual("value out of range", dev.WriteParameterLastErrorMessage)
+        Assert.IsTrue(changed.WriteParameterFailed)
+        Assert.AreEqual(before, dev.ReadParameterPropertyUnmasked("emi"))
+    End Sub
+
+    <Test>
+    Public Sub QueuedReads_AreWorkedOffByTheLoopOfTheCollection()
+        _devs.Discover()
+        Dim done As New Threading.ManualResetEvent(False)
+        Dim read As ReadParameterCompletedEventArgs = Nothing
+        AddHandler _devs.ReadParameterCompleted, Sub(s, e)
+                                                     If e.ParameterName = "tint" Then read = e : done.Set()
+                                                 End Sub
+        _devs(0).QueueReadParameterProperty("tint", API.Parameter.Parameter.ParameterProperty.ItemValu)
+        Assert.IsTrue(done.WaitOne(5000))
+        Assert.IsTrue(Single.Parse(read.ParameterReadValue.Replace(",", "."), Globalization.CultureInfo.InvariantCulture) > 0)
+    End Sub
+
+    <Test>
+    Public Sub SavePyrAndLoadPyr_RestoreTheParametersOfOneDevice()
+        _devs.Discover()
+        Dim dev As Device = _devs(0)
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "devicestests.pyr")
+        dev.WriteParameterValue("t90", "2")
+        dev.SavePyr(file, False, False)
+        Assert.IsTrue(IO.File.Exists(file))
+        dev.WriteParameterValue("t90", "4")
+        dev.LoadPyr(file, False, False)
+        Assert.AreEqual("2", dev.ReadParameterPropertyUnmasked("t90"))
+        dev.DeletePyr(file, False, False)
+        Assert.IsFalse(IO.File.Exists(file))
+    End Sub
+
+    <Test>
+    Public Sub SaveToFileAndLoadFromFile_KeepTheDevicesOfTheConfiguration()
+        _devs.Discover()
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "devicestests.cfg")
+        _devs.SaveToFile(file, FileSaveReason.SaveToFile)
+        Dim loaded As DeviceCollection = DeviceCollection.LoadFromFile(file)
+        Try
+            Assert.AreEqual(0, _errors.Count, String.Join(vbLf, _errors))
+            Dim devs As Device() = OnComPorts(loaded.ToArray())
+            Assert.AreEqual(3, devs.Length)
+            Assert.AreEqual("01", devs(1).Settings.DeviceAddress)
+            Assert.AreEqual(2, devs(1).Sensors.Count)
+        Finally
+            loaded.Dispose()
+        End Try
+    End Sub
+
+End Class
