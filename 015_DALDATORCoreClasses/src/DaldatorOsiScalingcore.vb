@@ -830,6 +830,47 @@ Partial Public MustInherit Class DaldatorOsiScalingcore
 
    Friend _axis As Enums.Axis
 
+   ''' <summary>
+   ''' The scaling data this scale shows: X from the first channel (counted X without unit), Y from
+   ''' the selected channel of this Unique; without channels the control's own data over an empty
+   ''' range. Clears the empty flag, so Paint draws from then on.
+   ''' </summary>
+   Friend Function GetScalingData() As ScalingData
+      If Me._osi Is Nothing Then Return Nothing
+      Dim result As New ScalingData
+      If Me._osi.OsiChannels.Count > 0 Then
+         Dim channel As IOsiChannel = Nothing
+         Select Case Me._axis
+            Case Enums.Axis.X
+               If Me._osi.OsiChannelCount > 0 Then channel = Me._osi.OsiChannel(0)
+            Case Enums.Axis.Y
+               channel = Me._osi.SelectedChannel(Unique)
+         End Select
+         If channel Is Nothing Then Return Nothing
+         Select Case Me._axis
+            Case Enums.Axis.X
+               result = channel.RangeXdata
+               If result.Counted Then result.Unit = " "
+            Case Enums.Axis.Y
+               result = channel.RangeYdata
+               result.Unit = Me.OsiControl.RangeYunit(Unique)
+         End Select
+      Else
+         Select Case Me._axis
+            Case Enums.Axis.X
+               result = Me._osi.RangeXdata
+            Case Enums.Axis.Y
+               result = Me._osi.RangeYdata
+         End Select
+         result.Range = New RangeF(0, 0)
+         result.RangeZoom = result.Range
+         result.ForeColor = Color.Black
+         result.Unit = ""
+      End If
+      Me._ScalingData_IsEmpty = False
+      Return result
+   End Function
+
    Friend _scalingData As ScalingData
    Friend _ScalingData_IsEmpty As Boolean
    Friend _ShadowSelectedChannel As Boolean
@@ -888,6 +929,36 @@ Partial Public MustInherit Class DaldatorOsiScalingcore
    Private _mouseDownMousPosition As Point
    Private _startValue As Single
    Private _startRange As RangeF
+   Private _startValue_scrollBarHistory As Double
+   Private _startValue_xZoom As Double
+   Private _startRange_xZoom As RangeF
+   Private _startValue_history As Double
+   Private _startRange_history As RangeF
+
+   ''' <summary>
+   ''' Start values of an X drag that moves the zoom range or scrolls history. getMouseCarSystem
+   ''' maps the mouse through _startRange, so _startRange is set to the channel zoom range before
+   ''' the history start is read, then to the control zoom range before the zoom start is read; it
+   ''' ends as the pixel span CarSysBounds.Left..Right with a pixel start.
+   ''' </summary>
+   Private Sub setStartValues()
+      Me._startRange = Me._osi.OsiChannel(0).RangeXzoom
+      Me._startValue_history = Me.getMouseCarSystem(Enums.Axis.X)
+      Me._startRange_history = Me._startRange
+
+      If Me.ScrollBarHistory Is Nothing Then
+         Me._startValue_scrollBarHistory = 0
+      Else
+         Me._startValue_scrollBarHistory = Me.ScrollBarHistory.Value
+      End If
+
+      Me._startRange = Me._osi.RangeXzoom
+      Me._startValue_xZoom = Me.getMouseCarSystem(Enums.Axis.X)
+      Me._startRange_xZoom = Me._startRange
+
+      Me._startRange = New RangeF(Me.CarSysBounds.Left, Me.CarSysBounds.Right)
+      Me._startValue = Me.PointToClient(MousePosition).X
+   End Sub
 
    Private Sub DaldatorOsiScalingY_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles Me.MouseDown
       ' The press position is stored before any early return. ShowInputs compares it with the
