@@ -17,6 +17,13 @@ Namespace Classes
         Inherits T
         Implements IDeviceManager
 
+        Private _language As ILanguage
+        Private _opMode As DeviceManagerOpMode
+        Private _refreshRequired As Boolean
+        Friend _userNotifyList_DRV__setup As List(Of IUserNotify)
+        Friend _userNotifyList_DRV__installed As List(Of IUserNotify)
+        Friend _userNotifyList_USB As List(Of IUserNotify)
+
 #Region "LANGUAGE"
         <DebuggerNonUserCode> _
         Public Sub PerformLanguageChanged() Implements ILanguageProperty.PerformLanguageChanged
@@ -54,7 +61,7 @@ Namespace Classes
         End Sub
         Public Event _OpModeChanged As IDeviceManager._OpModeChangedEventHandler Implements IDeviceManager._OpModeChanged
 
-        Friend Overridable Property innerOpMode__4DeviceManager() As DeviceManagerOpMode
+        Friend Overridable Property innerOpMode__4DeviceManager() As DeviceManagerOpMode Implements IDeviceManager.innerOpMode__4DeviceManager
             Get
                 Return Me.OpMode
             End Get
@@ -862,7 +869,7 @@ Namespace Classes
 
 
 #Region "CONNECTED DEVICE AND FAULT"
-        Public Overridable ReadOnly Property RebootRequired() As Boolean
+        Public Overridable ReadOnly Property RebootRequired() As Boolean Implements IDeviceManager.RebootRequired
             Get
                 Return Common.DeviceManager.Properties.DeviceManger.RebootRequired
             End Get
@@ -872,13 +879,13 @@ Namespace Classes
         ''' Liefert den aktuellen Status der Administratorrechte
         ''' </summary>
         ''' <value>true falls keine Administratorrechte vorhanden sind, sonst false.</value>
-        Public Overridable ReadOnly Property AdminRightRequired() As Boolean
+        Public Overridable ReadOnly Property AdminRightRequired() As Boolean Implements IDeviceManager.AdminRightRequired
             Get
                 Return Not (Common.DeviceManager.Properties.DeviceManger.IsAdmin)
             End Get
         End Property
 
-        Public Overridable ReadOnly Property WindowsupdateInstallerBusy() As Boolean
+        Public Overridable ReadOnly Property WindowsupdateInstallerBusy() As Boolean Implements IDeviceManager.WindowsupdateInstallerBusy
             Get
                 Return Common.DeviceManager.Properties.DeviceManger.WindowsupdateInstallerBusy
             End Get

@@ -157,7 +157,7 @@ Public Class DeviceManagerControl
   Private Sub setStateDrvInstaller()
     ' Other OpMode values leave visibility unchanged.
     Select Case Me.DeviceManager.OpMode
-      Case Enums.DeviceManagerOpMode.running
+      Case Enums.DeviceManagerOpMode.DeviceManager
         Me._linkLabel_devicesManager.Visible = True
         Me._linkLabel_help.Visible = True
         Me._linkLabel_software.Visible = True

@@ -32,7 +32,7 @@ Partial Class DeviceManagerNotifyWindow__WaitSignal__FindSolution
         MyBase.Dispose(disposing)
 
         ' You must set free all unmanaged resources...
-        Me._ui.Dispose(True)
+        Me._ui.Dispose()
         Me._deviceManager = Nothing
     End Sub
 

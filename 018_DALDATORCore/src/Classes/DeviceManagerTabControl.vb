@@ -18,10 +18,12 @@ Public Class DeviceManagerTabControl
     ''' </summary>
     <System.Flags()> _
     Public Enum Window
+        None = 0
         Fazit = 2
         DRVs_setup = 4
         DRVs_installed = 8
         USBs = 16
+        All = Fazit Or DRVs_setup Or DRVs_installed Or USBs
     End Enum
 
     Private _image16_Fazit As Bitmap

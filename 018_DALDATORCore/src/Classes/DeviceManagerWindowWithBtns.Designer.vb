@@ -5,7 +5,7 @@ Partial Class DeviceManagerWindowWithBtns
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         MyBase.Dispose(disposing)
         ' You must set free all unmanaged resources...
-        Me._menuItem_findSolution.Dispose(True)
+        Me._menuItem_findSolution.Dispose()
     End Sub
 
     Private components As System.ComponentModel.IContainer

@@ -396,7 +396,7 @@ Public Class DriverFile : Inherits Driverbase : Implements DALDATOR.Core.INTERFA
                 Return Result
             End Get
         End Property
-        Public Overridable ReadOnly Property Exists() As Boolean
+        Public Overridable ReadOnly Property Exists() As Boolean Implements INTERFACEs.IDriverFile.Exists
             Get
                 Return IO.File.Exists(Me.infFilefullname)
             End Get
@@ -406,7 +406,7 @@ Public Class DriverFile : Inherits Driverbase : Implements DALDATOR.Core.INTERFA
         ''' The split is by whether the path contains INFDir, ignoring case. An empty path makes
         ''' both IsSetupFile and IsOemFile False.
         ''' </summary>
-        Public Overridable ReadOnly Property IsSetupFile() As Boolean
+        Public Overridable ReadOnly Property IsSetupFile() As Boolean Implements INTERFACEs.IDriverFile.IsSetupFile
             Get
                 Dim fileName As String = Me.infFilefullname
                 If (Not String.IsNullOrEmpty(fileName)) Then
@@ -421,7 +421,7 @@ Public Class DriverFile : Inherits Driverbase : Implements DALDATOR.Core.INTERFA
         ''' Matches USBs whose installed package has the same provider, date and version. It returns
         ''' the shared helper list, which is empty when there is no device manager or USB list.
         ''' </summary>
-        Public Overridable ReadOnly Property InstalledUsbDevicesByThisDriverFile() As List(Of IUSB)
+        Public Overridable ReadOnly Property InstalledUsbDevicesByThisDriverFile() As List(Of IUSB) Implements INTERFACEs.IDriverFile.InstalledUsbDevicesByThisDriverFile
             Get
                 Me._helper__installedUsbDevices.Clear()
                 If (Me.DeviceManager Is Nothing) Then : Return Me._helper__installedUsbDevices
@@ -443,7 +443,7 @@ Public Class DriverFile : Inherits Driverbase : Implements DALDATOR.Core.INTERFA
                 Return False
             End Get
         End Property
-        Public Overridable ReadOnly Property IsOemFile() As Boolean
+        Public Overridable ReadOnly Property IsOemFile() As Boolean Implements INTERFACEs.IDriverFile.IsOemFile
             Get
                 Dim fileName As String = Me.infFilefullname
                 If (Not String.IsNullOrEmpty(fileName)) Then
@@ -453,12 +453,12 @@ Public Class DriverFile : Inherits Driverbase : Implements DALDATOR.Core.INTERFA
                 End If
             End Get
         End Property
-        Public ReadOnly Property DriverDateText() As String
+        Public ReadOnly Property DriverDateText() As String Implements INTERFACEs.IDriverFile.DriverDateText
             Get
                 Return Functions.DeviceManger.DriverDateToText(Me.DriverDate)
             End Get
         End Property
-        Public ReadOnly Property DriverVersionText() As String
+        Public ReadOnly Property DriverVersionText() As String Implements INTERFACEs.IDriverFile.DriverVersionText
             Get
                 Return Functions.DeviceManger.DriverVersionToText(Me.DriverVersion)
             End Get

@@ -266,7 +266,7 @@ Namespace Classes
             Dim op = curOP(Common.DeviceManager.Properties.DeviceManger.OP)
             Dim infFiles As List(Of String) = getFilesFromTxt(op, file)
             If infFiles.Count = 0 Then
-                Dim correctedOPForXpOnVistaBug = curOP(Enums.OperationSystemType.NotDefinedInThisSoftware)
+                Dim correctedOPForXpOnVistaBug = curOP(Enums.OperationSystemType.Unkwn)
                 infFiles = getFilesFromTxt(correctedOPForXpOnVistaBug, file)
             End If
             For Each infFile In infFiles
@@ -282,10 +282,10 @@ Namespace Classes
         End Sub
         Private Function isValid(ByVal sLeft As String) As Boolean
             If sLeft.ToUpper.Contains(Common.DeviceManager.Strings.DeviceManger.String_x86.ToUpper) Then
-                isValid = Common.DeviceManager.Properties.DeviceManger.Bit = Enums.OperationSystemBitType._32
+                isValid = Common.DeviceManager.Properties.DeviceManger.Bit = Enums.OperationSystemBitType.x86
             End If
             If sLeft.ToUpper.Contains(Common.DeviceManager.Strings.DeviceManger.String_x64.ToUpper) Then
-                isValid = Common.DeviceManager.Properties.DeviceManger.Bit = Enums.OperationSystemBitType._64
+                isValid = Common.DeviceManager.Properties.DeviceManger.Bit = Enums.OperationSystemBitType.x64
             End If
         End Function
         ''' <summary>
@@ -332,35 +332,35 @@ Namespace Classes
             Dim f = "{0}_{1}"
             Dim curOPString As String = Nothing
             Select Case op
-                Case Enums.OperationSystemType.Xp
+                Case Enums.OperationSystemType.WinXP
                     Select Case Common.DeviceManager.Properties.DeviceManger.Bit
-                        Case Enums.OperationSystemBitType._32 : curOPString = String.Format(f, Common.DeviceManager.Strings.DeviceManger.String_OS_XP, Common.DeviceManager.Strings.DeviceManger.String_x86)
-                        Case Enums.OperationSystemBitType._64 : curOPString = String.Format(f, Common.DeviceManager.Strings.DeviceManger.String_OS_XP, Common.DeviceManager.Strings.DeviceManger.String_x64)
+                        Case Enums.OperationSystemBitType.x86 : curOPString = String.Format(f, Common.DeviceManager.Strings.DeviceManger.String_OS_XP, Common.DeviceManager.Strings.DeviceManger.String_x86)
+                        Case Enums.OperationSystemBitType.x64 : curOPString = String.Format(f, Common.DeviceManager.Strings.DeviceManger.String_OS_XP, Common.DeviceManager.Strings.DeviceManger.String_x64)
                     End Select
                 Case Enums.OperationSystemType.Vista
                     Select Case Common.DeviceManager.Properties.DeviceManger.Bit
-                        Case Enums.OperationSystemBitType._32 : curOPString = String.Format(f, Common.DeviceManager.Strings.DeviceManger.String_OS_VISTA, Common.DeviceManager.Strings.DeviceManger.String_x86)
-                        Case Enums.OperationSystemBitType._64 : curOPString = String.Format(f, Common.DeviceManager.Strings.DeviceManger.String_OS_VISTA, Common.DeviceManager.Strings.DeviceManger.String_x64)
+                        Case Enums.OperationSystemBitType.x86 : curOPString = String.Format(f, Common.DeviceManager.Strings.DeviceManger.String_OS_VISTA, Common.DeviceManager.Strings.DeviceManger.String_x86)
+                        Case Enums.OperationSystemBitType.x64 : curOPString = String.Format(f, Common.DeviceManager.Strings.DeviceManger.String_OS_VISTA, Common.DeviceManager.Strings.DeviceManger.String_x64)
                     End Select
-                Case Enums.OperationSystemType.Win7
+                Case Enums.OperationSystemType.Wind7
                     Select Case Common.DeviceManager.Properties.DeviceManger.Bit
-                        Case Enums.OperationSystemBitType._32 : curOPString = String.Format(f, Common.DeviceManager.Strings.DeviceManger.String_OS_W7, Common.DeviceManager.Strings.DeviceManger.String_x86)
-                        Case Enums.OperationSystemBitType._64 : curOPString = String.Format(f, Common.DeviceManager.Strings.DeviceManger.String_OS_W7, Common.DeviceManager.Strings.DeviceManger.String_x64)
+                        Case Enums.OperationSystemBitType.x86 : curOPString = String.Format(f, Common.DeviceManager.Strings.DeviceManger.String_OS_W7, Common.DeviceManager.Strings.DeviceManger.String_x86)
+                        Case Enums.OperationSystemBitType.x64 : curOPString = String.Format(f, Common.DeviceManager.Strings.DeviceManger.String_OS_W7, Common.DeviceManager.Strings.DeviceManger.String_x64)
                     End Select
-                Case Enums.OperationSystemType.Win8
+                Case Enums.OperationSystemType.win8
                     Select Case Common.DeviceManager.Properties.DeviceManger.Bit
-                        Case Enums.OperationSystemBitType._32 : curOPString = String.Format(f, Common.DeviceManager.Strings.DeviceManger.String_OS_W8, Common.DeviceManager.Strings.DeviceManger.String_x86)
-                        Case Enums.OperationSystemBitType._64 : curOPString = String.Format(f, Common.DeviceManager.Strings.DeviceManger.String_OS_W8, Common.DeviceManager.Strings.DeviceManger.String_x64)
+                        Case Enums.OperationSystemBitType.x86 : curOPString = String.Format(f, Common.DeviceManager.Strings.DeviceManger.String_OS_W8, Common.DeviceManager.Strings.DeviceManger.String_x86)
+                        Case Enums.OperationSystemBitType.x64 : curOPString = String.Format(f, Common.DeviceManager.Strings.DeviceManger.String_OS_W8, Common.DeviceManager.Strings.DeviceManger.String_x64)
                     End Select
-                Case Enums.OperationSystemType.Win10
+                Case Enums.OperationSystemType.win10
                     Select Case Common.DeviceManager.Properties.DeviceManger.Bit
-                        Case Enums.OperationSystemBitType._32 : curOPString = String.Format(f, Common.DeviceManager.Strings.DeviceManger.String_OS_W10, Common.DeviceManager.Strings.DeviceManger.String_x86)
-                        Case Enums.OperationSystemBitType._64 : curOPString = String.Format(f, Common.DeviceManager.Strings.DeviceManger.String_OS_W10, Common.DeviceManager.Strings.DeviceManger.String_x64)
+                        Case Enums.OperationSystemBitType.x86 : curOPString = String.Format(f, Common.DeviceManager.Strings.DeviceManger.String_OS_W10, Common.DeviceManager.Strings.DeviceManger.String_x86)
+                        Case Enums.OperationSystemBitType.x64 : curOPString = String.Format(f, Common.DeviceManager.Strings.DeviceManger.String_OS_W10, Common.DeviceManager.Strings.DeviceManger.String_x64)
                     End Select
                 Case Else
                     Select Case Common.DeviceManager.Properties.DeviceManger.Bit
-                        Case Enums.OperationSystemBitType._32 : curOPString = Common.DeviceManager.Strings.DeviceManger.String_x86
-                        Case Enums.OperationSystemBitType._64 : curOPString = Common.DeviceManager.Strings.DeviceManger.String_x64
+                        Case Enums.OperationSystemBitType.x86 : curOPString = Common.DeviceManager.Strings.DeviceManger.String_x86
+                        Case Enums.OperationSystemBitType.x64 : curOPString = Common.DeviceManager.Strings.DeviceManger.String_x64
                     End Select
             End Select
             Return curOPString
@@ -651,7 +651,7 @@ Namespace Classes
         ''' every file to be installed. A template expecting 2 files with only 1 found is not
         ''' installed.
         ''' </summary>
-        Public Overrides ReadOnly Property Installed As Boolean
+        Public Overrides ReadOnly Property Installed As Boolean Implements INTERFACEs.IDriverPackage.Installed
             Get
                 If DriverFiles.Count <> ExpectedDriverFileCount Then Return False
                 If DriverFiles.Count = 0 Then Return False

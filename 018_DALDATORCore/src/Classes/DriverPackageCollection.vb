@@ -30,13 +30,28 @@ Namespace Classes
 
 #Region " Constructor / Destructor "
 
-    Private _driverFiles As New List(Of IDriverFile)
+    Protected _driverFiles As New List(Of IDriverFile)
     Public Sub New(ByVal deviceManager As IDeviceManager)
       MyBase.New(deviceManager)
       Progress.WaitTime = 500
       Progress.WaitTime = 0
     End Sub
 #End Region
+
+    ''' <summary>
+    ''' A package whose vendor and provider match a template becomes a package of the template's
+    ''' class (FTDI, Prolific, TIS, ...); any other package is returned as it is.
+    ''' </summary>
+    Protected Function tryCreateDriverPackageNewUsingAvailableTemplates(ByVal driverPackage As IDriverPackage) As IDriverPackage
+      If driverPackage Is Nothing OrElse Templates Is Nothing Then Return driverPackage
+      For Each template As IDriverPackage In Templates
+        If String.Equals(template.VID, driverPackage.VID, StringComparison.OrdinalIgnoreCase) AndAlso
+           String.Equals(template.Provider, driverPackage.Provider, StringComparison.OrdinalIgnoreCase) Then
+          Return DirectCast(Activator.CreateInstance(template.GetType, driverPackage, template), IDriverPackage)
+        End If
+      Next
+      Return driverPackage
+    End Function
 
 #Region " abstract Contextmenu creator "
 

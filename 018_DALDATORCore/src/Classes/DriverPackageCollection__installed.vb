@@ -8,6 +8,8 @@ Namespace Classes
     Inherits DriverPackageCollection
     Implements IDriverPackageCollection__installed
 
+    Private _lastItmCount As Integer
+
     Protected Overrides Function CreateNotificationsObject() As IT
       Return New DriverPackageCollectionNotification__installed(Me)
     End Function

@@ -17,6 +17,10 @@ Public Class DriverPackageCollection__setup
     Inherits DriverPackageCollection
     Implements IDriverPackageCollection__setup
 
+    Private _fileCount As Integer
+    Private _fileCounter As Integer
+    Private _lastFileCount As Integer
+
     Protected Overrides Sub OnMonitoredContentChanged(e As EventArgs.MonitorContentChangedEventArgs)
         ' Sets the force flag so the next refresh rebuilds even when the file count is unchanged.
         DeviceManager.ForceItemsRefreshByNextDeviceManagerRefresh()

@@ -188,28 +188,28 @@ Public Class ExeDevconWrapper
             ' An unknown OS falls back to the Windows 10 build. Any other bitness value returns
             ' Nothing, and File.Exists then makes CanLaunch False.
             Select Case Common.DeviceManager.Properties.DeviceManger.Bit
-                Case Enums.OperationSystemBitType._32bit
+                Case Enums.OperationSystemBitType.x86
                     Select Case Common.DeviceManager.Properties.DeviceManger.OP
-                        Case Enums.OperationSystemType.Windows10_CLIENT
+                        Case Enums.OperationSystemType.win10
                             Return Me._devconPath_w10_x86
-                        Case Enums.OperationSystemType.Windows8_CLIENT
+                        Case Enums.OperationSystemType.win8
                             Return Me._devconPath_w8_x86
-                        Case Enums.OperationSystemType.Windows7
+                        Case Enums.OperationSystemType.Wind7
                             Return Me._devconPath_w7_x86
-                        Case Enums.OperationSystemType.XP, Enums.OperationSystemType.Vista
+                        Case Enums.OperationSystemType.WinXP, Enums.OperationSystemType.Vista
                             Return Me._devconPath_xp_vista_x86
                         Case Else
                             Return Me._devconPath_w10_x86
                     End Select
-                Case Enums.OperationSystemBitType._64bit
+                Case Enums.OperationSystemBitType.x64
                     Select Case Common.DeviceManager.Properties.DeviceManger.OP
-                        Case Enums.OperationSystemType.Windows10_CLIENT
+                        Case Enums.OperationSystemType.win10
                             Return Me._devconPath_w10_amd64
-                        Case Enums.OperationSystemType.Windows8_CLIENT
+                        Case Enums.OperationSystemType.win8
                             Return Me._devconPath_w8_amd64
-                        Case Enums.OperationSystemType.Windows7
+                        Case Enums.OperationSystemType.Wind7
                             Return Me._devconPath_w7_amd64
-                        Case Enums.OperationSystemType.XP, Enums.OperationSystemType.Vista
+                        Case Enums.OperationSystemType.WinXP, Enums.OperationSystemType.Vista
                             Return Me._devconPath_xp_vista_amd64
                         Case Else
                             Return Me._devconPath_w10_amd64

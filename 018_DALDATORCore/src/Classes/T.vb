@@ -400,6 +400,14 @@ restartDispose:
 		Return MyBase.Equals(Obj)
 	End Function
 
+	''' <summary>
+	''' True when obj holds the same errors, warnings and infos as this item.
+	''' </summary>
+	Protected Function notifyCollectionEqual(ByVal obj As INTERFACEs.IT) As Boolean
+		If obj Is Nothing Then Return False
+		Return notifyCollectionEqual(Errors, obj.Errors) AndAlso notifyCollectionEqual(Warnings, obj.Warnings) AndAlso notifyCollectionEqual(Infos, obj.Infos)
+	End Function
+
 	<DebuggerNonUserCode()> _
 	Protected Overridable Function notifyCollectionEqual(ByVal list1 As IList, ByVal list2 As IList) As Boolean
 		If list1 Is Nothing AndAlso list2 Is Nothing Then
@@ -447,6 +455,13 @@ restartDispose:
 	Protected Friend Function addNotifies__fromTCollection(ByVal TCollection As INTERFACEs.ITCollection) As Boolean
 		Return addNotifies__fromT(TCollection.NotificationsObject)
 	End Function
+
+	''' <summary>
+	''' Takes over the current errors, warnings and infos of source (a copy or cache of it).
+	''' </summary>
+	Protected Sub CopyNotifications(ByVal source As T)
+		addNotifies__fromT(source)
+	End Sub
 
 	Protected Friend Function addNotifies__fromT(ByVal T As INTERFACEs.IT) As Boolean
 		If T Is Nothing Then Return False

@@ -264,7 +264,7 @@ NEXTMENUITEM:
             Return l
         End Function
 
-        Dim _forceItemsRefreshByNextDeviceManagerRefresh As Boolean
+        Protected _forceItemsRefreshByNextDeviceManagerRefresh As Boolean
         Dim _forceCacheNewCreation As Boolean
         Public Overridable Sub ForceItemsRefreshByNextDeviceManagerRefresh() Implements INTERFACEs.ITCollection.ForceItemsRefreshByNextDeviceManagerRefresh
             _forceItemsRefreshByNextDeviceManagerRefresh = True

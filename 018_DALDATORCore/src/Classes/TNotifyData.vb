@@ -108,11 +108,20 @@ Public Class TNotifyData : Inherits UserNotify : Implements INTERFACEs.ITNotifyD
             Return _notify
         End Get
     End Property
-    Private _owner As Enums.TNotifyOwner
-    Private _type As Enums.TNotifyType
-    Private _notify As Enums.TNotify
-    Private _canFindSolution As Boolean
-    Private _influencedNodeArray() As Enums.TNotifyType
+    Private _language As INTERFACEs.ILanguage
+    ''' <summary>
+    ''' The text of the notify in the current language, set by each notify's OnLanguageChanged.
+    ''' </summary>
+    Protected _message As String
+    ''' <summary>
+    ''' The last result of NotifyEnabled.
+    ''' </summary>
+    Protected _bGenericNotifyEnabled As Boolean
+    Protected _owner As Enums.TNotifyOwner
+    Protected _type As Enums.TNotifyType
+    Protected _notify As Enums.TNotify
+    Protected _canFindSolution As Boolean
+    Protected _influencedNodeArray() As Enums.TNotifyType
 
     ''' <summary>
     ''' This is False whatever CanFindSolution holds.

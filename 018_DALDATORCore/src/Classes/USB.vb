@@ -14,17 +14,32 @@ Namespace Classes
         Inherits T
         Implements DALDATOR.Core.INTERFACEs.IUSB
 
+        Private _hwPovider As String
+        Private _vID As String
+        Private _pID As String
+        Private _sNo As String
+        Private _isTemplate As Boolean
+        Private _registries As UsbRegistries
+        Private _driverRegistryArray As DriverRegistry
+        Private _driverFile As DriverFile
+        Private _supportedDriverPackages As List(Of IDriverPackage)
+        Private _bestSupportedDriverPackage As IDriverPackage
+        Private _installedDriverPackage As IDriverPackage
+        Private _testProgram As IUsbTestProgram
+        Private _devconStatusCommand As ExeDevconStatusCommand
+        Private _devconStatusCommand_parts As New List(Of ExeDevconStatusCommand)
+
         Public Overridable Function createTestProgram() As IUsbTestProgram
             Return Nothing
         End Function
 
-        Public ReadOnly Overridable Property TestProgram As IUsbTestProgram
+        Public ReadOnly Overridable Property TestProgram As IUsbTestProgram Implements IUSB.TestProgram
             Get
                 Return _testProgram
             End Get
         End Property
 
-        Public ReadOnly Overridable Property TestProgramShown As Boolean
+        Public ReadOnly Overridable Property TestProgramShown As Boolean Implements IUSB.TestProgramShown
             Get
                 ' Without a test program the app counts as not shown.
                 If TestProgram Is Nothing Then Return False
@@ -157,7 +172,7 @@ Namespace Classes
         Public Overridable Function DevconUpdateByOpenFileDialog() As ExeResponse Implements IUSB.DevconUpdateByOpenFileDialog
             Using dlg = New OpenFileDialog
                 dlg.InitialDirectory = DirectoryEx.CcDir(CurDir()) & "usb drivers"
-                dlg.Filter = New FileExtention(".inf").Filter
+                dlg.Filter = New Structures.FileExtention(".inf").Filter
                 dlg.Multiselect = True
 
                 Dim result As DialogResult = DialogResult.None
@@ -330,7 +345,7 @@ Namespace Classes
 
 #Region "Driver Issue"
 
-        Public Overridable ReadOnly Property SupportedDriverPackages As List(Of IDriverPackage)
+        Public Overridable ReadOnly Property SupportedDriverPackages As List(Of IDriverPackage) Implements IUSB.SupportedDriverPackages
             Get
                 ' Recomputed on every access; the last flag is true only in DeviceManager
                 ' operation mode.
@@ -338,7 +353,7 @@ Namespace Classes
             End Get
         End Property
 
-        Public Overridable ReadOnly Property BestSupportedDriverPackage As IDriverPackage
+        Public Overridable ReadOnly Property BestSupportedDriverPackage As IDriverPackage Implements IUSB.BestSupportedDriverPackage
             Get
                 ' BestSupportedDriverPackage builds on this property, so each read also recomputes
                 ' the supported list.
@@ -346,7 +361,7 @@ Namespace Classes
             End Get
         End Property
 
-        Public Overridable ReadOnly Property InstalledDriverPackage As IDriverPackage
+        Public Overridable ReadOnly Property InstalledDriverPackage As IDriverPackage Implements IUSB.InstalledDriverPackage
             Get
                 Return DeviceManger.GetUsbInstalledDriverPackageFromDrivers(Me)
             End Get
@@ -540,19 +555,19 @@ Namespace Classes
 
 #Region "Information of driver (.inf file)"
 
-        Public Overridable ReadOnly Property hwPovider As String
+        Public Overridable ReadOnly Property hwPovider As String Implements IUSB.hwPovider
             Get
                 Return _hwPovider
             End Get
         End Property
 
-        Public Overridable ReadOnly Property PID As String
+        Public Overridable ReadOnly Property PID As String Implements IUSB.PID
             Get
                 Return _pID
             End Get
         End Property
 
-        Public Overridable ReadOnly Property Activated As Boolean
+        Public Overridable ReadOnly Property Activated As Boolean Implements IUSB.Activated
             Get
                 ' Reports not activated when there are no parts or when the status list is missing
                 ' or out of step with PartArray. Parts whose status is Ignored do not count
@@ -575,26 +590,26 @@ Namespace Classes
             End Get
         End Property
 
-        Public Overridable ReadOnly Property VID As String
+        Public Overridable ReadOnly Property VID As String Implements IUSB.VID
             Get
                 Return _vID
             End Get
         End Property
 
-        Public Overridable ReadOnly Property Registries As UsbRegistries
+        Public Overridable ReadOnly Property Registries As UsbRegistries Implements IUSB.Registries
             Get
                 Return _registries
             End Get
         End Property
 
-        Public Overridable ReadOnly Property DeviceDesc As String
+        Public Overridable ReadOnly Property DeviceDesc As String Implements IUSB.DeviceDesc
             Get
                 If Registries Is Nothing OrElse Registries.RegUSB Is Nothing OrElse Not Registries.RegUSB.HKeyExists Then Return Nothing
                 Return Registries.RegUSB.DeviceDesc
             End Get
         End Property
 
-        Public Overridable ReadOnly Property Exists As Boolean
+        Public Overridable ReadOnly Property Exists As Boolean Implements IUSB.Exists
             Get
                 If Registries Is Nothing Then Return False
                 If Registries.RegUSB Is Nothing Then Return False
@@ -602,7 +617,7 @@ Namespace Classes
             End Get
         End Property
 
-        Public Overridable ReadOnly Property Presented As Boolean
+        Public Overridable ReadOnly Property Presented As Boolean Implements IUSB.Presented
             Get
                 Return _devconStatusCommand.Presented
             End Get
@@ -614,7 +629,7 @@ Namespace Classes
             End Get
         End Property
 
-        Public Overrides ReadOnly Property Installed As Boolean
+        Public Overrides ReadOnly Property Installed As Boolean Implements IUSB.Installed
             Get
                 If PartArray Is Nothing Then Return False
                 If PartArray.Length = 0 Then Return False
@@ -631,13 +646,13 @@ Namespace Classes
             End Get
         End Property
 
-        Public Overridable ReadOnly Property InstalledDriverRegistryArray As DriverRegistry()
+        Public Overridable ReadOnly Property InstalledDriverRegistryArray As DriverRegistry() Implements IUSB.InstalledDriverRegistryArray
             Get
                 Return {_driverRegistryArray}
             End Get
         End Property
 
-        Public Overridable ReadOnly Property InstalledDriverFileArray As DriverFile()
+        Public Overridable ReadOnly Property InstalledDriverFileArray As DriverFile() Implements IUSB.InstalledDriverFileArray
             Get
                 ' Wraps the single result in an array, matching InstalledDriverRegistryArray,
                 ' which always holds exactly one entry.
@@ -666,7 +681,7 @@ Namespace Classes
             End Get
         End Property
 
-        Public Overridable ReadOnly Property PartArray As String()
+        Public Overridable ReadOnly Property PartArray As String() Implements IUSB.PartArray
             Get
                 Return {"USB"}
             End Get
@@ -697,7 +712,7 @@ Namespace Classes
             End Get
         End Property
 
-        Public Overridable ReadOnly Property DevconErrorCode As Integer
+        Public Overridable ReadOnly Property DevconErrorCode As Integer Implements IUSB.DevconErrorCode
             Get
                 Return _devconStatusCommand.ErrorCode
             End Get
@@ -716,7 +731,7 @@ Namespace Classes
                 Return tt
             End Get
         End Property
-        Public Overridable ReadOnly Property PortName As String
+        Public Overridable ReadOnly Property PortName As String Implements IUSB.PortName
             Get
                 Return Nothing
             End Get

@@ -10,6 +10,8 @@ Namespace Classes
     Inherits TCollection(Of IUSB)
     Implements IUSBCollection
 
+    Private _lastItmCount As Integer
+
     Protected Overrides Function CreateNotificationsObject() As IT
       Return New UsbCollectionNotification(Me)
     End Function

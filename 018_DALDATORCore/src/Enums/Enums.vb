@@ -83,6 +83,7 @@ Namespace Enums
     Public Enum FindSolutionResult
         NextStep = -1
         Cancel = 0
+        Unknown = 1
     End Enum
 
     ''' <summary>
@@ -403,6 +404,15 @@ Namespace Enums
         [Error]
         Warning
         Info
+        Faulty
+    End Enum
+
+    ''' <summary>
+    ''' NotifyFindSolutionEventArgs.MessageHandled: a solution that showed its own result for all
+    ''' installations (the value of True, as the other solutions set it).
+    ''' </summary>
+    Public Enum MSG_HANDLED
+        MH_ALL_INSTALLATIONS = -1
     End Enum
 
 #End Region

@@ -55,6 +55,12 @@ Namespace INTERFACEs
         ReadOnly Property Argument(ByVal command As Enums.ExeDPInstCommand, ByVal ParamArray commandParam() As String) As String
         ReadOnly Property IsOemAndCanBeFoundInSetupDrivers() As Boolean
         ReadOnly Property Installed() As Boolean
+        ReadOnly Property DriverDateText() As String
+        ReadOnly Property DriverVersionText() As String
+        ReadOnly Property Exists() As Boolean
+        ReadOnly Property IsSetupFile() As Boolean
+        ReadOnly Property IsOemFile() As Boolean
+        ReadOnly Property InstalledUsbDevicesByThisDriverFile() As List(Of IUSB)
 
     End Interface
 End Namespace

@@ -90,6 +90,14 @@ Namespace INTERFACEs
 #End Region
 
         Property OpMode() As Enums.DeviceManagerOpMode
+        ''' <summary>
+        ''' Sets OpMode so that the driver installer window returns to DeviceManager mode when it
+        ''' finishes.
+        ''' </summary>
+        Property innerOpMode__4DeviceManager() As Enums.DeviceManagerOpMode
+        ReadOnly Property RebootRequired() As Boolean
+        ReadOnly Property AdminRightRequired() As Boolean
+        ReadOnly Property WindowsupdateInstallerBusy() As Boolean
         ReadOnly Property TestProgramShown() As Boolean
         Property Devcon() As IExeDevconWrapper
         Property DPInst() As IExeDPInstWrapper

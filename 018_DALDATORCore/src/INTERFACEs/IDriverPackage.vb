@@ -30,6 +30,7 @@ Namespace INTERFACEs
         ReadOnly Property DriverVersion As Version
 
         ReadOnly Property DriverFiles As List(Of IDriverFile)
+        ReadOnly Property Installed As Boolean
         ReadOnly Property Provider As String
         ReadOnly Property Folder As String
         ReadOnly Property SetupPackageFolder As String

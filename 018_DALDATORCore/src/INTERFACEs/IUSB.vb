@@ -55,6 +55,26 @@ Namespace INTERFACEs
 
 
         ReadOnly Property PartInstalled(ByVal part As String) As Boolean
+
+        ReadOnly Property Presented As Boolean
+        ReadOnly Property Installed As Boolean
+        ReadOnly Property Activated As Boolean
+        ReadOnly Property InstalledDriverRegistryArray As DriverRegistry()
+        ReadOnly Property InstalledDriverFileArray As DriverFile()
+        ReadOnly Property InstalledDriverPackage As IDriverPackage
+        ReadOnly Property BestSupportedDriverPackage As IDriverPackage
+        ReadOnly Property SupportedDriverPackages As List(Of IDriverPackage)
+        ReadOnly Property hwPovider As String
+        ReadOnly Property VID As String
+        ReadOnly Property PID As String
+        ReadOnly Property DeviceDesc As String
+        ReadOnly Property DevconErrorCode As Integer
+        ReadOnly Property TestProgram As IUsbTestProgram
+        ReadOnly Property TestProgramShown As Boolean
+        ReadOnly Property Registries As UsbRegistries
+        ReadOnly Property Exists As Boolean
+        ReadOnly Property PartArray As String()
+        ReadOnly Property PortName As String
         ''' <summary>
         ''' A call with a single string binds to the overload that takes part, because VB prefers a
         ''' non-expanded ParamArray match.

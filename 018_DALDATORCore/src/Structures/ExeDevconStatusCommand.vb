@@ -23,6 +23,18 @@ Namespace Structures
             Me.New(usb, "")
         End Sub
 
+        ''' <summary>
+        ''' Runs devcon status for the device part and reads its output; without devcon the
+        ''' status stays at its defaults (not presented).
+        ''' </summary>
+        Sub New(usb As INTERFACEs.IUSB, sPART As String)
+            If usb Is Nothing OrElse usb.DeviceManager Is Nothing OrElse usb.DeviceManager.Devcon Is Nothing Then Exit Sub
+            Dim response As ExeResponse = usb.DeviceManager.Devcon.RunCommand(usb, Enums.ExeDevconCommand.Status, sPART)
+            If Not response.IsSuccess Then Exit Sub
+            Dim parsed As New ExeDevconStatusCommand(response.StandardOutputReadToEnd)
+            _presented = parsed._presented : _enabled = parsed._enabled : _ignored = parsed._ignored : _errorCode = parsed._errorCode
+        End Sub
+
         Sub New(s As String)
             If String.IsNullOrEmpty(s) Then Exit Sub
 

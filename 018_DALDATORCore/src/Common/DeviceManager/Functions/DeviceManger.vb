@@ -20,6 +20,7 @@ Namespace Common.DeviceManager.Functions
             wrapperAnswers
             newItems
             waitSignal
+            Information
         End Enum
 
 #End Region
@@ -726,8 +727,8 @@ nextDriverPackage:
                     For Each driverFile As Core.INTERFACEs.IDriverFile In driverPackage.DriverFiles
                         If driverFile.PIDs.Contains(pID) Then
                             If canAddDriverPackageToList(supportedDriverPackages, driverPackage) Then
-                                If Not driverPackage.Errors(driverPackage) Then
-                                    If Not driverPackage.Warnings(driverPackage) Then
+                                If Not driverPackage.Errors.FindSolutionRequired(driverPackage) Then
+                                    If Not driverPackage.Warnings.FindSolutionRequired(driverPackage) Then
                                         supportedDriverPackages.Add(driverPackage)
                                         ' A package is added at most once, on the first of its
                                         ' driver files that lists the PID.

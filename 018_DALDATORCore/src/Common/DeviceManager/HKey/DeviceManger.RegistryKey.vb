@@ -47,7 +47,7 @@ Namespace Common.DeviceManager.HKey
             ' switch in Paths.DeviceManger. On x64 the key is read under WOW6432Node; any other
             ' Bit leaves it Nothing.
             Select Case Properties.DeviceManger.OP
-                Case Enums.OperationSystemType.XP, Enums.OperationSystemType.Vista
+                Case Enums.OperationSystemType.WinXP, Enums.OperationSystemType.Vista
                     Select Case Properties.DeviceManger.Bit
                         Case Enums.OperationSystemBitType.x86
                             HKey_iccapture_installedFlag = "HKEY_LOCAL_MACHINE\SOFTWARE\Microsoft\Windows\CurrentVersion\Uninstall\ICCapture22_is1"

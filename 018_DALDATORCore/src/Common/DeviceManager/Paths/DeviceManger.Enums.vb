@@ -25,7 +25,7 @@ Namespace Common.DeviceManager.Paths
             End Select
 
             Select Case Properties.DeviceManger.OP
-                Case Enums.OperationSystemType.XP, Enums.OperationSystemType.Vista
+                Case Enums.OperationSystemType.WinXP, Enums.OperationSystemType.Vista
                     ' XP and Vista switch to the 2.2 setup and install folder by rewriting the 2.4
                     ' names; this must match the uninstall key chosen in HKey.DeviceManger.
                     iccapture_setup_EN = iccapture_setup_EN.Replace("setup_iccapture_2.4_en_us.exe", "setup_iccapture_2.2_en_us.exe")

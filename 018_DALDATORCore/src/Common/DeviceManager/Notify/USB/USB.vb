@@ -7,6 +7,9 @@ Namespace Common.DeviceManager.Notify.USB
     Partial Public Module USB
 
         Partial Public MustInherit Class UsbPartsNotInstalled : Inherits UsbNotFoundOnSystem
+            Protected _devconErrorCode As Integer
+            Protected _message_UsbNotInstalled As String
+            Protected _message_NoSupportedDriverFound As String
             ''' <summary>
             ''' There is no MyBase.New call, so UsbNotFoundOnSystem's parameterless constructor runs
             ''' first. The assignments below then overwrite the type, notice id, node list and
@@ -215,6 +218,7 @@ EndFunction:
             End Class
 
             Partial Public Class Warning : Inherits UsbPartsNotInstalled
+                Private _text As String
 
                 ''' <summary>
                 ''' Warning variant: it reports only for a device that is not presented. Unlike the
@@ -256,6 +260,7 @@ EndFunction:
         End Class
 
         Partial Public Class UsbConnectionProblem : Inherits UsbDeactivated.Error
+            Private _sReason As String
 
             ''' <summary>
             ''' The implicit call to UsbDeactivated.Error's constructor runs first and sets Error
@@ -348,6 +353,7 @@ EndFunction:
 
 
         Partial Public MustInherit Class UsbPartNotInstalled : Inherits UsbPartsNotInstalled
+            Protected _sPart As String
 
             ''' <summary>
             ''' The parent constructor runs first. The id and node list set below replace the ones
@@ -495,6 +501,9 @@ EndFunction:
         End Class
 
         Partial Public MustInherit Class UsbDriverUpdateAvailable : Inherits UsbPartNotInstalled
+            Protected _sUpdate As String
+            Protected _message_cur As String
+            Protected _message_new As String
 
             Public Sub New(ByVal type As DALDATOR.Core.Enums.TNotifyType, ByVal canFindSolution As Boolean)
                 MyBase.New(type, canFindSolution)
@@ -771,6 +780,7 @@ EndFunction:
         End Class
 
         Partial Public MustInherit Class UsbDriverRegAndOemFileXHasDiffContent : Inherits UsbDriverInfxNotFound
+            Protected _sDiffContents As String
 
             Public Sub New(ByVal type As DALDATOR.Core.Enums.TNotifyType, ByVal canFindSolution As Boolean)
                 MyBase.New(type, canFindSolution)
@@ -1247,6 +1257,7 @@ iExit:
         ''' it. Its type is Error and its own solution flag is False.
         ''' </summary>
         Public Class DevconErrorCode : Inherits TNotifyData
+            Private _devconErrorCode As Integer
             Public Sub New()
                 MyBase.New(DALDATOR.Core.Enums.TNotifyType.Error, DALDATOR.Core.Enums.TNotifyOwner.USB, DALDATOR.Core.Enums.TNotify.USB_DevconErrorCode, {DALDATOR.Core.Enums.TNotifyOwner.USB_DeviceDesc}, False)
 

@@ -32,6 +32,7 @@ Namespace Common.DeviceManager.Notify.USB.FTDI
 			End Class
 			Public MustInherit Class INFO
 				Inherits USB.UsbDriverUpdateAvailable.INFO
+				Private _message_tip As String
 				Public Sub New()
 					' The base constructor runs first, then its type is overwritten with Info.
 					_type = Enums.TNotifyType.Info
