@@ -1,8 +1,8 @@
 Imports System.ComponentModel
-Imports DALDATOR.Framework.Core.Classes
-Imports DALDATOR.Framework.Core.INTERFACEs
-Imports DALDATOR.Framework.Core.EventArgs
-Imports DALDATOR.Framework.Core.COMPONENTS
+Imports DALDATOR.Core.Classes
+Imports DALDATOR.Core.INTERFACEs
+Imports DALDATOR.Core.EventArgs
+Imports DALDATOR.Core.COMPONENTS
 
 Imports System.Xml.Serialization
 
@@ -1352,8 +1352,8 @@ Namespace Classes
                 XmlSerialize(vXmlPath, Me)
             Else
                 ' For a user control the file holds its BaseClassEx object, not the control.
-                If TypeOf DerivedClass Is DALDATOR.Framework.Core.INTERFACEs.IBaseUserControl Then
-                    XmlSerialize(vXmlPath, (CType(DerivedClass, DALDATOR.Framework.Core.INTERFACEs.IBaseUserControl).BaseClassEx))
+                If TypeOf DerivedClass Is DALDATOR.Core.INTERFACEs.IBaseUserControl Then
+                    XmlSerialize(vXmlPath, (CType(DerivedClass, DALDATOR.Core.INTERFACEs.IBaseUserControl).BaseClassEx))
                 Else
                     XmlSerialize(vXmlPath, DerivedClass)
                 End If
@@ -1445,6 +1445,34 @@ Namespace Classes
         End Sub
 
 
+#End Region
+
+#Region "IBaseClassEvent"
+        ''' <summary>
+        ''' Raised after SetClassName or SetClassType gave this class another name or type.
+        ''' </summary>
+        Public Event ClassNameChanged() Implements IBaseClassEvent.ClassNameChanged
+        Public Event ClassTypeChanged() Implements IBaseClassEvent.ClassTypeChanged
+
+        Public Overridable Sub OnClassNameChanged() Implements IBaseClassEvent.OnClassNameChanged
+            RaiseEvent ClassNameChanged()
+        End Sub
+
+        Public Overridable Sub OnClassTypeChanged() Implements IBaseClassEvent.OnClassTypeChanged
+            RaiseEvent ClassTypeChanged()
+        End Sub
+
+        Public Overrides Sub SetClassName(ByVal vNewClassName As String)
+            Dim oldName As String = ClassName
+            MyBase.SetClassName(vNewClassName)
+            If ClassName <> oldName Then OnClassNameChanged()
+        End Sub
+
+        Protected Friend Overrides Sub SetClassType(ByVal value As System.Type)
+            Dim oldType As System.Type = ClassType
+            MyBase.SetClassType(value)
+            If ClassType IsNot oldType Then OnClassTypeChanged()
+        End Sub
 #End Region
 
 #Region "IBaseClass Operator Overloadings"

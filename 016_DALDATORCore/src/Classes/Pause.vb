@@ -104,8 +104,8 @@ Namespace Classes
             ' PauseChanged and Paused are raised on the worker thread before it blocks, while
             ' Paused reads True.
             _pauseEnabled = True
-            OnPauseChanged(EventArgs.Empty)
-            Me.OnPaused(EventArgs.Empty)
+            OnPauseChanged(System.EventArgs.Empty)
+            Me.OnPaused(System.EventArgs.Empty)
 
             ' read only once the PauseRequired to avoid the dependecy
             ' if thread 2 changed the _autoResetEvent = Nothing 
@@ -118,8 +118,8 @@ Namespace Classes
             _autoResetEvent.WaitOne()
             ' The resume events are raised on the worker thread after it wakes.
             _pauseEnabled = False
-            OnPauseChanged(EventArgs.Empty)
-            OnPauseEnd(EventArgs.Empty)
+            OnPauseChanged(System.EventArgs.Empty)
+            OnPauseEnd(System.EventArgs.Empty)
         End Sub
 
         ''' <summary>
@@ -170,7 +170,7 @@ Namespace Classes
         ''' </summary>
         ''' <param name="e">Passes to award EventArgs</param>
         ''' <remarks></remarks>
-        Protected Overridable Sub OnPaused(ByVal e As EventArgs)
+        Protected Overridable Sub OnPaused(ByVal e As System.EventArgs)
             RaiseEvent _paused(Me, e)
         End Sub
 
@@ -181,7 +181,7 @@ Namespace Classes
         ''' </summary>
         ''' <param name="e">Passes to award EventArgs</param>
         ''' <remarks>PauseChanged occurs after Paused, instead of Paused occurs PauseChanged setter state</remarks>
-        Protected Overridable Sub OnPauseChanged(ByVal e As EventArgs)
+        Protected Overridable Sub OnPauseChanged(ByVal e As System.EventArgs)
             RaiseEvent _pauseChanged(Me, e)
         End Sub
 
@@ -192,10 +192,10 @@ Namespace Classes
         ''' </summary>
         ''' <param name="e">Passes to award EventArgs</param>
         ''' <remarks>PauseEnd occurs continue executing before paused</remarks>
-        Protected Overridable Sub OnPauseEnd(ByVal e As EventArgs)
+        Protected Overridable Sub OnPauseEnd(ByVal e As System.EventArgs)
             RaiseEvent _PauseEnd(Me, e)
         End Sub
-        Public Event _PauseEnd(ByVal sender As Object, ByVal e As EventArgs) Implements IPause._PauseEnd
+        Public Event _PauseEnd(ByVal sender As Object, ByVal e As System.EventArgs) Implements IPause._PauseEnd
         ''' <summary>
         ''' Gets a value that indicates if pause is requied
         ''' </summary>

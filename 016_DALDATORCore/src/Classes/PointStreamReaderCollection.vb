@@ -1,4 +1,4 @@
-Imports DALDATOR.Framework.Core.INTERFACEs
+Imports DALDATOR.Core.INTERFACEs
 
 Namespace Classes
 
@@ -42,7 +42,7 @@ Namespace Classes
 #End Region
 
 
-        Public Shadows Event _ReaderAdded(ByVal sender As Object, ByVal e As EventArgs)
+        Public Shadows Event _ReaderAdded(ByVal sender As Object, ByVal e As System.EventArgs)
 
         ''' <summary>
         ''' Nothing is rejected. _ReaderAdded is raised only after the reader is in the list.
@@ -50,12 +50,12 @@ Namespace Classes
         Public Shadows Sub Add(ByVal reader As INTERFACEs.IPointStreamReader)
             If reader Is Nothing Then Throw New ArgumentNullException("reader")
             MyBase.Add(reader)
-            RaiseEvent _ReaderAdded(Me, EventArgs.Empty)
+            RaiseEvent _ReaderAdded(Me, System.EventArgs.Empty)
         End Sub
         Public Shadows Sub Insert(ByVal index As Integer, ByVal reader As INTERFACEs.IPointStreamReader)
             If reader Is Nothing Then Throw New ArgumentNullException("reader")
             MyBase.Insert(index, reader)
-            RaiseEvent _ReaderAdded(Me, EventArgs.Empty)
+            RaiseEvent _ReaderAdded(Me, System.EventArgs.Empty)
         End Sub
         ''' <summary>
         ''' Replaces the first reader whose runtime type has the same full name, and disposes the

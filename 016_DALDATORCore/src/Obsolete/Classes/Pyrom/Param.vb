@@ -1,4 +1,4 @@
-Namespace Obsolete.Classes.Pyrom
+Namespace Obsolete.Classes
 
     ''' <summary>
     ''' Base for one sensor setting. The public Read/Write methods set TargetFunc, raise the begin
@@ -29,7 +29,7 @@ Namespace Obsolete.Classes.Pyrom
         ''' Device errors are reported as errors of this setting, so callers listening to the
         ''' setting also see terminal failures.
         ''' </summary>
-        Private Sub _vTerminalImpl__EError(sender As Object, e As EventArgs.ErrorEventArgs) Handles _vDeviceImpl._EError
+        Private Sub _vTerminalImpl__EError(sender As Object, e As Core.EventArgs.ErrorEventArgs) Handles _vDeviceImpl._EError
             BaseClass.OnError(e)
         End Sub
 

@@ -1,0 +1,6 @@
+Namespace Obsolete.INTERFACEs
+
+    Public Interface ITerminalReader
+    End Interface
+
+End Namespace
