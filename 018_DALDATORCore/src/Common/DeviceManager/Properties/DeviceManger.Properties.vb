@@ -45,7 +45,10 @@ Namespace Common.DeviceManager.Properties
         ''' <returns></returns>
         Public ReadOnly Property WinDir As String
             Get
-                ' Parent of the system folder, e.g. C:\Windows\System32 gives C:\Windows.
+                ' The Windows folder as the system names it in %windir%; else the parent of the system
+                ' folder, e.g. C:\Windows\System32 gives C:\Windows.
+                Dim folder As String = Environment.GetEnvironmentVariable("windir")
+                If Not String.IsNullOrEmpty(folder) Then Return folder
                 Return New IO.DirectoryInfo(Environment.SystemDirectory).Parent.FullName
             End Get
         End Property
