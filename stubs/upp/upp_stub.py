@@ -12,6 +12,8 @@ memory, so an upload changes the next read. The temperature "ms" drifts around t
   --pty LINK     serve a serial pty and symlink LINK to it (Mono lists /dev/ttyUSB*; run the
                  program with LD_PRELOAD=stubs/upp/ptyshim.so so Mono can open the pty)
   --address AA   device address (default 00); 99 is answered as well (the broadcast address)
+  --series600    be a Series 600 sensor instead: bare commands without address (R0, R1, OC, GC,
+                 FC, ZC, re, IX, C0, FR), 8 hex characters, an upload echoes the value it took
 """
 import argparse, os, pty, random, socket, threading, time, tty
 
@@ -49,12 +51,15 @@ PARAMS = {
     'ax': ['012C0BB8', 8, None],
     'R0': ['00000000', 8, None],          # Series 600 sensor discovery: no reply wanted from a UPP
 }
+S600 = {'R0': '0001A2B3', 'R1': '0001A2B4', 'OC': '00000000', 'GC': '00010000', 'FC': '00000000',
+        'ZC': '00000000', 're': '00000000', 'IX': '00000000', 'C0': '00000000', 'FR': '00000000'}
 ETH = {'$BR': ['2', 1, (0, 4)], '$TI': ['00100', 5, (0, 60000)], '$DP': ['02001', 5, (1, 65535)], '$IF': ['0', 1, (0, 1)]}
 
 
 class Device:
-    def __init__(self, address):
+    def __init__(self, address, series600=False):
         self.address = address
+        self.series600 = dict(S600) if series600 else None
         self.params = {k: list(v) for k, v in PARAMS.items()}
         self.eth = {k: list(v) for k, v in ETH.items()}
         self.lock = threading.Lock()
@@ -83,6 +88,13 @@ class Device:
     def answer(self, line):
         """One request without its CR; returns the reply without CR, or None for no reply."""
         with self.lock:
+            if self.series600 is not None:
+                cmd, rest = line[:2], line[2:]
+                if cmd not in self.series600:
+                    return None
+                if rest:
+                    self.series600[cmd] = rest
+                return self.series600[cmd]
             if line[:3] in self.eth:
                 cmd, rest = line[:3], line[3:]
                 return self._range(self.eth[cmd]) if rest == '?' else (self._upload(self.eth[cmd], rest) if rest else self.eth[cmd][0])
@@ -126,23 +138,16 @@ def serve_stream(dev, read, write):
                 write((reply + '\r').encode('ascii'))
 
 
-def serve_tcp(dev, port):
-    srv = socket.socket(socket.AF_INET, socket.SOCK_STREAM)
-    srv.setsockopt(socket.SOL_SOCKET, socket.SO_REUSEADDR, 1)
-    srv.bind(('127.0.0.1', port))
-    srv.listen(5)
+def serve_tcp(dev, srv):
     while True:
         conn, _ = srv.accept()
         threading.Thread(target=serve_stream, args=(dev, lambda c=conn: c.recv(512), conn.sendall), daemon=True).start()
 
 
-def serve_udp(tcp_port):
+def serve_udp(s, tcp_port):
     """Discovery reply in the fixed columns EtSearch reads (1-based): MAC 1-17, IP 19-33,
     TCP port 35-39, mask 41-55, gateway 57-71, name 73-88, version 90-103, serial 105-109,
     Ethernet-module version 111-124."""
-    s = socket.socket(socket.AF_INET, socket.SOCK_DGRAM)
-    s.setsockopt(socket.SOL_SOCKET, socket.SO_REUSEADDR, 1)
-    s.bind(('0.0.0.0', 6601))
     fields = [('00:11:22:33:44:55', 17), ('127.0.0.1', 15), (str(tcp_port), 5), ('255.0.0.0', 15), ('127.0.0.1', 15),
               ('STANDIN UPP', 16), ('01.02.03 12.21', 14), ('12345', 5), ('01.00.00 01.24', 14)]
     reply = ' '.join(v.ljust(w)[:w] for v, w in fields)
@@ -169,12 +174,20 @@ def main():
     ap.add_argument('--udp', action='store_true')
     ap.add_argument('--pty')
     ap.add_argument('--address', default='00')
+    ap.add_argument('--series600', action='store_true')
     a = ap.parse_args()
-    dev = Device(a.address)
+    dev = Device(a.address, a.series600)
     if a.tcp:
-        threading.Thread(target=serve_tcp, args=(dev, a.tcp), daemon=True).start()
+        srv = socket.socket(socket.AF_INET, socket.SOCK_STREAM)
+        srv.setsockopt(socket.SOL_SOCKET, socket.SO_REUSEADDR, 1)
+        srv.bind(('127.0.0.1', a.tcp))
+        srv.listen(5)
+        threading.Thread(target=serve_tcp, args=(dev, srv), daemon=True).start()
     if a.udp:
-        threading.Thread(target=serve_udp, args=(a.tcp or 2000,), daemon=True).start()
+        u = socket.socket(socket.AF_INET, socket.SOCK_DGRAM)
+        u.setsockopt(socket.SOL_SOCKET, socket.SO_REUSEADDR, 1)
+        u.bind(('0.0.0.0', 6601))
+        threading.Thread(target=serve_udp, args=(u, a.tcp or 2000), daemon=True).start()
     if a.pty:
         threading.Thread(target=serve_pty, args=(dev, a.pty), daemon=True).start()
     print('UPP stand-in ready', flush=True)

@@ -81,13 +81,13 @@ Public Class DaldatorParamMaskContainer
     Private Sub _device_ParamLoaded(ByVal sender As Object, ByVal e As ParamLoadEventArgs) Handles _device.ParamLoaded
         handle__device_EVENT(e)
     End Sub 'Handles_devicePARAM_EVENTs
-    Private Sub _device_ParamMaskRefreshRequired(ByVal sender As Object, ByVal e As ParamEventArgs) Handles _device.ParamMaskRefreshRequired
+    Private Sub _device_ParamMaskRefreshRequired(ByVal sender As Object, ByVal e As EventArgs.ParamEventArgs) Handles _device.ParamMaskRefreshRequired
         handle__device_EVENT(e)
     End Sub 'Handles_devicePARAM_EVENTs
     Private Sub _device_ParamUploaded(ByVal sender As Object, ByVal e As ParamLoadEventArgs) Handles _device.ParamUploaded
         handle__device_EVENT(e)
     End Sub 'Handles_devicePARAM_EVENTs
-    Private Sub handle__device_EVENT(ByVal e As ParamEventArgs)
+    Private Sub handle__device_EVENT(ByVal e As EventArgs.ParamEventArgs)
         ' Only events for this exact param instance are handled, compared by reference.
         If e.Param IsNot Me.Param Then
             Exit Sub

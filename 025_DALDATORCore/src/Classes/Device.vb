@@ -397,7 +397,7 @@ Partial Public MustInherit Class Device
         RaiseEvent ParamSettingChanged(sender, e)
     End Sub
 
-    Protected Friend Sub OnParamMaskRefreshRequired(sender As Object, e As ParamEventArgs)
+    Protected Friend Sub OnParamMaskRefreshRequired(sender As Object, e As EventArgs.ParamEventArgs)
         RaiseEvent ParamMaskRefreshRequired(sender, e)
     End Sub
 

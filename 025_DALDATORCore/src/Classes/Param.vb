@@ -514,7 +514,7 @@ Partial Public MustInherit Class Param
     ''' tells which one raised it.
     ''' </summary>
     Friend Shared Event ParamUploadedEx(ByVal sender As Object, ByVal e As ParamLoadEventArgs)
-    Friend Shared Event ParamMaskRefreshRequiredEx(ByVal sender As Object, ByVal e As ParamEventArgs)
+    Friend Shared Event ParamMaskRefreshRequiredEx(ByVal sender As Object, ByVal e As EventArgs.ParamEventArgs)
 
 #End Region
 
@@ -542,10 +542,10 @@ Partial Public MustInherit Class Param
     End Sub
 
     Public Sub RaisMaskSetSateRequired()
-        RaiseEvent ParamMaskRefreshRequired(Me, New ParamEventArgs(Me))
+        RaiseEvent ParamMaskRefreshRequired(Me, New EventArgs.ParamEventArgs(Me))
 
         ' Fire extra event, please don't remove this functionality
-        RaiseEvent ParamMaskRefreshRequiredEx(Me, New ParamEventArgs(Me))
+        RaiseEvent ParamMaskRefreshRequiredEx(Me, New EventArgs.ParamEventArgs(Me))
     End Sub
 #End Region
 
@@ -570,7 +570,7 @@ Partial Public MustInherit Class Param
         Return
     End Sub
 
-    Protected Overridable Sub OnDeviceParamMaskRefreshRequired(ByVal sender As Object, ByVal e As ParamEventArgs) Handles _device.ParamMaskRefreshRequired
+    Protected Overridable Sub OnDeviceParamMaskRefreshRequired(ByVal sender As Object, ByVal e As EventArgs.ParamEventArgs) Handles _device.ParamMaskRefreshRequired
         ' Do nothing by default. Meant to be overriden
         Return
     End Sub

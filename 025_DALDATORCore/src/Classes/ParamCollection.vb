@@ -12,8 +12,8 @@ Namespace Classes
             Return String.Format("Count={0}", Me.Count)
         End Function
 
-        Public Event ParamAdded(sender As Object, e As ParamEventArgs)
-        Public Event ParamRemoved(sender As Object, e As ParamEventArgs)
+        Public Event ParamAdded(sender As Object, e As EventArgs.ParamEventArgs)
+        Public Event ParamRemoved(sender As Object, e As EventArgs.ParamEventArgs)
 
         ''' <summary>
         ''' The event fires after the item is in the list, so handlers already see it counted. Calls
@@ -21,14 +21,14 @@ Namespace Classes
         ''' </summary>
         Public Overloads Sub Add(param As IPARAM)
             MyBase.Add(param)
-            RaiseEvent ParamAdded(Me, New ParamEventArgs(param))
+            RaiseEvent ParamAdded(Me, New EventArgs.ParamEventArgs(param))
         End Sub
 
         Public Overloads Function Remove(param As IPARAM) As Boolean
             ' ParamRemoved is raised only if the item was in the list; otherwise this returns
             ' False silently.
             If (MyBase.Remove(param)) Then
-                RaiseEvent ParamRemoved(Me, new ParamEventArgs(param))
+                RaiseEvent ParamRemoved(Me, new EventArgs.ParamEventArgs(param))
                 Return true
             End If
             Return False

@@ -33,7 +33,7 @@ Public Interface IDevice
     Event ParamLoaded(ByVal sender As Object, ByVal e As ParamLoadEventArgs)
     Event ParamUploaded(ByVal sender As Object, ByVal e As ParamLoadEventArgs)
     Event ParamSettingChanged(ByVal sender As Object, ByVal e As ParamSettingChangedEventArgs)
-    Event ParamMaskRefreshRequired(ByVal sender As Object, ByVal e As ParamEventArgs)
+    Event ParamMaskRefreshRequired(ByVal sender As Object, ByVal e As EventArgs.ParamEventArgs)
 #End Region
 
 

@@ -35,7 +35,7 @@ Public Interface IPARAM
     Event ParamLoaded(ByVal sender As Object, ByVal e As ParamLoadEventArgs)
     Event ParamUploaded(ByVal sender As Object, ByVal e As ParamLoadEventArgs)
     Event ParamSettingChanged(ByVal sender As Object, ByVal e As ParamSettingChangedEventArgs)
-    Event ParamMaskRefreshRequired(ByVal sender As Object, ByVal e As ParamEventArgs)
+    Event ParamMaskRefreshRequired(ByVal sender As Object, ByVal e As EventArgs.ParamEventArgs)
 
 #End Region
 
