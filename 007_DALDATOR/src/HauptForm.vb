@@ -16,6 +16,21 @@ Public Class HauptForm
     End Property
 #End Region
     Private Sub Form_DeviceParamUPP_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' The window state, ranges and folder saved on the last close come back first.
+        _tool = New Core.Classes.ToolFormRestoreData(Me)
+        Core.Classes.FormEx.LoadFromSettings(Me._tool, My.Settings.loc, My.Settings.size, My.Settings.winState)
+        If My.Settings.userRanges Is Nothing Then My.Settings.userRanges = New Specialized.StringCollection
+        If My.Settings.sensorRanges Is Nothing Then My.Settings.sensorRanges = New Specialized.StringCollection
+        For i As Integer = 0 To My.Settings.userRanges.Count - 1
+            Dim minMax = My.Settings.userRanges(i).Split("#"c)
+            DeviceControl1.MeasurementControl1.UserRangeArrayF(i) = New Core.Structures.RangeF(CSng(Val(minMax(0)) / 10), CSng(Val(minMax(1)) / 10))
+        Next
+        For i As Integer = 0 To My.Settings.sensorRanges.Count - 1
+            Dim minMax = My.Settings.sensorRanges(i).Split("#"c)
+            DeviceControl1.MeasurementControl1.SensorRangeArrayF(i) = New Core.Structures.RangeF(CSng(Val(minMax(0)) / 10), CSng(Val(minMax(1)) / 10))
+        Next
+        If My.Settings.fileSaveOpenDir <> "" Then DeviceControl1.MeasurementControl1.FileOpenSaveDir = My.Settings.fileSaveOpenDir
+        DeviceControl1.MeasurementControl1.ExplorerEx1.DataGridView.Visible = My.Settings.ShowGridView
         Me.DeviceControl1.Discover()
     End Sub
 

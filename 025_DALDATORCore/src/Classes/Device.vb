@@ -449,7 +449,7 @@ Partial Public MustInherit Class Device
         End Set
     End Property
 
-    Public ReadOnly Property IsDaldatorDevice As Boolean
+    Public ReadOnly Property IsDaldatorDevice As Boolean Implements IDevice.IsDaldatorDevice
         Get
             Return TypeOf Me Is DaldatorDevice
         End Get

@@ -187,12 +187,12 @@ Public Class pi6000Control
                     SdkLogger.Log(SdkLogTask.adc600Test, "Kp, Ti und Ymax von InputBox's übernommen")
                     Me._pi6000.StartManualOperating()
                     SdkLogger.Log(SdkLogTask.adc600Test, "PI6000 started.")
-                    RaiseEvent _ManualOperatingStarted(Me, EventArgs.Empty)
+                    RaiseEvent _ManualOperatingStarted(Me, System.EventArgs.Empty)
                 ElseIf Me.Pi6000Controlling.bStop = True Then
                     Me.Pi6000Controlling.bStop = False
                     Me._pi6000.StopManualOperating()
                     SdkLogger.Log(SdkLogTask.adc600Test, "PI6000 stoped.")
-                    RaiseEvent _ManualOperatingStopped(Me, EventArgs.Empty)
+                    RaiseEvent _ManualOperatingStopped(Me, System.EventArgs.Empty)
                 ElseIf Me.Pi6000Controlling.bAcceptPi6000Settings = True Then
                     Me.Pi6000Controlling.bAcceptPi6000Settings = False
                     Me._inputTextBox_Kp.Accept()
@@ -219,7 +219,7 @@ Public Class pi6000Control
                     SdkLogger.Log(SdkLogTask.adc600Test, "PI6000 connected.")
                     Me.Invoke(New System.Threading.ThreadStart(AddressOf setState_pi6000_InputText))
 
-                    RaiseEvent _Connected(Me, EventArgs.Empty)
+                    RaiseEvent _Connected(Me, System.EventArgs.Empty)
                     RaiseEvent _SaveMySettingsRequired(Me, New MySettingsEventArgs(Me.pi6000Parameters))
 
                     ' If the device is already running, a start is queued. It applies the box
@@ -233,7 +233,7 @@ Public Class pi6000Control
                         Me._pi6000.Disconnect()
                         Me.Invoke(New System.Threading.ThreadStart(AddressOf setState_pi6000_clearInputBoxs))
                         SdkLogger.Log(SdkLogTask.adc600Test, "PI6000 disconnected.")
-                        RaiseEvent _Disconnected(Me, EventArgs.Empty)
+                        RaiseEvent _Disconnected(Me, System.EventArgs.Empty)
                     End If
 
                     ' bAbortBGW is only checked here, so ClosePi6000Control must also set
@@ -254,7 +254,7 @@ Public Class pi6000Control
                         bWasConnected = True
                         Me._pi6000.TryThrowPi6000NoPyroFoundException() 'first check before getting current values
                         Me._pi6000.ReadCurStates()
-                        RaiseEvent _ActualTempAvailable(Me, EventArgs.Empty)
+                        RaiseEvent _ActualTempAvailable(Me, System.EventArgs.Empty)
                         ' _ActualTempAvailable fires on every pass, but the displayed values
                         ' refresh at most once per second.
                         If DateTime.Now > dtNextRefresh Then
@@ -342,7 +342,7 @@ Public Class pi6000Control
 
     Private Sub _bgw_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles _bgw.RunWorkerCompleted
         SdkLogger.Log(SdkLogTask.adc600Test, System.Reflection.MethodInfo.GetCurrentMethod.Name)
-        RaiseEvent _Closed(Me, EventArgs.Empty)
+        RaiseEvent _Closed(Me, System.EventArgs.Empty)
     End Sub
 
     ''' <summary>
@@ -583,7 +583,7 @@ Public Class pi6000Control
         End If
 
 
-        RaiseEvent _SetState(Me, EventArgs.Empty)
+        RaiseEvent _SetState(Me, System.EventArgs.Empty)
     End Sub
 
     Public Sub setState_connection_ComBoxs()

@@ -64,7 +64,7 @@ Public Class pi6000ManualOperating
     ''' the list rebuild below can preselect the stored address, baud rate and port.
     ''' </summary>
     Private Sub pi6000ManualControl_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        RaiseEvent _LoadMySettingsRequired(Me, EventArgs.Empty)
+        RaiseEvent _LoadMySettingsRequired(Me, System.EventArgs.Empty)
         Me.initUiConnection()
         Me._bgw.RunWorkerAsync()
     End Sub
@@ -180,14 +180,14 @@ Public Class pi6000ManualOperating
                     Me._pi6000.StartManualOperating()
                     ' These events are raised on the worker thread, so handlers that touch
                     ' controls must marshal the call themselves.
-                    RaiseEvent _ManualOperatingStarted(Me, EventArgs.Empty)
-                    RaiseEvent _SaveMySettingsRequired(Me, EventArgs.Empty)
+                    RaiseEvent _ManualOperatingStarted(Me, System.EventArgs.Empty)
+                    RaiseEvent _SaveMySettingsRequired(Me, System.EventArgs.Empty)
                 ElseIf Me._bStop Then
                     Me._bStop = False
                     bSetRunning = True
                     Me._pi6000.StopManualOperating()
-                    RaiseEvent _ManualOperatingStopped(Me, EventArgs.Empty)
-                    RaiseEvent _SaveMySettingsRequired(Me, EventArgs.Empty)
+                    RaiseEvent _ManualOperatingStopped(Me, System.EventArgs.Empty)
+                    RaiseEvent _SaveMySettingsRequired(Me, System.EventArgs.Empty)
                 ElseIf Me._bAcceptSettings Then
                     Me._bAcceptSettings = False
                     bSetRunning = True
@@ -204,9 +204,9 @@ Public Class pi6000ManualOperating
                     ' If the device is already regulating after connect, the current values are
                     ' saved; otherwise the host is asked to load the stored ones.
                     If Me._pi6000.Running Then
-                        RaiseEvent _SaveMySettingsRequired(Me, EventArgs.Empty)
+                        RaiseEvent _SaveMySettingsRequired(Me, System.EventArgs.Empty)
                     Else
-                        RaiseEvent _LoadMySettingsRequired(Me, EventArgs.Empty)
+                        RaiseEvent _LoadMySettingsRequired(Me, System.EventArgs.Empty)
                     End If
                 ElseIf Me._bAimingLight Then
                     Me._bAimingLight = False
@@ -218,7 +218,7 @@ Public Class pi6000ManualOperating
                     ' Settings are saved before the link is closed, while the device values can
                     ' still be read.
                     If Me._pi6000.Running Then
-                        RaiseEvent _SaveMySettingsRequired(Me, EventArgs.Empty)
+                        RaiseEvent _SaveMySettingsRequired(Me, System.EventArgs.Empty)
                     End If
                     Me._pi6000.Disconnect()
                     ' Exit While still runs the Finally block. Clearing bSetRunning stops that
@@ -325,7 +325,7 @@ Public Class pi6000ManualOperating
     ''' Reached only after the loop leaves through the close path.
     ''' </summary>
     Private Sub _bgw_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles _bgw.RunWorkerCompleted
-        RaiseEvent _Closed(Me, EventArgs.Empty)
+        RaiseEvent _Closed(Me, System.EventArgs.Empty)
     End Sub
     ''' <summary>
     ''' Kp, Ti and Ymax reach only the device object here. They are written to the device on the
@@ -375,7 +375,7 @@ Public Class pi6000ManualOperating
             Me._bDisconnect = True
             Return False
         Else
-            RaiseEvent _SaveMySettingsRequired(Me, EventArgs.Empty)
+            RaiseEvent _SaveMySettingsRequired(Me, System.EventArgs.Empty)
             Return True
         End If
     End Function

@@ -60,5 +60,10 @@ Public Interface IDevice
 
 #End Region
 
+
+#Region " Members of the implementing class "
+    ReadOnly Property IsDaldatorDevice As Boolean
+#End Region
+
 End Interface
 End Namespace
