@@ -397,7 +397,7 @@ Partial Public MustInherit Class Device
         RaiseEvent ParamSettingChanged(sender, e)
     End Sub
 
-    Protected Friend Sub OnParamMaskRefreshRequired(sender As Object, e As ParamEventArgs)
+    Protected Friend Sub OnParamMaskRefreshRequired(sender As Object, e As EventArgs.ParamEventArgs)
         RaiseEvent ParamMaskRefreshRequired(sender, e)
     End Sub
 
@@ -449,7 +449,7 @@ Partial Public MustInherit Class Device
         End Set
     End Property
 
-    Public ReadOnly Property IsDaldatorDevice As Boolean
+    Public ReadOnly Property IsDaldatorDevice As Boolean Implements IDevice.IsDaldatorDevice
         Get
             Return TypeOf Me Is DaldatorDevice
         End Get

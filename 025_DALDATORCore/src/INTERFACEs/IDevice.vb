@@ -33,7 +33,7 @@ Public Interface IDevice
     Event ParamLoaded(ByVal sender As Object, ByVal e As ParamLoadEventArgs)
     Event ParamUploaded(ByVal sender As Object, ByVal e As ParamLoadEventArgs)
     Event ParamSettingChanged(ByVal sender As Object, ByVal e As ParamSettingChangedEventArgs)
-    Event ParamMaskRefreshRequired(ByVal sender As Object, ByVal e As ParamEventArgs)
+    Event ParamMaskRefreshRequired(ByVal sender As Object, ByVal e As EventArgs.ParamEventArgs)
 #End Region
 
 
@@ -58,6 +58,11 @@ Public Interface IDevice
 
 #Region " Members of the implementing class "
 
+#End Region
+
+
+#Region " Members of the implementing class "
+    ReadOnly Property IsDaldatorDevice As Boolean
 #End Region
 
 End Interface
