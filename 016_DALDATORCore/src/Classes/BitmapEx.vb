@@ -79,6 +79,25 @@ Partial Public Class BitmapEx
 #Region " Class Methods "
 
     ''' <summary>
+    ''' A new size discards the old pixels and keeps the pixel format given at construction. Calling
+    ''' with the current size returns without clearing.
+    ''' </summary>
+    Public Overridable Sub SetBitmapSize(ByVal vWidth As Integer, ByVal vHeight As Integer) Implements IBitmapExFunction.SetBitmapSize
+        If vWidth < 1 OrElse vHeight < 1 Then Exit Sub
+        If vWidth = _vWidth AndAlso vHeight = _vHeight Then Exit Sub
+
+        Delete(_vBitmap)
+        _vHeight = vHeight
+        _vWidth = vWidth
+        _vSize = New Size(vWidth, vHeight)
+        Dim nBitmap As Bitmap = Nothing
+        nBitmap = Create(nBitmap, _vSize, _vPixelFormat)
+        _vBitmap = nBitmap
+        nBitmap = Nothing
+        SetBitmap(_vBitmap)
+    End Sub
+
+    ''' <summary>
     ''' Keeps the caller's Bitmap object itself, not a copy. Width, Height and PixelFormat are not
     ''' updated here, and LockBits later uses them, so the new bitmap has to match the stored
     ''' values. A null or undefined-format bitmap is ignored and no event is raised.
@@ -218,7 +237,7 @@ Partial Public Class BitmapEx
                 ' BottomTop keeps its old value.
                 _vBitmap.UnlockBits(vBitmapData)
                 _vLocked = False
-                DALDATOR.Core.Debug.WriteError(Me, ex.Message)
+                DALDATOR.Core.Classes.Debug.WriteError(Me, ex.Message)
                 Exit Sub
             End Try
 
@@ -236,7 +255,7 @@ Partial Public Class BitmapEx
 #End Region
 
 #Region " Public Properties "
-    Public Overridable ReadOnly Property Bitmap() As Bitmap
+    Public Overridable ReadOnly Property Bitmap() As Bitmap Implements IBitmapExProperty.Bitmap
         Get
             Return _vBitmap
         End Get
@@ -244,41 +263,41 @@ Partial Public Class BitmapEx
     ''' <summary>
     ''' Returns the same object as Bitmap, not a copy, so disposing it disposes this buffer's image.
     ''' </summary>
-    Public Function CopyClip() As System.Drawing.Bitmap
+    Public Function CopyClip() As System.Drawing.Bitmap Implements IBitmapExFunction.CopyClip
         Return Bitmap
     End Function
-    Public Overridable ReadOnly Property Height() As Integer
+    Public Overridable ReadOnly Property Height() As Integer Implements IBitmapExProperty.Height
         Get
             Return _vHeight
         End Get
     End Property
-    Public ReadOnly Property BitmapExImpl() As IBitmapEx
+    Public ReadOnly Property BitmapExImpl() As IBitmapEx Implements IBitmapExProperty.BitmapExImpl
         Get
             Return Me
         End Get
     End Property
-    Public Overridable ReadOnly Property Locked() As Boolean
+    Public Overridable ReadOnly Property Locked() As Boolean Implements IBitmapExProperty.Locked
         Get
             Return _vLocked
         End Get
     End Property
 
-    Public Overridable ReadOnly Property PixelFormat() As PixelFormat
+    Public Overridable ReadOnly Property PixelFormat() As PixelFormat Implements IBitmapExProperty.PixelFormat
         Get
             Return _vPixelFormat
         End Get
     End Property
-    Public Overridable ReadOnly Property BottomTop() As Boolean
+    Public Overridable ReadOnly Property BottomTop() As Boolean Implements IBitmapExProperty.BottomTop
         Get
             Return _vBottomTop
         End Get
     End Property
-    Public Overridable ReadOnly Property Size() As Size
+    Public Overridable ReadOnly Property Size() As Size Implements IBitmapExProperty.Size
         Get
             Return _vSize
         End Get
     End Property
-    Public Overridable ReadOnly Property Width() As Integer
+    Public Overridable ReadOnly Property Width() As Integer Implements IBitmapExProperty.Width
         Get
             Return _vWidth
         End Get
@@ -292,7 +311,7 @@ Partial Public Class BitmapEx
             _vName = value
         End Set
     End Property
-    Overloads ReadOnly Property IsDisposed() As Boolean
+    Public Overrides ReadOnly Property IsDisposed() As Boolean
         Get
             Return MyBase.IsDisposed
         End Get
@@ -302,12 +321,12 @@ Partial Public Class BitmapEx
 
 #Region " Events "
     Public Event _EBitmapAvailable As IBitmapExEvent._EBitmapAvailableEventHandler Implements IBitmapExEvent._EBitmapAvailable
-    Public Overridable Sub OnBitmapAvailable(ByVal e As BitmapAvailableEventArgs)
+    Public Overridable Sub OnBitmapAvailable(ByVal e As BitmapAvailableEventArgs) Implements IBitmapExEvent.OnBitmapAvailable
         RaiseEvent _EBitmapAvailable(Me, e)
     End Sub
 
     Public Event _EBitmapDisposed As IBitmapExEvent._EBitmapDisposedEventHandler Implements IBitmapExEvent._EBitmapDisposed
-    Public Overridable Sub OnBitmapDisposed(ByVal e As System.EventArgs)
+    Public Overridable Sub OnBitmapDisposed(ByVal e As System.EventArgs) Implements IBitmapExEvent.OnBitmapDisposed
         RaiseEvent _EBitmapDisposed(Me, e)
     End Sub
 

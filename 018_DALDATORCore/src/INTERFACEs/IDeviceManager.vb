@@ -53,7 +53,17 @@ Namespace INTERFACEs
         Delegate Sub _OpModeChangedEventHandler(sender As Object, e As System.EventArgs)
         Delegate Sub _StatusChangedEventHandler(sender As Object, e As System.EventArgs)
 
+        Event _Refreshed As _RefreshedEventHandler
+        Event _RefreshBlockedChanged As _RefreshBlockedChangedEventHandler
+        Event _OpModeChanged As _OpModeChangedEventHandler
+        Event _StatusChanged As _StatusChangedEventHandler
+
 #End Region
+
+        Property RefreshBlocked() As Boolean
+        Property Monitored() As Boolean
+        ReadOnly Property Progress() As DALDATOR.Core.Classes.AsyncProgress
+        Overloads ReadOnly Property IsBusy() As Boolean
 
 
         ''' <summary>
@@ -79,6 +89,22 @@ Namespace INTERFACEs
 
 #End Region
 
+        Property OpMode() As Enums.DeviceManagerOpMode
+        ''' <summary>
+        ''' Sets OpMode so that the driver installer window returns to DeviceManager mode when it
+        ''' finishes.
+        ''' </summary>
+        Property innerOpMode__4DeviceManager() As Enums.DeviceManagerOpMode
+        ReadOnly Property RebootRequired() As Boolean
+        ReadOnly Property AdminRightRequired() As Boolean
+        ReadOnly Property WindowsupdateInstallerBusy() As Boolean
+        ReadOnly Property TestProgramShown() As Boolean
+        Property Devcon() As IExeDevconWrapper
+        Property DPInst() As IExeDPInstWrapper
+        Property USBs() As IUSBCollection
+        ReadOnly Property DriverPackages__setup() As IDriverPackageCollection__setup
+        ReadOnly Property DriverPackages__installed() As IDriverPackageCollection__installed
+
 #Region "ExeWrapper_Events"
 
 #Region "Events"
@@ -90,6 +116,13 @@ Namespace INTERFACEs
         Delegate Sub _ClosedEventHandler(sender As Object, e As System.EventArgs)
 
         Delegate Sub _MonitoredContentChangedEventHandler(sender As Object, e As System.EventArgs)
+
+        Event _ShowMessageRequired As _ShowMessageRequiredEventHandler
+        Event _ProcessStarting As _ProcessStartingEventHandler
+        Event _ProcessCompleted As _ProcessCompletedEventHandler
+        Event _ExitRequired As _ExitRequiredEventHandler
+        Event _Closed As _ClosedEventHandler
+        Event _MonitoredContentChanged As _MonitoredContentChangedEventHandler
 
 #End Region
 

@@ -55,12 +55,37 @@ Namespace INTERFACEs
 
 
         ReadOnly Property PartInstalled(ByVal part As String) As Boolean
+
+        ReadOnly Property Presented As Boolean
+        ReadOnly Property Installed As Boolean
+        ReadOnly Property Activated As Boolean
+        ReadOnly Property InstalledDriverRegistryArray As DriverRegistry()
+        ReadOnly Property InstalledDriverFileArray As DriverFile()
+        ReadOnly Property InstalledDriverPackage As IDriverPackage
+        ReadOnly Property BestSupportedDriverPackage As IDriverPackage
+        ReadOnly Property SupportedDriverPackages As List(Of IDriverPackage)
+        ReadOnly Property hwPovider As String
+        ReadOnly Property VID As String
+        ReadOnly Property PID As String
+        ReadOnly Property DeviceDesc As String
+        ReadOnly Property DevconErrorCode As Integer
+        ReadOnly Property TestProgram As IUsbTestProgram
+        ReadOnly Property TestProgramShown As Boolean
+        ReadOnly Property Registries As UsbRegistries
+        ReadOnly Property Exists As Boolean
+        ReadOnly Property PartArray As String()
+        ReadOnly Property PortName As String
         ''' <summary>
         ''' A call with a single string binds to the overload that takes part, because VB prefers a
         ''' non-expanded ParamArray match.
         ''' </summary>
         ReadOnly Property PartPath(ByVal devconCommand As ExeDevconCommand, ByVal ParamArray commandArray() As String) As String
         ReadOnly Property PartPath(ByVal devconCommand As ExeDevconCommand, ByVal part As String) As String
+
+        ''' <summary>
+        ''' The devcon argument line for this device; the wrapper reads it as usb(command, params).
+        ''' </summary>
+        Default ReadOnly Property Argument(ByVal devconCommand As ExeDevconCommand, ByVal ParamArray commandParam() As String) As String
 
     End Interface
 End Namespace

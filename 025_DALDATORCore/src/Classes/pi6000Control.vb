@@ -52,14 +52,14 @@ Public Class pi6000Control
         Me._pi6000Param = New Pi6000ParametersClass(Me._pi6000)
         Me._pi6000Controlling = New Pi6000ControllingClass
 
-        Me._image_stop = My.Resources.Resources.stop_x32
-        Me._image_start = My.Resources.Resources.play_x32
-        Me._image_laserOn_16 = My.Resources.Resources.laserOn_16
-        Me._image_laserOff_16 = My.Resources.Resources.laserOff_16
+        Me._image_stop = Global.DALDATOR.Core.My.Resources.Resources.stop_x32
+        Me._image_start = Global.DALDATOR.Core.My.Resources.Resources.play_x32
+        Me._image_laserOn_16 = Global.DALDATOR.Core.My.Resources.Resources.laserOn_16
+        Me._image_laserOff_16 = Global.DALDATOR.Core.My.Resources.Resources.laserOff_16
 
         InitializeComponent()
 
-        Me._button_refresh.Image = My.Resources.Resources.refresh12x12
+        Me._button_refresh.Image = Global.DALDATOR.Core.My.Resources.Resources.refresh12x12
 
         Me._label_Kp_range.Text = String.Format("Kp  ({0}..{1})", Me.pi6000.KpRange.Min, Me.pi6000.KpRange.Max)
         Me._label_Ti_range.Text = String.Format("Ti  ({0}..{1})", Me.pi6000.TiRange.Min, Me.pi6000.TiRange.Max)
@@ -96,7 +96,7 @@ Public Class pi6000Control
         Me._button_focus.Focus()
     End Sub
 
-    Private Sub eventHanding(sender As Object, e As EventArgs) Handles _
+    Private Sub eventHanding(sender As Object, e As System.EventArgs) Handles _
             _button_startStop.Click, _
             _button_refresh.Click, _
             _button_connection.Click, _
@@ -187,12 +187,12 @@ Public Class pi6000Control
                     SdkLogger.Log(SdkLogTask.adc600Test, "Kp, Ti und Ymax von InputBox's übernommen")
                     Me._pi6000.StartManualOperating()
                     SdkLogger.Log(SdkLogTask.adc600Test, "PI6000 started.")
-                    RaiseEvent _ManualOperatingStarted(Me, EventArgs.Empty)
+                    RaiseEvent _ManualOperatingStarted(Me, System.EventArgs.Empty)
                 ElseIf Me.Pi6000Controlling.bStop = True Then
                     Me.Pi6000Controlling.bStop = False
                     Me._pi6000.StopManualOperating()
                     SdkLogger.Log(SdkLogTask.adc600Test, "PI6000 stoped.")
-                    RaiseEvent _ManualOperatingStopped(Me, EventArgs.Empty)
+                    RaiseEvent _ManualOperatingStopped(Me, System.EventArgs.Empty)
                 ElseIf Me.Pi6000Controlling.bAcceptPi6000Settings = True Then
                     Me.Pi6000Controlling.bAcceptPi6000Settings = False
                     Me._inputTextBox_Kp.Accept()
@@ -219,7 +219,7 @@ Public Class pi6000Control
                     SdkLogger.Log(SdkLogTask.adc600Test, "PI6000 connected.")
                     Me.Invoke(New System.Threading.ThreadStart(AddressOf setState_pi6000_InputText))
 
-                    RaiseEvent _Connected(Me, EventArgs.Empty)
+                    RaiseEvent _Connected(Me, System.EventArgs.Empty)
                     RaiseEvent _SaveMySettingsRequired(Me, New MySettingsEventArgs(Me.pi6000Parameters))
 
                     ' If the device is already running, a start is queued. It applies the box
@@ -233,7 +233,7 @@ Public Class pi6000Control
                         Me._pi6000.Disconnect()
                         Me.Invoke(New System.Threading.ThreadStart(AddressOf setState_pi6000_clearInputBoxs))
                         SdkLogger.Log(SdkLogTask.adc600Test, "PI6000 disconnected.")
-                        RaiseEvent _Disconnected(Me, EventArgs.Empty)
+                        RaiseEvent _Disconnected(Me, System.EventArgs.Empty)
                     End If
 
                     ' bAbortBGW is only checked here, so ClosePi6000Control must also set
@@ -254,7 +254,7 @@ Public Class pi6000Control
                         bWasConnected = True
                         Me._pi6000.TryThrowPi6000NoPyroFoundException() 'first check before getting current values
                         Me._pi6000.ReadCurStates()
-                        RaiseEvent _ActualTempAvailable(Me, EventArgs.Empty)
+                        RaiseEvent _ActualTempAvailable(Me, System.EventArgs.Empty)
                         ' _ActualTempAvailable fires on every pass, but the displayed values
                         ' refresh at most once per second.
                         If DateTime.Now > dtNextRefresh Then
@@ -342,7 +342,7 @@ Public Class pi6000Control
 
     Private Sub _bgw_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles _bgw.RunWorkerCompleted
         SdkLogger.Log(SdkLogTask.adc600Test, System.Reflection.MethodInfo.GetCurrentMethod.Name)
-        RaiseEvent _Closed(Me, EventArgs.Empty)
+        RaiseEvent _Closed(Me, System.EventArgs.Empty)
     End Sub
 
     ''' <summary>
@@ -518,7 +518,7 @@ Public Class pi6000Control
     End Class
     <System.Diagnostics.DebuggerNonUserCode()> _
     Public Class MySettingsEventArgs
-        Inherits EventArgs
+        Inherits System.EventArgs
         Private _pi6000Param As Pi6000ParametersClass
 
         Public Sub New(pi6000Param As Pi6000ParametersClass)
@@ -583,7 +583,7 @@ Public Class pi6000Control
         End If
 
 
-        RaiseEvent _SetState(Me, EventArgs.Empty)
+        RaiseEvent _SetState(Me, System.EventArgs.Empty)
     End Sub
 
     Public Sub setState_connection_ComBoxs()

@@ -10,15 +10,15 @@ Namespace Classes
 ''' </summary>
 Public Class pi6000ManualOperating
 
-    Public Event _ManualOperatingStarted(ByVal sender As Object, ByVal e As EventArgs)
-    Public Event _ManualOperatingStopped(ByVal sender As Object, ByVal e As EventArgs)
-    Public Event _Connected(ByVal sender As Object, ByVal e As EventArgs)
-    Public Event _Disconnected(ByVal sender As Object, ByVal e As EventArgs)
-    Public Event _LoadMySettingsRequired(ByVal sender As Object, ByVal e As EventArgs)
-    Public Event _SaveMySettingsRequired(ByVal sender As Object, ByVal e As EventArgs)
-    Public Event _Closed(ByVal sender As Object, ByVal e As EventArgs)
-    Public Event _SetState(ByVal sender As Object, ByVal e As EventArgs)
-    Public Event _ActualTempAvailable(ByVal sender As Object, ByVal e As EventArgs)
+    Public Event _ManualOperatingStarted(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Event _ManualOperatingStopped(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Event _Connected(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Event _Disconnected(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Event _LoadMySettingsRequired(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Event _SaveMySettingsRequired(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Event _Closed(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Event _SetState(ByVal sender As Object, ByVal e As System.EventArgs)
+    Public Event _ActualTempAvailable(ByVal sender As Object, ByVal e As System.EventArgs)
 
     Private WithEvents _bgw As New BackgroundWorker With {.WorkerSupportsCancellation = True}
     Friend WithEvents _carSystem As New DaldatorCarSystemControl
@@ -29,8 +29,8 @@ Public Class pi6000ManualOperating
     Private _sTi As String = "0"
     Private _sKp As String = "0"
     Private _sYmax As String = "0"
-    Private _image_laserOn_16 As Bitmap = My.Resources.laserOn_16
-    Private _image_laserOff_16 As Bitmap = My.Resources.laserOff_16
+    Private _image_laserOn_16 As Bitmap = Global.DALDATOR.Core.My.Resources.laserOn_16
+    Private _image_laserOff_16 As Bitmap = Global.DALDATOR.Core.My.Resources.laserOff_16
     Friend WithEvents _toolTip As ToolTip
     ''' <summary>
     ''' Command flags: set by UI handlers, read and cleared by the worker loop.
@@ -40,18 +40,18 @@ Public Class pi6000ManualOperating
     Private _bClose As Boolean
     Private _dSetStateTemp, _dNow As DateTime
     Private _pyrometerRange As Range
-    Private _image_start As Bitmap = My.Resources.play_x32
-    Private _image_stop As Bitmap = My.Resources.stop_x32
+    Private _image_start As Bitmap = Global.DALDATOR.Core.My.Resources.play_x32
+    Private _image_stop As Bitmap = Global.DALDATOR.Core.My.Resources.stop_x32
     Private _avgBuilder As New AvgBuilder(AvgMode.FIFO, 500)
 
     Public Sub New()
         Me.InitializeComponent()
-        Me.Text = String.Format("{0}   {1}", My.Application.Info.ProductName, My.Application.Info.Version.ToString)
+        Me.Text = String.Format("{0}   {1}", Global.DALDATOR.Core.My.Application.Info.ProductName, Global.DALDATOR.Core.My.Application.Info.Version.ToString)
         ' The designer texts hold a {0} placeholder, which is filled once with the unit here.
         Me._label_Kp.Text = String.Format(Me._label_Kp.Text, Me._pi6000.KpUnit)
         Me._label_Ti.Text = String.Format(Me._label_Ti.Text, Me._pi6000.TiUnit)
         Me._label_Ymax.Text = String.Format(Me._label_Ymax.Text, Me._pi6000.YmaxUnit)
-        Me._button_refresh.Image = My.Resources.refresh12x12
+        Me._button_refresh.Image = Global.DALDATOR.Core.My.Resources.refresh12x12
         Me._carSystem.SetRangeX(New Range(0, 1))
         Me._carSystem.SetRangeY(New Range(0, 100))
         Me._carSystem.Parent = Me._pictureBox_Ycur
@@ -64,7 +64,7 @@ Public Class pi6000ManualOperating
     ''' the list rebuild below can preselect the stored address, baud rate and port.
     ''' </summary>
     Private Sub pi6000ManualControl_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
-        RaiseEvent _LoadMySettingsRequired(Me, EventArgs.Empty)
+        RaiseEvent _LoadMySettingsRequired(Me, System.EventArgs.Empty)
         Me.initUiConnection()
         Me._bgw.RunWorkerAsync()
     End Sub
@@ -180,14 +180,14 @@ Public Class pi6000ManualOperating
                     Me._pi6000.StartManualOperating()
                     ' These events are raised on the worker thread, so handlers that touch
                     ' controls must marshal the call themselves.
-                    RaiseEvent _ManualOperatingStarted(Me, EventArgs.Empty)
-                    RaiseEvent _SaveMySettingsRequired(Me, EventArgs.Empty)
+                    RaiseEvent _ManualOperatingStarted(Me, System.EventArgs.Empty)
+                    RaiseEvent _SaveMySettingsRequired(Me, System.EventArgs.Empty)
                 ElseIf Me._bStop Then
                     Me._bStop = False
                     bSetRunning = True
                     Me._pi6000.StopManualOperating()
-                    RaiseEvent _ManualOperatingStopped(Me, EventArgs.Empty)
-                    RaiseEvent _SaveMySettingsRequired(Me, EventArgs.Empty)
+                    RaiseEvent _ManualOperatingStopped(Me, System.EventArgs.Empty)
+                    RaiseEvent _SaveMySettingsRequired(Me, System.EventArgs.Empty)
                 ElseIf Me._bAcceptSettings Then
                     Me._bAcceptSettings = False
                     bSetRunning = True
@@ -204,9 +204,9 @@ Public Class pi6000ManualOperating
                     ' If the device is already regulating after connect, the current values are
                     ' saved; otherwise the host is asked to load the stored ones.
                     If Me._pi6000.Running Then
-                        RaiseEvent _SaveMySettingsRequired(Me, EventArgs.Empty)
+                        RaiseEvent _SaveMySettingsRequired(Me, System.EventArgs.Empty)
                     Else
-                        RaiseEvent _LoadMySettingsRequired(Me, EventArgs.Empty)
+                        RaiseEvent _LoadMySettingsRequired(Me, System.EventArgs.Empty)
                     End If
                 ElseIf Me._bAimingLight Then
                     Me._bAimingLight = False
@@ -218,7 +218,7 @@ Public Class pi6000ManualOperating
                     ' Settings are saved before the link is closed, while the device values can
                     ' still be read.
                     If Me._pi6000.Running Then
-                        RaiseEvent _SaveMySettingsRequired(Me, EventArgs.Empty)
+                        RaiseEvent _SaveMySettingsRequired(Me, System.EventArgs.Empty)
                     End If
                     Me._pi6000.Disconnect()
                     ' Exit While still runs the Finally block. Clearing bSetRunning stops that
@@ -325,7 +325,7 @@ Public Class pi6000ManualOperating
     ''' Reached only after the loop leaves through the close path.
     ''' </summary>
     Private Sub _bgw_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles _bgw.RunWorkerCompleted
-        RaiseEvent _Closed(Me, EventArgs.Empty)
+        RaiseEvent _Closed(Me, System.EventArgs.Empty)
     End Sub
     ''' <summary>
     ''' Kp, Ti and Ymax reach only the device object here. They are written to the device on the
@@ -375,7 +375,7 @@ Public Class pi6000ManualOperating
             Me._bDisconnect = True
             Return False
         Else
-            RaiseEvent _SaveMySettingsRequired(Me, EventArgs.Empty)
+            RaiseEvent _SaveMySettingsRequired(Me, System.EventArgs.Empty)
             Return True
         End If
     End Function
@@ -414,7 +414,7 @@ Public Class pi6000ManualOperating
 
         Me._comboBox_comport.Items.Clear()
         Me._comboBox_comport.DropDownStyle = ComboBoxStyle.DropDownList
-        For Each comportName As String In My.Computer.Ports.SerialPortNames
+        For Each comportName As String In Global.DALDATOR.Core.My.Computer.Ports.SerialPortNames
             Me._comboBox_comport.Items.Add(String.Format("{0}", comportName))
         Next
         ' IndexOf gives -1 when the stored port is not present. With exactly one port available,

@@ -3,7 +3,6 @@ Imports DALDATOR.Core.Enums
 Imports DALDATOR.Core.Classes
 Imports DALDATOR.Core.Structures
 Imports DALDATOR.Core.Obsolete.INTERFACEs
-Imports DALDATOR.Core.INTERFACEs
 
 Namespace Classes.Pyrom
   ''' <summary>
@@ -17,7 +16,7 @@ Namespace Classes.Pyrom
 
 
     Public Sub New(ByVal vDeviceImpl As IDevice)
-      MyBase.New(vDeviceImpl, ParamName.Emissivity, ParamGroup.PyromFunc)
+      MyBase.New(vDeviceImpl, Enums.ParamName.Emissivity, Enums.ParamGroup.PyromFunc)
       SetClassType(GetType(Emissivity))
     End Sub
 

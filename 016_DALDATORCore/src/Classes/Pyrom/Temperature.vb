@@ -2,7 +2,6 @@ Imports DALDATOR.Core.Enums
 Imports DALDATOR.Core.Classes
 Imports DALDATOR.Core.Structures
 Imports DALDATOR.Core.Obsolete.INTERFACEs
-Imports DALDATOR.Core.INTERFACEs
 
 
 Namespace Classes.Pyrom
@@ -17,7 +16,7 @@ Namespace Classes.Pyrom
 
 
     Public Sub New(ByVal vDeviceImpl As IDevice)
-      MyBase.New(vDeviceImpl, ParamName.Temperature, ParamGroup.PyromFunc)
+      MyBase.New(vDeviceImpl, Enums.ParamName.Temperature, Enums.ParamGroup.PyromFunc)
       SetClassType(GetType(Temperature))
 
     End Sub

@@ -1,5 +1,4 @@
 Imports DALDATOR.Core.Enums
-Imports DALDATOR.Core.INTERFACEs
 Imports DALDATOR.Core.Structures
 
 Namespace Classes.Pyrom
@@ -14,8 +13,8 @@ Namespace Classes.Pyrom
 #Region "Constructors"
 
 
-    Public Sub New(ByVal vDeviceImpl As IDevice)
-      MyBase.New(vDeviceImpl, ParamName.TemperatureSubRange, ParamGroup.PyromFunc)
+    Public Sub New(ByVal vDeviceImpl As Obsolete.INTERFACEs.IDevice)
+      MyBase.New(vDeviceImpl, Enums.ParamName.TemperatureSubRange, Enums.ParamGroup.PyromFunc)
       SetClassType(GetType(TemperatureRange))
 
     End Sub

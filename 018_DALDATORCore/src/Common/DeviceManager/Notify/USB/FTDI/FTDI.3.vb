@@ -3,7 +3,7 @@ Namespace Common.DeviceManager.Notify.USB.FTDI
 		''' <summary>
 		''' Only a container for the nested variants.
 		''' </summary>
-		Public MustInherit Class UsbDriverUpdateRecommended
+		Partial Public MustInherit Class UsbDriverUpdateRecommended
 			Public Class Warning
 				Inherits USB.UsbDriverUpdateAvailable.Warning
 				Public Sub New()
@@ -32,6 +32,7 @@ Namespace Common.DeviceManager.Notify.USB.FTDI
 			End Class
 			Public MustInherit Class INFO
 				Inherits USB.UsbDriverUpdateAvailable.INFO
+				Private _message_tip As String
 				Public Sub New()
 					' The base constructor runs first, then its type is overwritten with Info.
 					_type = Enums.TNotifyType.Info
