@@ -163,17 +163,17 @@ Public Class CarSystemClass : Inherits Classes.DALDATORBaseClassEx : Implements 
 #End Region
 #Region "properties"
 
-    Public Overridable Sub SetClipRectangle(ByVal value As Rectangle)
+    Public Overridable Sub SetClipRectangle(ByVal value As Rectangle) Implements ICarSystem.SetClipRectangle
         Me._clipRectangle = value
     End Sub
-    Public Overridable ReadOnly Property ClipRectangle() As Rectangle
+    Public Overridable ReadOnly Property ClipRectangle() As Rectangle Implements ICarSystem.ClipRectangle
         Get
             Return Me._clipRectangle
         End Get
     End Property
 
 
-    Public Overridable Property RangeXdisplayFormat() As String
+    Public Overridable Property RangeXdisplayFormat() As String Implements ICarSystem.RangeXdisplayFormat
         Get
             Return Me._rangeXdisplayFormat
         End Get
@@ -181,7 +181,7 @@ Public Class CarSystemClass : Inherits Classes.DALDATORBaseClassEx : Implements 
             Me.SetRangeXdisplayFormat(value)
         End Set
     End Property
-    Public Overridable Property RangeYdisplayFormat() As String
+    Public Overridable Property RangeYdisplayFormat() As String Implements ICarSystem.RangeYdisplayFormat
         Get
             Return Me._rangeYdisplayFormat
         End Get
@@ -190,133 +190,133 @@ Public Class CarSystemClass : Inherits Classes.DALDATORBaseClassEx : Implements 
         End Set
     End Property
 
-    Public Overridable Function SetRangeXdisplayFormat(ByVal value As String) As Boolean
+    Public Overridable Function SetRangeXdisplayFormat(ByVal value As String) As Boolean Implements ICarSystem.SetRangeXdisplayFormat
         ' VB string comparison treats Nothing and "" as equal, so changing Nothing to "" reports
         ' no change.
         Dim u As Boolean = (Me._rangeXdisplayFormat <> value)
         Me._rangeXdisplayFormat = value
         Return u
     End Function
-    Public Overridable Function SetRangeYdisplayFormat(ByVal value As String) As Boolean
+    Public Overridable Function SetRangeYdisplayFormat(ByVal value As String) As Boolean Implements ICarSystem.SetRangeYdisplayFormat
         Dim u As Boolean = (Me._rangeYdisplayFormat <> value)
         Me._rangeYdisplayFormat = value
         Return u
     End Function
 
-    Public Overridable Sub DrawEmpty(ByVal carSysBackColor As System.Drawing.Color)
+    Public Overridable Sub DrawEmpty(ByVal carSysBackColor As System.Drawing.Color) Implements ICarSystem.DrawEmpty
         ' The colour is stored, not just used once, so later DrawEmpty() calls paint with it as
         ' well.
         Me.SetCarSysBackColor(carSysBackColor)
         Me._renderer.DrawEmpty(Me.g, Me.CarSysBackColor, Me.CarSysBounds)
     End Sub
-    Public Overridable Sub DrawAxis(ByVal drawPen As Pen)
+    Public Overridable Sub DrawAxis(ByVal drawPen As Pen) Implements ICarSystem.DrawAxis
         Me._renderer.DrawAxis(Me.g, drawPen, Me.CarSysBounds, Me.RangeX, Me.RangeY)
     End Sub
-    Public Overridable Sub DrawAxisX(ByVal drawPen As Pen)
+    Public Overridable Sub DrawAxisX(ByVal drawPen As Pen) Implements ICarSystem.DrawAxisX
         Me._renderer.DrawAxisX(Me.g, drawPen, Me.CarSysBounds, Me.RangeX, Me.RangeY)
     End Sub
-    Public Overridable Sub DrawAxisY(ByVal drawPen As Pen)
+    Public Overridable Sub DrawAxisY(ByVal drawPen As Pen) Implements ICarSystem.DrawAxisY
         Me._renderer.DrawAxisY(Me.g, drawPen, Me.CarSysBounds, Me.RangeX, Me.RangeY)
     End Sub
 
-    Public Overridable Function DrawPoints(ByVal pointArray() As System.Drawing.Point) As System.Drawing.Point()
+    Public Overridable Function DrawPoints(ByVal pointArray() As System.Drawing.Point) As System.Drawing.Point() Implements ICarSystem.DrawPoints
         ' Pens.Black is a shared system pen. Overloads without a pen use it, and it must not be
         ' disposed by callers.
         Return Me._renderer.DrawPoints(Me.g, Me.CarSysBounds, Pens.Black, Me.RangeX, Me.RangeY, pointArray, False, False, Nothing, Nothing, False)
     End Function
-    Public Overridable Function DrawPoints(ByVal pointArray() As System.Drawing.Point, ByVal pen As System.Drawing.Pen) As System.Drawing.Point()
+    Public Overridable Function DrawPoints(ByVal pointArray() As System.Drawing.Point, ByVal pen As System.Drawing.Pen) As System.Drawing.Point() Implements ICarSystem.DrawPoints
         Return Me._renderer.DrawPoints(Me.g, Me.CarSysBounds, pen, Me.RangeX, Me.RangeY, pointArray, False, False, Nothing, Nothing, False)
     End Function
-    Public Overridable Function DrawPoints(ByVal pointArray() As System.Drawing.Point, ByVal pen As System.Drawing.Pen, ByVal pointStepped As Boolean) As System.Drawing.Point()
+    Public Overridable Function DrawPoints(ByVal pointArray() As System.Drawing.Point, ByVal pen As System.Drawing.Pen, ByVal pointStepped As Boolean) As System.Drawing.Point() Implements ICarSystem.DrawPoints
         Return Me._renderer.DrawPoints(Me.g, Me.CarSysBounds, pen, Me.RangeX, Me.RangeY, pointArray, pointStepped, False, Nothing, Nothing, False)
     End Function
-    Public Overridable Function DrawPoints(ByVal pointArray() As System.Drawing.Point, ByVal pen As System.Drawing.Pen, ByVal pointStepped As Boolean, ByVal pointMarked As Boolean) As System.Drawing.Point()
+    Public Overridable Function DrawPoints(ByVal pointArray() As System.Drawing.Point, ByVal pen As System.Drawing.Pen, ByVal pointStepped As Boolean, ByVal pointMarked As Boolean) As System.Drawing.Point() Implements ICarSystem.DrawPoints
         Return Me._renderer.DrawPoints(Me.g, Me.CarSysBounds, pen, Me.RangeX, Me.RangeY, pointArray, pointStepped, pointMarked, Nothing, Nothing, False)
     End Function
-    Public Overridable Function DrawPoints(ByVal pointArray() As System.Drawing.Point, ByVal pen As System.Drawing.Pen, ByVal pointStepped As Boolean, ByVal pointMarked As Boolean, ByVal flags As OsiFlagCollection, ByVal flagFont As Font, ByVal flagVisible As Boolean) As System.Drawing.Point()
+    Public Overridable Function DrawPoints(ByVal pointArray() As System.Drawing.Point, ByVal pen As System.Drawing.Pen, ByVal pointStepped As Boolean, ByVal pointMarked As Boolean, ByVal flags As OsiFlagCollection, ByVal flagFont As Font, ByVal flagVisible As Boolean) As System.Drawing.Point() Implements ICarSystem.DrawPoints
         Return Me._renderer.DrawPoints(Me.g, Me.CarSysBounds, pen, Me.RangeX, Me.RangeY, pointArray, pointStepped, pointMarked, flags, flagFont, flagVisible)
     End Function
 
-    Public Overridable Function DrawPoints(ByVal pointArrayF() As DALDATOR.Core.Structures.OsiPointF) As System.Drawing.Point()
+    Public Overridable Function DrawPoints(ByVal pointArrayF() As DALDATOR.Core.Structures.OsiPointF) As System.Drawing.Point() Implements ICarSystem.DrawPoints
         Return Me._renderer.DrawPoints(Me.g, Me.CarSysBounds, Pens.Black, Me.RangeX, Me.RangeY, pointArrayF, False, False, Nothing, Nothing, False)
     End Function
-    Public Overridable Function DrawPoints(ByVal pointArrayF() As DALDATOR.Core.Structures.OsiPointF, ByVal pen As System.Drawing.Pen) As System.Drawing.Point()
+    Public Overridable Function DrawPoints(ByVal pointArrayF() As DALDATOR.Core.Structures.OsiPointF, ByVal pen As System.Drawing.Pen) As System.Drawing.Point() Implements ICarSystem.DrawPoints
         Return Me._renderer.DrawPoints(Me.g, Me.CarSysBounds, pen, Me.RangeX, Me.RangeY, pointArrayF, False, False, Nothing, Nothing, False)
     End Function
-    Public Overridable Function DrawPoints(ByVal pointArrayF() As DALDATOR.Core.Structures.OsiPointF, ByVal pen As System.Drawing.Pen, ByVal pointStepped As Boolean) As System.Drawing.Point()
+    Public Overridable Function DrawPoints(ByVal pointArrayF() As DALDATOR.Core.Structures.OsiPointF, ByVal pen As System.Drawing.Pen, ByVal pointStepped As Boolean) As System.Drawing.Point() Implements ICarSystem.DrawPoints
         Return Me._renderer.DrawPoints(Me.g, Me.CarSysBounds, pen, Me.RangeX, Me.RangeY, pointArrayF, pointStepped, False, Nothing, Nothing, False)
     End Function
-    Public Overridable Function DrawPoints(ByVal pointArray() As DALDATOR.Core.Structures.OsiPointF, ByVal pen As System.Drawing.Pen, ByVal pointStepped As Boolean, ByVal pointMarked As Boolean) As System.Drawing.Point()
+    Public Overridable Function DrawPoints(ByVal pointArray() As DALDATOR.Core.Structures.OsiPointF, ByVal pen As System.Drawing.Pen, ByVal pointStepped As Boolean, ByVal pointMarked As Boolean) As System.Drawing.Point() Implements ICarSystem.DrawPoints
         Return Me._renderer.DrawPoints(Me.g, Me.CarSysBounds, pen, Me.RangeX, Me.RangeY, pointArray, pointStepped, pointMarked, Nothing, Nothing, False)
     End Function
-    Public Overridable Function DrawPoints(ByVal pointArrayF() As DALDATOR.Core.Structures.OsiPointF, ByVal pen As System.Drawing.Pen, ByVal pointStepped As Boolean, ByVal pointMarked As Boolean, ByVal flags As OsiFlagCollection, ByVal flagFont As Font, ByVal flagVisible As Boolean) As System.Drawing.Point()
+    Public Overridable Function DrawPoints(ByVal pointArrayF() As DALDATOR.Core.Structures.OsiPointF, ByVal pen As System.Drawing.Pen, ByVal pointStepped As Boolean, ByVal pointMarked As Boolean, ByVal flags As OsiFlagCollection, ByVal flagFont As Font, ByVal flagVisible As Boolean) As System.Drawing.Point() Implements ICarSystem.DrawPoints
         Return Me._renderer.DrawPoints(Me.g, Me.CarSysBounds, pen, Me.RangeX, Me.RangeY, pointArrayF, pointStepped, pointMarked, flags, flagFont, flagVisible)
     End Function
 
-    Public Overridable Function DrawPoints(ByVal pointArray() As DALDATOR.Core.Structures.STpoint) As System.Drawing.Point()
+    Public Overridable Function DrawPoints(ByVal pointArray() As DALDATOR.Core.Structures.STpoint) As System.Drawing.Point() Implements ICarSystem.DrawPoints
         ' STpoint arrays go to a renderer overload with no point-marked flag, so only the stepped
         ' and flag options apply.
         Return Me._renderer.DrawPoints(Me.g, Me.CarSysBounds, Pens.Black, Me.RangeX, Me.RangeY, pointArray, False, Nothing, Nothing, False)
     End Function
-    Public Overridable Function DrawPoints(ByVal pointArray() As DALDATOR.Core.Structures.STpoint, ByVal pen As System.Drawing.Pen) As System.Drawing.Point()
+    Public Overridable Function DrawPoints(ByVal pointArray() As DALDATOR.Core.Structures.STpoint, ByVal pen As System.Drawing.Pen) As System.Drawing.Point() Implements ICarSystem.DrawPoints
         Return Me._renderer.DrawPoints(Me.g, Me.CarSysBounds, pen, Me.RangeX, Me.RangeY, pointArray, False, Nothing, Nothing, False)
     End Function
 
-    Public Overridable Function DrawPoint(ByVal x As Double, ByVal y As Double, ByVal pen As Pen) As System.Drawing.Point
+    Public Overridable Function DrawPoint(ByVal x As Double, ByVal y As Double, ByVal pen As Pen) As System.Drawing.Point Implements ICarSystem.DrawPoint
         Return Me.DrawPoint(x, y, Nothing, pen)
     End Function
-    Public Overridable Function DrawPoint(ByVal x As Double, ByVal y As Double, ByVal text As String, ByVal pen As Pen) As System.Drawing.Point
+    Public Overridable Function DrawPoint(ByVal x As Double, ByVal y As Double, ByVal text As String, ByVal pen As Pen) As System.Drawing.Point Implements ICarSystem.DrawPoint
         Return Me._renderer.DrawPoint(Me.g, pen, Me.CarSysBounds, Me.RangeX, Me.RangeY, x, y, text, Me.Font)
     End Function
-    Public Overridable Function DrawPoint(ByVal x As Double, ByVal y As Double, ByVal text As String, ByVal pen As Pen, ByVal backGroundColor As Color) As System.Drawing.Point
+    Public Overridable Function DrawPoint(ByVal x As Double, ByVal y As Double, ByVal text As String, ByVal pen As Pen, ByVal backGroundColor As Color) As System.Drawing.Point Implements ICarSystem.DrawPoint
         Return Me._renderer.DrawPoint(Me.g, pen, Me.CarSysBounds, Me.RangeX, Me.RangeY, x, y, text, Me.Font, backGroundColor)
     End Function
 
-    Public Overridable Function DrawLine(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double, ByVal drawPen As Pen) As System.Drawing.Point()
+    Public Overridable Function DrawLine(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double, ByVal drawPen As Pen) As System.Drawing.Point() Implements ICarSystem.DrawLine
         Return Me._renderer.DrawLine(Me.g, drawPen, Me.CarSysBounds, Me.RangeX, Me.RangeY, x1, y1, x2, y2)
     End Function
 
-    Public Function DrawRectangle(ByVal xRange As RangeF, ByVal yRange As RangeF, ByVal drawPen As Pen) As Rectangle
+    Public Function DrawRectangle(ByVal xRange As RangeF, ByVal yRange As RangeF, ByVal drawPen As Pen) As Rectangle Implements ICarSystem.DrawRectangle
         Return Me._renderer.DrawRectangle(Me.g, drawPen, Me.CarSysBounds, Me.RangeX, Me.RangeY, xRange, yRange)
     End Function
-    Public Function FillRectangle(ByVal rect As Rectangle, ByVal brush As Brush) As Rectangle
+    Public Function FillRectangle(ByVal rect As Rectangle, ByVal brush As Brush) As Rectangle Implements ICarSystem.FillRectangle
         Return Me._renderer.FillRectangle(Me.g, brush, Me.CarSysBounds, Me.RangeX, Me.RangeY, rect)
     End Function
-    Public Function FillRectangle(ByVal xRange As RangeF, ByVal yRange As RangeF, ByVal brush As Brush) As Rectangle
+    Public Function FillRectangle(ByVal xRange As RangeF, ByVal yRange As RangeF, ByVal brush As Brush) As Rectangle Implements ICarSystem.FillRectangle
         Return Me._renderer.FillRectangle(Me.g, brush, Me.CarSysBounds, Me.RangeX, Me.RangeY, xRange, yRange)
     End Function
 
-    Public Overridable Function DrawImage(ByVal image As Bitmap, ByVal xRange As RangeF, ByVal yRange As RangeF) As Rectangle
+    Public Overridable Function DrawImage(ByVal image As Bitmap, ByVal xRange As RangeF, ByVal yRange As RangeF) As Rectangle Implements ICarSystem.DrawImage
         Return Me._renderer.DrawImage(Me.g, Me.CarSysBounds, Me.RangeX, Me.RangeY, xRange, yRange, image)
     End Function
 
-    Public Function DrawLogo(ByVal logo As Bitmap, ByVal textAlign As ContentAlignment) As Rectangle
+    Public Function DrawLogo(ByVal logo As Bitmap, ByVal textAlign As ContentAlignment) As Rectangle Implements ICarSystem.DrawLogo
         Me._renderer.DrawLogo(Me.g, Me.CarSysBounds, logo, textAlign)
     End Function
 
 
-    Public Overridable Sub DrawGridsX(ByVal grids() As Double, ByVal drawPen As Pen)
+    Public Overridable Sub DrawGridsX(ByVal grids() As Double, ByVal drawPen As Pen) Implements ICarSystem.DrawGridsX
         Me._renderer.DrawGridsX(Me.g, drawPen, Me.CarSysBounds, Me.RangeX, Me.RangeY, grids)
     End Sub
-    Public Overridable Sub DrawGridsY(ByVal grids() As Double, ByVal drawPen As Pen)
+    Public Overridable Sub DrawGridsY(ByVal grids() As Double, ByVal drawPen As Pen) Implements ICarSystem.DrawGridsY
         Me._renderer.DrawGridsY(Me.g, drawPen, Me.CarSysBounds, Me.RangeX, Me.RangeY, grids)
     End Sub
 
-    Public Overridable Sub DrawGridsX(ByVal drawPen As Pen)
+    Public Overridable Sub DrawGridsX(ByVal drawPen As Pen) Implements ICarSystem.DrawGridsX
         Me._renderer.DrawGridsX(Me.g, drawPen, Me.CarSysBounds, Me.RangeX, Me.RangeY, Me.GetGridsX)
     End Sub
-    Public Overridable Sub DrawGridsY(ByVal drawPen As Pen)
+    Public Overridable Sub DrawGridsY(ByVal drawPen As Pen) Implements ICarSystem.DrawGridsY
         Me._renderer.DrawGridsY(Me.g, drawPen, Me.CarSysBounds, Me.RangeX, Me.RangeY, Me.GetGridsY)
     End Sub
 
-    Public Overridable Function DrawMousePoint(ByVal control As System.Windows.Forms.Control, ByVal drawPen As System.Drawing.Pen, Optional ByVal round As Boolean = False) As System.Drawing.Point
+    Public Overridable Function DrawMousePoint(ByVal control As System.Windows.Forms.Control, ByVal drawPen As System.Drawing.Pen, Optional ByVal round As Boolean = False) As System.Drawing.Point Implements ICarSystem.DrawMousePoint
         ' The mouse is converted to chart values first, and the point is drawn at those values.
         ' The value returned is the raw pixel position from the renderer, not the converted point.
         Dim p As OsiPointF = Me.GetMousePoint(control, , round)
         Me.DrawPoint(p.X, p.Y, drawPen)
         Return Me._renderer.GetMousePoint(control)
     End Function
-    Public Overridable Function DrawMouseCross(ByVal control As System.Windows.Forms.Control, ByVal drawPen As System.Drawing.Pen, Optional ByVal round As Boolean = False) As System.Drawing.Point
+    Public Overridable Function DrawMouseCross(ByVal control As System.Windows.Forms.Control, ByVal drawPen As System.Drawing.Pen, Optional ByVal round As Boolean = False) As System.Drawing.Point Implements ICarSystem.DrawMouseCross
         Dim p As OsiPointF = Me.GetMousePoint(control, , round)
         ' The vertical line runs through the mouse X across the whole current Y range. The next
         ' line does the same horizontally through the mouse Y.
@@ -324,34 +324,34 @@ Public Class CarSystemClass : Inherits Classes.DALDATORBaseClassEx : Implements 
         Me.DrawLine(Me.RangeX.Min, p.Y, Me.RangeX.Max, p.Y, drawPen)
         Return Me._renderer.GetMousePoint(control)
     End Function
-    Public Overridable Function DrawMouseXaxis(ByVal control As System.Windows.Forms.Control, ByVal drawPen As System.Drawing.Pen, Optional ByVal round As Boolean = False) As System.Drawing.Point
+    Public Overridable Function DrawMouseXaxis(ByVal control As System.Windows.Forms.Control, ByVal drawPen As System.Drawing.Pen, Optional ByVal round As Boolean = False) As System.Drawing.Point Implements ICarSystem.DrawMouseXaxis
         ' Only the horizontal line through the mouse Y is drawn.
         Dim p As OsiPointF = Me.GetMousePoint(control, , round)
         Me.DrawLine(Me.RangeX.Min, p.Y, Me.RangeX.Max, p.Y, drawPen)
         Return Me._renderer.GetMousePoint(control)
     End Function
-    Public Overridable Function DrawMouseYaxis(ByVal control As System.Windows.Forms.Control, ByVal drawPen As System.Drawing.Pen, Optional ByVal round As Boolean = False) As System.Drawing.Point
+    Public Overridable Function DrawMouseYaxis(ByVal control As System.Windows.Forms.Control, ByVal drawPen As System.Drawing.Pen, Optional ByVal round As Boolean = False) As System.Drawing.Point Implements ICarSystem.DrawMouseYaxis
         ' Only the vertical line through the mouse X is drawn.
         Dim p As OsiPointF = Me.GetMousePoint(control, , round)
         Me.DrawLine(p.X, Me.RangeY.Max, p.X, Me.RangeY.Min, drawPen)
         Return Me._renderer.GetMousePoint(control)
     End Function
 
-    Public Overridable Function DrawZoomNet(ByVal p1 As OsiPointF, ByVal p2 As OsiPointF) As Rectangle
+    Public Overridable Function DrawZoomNet(ByVal p1 As OsiPointF, ByVal p2 As OsiPointF) As Rectangle Implements ICarSystem.DrawZoomNet
         Return Me.DrawZoomNet(p1, p2, Color.Black, Color.Transparent)
     End Function
-    Public Overridable Function DrawZoomPxl(ByVal p1 As Point, ByVal p2 As Point) As Rectangle
+    Public Overridable Function DrawZoomPxl(ByVal p1 As Point, ByVal p2 As Point) As Rectangle Implements ICarSystem.DrawZoomPxl
         Return Me.DrawZoomPxl(p1, p2, Color.Black, Color.Transparent)
     End Function
-    Public Overridable Function DrawZoomNet(ByVal p1 As OsiPointF, ByVal p2 As OsiPointF, ByVal textForeColor As Color, ByVal backColor As Color) As Rectangle
+    Public Overridable Function DrawZoomNet(ByVal p1 As OsiPointF, ByVal p2 As OsiPointF, ByVal textForeColor As Color, ByVal backColor As Color) As Rectangle Implements ICarSystem.DrawZoomNet
         Return Me._renderer.DrawZoomNet(Me.g, Me.CarSysBounds, Me.RangeX, Me.RangeY, p1, p2, textForeColor, backColor)
     End Function
-    Public Overridable Function DrawZoomPxl(ByVal p1 As Point, ByVal p2 As Point, ByVal textForeColor As Color, ByVal backColor As Color) As Rectangle
+    Public Overridable Function DrawZoomPxl(ByVal p1 As Point, ByVal p2 As Point, ByVal textForeColor As Color, ByVal backColor As Color) As Rectangle Implements ICarSystem.DrawZoomPxl
         Return Me._renderer.DrawZoomPxl(Me.g, p1, p2, textForeColor, backColor)
     End Function
 
 
-    Public Overridable Function DrawTitleX() As Rectangle
+    Public Overridable Function DrawTitleX() As Rectangle Implements ICarSystem.DrawTitleX
         ' A new brush is created per call and released by Using, so the fore colour in effect at
         ' call time is used.
         Using brush As New System.Drawing.SolidBrush(Me.CarSysForeColor)
@@ -367,7 +367,7 @@ Public Class CarSystemClass : Inherits Classes.DALDATORBaseClassEx : Implements 
             Me.g.DrawString(Me.RangeXtext, Me.Font, brush, map)
         End Using
     End Function
-    Public Overridable Function DrawTitleY() As Rectangle
+    Public Overridable Function DrawTitleY() As Rectangle Implements ICarSystem.DrawTitleY
         Using brush As New System.Drawing.SolidBrush(Me.CarSysForeColor)
             Dim map As Rectangle
             Dim size As Size = System.Windows.Forms.TextRenderer.MeasureText(Me.RangeYtext, Me.Font)
@@ -384,67 +384,67 @@ Public Class CarSystemClass : Inherits Classes.DALDATORBaseClassEx : Implements 
     End Function
 
 #Region "overloaded"
-    Public Overridable Sub DrawEmpty()
+    Public Overridable Sub DrawEmpty() Implements ICarSystem.DrawEmpty
         Me._renderer.DrawEmpty(Me.g, Me.CarSysBackColor, Me.CarSysBounds)
     End Sub
-    Public Overridable Sub DrawAxis()
+    Public Overridable Sub DrawAxis() Implements ICarSystem.DrawAxis
         Me.DrawAxis(Pens.Black)
     End Sub
-    Public Overridable Sub DrawAxisX()
+    Public Overridable Sub DrawAxisX() Implements ICarSystem.DrawAxisX
         Me.DrawAxisX(Pens.Black)
     End Sub
-    Public Overridable Sub DrawAxisY()
+    Public Overridable Sub DrawAxisY() Implements ICarSystem.DrawAxisY
         Me.DrawAxisY(Pens.Black)
     End Sub
-    Public Overridable Function DrawPoint(ByVal x As Double, ByVal y As Double) As System.Drawing.Point
+    Public Overridable Function DrawPoint(ByVal x As Double, ByVal y As Double) As System.Drawing.Point Implements ICarSystem.DrawPoint
         Return Me.DrawPoint(x, y, Nothing, Pens.Black)
     End Function
-    Public Overridable Function DrawPoint(ByVal x As Double, ByVal y As Double, ByVal text As String) As System.Drawing.Point
+    Public Overridable Function DrawPoint(ByVal x As Double, ByVal y As Double, ByVal text As String) As System.Drawing.Point Implements ICarSystem.DrawPoint
         Return Me.DrawPoint(x, y, text, Pens.Black)
     End Function
-    Public Overridable Function DrawLine(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double) As System.Drawing.Point()
+    Public Overridable Function DrawLine(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double) As System.Drawing.Point() Implements ICarSystem.DrawLine
         Return Me.DrawLine(x1, y1, x2, y2, Pens.Black)
     End Function
-    Public Overridable Function DrawZone(ByVal xRange As RangeF, ByVal yRange As RangeF, ByVal startColor As Color, ByVal endColor As Color, ByVal linearGradientMode As Drawing.Drawing2D.LinearGradientMode) As Rectangle
+    Public Overridable Function DrawZone(ByVal xRange As RangeF, ByVal yRange As RangeF, ByVal startColor As Color, ByVal endColor As Color, ByVal linearGradientMode As Drawing.Drawing2D.LinearGradientMode) As Rectangle Implements ICarSystem.DrawZone
         Return Me._renderer.DrawZone(Me.g, startColor, endColor, linearGradientMode, Me.CarSysBounds, Me.RangeX, Me.RangeY, xRange, yRange)
     End Function
-    Public Overridable Function DrawZone(ByVal xRange As RangeF, ByVal yRange As RangeF, ByVal brush As Brush) As Rectangle
+    Public Overridable Function DrawZone(ByVal xRange As RangeF, ByVal yRange As RangeF, ByVal brush As Brush) As Rectangle Implements ICarSystem.DrawZone
         Return Me._renderer.DrawZone(Me.g, brush, Me.CarSysBounds, Me.RangeX, Me.RangeY, xRange, yRange)
     End Function
-    Public Overridable Function DrawZone(ByVal xRange As RangeF, ByVal yRange As RangeF) As Rectangle
+    Public Overridable Function DrawZone(ByVal xRange As RangeF, ByVal yRange As RangeF) As Rectangle Implements ICarSystem.DrawZone
         Return Me.DrawZone(xRange, yRange, Brushes.Black)
     End Function
 
-    Public Function DrawRectangle(ByVal xRange As RangeF, ByVal yRange As RangeF) As Rectangle
+    Public Function DrawRectangle(ByVal xRange As RangeF, ByVal yRange As RangeF) As Rectangle Implements ICarSystem.DrawRectangle
         Return Me.DrawRectangle(xRange, yRange, Pens.Black)
     End Function
-    Public Function FillRectangle(ByVal rect As Rectangle) As Rectangle
+    Public Function FillRectangle(ByVal rect As Rectangle) As Rectangle Implements ICarSystem.FillRectangle
         Return Me.FillRectangle(rect, Brushes.Black)
     End Function
-    Public Function FillRectangle(ByVal xRange As RangeF, ByVal yRange As RangeF) As Rectangle
+    Public Function FillRectangle(ByVal xRange As RangeF, ByVal yRange As RangeF) As Rectangle Implements ICarSystem.FillRectangle
         Return Me.FillRectangle(xRange, yRange, Brushes.Black)
     End Function
 
-    Public Overridable Sub DrawGridsX()
+    Public Overridable Sub DrawGridsX() Implements ICarSystem.DrawGridsX
         ' Default grids are drawn in light grey from the automatically computed or user-step
         ' positions.
         Me.DrawGridsX(Pens.LightGray)
     End Sub
-    Public Overridable Sub DrawGridsY()
+    Public Overridable Sub DrawGridsY() Implements ICarSystem.DrawGridsY
         Me.DrawGridsY(Pens.LightGray)
     End Sub
-    Public Sub DrawGrids()
+    Public Sub DrawGrids() Implements ICarSystem.DrawGrids
         ' X grids are drawn before Y grids, so Y lines end up on top where they cross.
         Me.DrawGridsX()
         Me.DrawGridsY()
     End Sub
-    Public Sub DrawGrids(ByVal grids() As Double, ByVal drawPen As Pen)
+    Public Sub DrawGrids(ByVal grids() As Double, ByVal drawPen As Pen) Implements ICarSystem.DrawGrids
         Me.DrawGridsX(grids, drawPen)
         ' The same grid values are used for both axes, so they must be meaningful on both the X
         ' and the Y range.
         Me.DrawGridsY(grids, drawPen)
     End Sub
-    Public Sub DrawGrids(ByVal drawPen As Pen)
+    Public Sub DrawGrids(ByVal drawPen As Pen) Implements ICarSystem.DrawGrids
         Me.DrawGridsX(drawPen)
         Me.DrawGridsY(drawPen)
     End Sub
@@ -463,12 +463,12 @@ Public Class CarSystemClass : Inherits Classes.DALDATORBaseClassEx : Implements 
     End Function
 
 
-    Public Overridable Function Contains(ByVal x As Double, ByVal y As Double) As Boolean
+    Public Overridable Function Contains(ByVal x As Double, ByVal y As Double) As Boolean Implements ICarSystem.Contains
         ' The test runs against the effective ranges, so a reversed or shifted axis changes which
         ' values count as inside.
         Return Me._renderer.Containts(Me.RangeX, Me.RangeY, x, y)
     End Function
-    Public Overridable Function Contains(ByVal p As OsiPointF) As Boolean
+    Public Overridable Function Contains(ByVal p As OsiPointF) As Boolean Implements ICarSystem.Contains
         Return Me._renderer.Containts(Me.RangeX, Me.RangeY, p)
     End Function
 
@@ -478,36 +478,36 @@ Public Class CarSystemClass : Inherits Classes.DALDATORBaseClassEx : Implements 
 #Region "get"
 
 #Region "axis"
-    Public Overridable Function GetPositionX(ByVal value As Double) As Double
+    Public Overridable Function GetPositionX(ByVal value As Double) As Double Implements ICarSystem.GetPositionX
         ' Converts a chart value to a pixel position inside the current bounds, using the
         ' effective range, so reversal and spread are included.
         Return Me._renderer.GetPositionX(Me.CarSysBounds, Me.RangeX, value)
     End Function
-    Public Overridable Function GetPositionY(ByVal value As Double) As Double
+    Public Overridable Function GetPositionY(ByVal value As Double) As Double Implements ICarSystem.GetPositionY
         Return Me._renderer.GetPositionY(Me.CarSysBounds, Me.RangeY, value)
     End Function
 #End Region
-    Public Overridable Function GetCarSysX(ByVal xPosition As Double) As Double
+    Public Overridable Function GetCarSysX(ByVal xPosition As Double) As Double Implements ICarSystem.GetCarSysX
         ' This is the inverse of GetPositionX. It turns a pixel position into a chart value for
         ' the same bounds and range.
         Return Me._renderer.GetCarSysX(Me.CarSysBounds, Me.RangeX, xPosition, False)
     End Function
-    Public Overridable Function GetCarSysY(ByVal yPosition As Double) As Double
+    Public Overridable Function GetCarSysY(ByVal yPosition As Double) As Double Implements ICarSystem.GetCarSysY
         Return Me._renderer.GetCarSysY(Me.CarSysBounds, Me.RangeY, yPosition, False)
     End Function
 
 
-    Public Function GetGridsX() As Double()
+    Public Function GetGridsX() As Double() Implements ICarSystem.GetGridsX
         Return Me.GetGridsX(Me.RangeXgridUserStep)
     End Function
-    Public Function GetGridsX(ByVal griduserStep As Double) As Double()
+    Public Function GetGridsX(ByVal griduserStep As Double) As Double() Implements ICarSystem.GetGridsX
         Dim textTemplate As String = Me._renderer.GetTextTemplate(Me.RangeX, Me.RangeXunit, Me.RangeXstartDate, Me.RangeXdisplayFormat, Me.RangeXgridAuto)
         ' The width of the measured template label sets how much horizontal room each grid step
         ' needs. A wider unit or format therefore yields fewer X grid lines for the same bounds
         ' width.
         Return Me._renderer.GetGrids(DALDATOR.Core.Enums.Axis.HorizontalX, Me.RangeX, Me.CarSysBounds.Width, System.Windows.Forms.TextRenderer.MeasureText(textTemplate, Me.Font).Width, Me.RangeXgridAuto, Me.RangeXgridCount, griduserStep, Me.isDateAxis(Enums.Axis.HorizontalX), Me.RangeXstartDate, 0)
     End Function
-    Public Function GetGridX() As Double
+    Public Function GetGridX() As Double Implements ICarSystem.GetGridX
         Dim textTemplate As String = Me._renderer.GetTextTemplate(Me.RangeX, Me.RangeXunit, Me.RangeXstartDate, Me.RangeXdisplayFormat, Me.RangeXgridAuto)
         Return Me._renderer.GetGrid(Enums.Axis.HorizontalX, Me.RangeX, Me.CarSysBounds.Width, System.Windows.Forms.TextRenderer.MeasureText(textTemplate, Me.Font).Width, Me.RangeXgridAuto, Me.RangeXgridCount, Me.isDateAxis(Enums.Axis.HorizontalX))
     End Function
@@ -522,21 +522,21 @@ Public Class CarSystemClass : Inherits Classes.DALDATORBaseClassEx : Implements 
         End Get
     End Property
 
-    Public Function GetGridsY() As Double()
+    Public Function GetGridsY() As Double() Implements ICarSystem.GetGridsY
         Return Me.GetGridsY(Me.RangeYgridUserStep)
     End Function
-    Public Function GetGridsY(ByVal griduserStep As Double) As Double()
+    Public Function GetGridsY(ByVal griduserStep As Double) As Double() Implements ICarSystem.GetGridsY
         Dim textTemplate As String = Me._renderer.GetTextTemplate(Me.RangeY, Me.RangeYunit, Me.RangeYstartDate, Me.RangeYdisplayFormat, Me.RangeYgridAuto)
         ' The vertical axis uses the template's height, not its width, because Y labels stack
         ' vertically. Passing Y to isDateAxis always yields False.
         Return Me._renderer.GetGrids(Enums.Axis.VerticalY, Me.RangeY, Me.CarSysBounds.Height, System.Windows.Forms.TextRenderer.MeasureText(textTemplate, Me.Font).Height, Me.RangeYgridAuto, Me.RangeYgridCount, griduserStep, Me.isDateAxis(Enums.Axis.VerticalY), Me.RangeYstartDate, 0)
     End Function
-    Public Function GetGridY() As Double
+    Public Function GetGridY() As Double Implements ICarSystem.GetGridY
         Dim textTemplate As String = Me._renderer.GetTextTemplate(Me.RangeY, Me.RangeYunit, Me.RangeYstartDate, Me.RangeYdisplayFormat, Me.RangeYgridAuto)
         Return Me._renderer.GetGrid(Enums.Axis.VerticalY, Me.RangeY, Me.CarSysBounds.Height, System.Windows.Forms.TextRenderer.MeasureText(textTemplate, Me.Font).Height, Me.RangeYgridAuto, Me.RangeYgridCount, Me.isDateAxis(Enums.Axis.VerticalY))
     End Function
 
-    Public Function GetMousePoint(ByVal control As Windows.Forms.Control, Optional ByVal limitIfOutOfRange As Boolean = False, Optional ByVal round As Boolean = False) As DALDATOR.Core.Structures.OsiPointF
+    Public Function GetMousePoint(ByVal control As Windows.Forms.Control, Optional ByVal limitIfOutOfRange As Boolean = False, Optional ByVal round As Boolean = False) As DALDATOR.Core.Structures.OsiPointF Implements ICarSystem.GetMousePoint
         ' Both flags are passed through to the renderer: limitIfOutOfRange and round.
         Return Me._renderer.GetMousePoint(control, Me.CarSysBounds, Me.RangeX, Me.RangeY, limitIfOutOfRange, round)
     End Function
@@ -547,7 +547,7 @@ Public Class CarSystemClass : Inherits Classes.DALDATORBaseClassEx : Implements 
 #End Region
 
 #Region "set / setAfter"
-    Public Overridable Sub SetRenderer(ByVal value As Object)
+    Public Overridable Sub SetRenderer(ByVal value As Object) Implements ICarSystem.SetRenderer
         ' Any other type, including Nothing, is ignored and the current renderer stays in place.
         ' This keeps _renderer a CarSystemRenderer for all the calls forwarded to it.
         If TypeOf value Is CarSystemRenderer = False Then Exit Sub
@@ -555,85 +555,85 @@ Public Class CarSystemClass : Inherits Classes.DALDATORBaseClassEx : Implements 
     End Sub
 
 
-    Public Overridable Sub SetGraphics(ByVal g As Graphics)
+    Public Overridable Sub SetGraphics(ByVal g As Graphics) Implements ICarSystem.SetGraphics
         ' Only the reference is kept. The caller owns this Graphics, and it has to stay valid for
         ' as long as Draw methods are called.
         Me._g = g
     End Sub
-    Public Overridable Sub SetClipBackColor(ByVal value As Color)
+    Public Overridable Sub SetClipBackColor(ByVal value As Color) Implements ICarSystem.SetClipBackColor
         Me._ClipBackColor = value
     End Sub
 
 
-    Public Overridable Sub SetCarSysBounds(ByVal value As Rectangle)
+    Public Overridable Sub SetCarSysBounds(ByVal value As Rectangle) Implements ICarSystem.SetCarSysBounds
         Me._carSysBounds = value
     End Sub
-    Public Overridable Sub SetCarSysPadding(ByVal value As System.Windows.Forms.Padding)
+    Public Overridable Sub SetCarSysPadding(ByVal value As System.Windows.Forms.Padding) Implements ICarSystem.SetCarSysPadding
         Me._carSysPadding = value
     End Sub
 
-    Public Overridable Sub SetRangeXgridCount(ByVal value As Integer)
+    Public Overridable Sub SetRangeXgridCount(ByVal value As Integer) Implements ICarSystem.SetRangeXgridCount
         Me._rangeXgridCount = value
     End Sub
-    Public Overridable Sub SetRangeXtext(ByVal value As String)
+    Public Overridable Sub SetRangeXtext(ByVal value As String) Implements ICarSystem.SetRangeXtext
         Me._rangeXtext = value
     End Sub
-    Public Overridable Function SetRangeY(ByVal value As RangeF) As Boolean
+    Public Overridable Function SetRangeY(ByVal value As RangeF) As Boolean Implements ICarSystem.SetRangeY
         If (Me._rangeY = value) Then Return False
         Me._rangeY = value
         Return True
     End Function
-    Public Overridable Sub SetRangeYtext(ByVal value As String)
+    Public Overridable Sub SetRangeYtext(ByVal value As String) Implements ICarSystem.SetRangeYtext
         Me._rangeYtext = value
     End Sub
 
-    Public Overridable Sub SetCarSysBackColor(ByVal value As Color)
+    Public Overridable Sub SetCarSysBackColor(ByVal value As Color) Implements ICarSystem.SetCarSysBackColor
         Me._carSysBackColor = value
     End Sub
-    Public Overridable Sub SetCarSysForeColor(ByVal value As Color)
+    Public Overridable Sub SetCarSysForeColor(ByVal value As Color) Implements ICarSystem.SetCarSysForeColor
         Me._carSysForeColor = value
     End Sub
-    Public Overridable Sub SetFont(ByVal value As Font)
+    Public Overridable Sub SetFont(ByVal value As Font) Implements ICarSystem.SetFont
         Me._Font = value
     End Sub
-    Public Overridable Sub SetAutoSize(ByVal value As Boolean)
+    Public Overridable Sub SetAutoSize(ByVal value As Boolean) Implements ICarSystem.SetAutoSize
         ' An unchanged value returns early. Switching this flag changes which rectangle
         ' CarSysBounds starts from.
         If (Me._autoSize = value) Then Exit Sub
         Me._autoSize = value
     End Sub
 
-    Public Overridable Function SetRangeXunit(ByVal value As String) As Boolean
+    Public Overridable Function SetRangeXunit(ByVal value As String) As Boolean Implements ICarSystem.SetRangeXunit
         ' Returns whether the unit changed. Nothing and "" count as the same value.
         Dim u As Boolean = (Me._rangeXunit <> value)
         Me._rangeXunit = value
         Return u
     End Function
-    Public Overridable Function SetRangeYunit(ByVal value As String) As Boolean
+    Public Overridable Function SetRangeYunit(ByVal value As String) As Boolean Implements ICarSystem.SetRangeYunit
         ' Returns whether the unit changed. Nothing and "" count as the same value.
         Dim u As Boolean = (Me._rangeYunit <> value)
         Me._rangeYunit = value
         Return u
     End Function
 
-    Public Overridable Sub SetRangeXgridUserStep(ByVal value As Double)
+    Public Overridable Sub SetRangeXgridUserStep(ByVal value As Double) Implements ICarSystem.SetRangeXgridUserStep
         Me._rangeXgridUserStep = value
     End Sub
-    Public Overridable Sub SetRangeYgridUserStep(ByVal value As Double)
+    Public Overridable Sub SetRangeYgridUserStep(ByVal value As Double) Implements ICarSystem.SetRangeYgridUserStep
         Me._rangeYgridUserStep = value
     End Sub
 
-    Public Overridable Sub SetRangeXbackColor(ByVal value As Color)
+    Public Overridable Sub SetRangeXbackColor(ByVal value As Color) Implements INTERFACEs.IScaling.SetRangeXbackColor
         Me._rangeXbackColor = value
     End Sub
-    Public Overridable Sub SetRangeYbackColor(ByVal value As Color)
+    Public Overridable Sub SetRangeYbackColor(ByVal value As Color) Implements INTERFACEs.IScaling.SetRangeYbackColor
         Me._rangeYbackColor = value
     End Sub
 
-    Public Overridable Sub SetRangeXstartDate(ByVal value As DateTime)
+    Public Overridable Sub SetRangeXstartDate(ByVal value As DateTime) Implements INTERFACEs.IScaling.SetRangeXstartDate
         Me._rangeXstartDate = value
     End Sub
-    Public Overridable Sub SetRangeYstartDate(ByVal value As DateTime)
+    Public Overridable Sub SetRangeYstartDate(ByVal value As DateTime) Implements INTERFACEs.IScaling.SetRangeYstartDate
         Me._rangeYstartDate = value
     End Sub
 
@@ -645,7 +645,7 @@ Public Class CarSystemClass : Inherits Classes.DALDATORBaseClassEx : Implements 
     ''' <summary>
     ''' image is Bitmap
     ''' </summary>
-    Public Function CreateTransparentImage(ByVal imageWidth As UInt16, ByVal imageHeight As UInt16) As Bitmap
+    Public Function CreateTransparentImage(ByVal imageWidth As UInt16, ByVal imageHeight As UInt16) As Bitmap Implements ICarSystem.CreateTransparentImage
         ' A Bitmap created from a width and height is 32 bpp ARGB with all pixels transparent. The
         ' caller owns it and must dispose it. UInt16 limits each side to 65535 pixels.
         Dim myImage As New System.Drawing.Bitmap(imageWidth, imageHeight)
@@ -696,7 +696,7 @@ Public Class CarSystemClass : Inherits Classes.DALDATORBaseClassEx : Implements 
             Me.SetRangeYgridAuto(value)
         End Set
     End Property
-    Public Overridable Function SetRangeYgridAuto(ByVal value As Boolean) As Boolean
+    Public Overridable Function SetRangeYgridAuto(ByVal value As Boolean) As Boolean Implements ICarSystem.SetRangeYgridAuto
         ' Returns whether the stored flag changed. The effective RangeYgridAuto may still be True
         ' regardless, when the count and step are both 0.
         Dim u As Boolean = (Me._rangeYgridAuto <> value)
@@ -953,7 +953,7 @@ Public Class CarSystemClass : Inherits Classes.DALDATORBaseClassEx : Implements 
         Me._renderer.DrawTicks(Me.g, color, Me.GetRangeYticksRectArray(grids, tickOption))
     End Sub
 
-    Protected Overridable Function GetRangeXlabelsRectArray(ByVal grids() As Double, ByVal textTemplate As String) As Rectangle()
+    Protected Overridable Function GetRangeXlabelsRectArray(ByVal grids() As Double, ByVal textTemplate As String) As Rectangle() Implements INTERFACEs.IScaling.GetRangeXlabelsRectArray
         Return Me._renderer.GetLabels(Enums.Axis.HorizontalX,
                                       Me.CarSysBounds, Me.RangeX, Me.RangeY, grids, textTemplate, Me.Font, False)
     End Function
@@ -965,7 +965,7 @@ Public Class CarSystemClass : Inherits Classes.DALDATORBaseClassEx : Implements 
         Return Me.GetRangeXlabelsRectArray(Me.GetGridsX, Me._renderer.GetTextTemplate(Me.RangeX, Me.RangeXunit, Me.RangeXstartDate, Me.RangeXdisplayFormat, Me.RangeXgridAuto))
     End Function
 
-    Protected Overridable Function GetRangeYlabelsRectArray(ByVal grids() As Double, ByVal textTemplate As String) As Rectangle()
+    Protected Overridable Function GetRangeYlabelsRectArray(ByVal grids() As Double, ByVal textTemplate As String) As Rectangle() Implements INTERFACEs.IScaling.GetRangeYlabelsRectArray
         Return Me._renderer.GetLabels(Enums.Axis.VerticalY, Me.CarSysBounds, Me.RangeX, Me.RangeY, grids, textTemplate, Me.Font, False)
     End Function
     Public Overridable Function GetRangeYlabelsRectArray() As Rectangle() Implements INTERFACEs.ICarSystem.GetRangeYlabelsRectArray
@@ -1060,7 +1060,7 @@ Public Class CarSystemClass : Inherits Classes.DALDATORBaseClassEx : Implements 
         End Get
     End Property
 
-    Public Overridable Property RangeXspread() As RangeF
+    Public Overridable Property RangeXspread() As RangeF Implements ICarSystem.RangeXspread
         Get
             Return _rangeXspread
         End Get
@@ -1068,7 +1068,7 @@ Public Class CarSystemClass : Inherits Classes.DALDATORBaseClassEx : Implements 
             Me.SetRangeXspread(value)
         End Set
     End Property
-    Public Overridable Sub SetRangeXspread(ByVal value As RangeF)
+    Public Overridable Sub SetRangeXspread(ByVal value As RangeF) Implements ICarSystem.SetRangeXspread
         _rangeXspread = value
     End Sub
     Private _rangeXspread As RangeF
@@ -1140,7 +1140,7 @@ Public Class CarSystemClass : Inherits Classes.DALDATORBaseClassEx : Implements 
             Me.SetRangeXgridAuto(value)
         End Set
     End Property
-    Public Overridable Function SetRangeXgridAuto(ByVal value As Boolean) As Boolean
+    Public Overridable Function SetRangeXgridAuto(ByVal value As Boolean) As Boolean Implements ICarSystem.SetRangeXgridAuto
         ' Returns whether the stored flag changed. This is not the effective value, which is
         ' forced to True when the count and step are both 0.
         Dim u As Boolean = (Me._rangeXgridAuto <> value)

@@ -65,7 +65,7 @@ Public Class DaldatorCarSystemControl
         RangeYdisplayFormat = Nothing
     End Sub
 
-    Public Shadows ReadOnly Property IsDisposed() As Boolean
+    Public Shadows ReadOnly Property IsDisposed() As Boolean Implements INTERFACEs.IDisposableEx.IsDisposed
         Get
             Return MyBase.IsDisposed
         End Get
@@ -129,7 +129,7 @@ Public Class DaldatorCarSystemControl
     ''' InvalidCastException. Assigning the WithEvents fields moves the CursorChanged handler
     ''' from the old draw area to the new one. Passing the current instance again does nothing.
     ''' </summary>
-    Public Overridable Sub SetDrawArea(ByVal value As IDrawAreaBase)
+    Public Overridable Sub SetDrawArea(ByVal value As IDrawAreaBase) Implements ICarSystem.SetDrawArea
         If _DrawArea Is value Then Exit Sub
         _DrawArea = value
         _DrawAreaEventsHandler = CType(value, Control)
@@ -207,12 +207,12 @@ Public Class DaldatorCarSystemControl
         MyBase.WndProc(m)
     End Sub
 
-    Public Overridable Sub SetClipRectangle(ByVal value As System.Drawing.Rectangle) Implements System.Drawing.ITransparentImage.SetClipRectangle
+    Public Overridable Sub SetClipRectangle(ByVal value As System.Drawing.Rectangle) Implements System.Drawing.ITransparentImage.SetClipRectangle, ICarSystem.SetClipRectangle
         CheckIfCritical()
         _carSystem.SetClipRectangle(value)
     End Sub
 
-    Public Overridable ReadOnly Property ClipRectangle() As System.Drawing.Rectangle
+    Public Overridable ReadOnly Property ClipRectangle() As System.Drawing.Rectangle Implements ICarSystem.ClipRectangle
         Get
             If IsCritical() Then Return Nothing
             Return _carSystem.ClipRectangle
@@ -220,7 +220,7 @@ Public Class DaldatorCarSystemControl
     End Property
 
     <DebuggerNonUserCode()> _
-    Public Overridable Function CreateTransparentImage(ByVal imageWidth As UInt16, ByVal imageHeight As UInt16) As Bitmap Implements IImageBand.CreateTransparentImage
+    Public Overridable Function CreateTransparentImage(ByVal imageWidth As UInt16, ByVal imageHeight As UInt16) As Bitmap Implements IImageBand.CreateTransparentImage, ICarSystem.CreateTransparentImage
         CheckIfCritical()
         Return _carSystem.CreateTransparentImage(imageWidth, imageHeight)
     End Function
@@ -229,7 +229,7 @@ Public Class DaldatorCarSystemControl
     ''' </summary>
     ''' <param name="imageWidth"></param>
     ''' <param name="imageHeight"></param>
-    Public Overridable Function CopyClip(ByVal imageWidth As UInt16, ByVal imageHeight As UInt16) As Bitmap
+    Public Overridable Function CopyClip(ByVal imageWidth As UInt16, ByVal imageHeight As UInt16) As Bitmap Implements INTERFACEs.ICarSystemControl.CopyClip
         Return CopyClip(imageWidth, imageHeight, Color.White, Nothing)
     End Function
     ''' <summary>
@@ -238,7 +238,7 @@ Public Class DaldatorCarSystemControl
     ''' <param name="imageWidth"></param>
     ''' <param name="imageHeight"></param>
     ''' <param name="backGroundColor">if Empty  image build set with transparent color else use this</param>
-    Public Overridable Function CopyClip(ByVal imageWidth As UInt16, ByVal imageHeight As UInt16, ByVal backGroundColor As Color) As Bitmap
+    Public Overridable Function CopyClip(ByVal imageWidth As UInt16, ByVal imageHeight As UInt16, ByVal backGroundColor As Color) As Bitmap Implements INTERFACEs.ICarSystemControl.CopyClip
         Return CopyClip(imageWidth, imageHeight, backGroundColor, Nothing)
     End Function
 
@@ -251,7 +251,7 @@ Public Class DaldatorCarSystemControl
     ''' <param name="userImage">if empty or null  all is draw in a buffer and return the buffer
     ''' if exist (Not empty and not null) draw in a buffer and userImage
     ''' </param>
-    Public Overridable Function CopyClip(ByVal imageWidth As UInt16, ByVal imageHeight As UInt16, ByVal backGroundColor As Color, ByRef userImage As Bitmap) As Bitmap
+    Public Overridable Function CopyClip(ByVal imageWidth As UInt16, ByVal imageHeight As UInt16, ByVal backGroundColor As Color, ByRef userImage As Bitmap) As Bitmap Implements INTERFACEs.ICarSystemControl.CopyClip
         ' imageWidth and imageHeight are UInt16, so these checks only catch zero. A zero width
         ' or height returns Nothing, and userImage is left untouched.
         If imageWidth <= 0 Then Return Nothing
@@ -304,7 +304,7 @@ Public Class DaldatorCarSystemControl
         End Try
     End Function
     <System.Diagnostics.DebuggerNonUserCode()> _
-    Public ReadOnly Property CopyingClip() As Boolean
+    Public ReadOnly Property CopyingClip() As Boolean Implements INTERFACEs.ICarSystemControl.CopyingClip
         Get
             Return _copyingClip
         End Get
@@ -317,7 +317,7 @@ Public Class DaldatorCarSystemControl
         MyBase.OnSizeChanged(e)
     End Sub
 
-    Public Overridable Property RangeXdisplayFormat() As String Implements IScaleable.RangeXdisplayFormat
+    Public Overridable Property RangeXdisplayFormat() As String Implements IScaleable.RangeXdisplayFormat, ICarSystem.RangeXdisplayFormat
         Get
             ' This tests _carSystem directly, so an override of CarSystemImpl does not change
             ' this getter.
@@ -328,7 +328,7 @@ Public Class DaldatorCarSystemControl
             Me.SetRangeXdisplayFormat(value)
         End Set
     End Property
-    Public Overridable Property RangeYdisplayFormat() As String Implements IScaleable.RangeYdisplayFormat
+    Public Overridable Property RangeYdisplayFormat() As String Implements IScaleable.RangeYdisplayFormat, ICarSystem.RangeYdisplayFormat
         Get
             If _carSystem Is Nothing Then Return Nothing
             Return _carSystem.RangeYdisplayFormat
@@ -343,7 +343,7 @@ Public Class DaldatorCarSystemControl
     ''' text                   
     ''' </summary>
     ''' <param name="value"></param>
-    Public Overridable Function SetRangeXdisplayFormat(ByVal value As String) As Boolean Implements IScaleable.SetRangeXdisplayFormat
+    Public Overridable Function SetRangeXdisplayFormat(ByVal value As String) As Boolean Implements IScaleable.SetRangeXdisplayFormat, ICarSystem.SetRangeXdisplayFormat
         CheckIfCritical()
         Return _carSystem.SetRangeXdisplayFormat(value)
     End Function
@@ -353,7 +353,7 @@ Public Class DaldatorCarSystemControl
     ''' text                   
     ''' </summary>
     ''' <param name="value"></param>
-    Public Overridable Function SetRangeYdisplayFormat(ByVal value As String) As Boolean Implements IScaleable.SetRangeYdisplayFormat
+    Public Overridable Function SetRangeYdisplayFormat(ByVal value As String) As Boolean Implements IScaleable.SetRangeYdisplayFormat, ICarSystem.SetRangeYdisplayFormat
         CheckIfCritical()
         Return _carSystem.SetRangeYdisplayFormat(value)
     End Function
@@ -384,11 +384,11 @@ Public Class DaldatorCarSystemControl
 #Region "Need forceNextSetAxis???"
     Protected _forceNextSetXXX As Boolean
     <System.Diagnostics.DebuggerNonUserCode()> _
-    Public Sub ForceNextSetXXX()
+    Public Sub ForceNextSetXXX() Implements INTERFACEs.ICarSystemControl.ForceNextSetXXX
         _forceNextSetXXX = True
     End Sub
     <System.Diagnostics.DebuggerNonUserCode()> _
-    Public Sub DeForceNextSetXXX()
+    Public Sub DeForceNextSetXXX() Implements INTERFACEs.ICarSystemControl.DeForceNextSetXXX
         _forceNextSetXXX = False
     End Sub
 #End Region
@@ -461,40 +461,40 @@ Public Class DaldatorCarSystemControl
         Return _carSystem.DrawPoints(pointArrayF, pen, pointStepped, pointMarked, flags, flagFont, flagVisible)
     End Function
 
-    Public Overridable Function DrawPoints(ByVal pointArray As Core.Structures.STpoint()) As System.Drawing.Point() Implements IDrawArea.DrawPoints
+    Public Overridable Function DrawPoints(ByVal pointArray As Core.Structures.STpoint()) As System.Drawing.Point() Implements IDrawArea.DrawPoints, ICarSystem.DrawPoints
         CheckIfCritical()
         Return _carSystem.DrawPoints(pointArray)
     End Function
 
-    Public Overridable Function DrawPoints(ByVal pointArray As Core.Structures.STpoint(), ByVal pen As System.Drawing.Pen) As System.Drawing.Point() Implements IDrawArea.DrawPoints
+    Public Overridable Function DrawPoints(ByVal pointArray As Core.Structures.STpoint(), ByVal pen As System.Drawing.Pen) As System.Drawing.Point() Implements IDrawArea.DrawPoints, ICarSystem.DrawPoints
         CheckIfCritical()
         Return _carSystem.DrawPoints(pointArray, pen)
     End Function
-    Public Overridable Function DrawPoint(ByVal x As Double, ByVal y As Double) As System.Drawing.Point Implements IDrawArea.DrawPoint
+    Public Overridable Function DrawPoint(ByVal x As Double, ByVal y As Double) As System.Drawing.Point Implements IDrawArea.DrawPoint, ICarSystem.DrawPoint
         CheckIfCritical()
         Return _carSystem.DrawPoint(x, y)
     End Function
 
-    Public Overridable Function DrawPoint(ByVal x As Double, ByVal y As Double, ByVal text As String) As System.Drawing.Point Implements IDrawArea.DrawPoint
+    Public Overridable Function DrawPoint(ByVal x As Double, ByVal y As Double, ByVal text As String) As System.Drawing.Point Implements IDrawArea.DrawPoint, ICarSystem.DrawPoint
         CheckIfCritical()
         Return _carSystem.DrawPoint(x, y, text)
     End Function
 
-    Public Overridable Function DrawLine(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double) As System.Drawing.Point() Implements IDrawArea.DrawLine
+    Public Overridable Function DrawLine(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double) As System.Drawing.Point() Implements IDrawArea.DrawLine, ICarSystem.DrawLine
         CheckIfCritical()
         Return _carSystem.DrawLine(x1, y1, x2, y2)
     End Function
 
-    Public Function DrawRectangle(ByVal xRange As Core.Structures.RangeF, ByVal yRange As Core.Structures.RangeF) As System.Drawing.Rectangle Implements IDrawArea.DrawRectangle
+    Public Function DrawRectangle(ByVal xRange As Core.Structures.RangeF, ByVal yRange As Core.Structures.RangeF) As System.Drawing.Rectangle Implements IDrawArea.DrawRectangle, ICarSystem.DrawRectangle
         CheckIfCritical()
         Return _carSystem.DrawRectangle(xRange, yRange)
     End Function
 
-    Public Function FillRectangle(ByVal rect As System.Drawing.Rectangle) As System.Drawing.Rectangle Implements IDrawArea.FillRectangle
+    Public Function FillRectangle(ByVal rect As System.Drawing.Rectangle) As System.Drawing.Rectangle Implements IDrawArea.FillRectangle, ICarSystem.FillRectangle
         CheckIfCritical()
         Return _carSystem.FillRectangle(rect)
     End Function
-    Public Function FillRectangle(ByVal xRange As Core.Structures.RangeF, ByVal yRange As Core.Structures.RangeF) As System.Drawing.Rectangle Implements IDrawArea.FillRectangle
+    Public Function FillRectangle(ByVal xRange As Core.Structures.RangeF, ByVal yRange As Core.Structures.RangeF) As System.Drawing.Rectangle Implements IDrawArea.FillRectangle, ICarSystem.FillRectangle
         CheckIfCritical()
         Return _carSystem.FillRectangle(xRange, yRange)
     End Function
@@ -507,17 +507,17 @@ Public Class DaldatorCarSystemControl
         CheckIfCritical()
         _carSystem.DrawGridsY()
     End Sub
-    Public Sub DrawGrids() Implements IDrawArea.DrawGrids
+    Public Sub DrawGrids() Implements IDrawArea.DrawGrids, ICarSystem.DrawGrids
         CheckIfCritical()
         _carSystem.DrawGrids()
     End Sub
 
-    Public Sub DrawGrids(ByVal gridsX() As Double, ByVal drawPen As System.Drawing.Pen) Implements IDrawArea.DrawGrids
+    Public Sub DrawGrids(ByVal gridsX() As Double, ByVal drawPen As System.Drawing.Pen) Implements IDrawArea.DrawGrids, ICarSystem.DrawGrids
         CheckIfCritical()
         _carSystem.DrawGrids(gridsX, drawPen)
     End Sub
 
-    Public Sub DrawGrids(ByVal drawPen As System.Drawing.Pen) Implements IDrawArea.DrawGrids
+    Public Sub DrawGrids(ByVal drawPen As System.Drawing.Pen) Implements IDrawArea.DrawGrids, ICarSystem.DrawGrids
         CheckIfCritical()
         _carSystem.DrawGrids(drawPen)
     End Sub
@@ -546,7 +546,7 @@ Public Class DaldatorCarSystemControl
     Public Overridable Function CreateCarSystem() As ICarSystem
         Return New CarSystemClass
     End Function
-    Public Sub SetCarSysImpl(ByVal value As ICarSystem)
+    Public Sub SetCarSysImpl(ByVal value As ICarSystem) Implements INTERFACEs.ICarSystemControl.SetCarSysImpl
         _carSystem = value
     End Sub
     Public Sub SetRenderer(ByVal value As Object) Implements ICarSystem.SetRenderer
@@ -696,30 +696,30 @@ Public Class DaldatorCarSystemControl
         Return _carSystem.GetCarSysY(yPosition)
     End Function
 
-    Public Function GetGridsY() As Double() Implements IDrawArea.GetGridsY
+    Public Function GetGridsY() As Double() Implements IDrawArea.GetGridsY, ICarSystem.GetGridsY
         CheckIfCritical()
         Return _carSystem.GetGridsY()
     End Function
 
-    Public Function GetGridsY(ByVal griduserStep As Double) As Double() Implements IDrawArea.GetGridsY
+    Public Function GetGridsY(ByVal griduserStep As Double) As Double() Implements IDrawArea.GetGridsY, ICarSystem.GetGridsY
         CheckIfCritical()
         Return _carSystem.GetGridsY(griduserStep)
     End Function
 
-    Public Function GetGridsX() As Double() Implements IDrawArea.GetGridsX
+    Public Function GetGridsX() As Double() Implements IDrawArea.GetGridsX, ICarSystem.GetGridsX
         CheckIfCritical()
         Return _carSystem.GetGridsX()
     End Function
 
-    Public Function GetGridsX(ByVal griduserStep As Double) As Double() Implements IDrawArea.GetGridsX
+    Public Function GetGridsX(ByVal griduserStep As Double) As Double() Implements IDrawArea.GetGridsX, ICarSystem.GetGridsX
         CheckIfCritical()
         Return _carSystem.GetGridsX(griduserStep)
     End Function
-    Public Function GetGridX() As Double Implements IDrawArea.GetGridX
+    Public Function GetGridX() As Double Implements IDrawArea.GetGridX, ICarSystem.GetGridX
         CheckIfCritical()
         Return _carSystem.GetGridX()
     End Function
-    Public Function GetGridY() As Double Implements IDrawArea.GetGridY
+    Public Function GetGridY() As Double Implements IDrawArea.GetGridY, ICarSystem.GetGridY
         CheckIfCritical()
         Return _carSystem.GetGridY()
     End Function
@@ -731,7 +731,7 @@ Public Class DaldatorCarSystemControl
     End Function
     ''' <param name="limitIfOutOfRange"></param>
     ''' <returns>In carSystem range</returns>
-    Public Overridable Function GetMousePoint(Optional ByVal limitIfOutOfRange As Boolean = False, Optional ByVal round As Boolean = False) As Core.Structures.OsiPointF
+    Public Overridable Function GetMousePoint(Optional ByVal limitIfOutOfRange As Boolean = False, Optional ByVal round As Boolean = False) As Core.Structures.OsiPointF Implements INTERFACEs.ICarSystemControl.GetMousePoint
         CheckIfCritical()
         ' The mouse position is taken relative to this control. The private ICarSystem
         ' overload accepts any control.
@@ -793,16 +793,16 @@ Public Class DaldatorCarSystemControl
         Return _carSystem.DrawZone(xRange, yRange)
     End Function
 
-    Public Function FillRectangle(ByVal rect As System.Drawing.Rectangle, ByVal brush As System.Drawing.Brush) As System.Drawing.Rectangle Implements IDrawArea.FillRectangle
+    Public Function FillRectangle(ByVal rect As System.Drawing.Rectangle, ByVal brush As System.Drawing.Brush) As System.Drawing.Rectangle Implements IDrawArea.FillRectangle, ICarSystem.FillRectangle
         CheckIfCritical()
         Return _carSystem.FillRectangle(rect, brush)
     End Function
 
-    Public Function DrawRectangle(ByVal xRange As Core.Structures.RangeF, ByVal yRange As Core.Structures.RangeF, ByVal drawPen As System.Drawing.Pen) As System.Drawing.Rectangle Implements IDrawArea.DrawRectangle
+    Public Function DrawRectangle(ByVal xRange As Core.Structures.RangeF, ByVal yRange As Core.Structures.RangeF, ByVal drawPen As System.Drawing.Pen) As System.Drawing.Rectangle Implements IDrawArea.DrawRectangle, ICarSystem.DrawRectangle
         CheckIfCritical()
         Return _carSystem.DrawRectangle(xRange, yRange, drawPen)
     End Function
-    Public Function FillRectangle(ByVal xRange As Core.Structures.RangeF, ByVal yRange As Core.Structures.RangeF, ByVal brush As System.Drawing.Brush) As System.Drawing.Rectangle Implements IDrawArea.FillRectangle
+    Public Function FillRectangle(ByVal xRange As Core.Structures.RangeF, ByVal yRange As Core.Structures.RangeF, ByVal brush As System.Drawing.Brush) As System.Drawing.Rectangle Implements IDrawArea.FillRectangle, ICarSystem.FillRectangle
         CheckIfCritical()
         Return _carSystem.FillRectangle(xRange, yRange, brush)
     End Function
@@ -838,21 +838,21 @@ Public Class DaldatorCarSystemControl
         _carSystem.DrawGridsY(drawPen)
     End Sub
 
-    Public Overridable Function DrawMousePoint(ByVal drawPen As System.Drawing.Pen, Optional ByVal round As Boolean = False) As System.Drawing.Point
+    Public Overridable Function DrawMousePoint(ByVal drawPen As System.Drawing.Pen, Optional ByVal round As Boolean = False) As System.Drawing.Point Implements INTERFACEs.ICarSystemControl.DrawMousePoint
         CheckIfCritical()
         ' The public mouse drawing overloads all pass this control as the reference for the
         ' cursor position.
         Return _carSystem.DrawMousePoint(Me, drawPen, round)
     End Function
-    Public Overridable Function DrawMouseCross(ByVal drawPen As System.Drawing.Pen, Optional ByVal round As Boolean = False) As System.Drawing.Point
+    Public Overridable Function DrawMouseCross(ByVal drawPen As System.Drawing.Pen, Optional ByVal round As Boolean = False) As System.Drawing.Point Implements INTERFACEs.ICarSystemControl.DrawMouseCross
         CheckIfCritical()
         Return _carSystem.DrawMouseCross(Me, drawPen, round)
     End Function
-    Public Overridable Function DrawMouseXaxis(ByVal drawPen As System.Drawing.Pen, Optional ByVal round As Boolean = False) As System.Drawing.Point
+    Public Overridable Function DrawMouseXaxis(ByVal drawPen As System.Drawing.Pen, Optional ByVal round As Boolean = False) As System.Drawing.Point Implements INTERFACEs.ICarSystemControl.DrawMouseXaxis
         CheckIfCritical()
         Return _carSystem.DrawMouseXaxis(Me, drawPen, round)
     End Function
-    Public Overridable Function DrawMouseYaxis(ByVal drawPen As System.Drawing.Pen, Optional ByVal round As Boolean = False) As System.Drawing.Point
+    Public Overridable Function DrawMouseYaxis(ByVal drawPen As System.Drawing.Pen, Optional ByVal round As Boolean = False) As System.Drawing.Point Implements INTERFACEs.ICarSystemControl.DrawMouseYaxis
         CheckIfCritical()
         Return _carSystem.DrawMouseYaxis(Me, drawPen, round)
     End Function
@@ -976,7 +976,7 @@ Public Class DaldatorCarSystemControl
         End Get
     End Property
 
-    Public Overridable Property RangeXgridAuto() As Boolean
+    Public Overridable Property RangeXgridAuto() As Boolean Implements ICarSystem.RangeXgridAuto
         Get
             If IsCritical() Then Return False
             Return _carSystem.RangeXgridAuto
@@ -991,7 +991,7 @@ Public Class DaldatorCarSystemControl
         Return _carSystem.SetRangeXgridAuto(value)
     End Function
 
-    Public Overridable Property RangeYgridAuto() As Boolean
+    Public Overridable Property RangeYgridAuto() As Boolean Implements ICarSystem.RangeYgridAuto
         Get
             If IsCritical() Then Return False
             Return _carSystem.RangeYgridAuto
@@ -1143,7 +1143,7 @@ Public Class DaldatorCarSystemControl
             SetClipBackColor(value)
         End Set
     End Property
-    Public Overridable Sub SetClipBackColor(ByVal value As System.Drawing.Color) Implements System.Drawing.ITransparentImage.SetClipBackColor
+    Public Overridable Sub SetClipBackColor(ByVal value As System.Drawing.Color) Implements System.Drawing.ITransparentImage.SetClipBackColor, ICarSystem.SetClipBackColor
         ' The base value is stored first, even without an engine. BackColorChanged is
         ' therefore still raised, and ClipBackColor can fall back to the last value assigned.
         MyBase.BackColor = value
@@ -1248,7 +1248,7 @@ Public Class DaldatorCarSystemControl
         _carSystem.SetCarSysPadding(value)
     End Sub
 
-    Public Overridable ReadOnly Property RangeXdata() As ScalingData
+    Public Overridable ReadOnly Property RangeXdata() As ScalingData Implements INTERFACEs.IScaling.RangeXdata
         Get
             If IsCritical() Then Return Nothing
             ' CInt rounds half to even, so a grid user step of 2.5 becomes 2, 3.5 becomes 4
@@ -1280,7 +1280,7 @@ Public Class DaldatorCarSystemControl
         CheckIfCritical()
         DirectCast(_carSystem, IScaling).CopyRangeDataFromCarSystemImpl(carSystemImpl)
     End Sub
-    Public Overridable ReadOnly Property RangeYdata() As ScalingData
+    Public Overridable ReadOnly Property RangeYdata() As ScalingData Implements INTERFACEs.IScaling.RangeYdata
         Get
             If IsCritical() Then Return Nothing
             ' The same CInt rounding applies to RangeYgridUserStep as in RangeXdata.
@@ -1290,7 +1290,7 @@ Public Class DaldatorCarSystemControl
         End Get
     End Property
 
-    Public Overrides Sub Refresh()
+    Public Overrides Sub Refresh() Implements INTERFACEs.ICarSystemControl.Refresh
         ' From another thread, the call is marshalled with Invoke, which blocks the caller
         ' until the UI thread has run Refresh. If Invoke fails, for example because the window
         ' handle is gone, the error goes to HandleException instead of propagating, and its
@@ -1310,7 +1310,7 @@ Public Class DaldatorCarSystemControl
     ''' usefullness in the case of a display of values very fast
     ''' </summary>
     ''' <param name="interval"></param>
-    Public Overridable Overloads Sub Refresh(ByVal interval As Integer)
+    Public Overridable Overloads Sub Refresh(ByVal interval As Integer) Implements INTERFACEs.ICarSystemControl.Refresh
         ' This throttles repaints for fast-changing values. For example, Refresh(100) at t = 0
         ' repaints and sets the next allowed time to 100 ms. A call at 40 ms is dropped, not
         ' deferred, and a call at 120 ms repaints and moves the limit to 220 ms. Passing a
@@ -1328,7 +1328,7 @@ Public Class DaldatorCarSystemControl
     Private _refreshInterval As Integer
 
     <System.Diagnostics.DebuggerNonUserCode()> _
-    Public ReadOnly Property RefreshInterval() As Integer
+    Public ReadOnly Property RefreshInterval() As Integer Implements INTERFACEs.ICarSystemControl.RefreshInterval
         Get
             Return _refreshInterval
         End Get
@@ -1425,7 +1425,7 @@ Public Class DaldatorCarSystemControl
         End Try
     End Sub
     Private _isResizing As Boolean
-    Public Overridable ReadOnly Property IsResizing() As Boolean
+    Public Overridable ReadOnly Property IsResizing() As Boolean Implements INTERFACEs.ICarSystemControl.IsResizing
         Get
             Return _isResizing
         End Get
@@ -1434,12 +1434,12 @@ Public Class DaldatorCarSystemControl
 
 #Region "Cross Language only SetLanguage (These methods should be used internally for CarSysControl only)"
 
-    Public Overridable Sub SetRangeXreversed(ByVal value As Boolean) Implements IScaling.SetRangeXreversed
+    Public Overridable Sub SetRangeXreversed(ByVal value As Boolean) Implements ICarSystem.SetRangeXreversed
         CheckIfCritical()
         _carSystem.SetRangeXreversed(value)
 
     End Sub
-    Public Overridable Sub SetRangeYreversed(ByVal value As Boolean) Implements IScaling.SetRangeYreversed
+    Public Overridable Sub SetRangeYreversed(ByVal value As Boolean) Implements ICarSystem.SetRangeYreversed
         CheckIfCritical()
         _carSystem.SetRangeYreversed(value)
 
@@ -1697,21 +1697,21 @@ Public Class DaldatorCarSystemControl
 
 #End Region
 
-    Public Overridable Sub DrawScalingXy()
+    Public Overridable Sub DrawScalingXy() Implements INTERFACEs.ICarSystemControl.DrawScalingXy
         DrawScalingXy(Me.BackColor, Me.ForeColor, Me.CarSysBackColor, Color.Transparent, Color.Transparent, RangeXtextAlign, RangeXticksOption, 0, RangeYtextAlign, RangeYticksOption, 0, 10, Nothing)
     End Sub
-    Public Overridable Sub DrawScalingXy(ByVal logo As Bitmap, ByVal logoAlign As ContentAlignment)
+    Public Overridable Sub DrawScalingXy(ByVal logo As Bitmap, ByVal logoAlign As ContentAlignment) Implements INTERFACEs.ICarSystemControl.DrawScalingXy
         DrawScalingXy(Me.BackColor, Me.ForeColor, Me.CarSysBackColor, Color.Transparent, Color.Transparent, RangeXtextAlign, RangeXticksOption, 0, RangeYtextAlign, RangeYticksOption, 0, 10, logo, logoAlign)
 
     End Sub
-    Public Overridable Sub DrawScalingXy(ByVal xTicksOption As ScalingTickOption, ByVal yTicksOption As ScalingTickOption)
+    Public Overridable Sub DrawScalingXy(ByVal xTicksOption As ScalingTickOption, ByVal yTicksOption As ScalingTickOption) Implements INTERFACEs.ICarSystemControl.DrawScalingXy
         DrawScalingXy(Me.BackColor, Me.ForeColor, Me.CarSysBackColor, Color.Transparent, Color.Transparent, RangeXtextAlign, xTicksOption, 0, RangeYtextAlign, yTicksOption, 0, 10, Nothing)
     End Sub
 
     Public Overridable Sub DrawScalingXy(ByVal clipBackColor As Color, ByVal textForeColor As Color, ByVal carSysBackColor As Color, ByVal xScalingBackColor As Color, ByVal yScalingBackColor As Color, _
         Optional ByVal xTextAlign As ContentAlignment = ContentAlignment.MiddleCenter, Optional ByVal xTicksOption As ScalingTickOption = ScalingTickOption.None, Optional ByVal xMinimumSizeHeight As Integer = 0, _
         Optional ByVal yTextAlign As ContentAlignment = ContentAlignment.MiddleCenter, Optional ByVal yTicksOption As ScalingTickOption = ScalingTickOption.None, Optional ByVal yMinimumSizeWidth As Integer = 0, Optional ByVal tickThick As Integer = 10, _
-        Optional ByVal logo As Bitmap = Nothing, Optional ByVal logoAlign As ContentAlignment = ContentAlignment.TopRight)
+        Optional ByVal logo As Bitmap = Nothing, Optional ByVal logoAlign As ContentAlignment = ContentAlignment.TopRight) Implements INTERFACEs.ICarSystemControl.DrawScalingXy
 
         Dim cs_pad As Padding = Nothing
         ' Padding is cleared first, so CarSysBounds and the label sizes below are measured
@@ -1859,7 +1859,7 @@ Public Class DaldatorCarSystemControl
         End Select
     End Function
 
-    Public Overridable Sub DrawScalingX(ByVal textForeColor As Color, ByVal backColor As Color, Optional ByVal grids() As Double = Nothing, Optional ByVal ticksOption As ScalingTickOption = ScalingTickOption.Small, Optional ByVal textAlign As ContentAlignment = ContentAlignment.MiddleCenter)
+    Public Overridable Sub DrawScalingX(ByVal textForeColor As Color, ByVal backColor As Color, Optional ByVal grids() As Double = Nothing, Optional ByVal ticksOption As ScalingTickOption = ScalingTickOption.Near, Optional ByVal textAlign As ContentAlignment = ContentAlignment.MiddleCenter) Implements INTERFACEs.ICarSystemControl.DrawScalingX
 
         If grids Is Nothing Then
             ' When no grids are given, the engine's grid positions are used. The same array
@@ -1873,7 +1873,7 @@ Public Class DaldatorCarSystemControl
         Me.DrawRangeXticks(grids, textForeColor, ticksOption)
     End Sub
 
-    Public Overridable Sub DrawScalingY(ByVal textForeColor As Color, ByVal backColor As Color, Optional ByVal grids() As Double = Nothing, Optional ByVal ticksOption As ScalingTickOption = ScalingTickOption.Small, Optional ByVal textAlign As ContentAlignment = ContentAlignment.MiddleCenter)
+    Public Overridable Sub DrawScalingY(ByVal textForeColor As Color, ByVal backColor As Color, Optional ByVal grids() As Double = Nothing, Optional ByVal ticksOption As ScalingTickOption = ScalingTickOption.Near, Optional ByVal textAlign As ContentAlignment = ContentAlignment.MiddleCenter) Implements INTERFACEs.ICarSystemControl.DrawScalingY
 
         If grids Is Nothing Then
             grids = Me.GetGridsY()
@@ -1900,7 +1900,7 @@ Public Class DaldatorCarSystemControl
 #End Region
 
 #Region "Text"
-    Public Overridable Shadows Property Text() As String Implements IDrawArea.Text
+    Public Overridable Shadows Property Text() As String Implements IDrawArea.Text, INTERFACEs.ICarSystemControl.Text
         Get
             Return MyBase.Text
         End Get
@@ -1910,7 +1910,7 @@ Public Class DaldatorCarSystemControl
     End Property
 #End Region
 #Region "ImageBase"
-    Public Overridable Sub SetText(ByVal value As String)
+    Public Overridable Sub SetText(ByVal value As String) Implements INTERFACEs.ICarSystemControl.SetText
         ' This writes the base Text directly and bypasses any override of the Text property.
         MyBase.Text = value
     End Sub

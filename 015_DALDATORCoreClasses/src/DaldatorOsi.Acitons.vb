@@ -9,9 +9,6 @@ Imports System
 Imports System.ComponentModel
 
 
-<TypeConverter(GetType(ExpandableObjectConverter))>
-<DebuggerDisplay("{ToString}")>
-<ToolboxBitmap("C:\DALDATOR\FrameWork\CarSystemControl\Control\Resources\OsiControl16x16.png")>
 Partial Public Class DaldatorOsiControl : Inherits DaldatorZoomControl
     Implements IOsiControl, ICsharpOsiControl, IFotGraphControl
 
@@ -40,7 +37,7 @@ Partial Public Class DaldatorOsiControl : Inherits DaldatorZoomControl
     ''' Or does not short-circuit, so every channel receives the unit. The result is True if any
     ''' channel reported True.
     ''' </summary>
-    Public Overrides Function SetRangeXunit(value As String) As Boolean
+    Public Overrides Function SetRangeXunit(value As String) As Boolean Implements INTERFACEs.IOsiControl.SetRangeXunit
         Dim retVal As Boolean = False
 
         For Each channel As IOsiChannel In OsiChannels
@@ -54,7 +51,7 @@ Partial Public Class DaldatorOsiControl : Inherits DaldatorZoomControl
 
     <EditorBrowsableAttribute(EditorBrowsableState.Never)>
     <BrowsableAttribute(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Overrides Sub SetRangeXzoomMinDif(value As Integer)
+    Public Overrides Sub SetRangeXzoomMinDif(value As Integer) Implements INTERFACEs.IOsiControl.SetRangeXzoomMinDif
         ' This goes to the base only and never reaches the channels.
         MyBase.SetRangeXzoomMinDif(value)
     End Sub
@@ -62,14 +59,14 @@ Partial Public Class DaldatorOsiControl : Inherits DaldatorZoomControl
     ''' <summary>
     ''' The base is not called, so only the channels hold the reversed state and the start date.
     ''' </summary>
-    Public Overrides Sub SetRangeXreversed(value As Boolean)
+    Public Overrides Sub SetRangeXreversed(value As Boolean) Implements INTERFACEs.IOsiControl.SetRangeXreversed
         For Each channel As IOsiChannel In Me.OsiChannels
             channel.SetRangeXreversed(value)
         Next
     End Sub
 
 
-    Public Overrides Sub SetRangeXstartDate(value As DateTime)
+    Public Overrides Sub SetRangeXstartDate(value As DateTime) Implements INTERFACEs.IOsiControl.SetRangeXstartDate
         For Each osiChannel As IOsiChannel In OsiChannels
             osiChannel.SetRangeXstartDate(value)
         Next
@@ -80,7 +77,7 @@ Partial Public Class DaldatorOsiControl : Inherits DaldatorZoomControl
     ''' The X grid step also goes to _settingsChannel when it exists. The Y grid settings
     ''' further down reach the channels only.
     ''' </summary>
-    Public Overrides Sub SetRangeXgridUserStep(value As Double)
+    Public Overrides Sub SetRangeXgridUserStep(value As Double) Implements INTERFACEs.IOsiControl.SetRangeXgridUserStep
         For Each channel As IOsiChannel In OsiChannels
             channel.SetRangeXgridUserStep(value)
         Next
@@ -93,7 +90,7 @@ Partial Public Class DaldatorOsiControl : Inherits DaldatorZoomControl
 
     'all sets
     '(all) get none
-    Public Overridable Sub SetRangeXstepped(value As Boolean)
+    Public Overridable Sub SetRangeXstepped(value As Boolean) Implements INTERFACEs.IOsiControl.SetRangeXstepped
         For Each osiChannel As IOsiChannel In OsiChannels
             osiChannel.SetRangeXstepped(value)
         Next
@@ -106,7 +103,7 @@ Partial Public Class DaldatorOsiControl : Inherits DaldatorZoomControl
     ''' and the result is otherwise False.
     ''' </summary>
     Public ReadOnly Property _
-       RangeXstepped() As Boolean Implements ICarSystem.RangeXstepped
+       RangeXstepped() As Boolean Implements IOsiControl.RangeXstepped
         Get
             For Each osiChannel As IOsiChannel In OsiChannels
                 Return osiChannel.RangeXstepped
@@ -122,7 +119,7 @@ Partial Public Class DaldatorOsiControl : Inherits DaldatorZoomControl
 
 #Region "RangeY"
 
-    Public Overrides Function SetRangeY(value As RangeF) As Boolean
+    Public Overrides Function SetRangeY(value As RangeF) As Boolean Implements INTERFACEs.IOsiControl.SetRangeY
         Return SetRangeY(value, UniqueState.All)
     End Function
 
@@ -131,7 +128,7 @@ Partial Public Class DaldatorOsiControl : Inherits DaldatorZoomControl
     ''' scaling channel resolves or its RangeY already equals value. All is applied without that
     ''' check.
     ''' </summary>
-    Public Overloads Function SetRangeY(value As RangeF, unique As UniqueState) As Boolean
+    Public Overloads Function SetRangeY(value As RangeF, unique As UniqueState) As Boolean Implements INTERFACEs.IOsiControl.SetRangeY
         If OsiChannels Is Nothing Then Return Nothing
 
         'for scaling Channels - check state
@@ -171,13 +168,13 @@ Partial Public Class DaldatorOsiControl : Inherits DaldatorZoomControl
     End Function
 
 
-    Public Overridable ReadOnly Property LeftScalingChannel As IOsiChannel
+    Public Overridable ReadOnly Property LeftScalingChannel As IOsiChannel Implements INTERFACEs.IOsiControl.LeftScalingChannel
         Get
             Return ScalingChannel(UniqueState.Left)
         End Get
     End Property
 
-    Public Overridable ReadOnly Property RightScalingChannel As IOsiChannel
+    Public Overridable ReadOnly Property RightScalingChannel As IOsiChannel Implements INTERFACEs.IOsiControl.RightScalingChannel
         Get
             Return ScalingChannel(UniqueState.Right)
         End Get
@@ -188,7 +185,7 @@ Partial Public Class DaldatorOsiControl : Inherits DaldatorZoomControl
     ''' ArgumentException. Next comes the side's shared-scaling channel if it is selected, and
     ''' last SelectedChannel(unique).
     ''' </summary>
-    Protected Overridable ReadOnly Property ScalingChannel(unique As UniqueState) As IOsiChannel
+    Protected Overridable ReadOnly Property ScalingChannel(unique As UniqueState) As IOsiChannel Implements INTERFACEs.IOsiControl.ScalingChannel
         Get
 
             If SameScalingForAllChannelsEnabled Then
@@ -214,7 +211,7 @@ Partial Public Class DaldatorOsiControl : Inherits DaldatorZoomControl
     ''' 5: sameChannelScaling-All 
     ''' returns nothing if one of rangeX and rageY source (channels) is nothing
     ''' </summary>
-    Public Overridable ReadOnly Property RangeArray As RangeF()
+    Public Overridable ReadOnly Property RangeArray As RangeF() Implements INTERFACEs.IOsiControl.RangeArray
         Get
             ' Returns Nothing until the collection and all three shared-scaling channels
             ' exist.
@@ -242,7 +239,7 @@ Partial Public Class DaldatorOsiControl : Inherits DaldatorZoomControl
         End Get
     End Property
 
-    Public Overridable Function SetRangeYpixel(value As RangeF) As Boolean
+    Public Overridable Function SetRangeYpixel(value As RangeF) As Boolean Implements INTERFACEs.IOsiControl.SetRangeYpixel
 
         ' Pixel ranges are kept with Diff not above 0, so a positive-Diff range is reversed.
         ' The value goes to MyBase.SetRangeY and skips the channel-distributing overload.
@@ -250,14 +247,14 @@ Partial Public Class DaldatorOsiControl : Inherits DaldatorZoomControl
         Return MyBase.SetRangeY(value)
     End Function
 
-    Public Overridable Function SetRangeYzoomPixel(value As RangeF) As Boolean
+    Public Overridable Function SetRangeYzoomPixel(value As RangeF) As Boolean Implements INTERFACEs.IOsiControl.SetRangeYzoomPixel
         If value.Diff > 0 Then value = value.Reverse
         ' This is called through IZoomControl, so the implementation of that interface member
         ' runs.
         Return DirectCast(Me, IZoomControl).SetRangeYzoom(value)
     End Function
 
-    Public Overridable Property RangeYpixel As RangeF
+    Public Overridable Property RangeYpixel As RangeF Implements INTERFACEs.IOsiControl.RangeYpixel
         Get
             ' Returns the base (pixel) range, not a channel's value range.
             Return MyBase.RangeY
@@ -267,7 +264,7 @@ Partial Public Class DaldatorOsiControl : Inherits DaldatorZoomControl
         End Set
     End Property
 
-    Public Overridable Property RangeYzoomPixel As RangeF
+    Public Overridable Property RangeYzoomPixel As RangeF Implements INTERFACEs.IOsiControl.RangeYzoomPixel
         Get
             Return MyBase.RangeYzoom
         End Get
@@ -308,7 +305,7 @@ Partial Public Class DaldatorOsiControl : Inherits DaldatorZoomControl
         MyBase.SetRangeYticksOption(value)
     End Sub
 
-    Public Overrides Function SetRangeYzoomEnabled(value As Boolean) As Boolean
+    Public Overrides Function SetRangeYzoomEnabled(value As Boolean) As Boolean Implements INTERFACEs.IOsiControl.SetRangeYzoomEnabled
         Return MyBase.SetRangeYzoomEnabled(value)
     End Function
 
@@ -317,19 +314,19 @@ Partial Public Class DaldatorOsiControl : Inherits DaldatorZoomControl
     ''' Y grid count, time span, reversal, start date and grid step go only to OsiChannels,
     ''' neither to the base nor to _settingsChannel.
     ''' </summary>
-    Public Overrides Sub SetRangeYgridCount(value As Integer)
+    Public Overrides Sub SetRangeYgridCount(value As Integer) Implements INTERFACEs.IOsiControl.SetRangeYgridCount
         For Each channel As IOsiChannel In OsiChannels
             channel.SetRangeYgridCount(value)
         Next
     End Sub
 
-    Public Overrides Sub SetRangeYtimeSpan(value As TimeSpan)
+    Public Overrides Sub SetRangeYtimeSpan(value As TimeSpan) Implements INTERFACEs.IOsiControl.SetRangeYtimeSpan
         For Each channel As IOsiChannel In OsiChannels
             channel.SetRangeYtimeSpan(value)
         Next
     End Sub
 
-    Public Overrides Sub SetRangeYtimeSpan(value As Double)
+    Public Overrides Sub SetRangeYtimeSpan(value As Double) Implements INTERFACEs.IOsiControl.SetRangeYtimeSpan
         For Each channel As IOsiChannel In OsiChannels
             channel.SetRangeYtimeSpan(value)
         Next
@@ -339,7 +336,7 @@ Partial Public Class DaldatorOsiControl : Inherits DaldatorZoomControl
     ''' Or does not short-circuit, so every channel receives the unit. The result is True if any
     ''' channel reported True.
     ''' </summary>
-    Public Overrides Function SetRangeYunit(value As String) As Boolean
+    Public Overrides Function SetRangeYunit(value As String) As Boolean Implements INTERFACEs.IOsiControl.SetRangeYunit
         Dim retVal As Boolean = False
 
         For Each channel As IOsiChannel In OsiChannels
@@ -352,25 +349,25 @@ Partial Public Class DaldatorOsiControl : Inherits DaldatorZoomControl
 
     <EditorBrowsableAttribute(EditorBrowsableState.Never)>
     <BrowsableAttribute(False), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Overrides Sub SetRangeYzoomMinDif(value As Integer)
+    Public Overrides Sub SetRangeYzoomMinDif(value As Integer) Implements INTERFACEs.IOsiControl.SetRangeYzoomMinDif
         MyBase.SetRangeYzoomMinDif(value)
     End Sub
-    Public Overrides Sub SetRangeYreversed(value As Boolean)
+    Public Overrides Sub SetRangeYreversed(value As Boolean) Implements INTERFACEs.IOsiControl.SetRangeYreversed
         For Each channel As IOsiChannel In OsiChannels
             channel.SetRangeYreversed(value)
         Next
     End Sub
-    Public Overrides Sub SetRangeYstartDate(value As DateTime)
+    Public Overrides Sub SetRangeYstartDate(value As DateTime) Implements INTERFACEs.IOsiControl.SetRangeYstartDate
         For Each channel As IOsiChannel In OsiChannels
             channel.SetRangeYstartDate(value)
         Next
     End Sub
-    Public Overrides Sub SetRangeYgridUserStep(value As Double)
+    Public Overrides Sub SetRangeYgridUserStep(value As Double) Implements INTERFACEs.IOsiControl.SetRangeYgridUserStep
         For Each channel As IOsiChannel In OsiChannels
             channel.SetRangeYgridUserStep(value)
         Next
     End Sub
-    Public Overrides Sub Refresh()
+    Public Overrides Sub Refresh() Implements INTERFACEs.IOsiControl.Refresh
 
         MyBase.Refresh()
 

@@ -6,9 +6,6 @@ Imports DALDATOR.Core.Structures
 Imports DALDATOR.Core
 Imports System.ComponentModel
 
-<TypeConverter(GetType(ExpandableObjectConverter))> _
-<DebuggerDisplay("{ToString}")> _
-<ToolboxBitmap("C:\DALDATOR\FrameWork\CarSystemControl\Control\Resources\OsiControl16x16.png")> _
 Partial Public Class DaldatorOsiControl
     Inherits DaldatorZoomControl
     Implements IOsiControl
@@ -111,7 +108,7 @@ Partial Public Class DaldatorOsiControl
     ''' <summary>
     ''' Sucht das vorderste Ende und das hinterste Ende aller Bereiche und liefert somit einen gemischten Bereich aus beiden Werten.
     ''' </summary>
-    Public Function FindRangeXsync() As Structures.RangeF Implements IOsiControl.FindRangeXsync
+    Public Function FindRangeXsync() As Structures.RangeF
         If OsiChannels Is Nothing Then Return Nothing
         Dim end_ As Double = Double.MinValue
         Dim start_ As Double = Double.MaxValue
@@ -236,7 +233,7 @@ Partial Public Class DaldatorOsiControl
 
 #Region " SelectedControl "
     Private _selectedChannelFocused As Boolean
-    Public Overridable Function SetSelectedChannelFocused(ByVal value As Boolean) As Boolean
+    Public Overridable Function SetSelectedChannelFocused(ByVal value As Boolean) As Boolean Implements INTERFACEs.IOsiControl.SetSelectedChannelFocused
         If _selectedChannelFocused = value Then Return False
         ' Zoom is unfrozen before the new state is stored and announced, so handlers see both.
         ' An unchanged value returns False and raises nothing.
@@ -247,7 +244,7 @@ Partial Public Class DaldatorOsiControl
     End Function
 
 
-    Public ReadOnly Property SelectedChannelFocused() As Boolean
+    Public ReadOnly Property SelectedChannelFocused() As Boolean Implements INTERFACEs.IOsiControl.SelectedChannelFocused
         <DebuggerNonUserCode()> _
         Get
             Return _selectedChannelFocused
@@ -265,11 +262,11 @@ Partial Public Class DaldatorOsiControl
     ''' Kopiert mögliche History Daten vom Online Chart in einen neuen 
     ''' History Viewer.
     ''' </summary>
-    Public Overridable Function CopyHistory() As IOsiControl
+    Public Overridable Function CopyHistory() As IOsiControl Implements INTERFACEs.IOsiControl.CopyHistory
         Return CopyHistory(Me, Nothing, OnlineHistoryAutoSource)
     End Function
 
-    Public Overridable Function CopyHistory(ByVal toHistoryControl As IOsiControl) As IOsiControl
+    Public Overridable Function CopyHistory(ByVal toHistoryControl As IOsiControl) As IOsiControl Implements INTERFACEs.IOsiControl.CopyHistory
         Return CopyHistory(Me, toHistoryControl, OnlineHistoryAutoSource)
     End Function
 
@@ -277,11 +274,11 @@ Partial Public Class DaldatorOsiControl
         Return CopyHistory(sourceControl, targetHistoryControl, sourceControl.OnlineHistoryAutoSource)
     End Function
 
-    Public Overridable Function CopyHistory(ByVal historySource As OsiHistorySource) As IOsiControl
+    Public Overridable Function CopyHistory(ByVal historySource As OsiHistorySource) As IOsiControl Implements INTERFACEs.IOsiControl.CopyHistory
         Return CopyHistory(Me, Nothing, historySource)
     End Function
 
-    Public Overridable Function CopyHistory(ByVal toHistoryControl As IOsiControl, ByVal historySource As OsiHistorySource) As IOsiControl
+    Public Overridable Function CopyHistory(ByVal toHistoryControl As IOsiControl, ByVal historySource As OsiHistorySource) As IOsiControl Implements INTERFACEs.IOsiControl.CopyHistory
         Return CopyHistory(Me, toHistoryControl, historySource)
     End Function
 
@@ -384,7 +381,7 @@ Partial Public Class DaldatorOsiControl
         Return New DaldatorOsiControl
     End Function
 
-    Public Overridable ReadOnly Property HistoryData() As OsiHistoryData
+    Public Overridable ReadOnly Property HistoryData() As OsiHistoryData Implements INTERFACEs.IOsiControl.HistoryData
         <DebuggerNonUserCode()> _
         Get
             Dim offline As OsiOfflineData = Me.OfflineData
@@ -401,7 +398,7 @@ Partial Public Class DaldatorOsiControl
     ''' Liefert den OsiHistoryDataSource, aus dem automatisch 
     ''' Datensätze kopiert werden können
     ''' </summary>
-    Protected Overridable ReadOnly Property OnlineHistoryAutoSource() As OsiHistorySource
+    Protected Overridable ReadOnly Property OnlineHistoryAutoSource() As OsiHistorySource Implements INTERFACEs.IOsiControl.OnlineHistoryAutoSource
         Get
             ' This is the only source CopyHistory accepts, so an override returning another
             ' value makes the automatic overloads throw.
@@ -458,7 +455,7 @@ Partial Public Class DaldatorOsiControl
     ''' <summary>
     ''' Kopiert HistoryData von seinesgleichen.
     ''' </summary>
-    Public Overridable Function RefreshHistory() As IOsiControl
+    Public Overridable Function RefreshHistory() As IOsiControl Implements INTERFACEs.IOsiControl.RefreshHistory
         If HistoryData Is Nothing Then
             Throw New ExNullParamException("HistoryData")
         End If

@@ -2,9 +2,6 @@ Imports DALDATOR.Core.EventArgs
 Imports DALDATOR.Core.INTERFACEs
 Imports DALDATOR.Core.Enums
 
-<System.Drawing.ToolboxBitmap("C:\DALDATOR\FrameWork\CarSystemControl\Control\Resources\OsiControl16x16.png")> _
-<System.ComponentModel.TypeConverter(GetType(System.ComponentModel.ExpandableObjectConverter))> _
-<System.Diagnostics.DebuggerDisplay("{ToString}")> _
 Partial Public Class DaldatorOsiControl
     Inherits DaldatorZoomControl
     Implements IOsiControl, ICsharpOsiControl, IFotGraphControl

@@ -11,9 +11,6 @@ Imports DALDATOR.Core.Structures
 
 Imports System.ComponentModel
 
-<TypeConverterAttribute(GetType(ExpandableObjectConverter))> _
-<DebuggerDisplay("{ToString}")> _
-<ToolboxBitmap("C:\DALDATOR\FrameWork\CarSystemControl\Control\Resources\OsiControl16x16.png")> _
 Partial Public Class DaldatorOsiControl
     Inherits DaldatorZoomControl
     Implements IOsiControl, ICsharpOsiControl, IFotGraphControl
@@ -29,7 +26,7 @@ Partial Public Class DaldatorOsiControl
 
 #Region "===================================== METHODs ====================================="
 
-    Public Overridable Sub Open(ByVal offlineData As OsiOfflineData) Implements IOsiControl.Open, ICsharpOsiControl.Open
+    Public Overridable Sub Open(ByVal offlineData As OsiOfflineData) Implements IOsiControl.Open
         _isOffline = True
         setOfflineData(offlineData)
 
@@ -61,7 +58,7 @@ Partial Public Class DaldatorOsiControl
         End Try
     End Sub
 
-    Public Overridable Sub Open(ByVal onlineData As OsiOnlineData) Implements IOsiControl.Open, ICsharpOsiControl.Open
+    Public Overridable Sub Open(ByVal onlineData As OsiOnlineData) Implements IOsiControl.Open
         _isOnline = True
 
         setOnlineData(onlineData)
@@ -305,7 +302,7 @@ Partial Public Class DaldatorOsiControl
     ''' <summary>
     ''' Gets the common unit of the channels; empty if the units differ.
     ''' </summary>
-    Public ReadOnly Property RangeYunit(ByVal unique As Enums.UniqueState) As String
+    Public Overloads ReadOnly Property RangeYunit(ByVal unique As Enums.UniqueState) As String Implements INTERFACEs.IOsiControl.RangeYunit
         Get
             ' The sentinel marks that no channel has been read yet. For a group without
             ' channels it is returned unchanged. Once units differ, the result stays empty.
@@ -328,7 +325,7 @@ Partial Public Class DaldatorOsiControl
     ''' <summary>
     ''' Gets the  default ChannelForeColor.
     ''' </summary>
-    Public ReadOnly Property DefaultChannelForeColor() As Color
+    Public ReadOnly Property DefaultChannelForeColor() As Color Implements INTERFACEs.IOsiControl.DefaultChannelForeColor
         Get
             Return _defaultChannelForeColor
         End Get
@@ -338,7 +335,7 @@ Partial Public Class DaldatorOsiControl
 
 #Region "===================================== METHODs ====================================="
     'channel
-    Public Sub SetDefaultChannelForeColor(ByVal value As Color)
+    Public Sub SetDefaultChannelForeColor(ByVal value As Color) Implements INTERFACEs.IOsiControl.SetDefaultChannelForeColor
         _defaultChannelForeColor = value
     End Sub
 
@@ -502,12 +499,12 @@ Partial Public Class DaldatorOsiControl
 #End Region
 
 #End Region
-    Public Sub SetChannelsVisible(ByVal value As Boolean)
+    Public Sub SetChannelsVisible(ByVal value As Boolean) Implements INTERFACEs.IOsiControl.SetChannelsVisible
         ' Dynamisch falls to the full collection, so this affects every channel.
         SetChannelsVisible(Enums.UniqueState.Dynamisch, value)
     End Sub
 
-    Public Sub SetChannelsVisible(ByVal unique As Enums.UniqueState, ByVal value As Boolean)
+    Public Sub SetChannelsVisible(ByVal unique As Enums.UniqueState, ByVal value As Boolean) Implements INTERFACEs.IOsiControl.SetChannelsVisible
         Try
             ' Handlers are detached while each channel changes visibility and reattached in
             ' the Finally even if a change throws. A single OnChannelVisibleChanged follows.
@@ -584,7 +581,7 @@ Partial Public Class DaldatorOsiControl
 #Region "for Unique"
 #Region "============================= ICARSYSTEMCOLLECTION PROPERTIES ============================="
     <DebuggerNonUserCode()> _
-    ReadOnly Property OsiChannels(ByVal unique As Enums.UniqueState) As IOsiChannelCollection
+    ReadOnly Property OsiChannels(ByVal unique As Enums.UniqueState) As IOsiChannelCollection Implements INTERFACEs.IOsiControl.OsiChannels
         Get
             Select Case unique
                 Case Enums.UniqueState.Right
@@ -603,21 +600,21 @@ Partial Public Class DaldatorOsiControl
     End Property
 
     <DebuggerNonUserCode()> _
-    ReadOnly Property OsiChannelCount(ByVal unique As Enums.UniqueState) As Integer
+    ReadOnly Property OsiChannelCount(ByVal unique As Enums.UniqueState) As Integer Implements INTERFACEs.IOsiControl.OsiChannelCount
         Get
             Return OsiChannels(unique).Count
         End Get
     End Property
 
     <DebuggerNonUserCode()> _
-    ReadOnly Property OsiChannel(ByVal unique As Enums.UniqueState, ByVal ChannelIndex As Integer) As IOsiChannel
+    ReadOnly Property OsiChannel(ByVal unique As Enums.UniqueState, ByVal ChannelIndex As Integer) As IOsiChannel Implements INTERFACEs.IOsiControl.OsiChannel
         Get
             Return OsiChannels(unique).Item(ChannelIndex)
         End Get
     End Property
 
     <DebuggerNonUserCode()> _
-    ReadOnly Property FirstChannel(ByVal unique As Enums.UniqueState) As IOsiChannel
+    ReadOnly Property FirstChannel(ByVal unique As Enums.UniqueState) As IOsiChannel Implements INTERFACEs.IOsiControl.FirstChannel
         Get
             With OsiChannels(unique)
                 If .Count = 0 Then Return Nothing
@@ -627,7 +624,7 @@ Partial Public Class DaldatorOsiControl
     End Property
 
     <DebuggerNonUserCode()> _
-    ReadOnly Property LastChannel(ByVal unique As Enums.UniqueState) As IOsiChannel
+    ReadOnly Property LastChannel(ByVal unique As Enums.UniqueState) As IOsiChannel Implements INTERFACEs.IOsiControl.LastChannel
         Get
             With OsiChannels(unique)
                 If .Count = 0 Then Return Nothing
@@ -701,18 +698,18 @@ Partial Public Class DaldatorOsiControl
         SetStatePause()
     End Sub
 
-    Public Overridable Sub SetStatePause()
+    Public Overridable Sub SetStatePause() Implements INTERFACEs.IPause.SetStatePause
         If _pause Is Nothing Then Throw New ExNullParamException("_pause")
         _pause.SetStatePause()
     End Sub
 
-    Public Overridable Sub SetPaused(ByVal value As Boolean)
+    Public Overridable Sub SetPaused(ByVal value As Boolean) Implements INTERFACEs.IPause.SetPaused
         If _pause Is Nothing Then Throw New ExNullParamException("_pause")
         _pause.SetPaused(value)
     End Sub
 
 #Region "EVENTs"
-    Public Event _PauseBegin As IPause._PauseBeginEventHandler
+    Public Event _PauseBegin As IPause._PauseBeginEventHandler Implements IPause._PauseBegin
 
     Protected Overridable Sub OnPauseBegin(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
         ' Re-raised with this control as sender.

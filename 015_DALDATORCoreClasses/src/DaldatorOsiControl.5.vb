@@ -13,9 +13,6 @@ Imports DALDATOR.Core.Structures
 '''     De Stuktur einer Achse wird durch eine 'RangeF' definiert
 '''     'MinimumX/MaximumX', ' MinimumY/MaximumY' ... ?Achse einer Grafik
 ''' </remarks>
-<ComponentModel.TypeConverter(GetType(ExpandableObjectConverter)), _
-DebuggerDisplay("{ToString}"), _
-ToolboxBitmap("C:\DALDATOR\FrameWork\CarSystemControl\Control\Resources\OsiControl16x16.png")> _
 Partial Public Class DaldatorOsiControl
     Inherits DaldatorZoomControl
     Implements IOsiControl, ICsharpOsiControl
@@ -107,7 +104,7 @@ Partial Public Class DaldatorOsiControl
     ''' <summary>
     ''' Zeichnet eine schwarze Linie, wenn der MousePtr bewegt wird
     ''' </summary>
-    Protected Friend Overridable Property DrawPoints_MouseMovement() As Boolean
+    Protected Friend Overridable Property DrawPoints_MouseMovement() As Boolean Implements INTERFACEs.IOsiControl.DrawPoints_MouseMovement
         Get
             ' Returns the first channel's renderer flag, or False when there is no channel.
             For Each Channel As IOsiChannel In OsiChannels(Enums.UniqueState.Unique)
@@ -236,7 +233,7 @@ Partial Public Class DaldatorOsiControl
     ''' <summary>
     ''' Gibt einen verweis auf 'ProgressData' zurück
     ''' </summary>
-    Public ReadOnly Property ProgressData() As ProgressData
+    Public ReadOnly Property ProgressData() As ProgressData Implements INTERFACEs.IOsiControl.ProgressData
         <DebuggerNonUserCode()> _
         Get
             Return _progressData
@@ -259,7 +256,7 @@ Partial Public Class DaldatorOsiControl
     ''' <param name="value">Darstellungsbereich als 'RangeF(Singel, Single)'-Structure</param>
     ''' <remarks>Die Grafik, welche durch eine 'DaldatorControl' verwaltet ist
     ''' 			nicht mehr darstellen als vorhanden ist.</remarks>
-    Public Overrides Function SetRangeX(ByVal value As RangeF) As Boolean
+    Public Overrides Function SetRangeX(ByVal value As RangeF) As Boolean Implements INTERFACEs.IOsiControl.SetRangeX
         ' Without a channel collection nothing is stored and False is returned.
         If OsiChannels Is Nothing Then Return False
 
@@ -281,7 +278,7 @@ Partial Public Class DaldatorOsiControl
     ''' <param name="value">Darstellungsbereich als 'RangeF(Singel, Single)'-Structure</param>
     ''' <remarks>Die Grafik, welche durch eine 'DaldatorControl' verwaltet ist
     ''' 			nicht mehr darstellen als vorhanden ist.</remarks>
-    Public Overridable Function SetRangeXpixel(ByVal value As RangeF) As Boolean
+    Public Overridable Function SetRangeXpixel(ByVal value As RangeF) As Boolean Implements INTERFACEs.IOsiControl.SetRangeXpixel
         ' A descending range is turned ascending before it goes to the base class. This sets
         ' only the control's own range, not the channels as SetRangeX does.
         If value.Diff < 0 Then value = value.Reverse
@@ -294,7 +291,7 @@ Partial Public Class DaldatorOsiControl
     ''' <param name="value">Darstellungsbereich als 'RangeF(Singel, Single)'-Structure</param>
     ''' <remarks>          		Die Grafik, welche durch eine 'DaldatorControl' verwaltet ist
     ''' 				nicht mehr darstellen als vorhanden ist.</remarks>
-    Public Overridable Function SetRangeXzoomPixel(ByVal value As RangeF) As Boolean
+    Public Overridable Function SetRangeXzoomPixel(ByVal value As RangeF) As Boolean Implements INTERFACEs.IOsiControl.SetRangeXzoomPixel
         ' Descending ranges are turned ascending before being handed to the zoom interface.
         If value.Diff < 0 Then value = value.Reverse
         Return DirectCast(Me, IZoomControl).SetRangeXzoom(value)
@@ -305,7 +302,7 @@ Partial Public Class DaldatorOsiControl
     ''' <returns>Darstellungsbereich als 'RangeF(Singel, Single)'-Structure</returns>
     ''' <remarks>   Die Grafik, welche durch eine 'DaldatorControl' verwaltet ist
     ''' 				niemals mehr darstellen als vorhanden ist.</remarks>
-    Public Overridable Property RangeXpixel() As RangeF
+    Public Overridable Property RangeXpixel() As RangeF Implements INTERFACEs.IOsiControl.RangeXpixel
         Get
             Return MyBase.RangeX
         End Get
@@ -313,7 +310,7 @@ Partial Public Class DaldatorOsiControl
             SetRangeXpixel(value)
         End Set
     End Property
-    Public Overridable Property RangeXzoomPixel() As RangeF
+    Public Overridable Property RangeXzoomPixel() As RangeF Implements INTERFACEs.IOsiControl.RangeXzoomPixel
         Get
             Return MyBase.RangeXzoom
         End Get
@@ -326,7 +323,7 @@ Partial Public Class DaldatorOsiControl
     ''' <summary>
     ''' Gibt den X-Wertebereich der Grafik als Datum aus
     ''' </summary>
-    Public Overridable Sub SetRangeXcounted(ByVal value As Boolean)
+    Public Overridable Sub SetRangeXcounted(ByVal value As Boolean) Implements INTERFACEs.IOsiControl.SetRangeXcounted
         ' The force flag is read once, so all channels are handled the same way even if it
         ' changes during the loop.
         Dim forceNextSetXXX As Boolean = _forceNextSetXXX
@@ -363,7 +360,7 @@ Partial Public Class DaldatorOsiControl
     ''' <summary>
     ''' Gibt die X-Achse der Grafik gezählt aus
     ''' </summary>
-    Public Overridable Property RangeXcounted() As Boolean
+    Public Overridable Property RangeXcounted() As Boolean Implements INTERFACEs.IOsiControl.RangeXcounted
         Get
             ' Returns the first channel's mode. The settings channel is consulted only without
             ' channels, else the result is False.
@@ -386,7 +383,7 @@ Partial Public Class DaldatorOsiControl
     ''' <summary>
     ''' Gibt die Zeitverschiebung des unsichtbaren Bereiches beim SequentialMode aus
     ''' </summary>
-    Public Property RangeXshiftShadow() As Double
+    Public Property RangeXshiftShadow() As Double Implements INTERFACEs.IOsiControl.RangeXshiftShadow
         Get
             ' Without channels the shift reads as 0.
             For Each Channel As IOsiChannel In OsiChannels(Enums.UniqueState.Unique)
@@ -411,7 +408,7 @@ Partial Public Class DaldatorOsiControl
     ''' <summary>
     ''' Gibt den Zeitstatus des unsichtbaren Bereichsverschiebers aus
     ''' </summary>
-    Public ReadOnly Property RangeXshiftShadowingRunning() As Boolean
+    Public ReadOnly Property RangeXshiftShadowingRunning() As Boolean Implements INTERFACEs.IOsiControl.RangeXshiftShadowingRunning
         Get
             ' Without channels this reads as False.
             For Each Channel As IOsiChannel In OsiChannels(Enums.UniqueState.Unique)
@@ -422,7 +419,7 @@ Partial Public Class DaldatorOsiControl
     ''' <summary>
     ''' Gibt den Sichtbarkeitsstand aus
     ''' </summary>
-    Public ReadOnly Property RangeXshiftShadowingVisible() As Boolean
+    Public ReadOnly Property RangeXshiftShadowingVisible() As Boolean Implements INTERFACEs.IOsiControl.RangeXshiftShadowingVisible
         Get
             ' Without channels this reads as False.
             For Each Channel As IOsiChannel In OsiChannels(Enums.UniqueState.Unique)
@@ -435,7 +432,7 @@ Partial Public Class DaldatorOsiControl
 
 #Region "History properties"
 
-    Public Property PointHistoryInterval() As Double
+    Public Property PointHistoryInterval() As Double Implements INTERFACEs.IOsiControl.PointHistoryInterval
         Get
             ' Without channels the interval reads as 0.
             For Each Channel As IOsiChannel In OsiChannels(Enums.UniqueState.Unique)
@@ -448,7 +445,7 @@ Partial Public Class DaldatorOsiControl
             Next Channel
         End Set
     End Property
-    Public ReadOnly Property PointHistoryVisible() As Boolean
+    Public ReadOnly Property PointHistoryVisible() As Boolean Implements INTERFACEs.IOsiControl.PointHistoryVisible
         Get
             ' Without channels this reads as False.
             For Each Channel As IOsiChannel In OsiChannels(Enums.UniqueState.Unique)
@@ -616,7 +613,7 @@ Partial Public Class DaldatorOsiControl
         MyBase.SetRangeXticksOption(value)
     End Sub
 
-    Public Overrides Sub SetRangeXgridCount(ByVal value As Integer)
+    Public Overrides Sub SetRangeXgridCount(ByVal value As Integer) Implements INTERFACEs.IOsiControl.SetRangeXgridCount
         MyBase.SetRangeXgridCount(value)
         ' The control's own grid count is always set; channels are updated only when the
         ' collection exists.
@@ -626,20 +623,20 @@ Partial Public Class DaldatorOsiControl
         Next Channel
     End Sub
 
-    Public Overrides Sub SetRangeXtimeSpan(ByVal value As System.TimeSpan)
+    Public Overrides Sub SetRangeXtimeSpan(ByVal value As System.TimeSpan) Implements INTERFACEs.IOsiControl.SetRangeXtimeSpan
         ' The time span is passed only to the channels, not to the base control.
         For Each Channel As IOsiChannel In OsiChannels()
             Channel.SetRangeXtimeSpan(value)
         Next Channel
     End Sub
 
-    Public Overrides Sub SetRangeXtimeSpan(ByVal value As Double)
+    Public Overrides Sub SetRangeXtimeSpan(ByVal value As Double) Implements INTERFACEs.IOsiControl.SetRangeXtimeSpan
         For Each Channel As IOsiChannel In OsiChannels()
             Channel.SetRangeXtimeSpan(value)
         Next Channel
     End Sub
 
-    Public Overrides Function SetRangeXzoomEnabled(ByVal value As Boolean) As Boolean
+    Public Overrides Function SetRangeXzoomEnabled(ByVal value As Boolean) As Boolean Implements INTERFACEs.IOsiControl.SetRangeXzoomEnabled
         Return MyBase.SetRangeXzoomEnabled(value)
     End Function
 

@@ -9,9 +9,6 @@ Imports DALDATOR.Core.Helper
 ''' <summary>
 ''' DALDATOR base control for correct visualization and measurement of OSI file.
 ''' </summary>
-<TypeConverter(GetType(ExpandableObjectConverter))> _
-<ToolboxBitmap("C:\DALDATOR\FrameWork\CarSystemControl\Control\Resources\OsiControl16x16.png")> _
-<DebuggerDisplay("{ToString}")> _
 Partial Public Class DaldatorOsiControl
     Inherits DaldatorZoomControl
     Implements INTERFACEs.IOsiControl
@@ -603,12 +600,20 @@ Partial Public Class DaldatorOsiControl
         ShiftSamples(channelIndex, Date.Now)
     End Sub
 
+    Public Overridable Sub ShiftSamples(ByVal channelIndex As Integer, ByVal curDate As DateTime) _
+        Implements INTERFACEs.IOsiControl.ShiftSamples
+        If _spreadSampleCalled Then
+            spreadRangeX()
+        End If
+        OsiChannel(channelIndex).ShiftSamples(curDate)
+    End Sub
+
 #End Region
 
 
 #Region "Class OSI channel template"
 
-    Public Sub SetOsiChannelTemplate(ByVal value As INTERFACEs.IOsiChannel)
+    Public Sub SetOsiChannelTemplate(ByVal value As INTERFACEs.IOsiChannel) Implements INTERFACEs.IOsiControl.SetOsiChannelTemplate
         ' Setting the same instance again does nothing.
         If _OsiChannelTemplate Is value Then Return
         _OsiChannelTemplate = value
@@ -711,7 +716,7 @@ Partial Public Class DaldatorOsiControl
         End Select
     End Sub
 
-    Public Sub RemoveChannelsHandlers()
+    Public Sub RemoveChannelsHandlers() Implements INTERFACEs.IOsiControl.RemoveChannelsHandlers
         Dim chn As INTERFACEs.IOsiChannel
         For Each chn In OsiChannels
             RemoveChannelHandlers(chn)

@@ -9,7 +9,7 @@ Imports DALDATOR.Core.MODELs
 Imports System.ComponentModel
 Imports System.Threading
 
-<ToolboxBitmap("C:\DALDATOR\FrameWork\CarSystemControl\Control\Resources\OsiControl16x16.png"), DebuggerDisplay("{ToString}"), TypeConverter(GetType(ExpandableObjectConverter))> Partial Public Class DaldatorOsiControl
+Partial Public Class DaldatorOsiControl
     Inherits DaldatorZoomControl
     Implements IOsiControl
     Implements ICsharpOsiControl
@@ -17,19 +17,19 @@ Imports System.Threading
     Private _set_tabPageSetting_isTempo As Boolean
 
 #Region "ChannelHandler"
-    Public Sub AddChannelsHandlers()
+    Public Sub AddChannelsHandlers() Implements INTERFACEs.IOsiControl.AddChannelsHandlers
         For Each channel As IOsiChannel In OsiChannels
             AddChannelHandlers(channel)
         Next
     End Sub
 
-    Public Sub RemoveChannelsHandlers(ByVal unique As UniqueState)
+    Public Sub RemoveChannelsHandlers(ByVal unique As UniqueState) Implements INTERFACEs.IOsiControl.RemoveChannelsHandlers
         For Each channel As IOsiChannel In OsiChannels(unique)
             RemoveChannelHandlers(channel)
         Next
     End Sub
 
-    Public Sub AddChannelsHandlers(ByVal unique As UniqueState)
+    Public Sub AddChannelsHandlers(ByVal unique As UniqueState) Implements INTERFACEs.IOsiControl.AddChannelsHandlers
         For Each channel As IOsiChannel In OsiChannels(unique)
             AddChannelHandlers(channel)
         Next
@@ -208,7 +208,7 @@ Imports System.Threading
         End Try
     End Function
 
-    Public Overrides ReadOnly Property RangeXzoomEnabled() As Boolean
+    Public Overrides ReadOnly Property RangeXzoomEnabled() As Boolean Implements INTERFACEs.IOsiControl.RangeXzoomEnabled
         Get
             ' Zoom is only enabled with at least one channel and the base allowing it.
             If (OsiChannels Is Nothing) OrElse (OsiChannels.Count <= 0) OrElse (Not MyBase.RangeXzoomEnabled) Then
@@ -218,7 +218,7 @@ Imports System.Threading
         End Get
     End Property
 
-    Public Overrides ReadOnly Property RangeXzoomed() As Boolean
+    Public Overrides ReadOnly Property RangeXzoomed() As Boolean Implements INTERFACEs.IOsiControl.RangeXzoomed
         <DebuggerNonUserCode()> Get
             Return MyBase.RangeXzoomed
         End Get
@@ -246,7 +246,7 @@ Imports System.Threading
         Return sync_channels_RangeZoom_Y()
     End Function
 
-    Public Overrides ReadOnly Property RangeYzoomEnabled() As Boolean
+    Public Overrides ReadOnly Property RangeYzoomEnabled() As Boolean Implements INTERFACEs.IOsiControl.RangeYzoomEnabled
         Get
             ' Zoom is only enabled with at least one channel and the base allowing it.
             If (OsiChannels Is Nothing) OrElse (OsiChannels.Count <= 0) OrElse (Not MyBase.RangeYzoomEnabled) Then
@@ -256,7 +256,7 @@ Imports System.Threading
         End Get
     End Property
 
-    Public Overrides ReadOnly Property RangeYzoomed() As Boolean
+    Public Overrides ReadOnly Property RangeYzoomed() As Boolean Implements INTERFACEs.IOsiControl.RangeYzoomed
         <DebuggerNonUserCode()> Get
             Return MyBase.RangeYzoomed
         End Get
@@ -281,7 +281,7 @@ Imports System.Threading
         Next
     End Sub
 
-    Public Overrides Function SetZoomEnabled(ByVal value As Boolean) As Boolean
+    Public Overrides Function SetZoomEnabled(ByVal value As Boolean) As Boolean Implements INTERFACEs.IOsiControl.SetZoomEnabled
         Return MyBase.SetZoomEnabled(value)
     End Function
 
@@ -299,13 +299,13 @@ Imports System.Threading
 
 #End Region
     <EditorBrowsable(EditorBrowsableState.Never), Browsable(False)>
-    Public Overrides ReadOnly Property Zoomed() As Boolean
+    Public Overrides ReadOnly Property Zoomed() As Boolean Implements INTERFACEs.IOsiControl.Zoomed
         <DebuggerNonUserCode()> Get
             Return MyBase.Zoomed
         End Get
     End Property
     <EditorBrowsable(EditorBrowsableState.Never), Browsable(False)>
-    Public Overrides ReadOnly Property ZoomEnabled() As Boolean
+    Public Overrides ReadOnly Property ZoomEnabled() As Boolean Implements INTERFACEs.IOsiControl.ZoomEnabled
         <DebuggerNonUserCode()> Get
             Return MyBase.ZoomEnabled
         End Get
@@ -392,7 +392,7 @@ Imports System.Threading
         Return True
     End Function
 
-    Protected Overridable Overloads ReadOnly Property RangeBounds() As Rectangle
+    Protected Overridable Overloads ReadOnly Property RangeBounds() As Rectangle Implements INTERFACEs.IOsiControl.RangeBounds
         Get
             ' Bounds start at the origin, with width from RangeX.Max and height from
             ' RangeY.Min, both rounded by CInt.

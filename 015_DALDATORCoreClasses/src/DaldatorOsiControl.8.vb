@@ -7,9 +7,6 @@ Imports System.Windows.Forms
 Imports System.Drawing
 Imports System.ComponentModel
 
-<ToolboxBitmap("C:\DALDATOR\FrameWork\CarSystemControl\Control\Resources\OsiControl16x16.png")> _
-<DebuggerDisplay("{ToString}")> _
-<TypeConverter(GetType(ExpandableObjectConverter))> _
 Partial Public Class DaldatorOsiControl : Inherits DaldatorZoomControl : Implements IOsiControl : Implements ICsharpOsiControl : Implements IFotGraphControl
 
 #Region "override Property's"

@@ -11,7 +11,7 @@ Partial Public Class DaldatorOsiControl : Inherits DaldatorZoomControl
 
 #Region "Samples"
 
-    Public ReadOnly Property SampleRate As Double
+    Public ReadOnly Property SampleRate As Double Implements INTERFACEs.IOsiControl.SampleRate
         Get
             ' Takes the rate of the first channel. With no channels it returns Nothing, which
             ' is 0 for a Double.
@@ -22,7 +22,7 @@ Partial Public Class DaldatorOsiControl : Inherits DaldatorZoomControl
         End Get
     End Property
 
-    Public Overridable Sub SetSample(channelIndex As Integer, sampleDate As DateTime, sampleValue As Single)
+    Public Overridable Sub SetSample(channelIndex As Integer, sampleDate As DateTime, sampleValue As Single) Implements INTERFACEs.IOsiControl.SetSample
         ' Samples are only accepted while the control is open.
         If Not IsOpen Then Throw New ExOsiClosedException
         ' Clearing the flag marks that the last sample was set without spreading.
@@ -32,12 +32,12 @@ Partial Public Class DaldatorOsiControl : Inherits DaldatorZoomControl
         If _pause IsNot Nothing Then setStatePause(channelIndex + 1, sampleDate)
     End Sub
 
-    Public Overridable Sub SetSamples(sampleArray As OsiDateSample())
+    Public Overridable Sub SetSamples(sampleArray As OsiDateSample()) Implements INTERFACEs.IOsiControl.SetSamples
         handelnewSamples(sampleArray, OsiSamplingMode.Fix)
     End Sub
 
 
-    Public Overridable Sub SpreadSamples(sampleArray As OsiDateSample())
+    Public Overridable Sub SpreadSamples(sampleArray As OsiDateSample()) Implements INTERFACEs.IOsiControl.SpreadSamples
         handelnewSamples(sampleArray, OsiSamplingMode.Spread)
     End Sub
 
@@ -93,7 +93,7 @@ Partial Public Class DaldatorOsiControl : Inherits DaldatorZoomControl
     Private _spreadSampleCalled As Boolean
 
 
-    Public Overridable Sub SpreadSample(channelIndex As Integer, sampleDate As DateTime, sampleValue As Single)
+    Public Overridable Sub SpreadSample(channelIndex As Integer, sampleDate As DateTime, sampleValue As Single) Implements INTERFACEs.IOsiControl.SpreadSample
         If Not IsOpen Then Throw New ExOsiClosedException
         ' The flag is set and the range spread before the sample is stored, so the new sample
         ' lands in the widened range.

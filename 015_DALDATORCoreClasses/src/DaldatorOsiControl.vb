@@ -197,7 +197,7 @@ Partial Public Class DaldatorOsiControl
         _OsiChannelAllCollection = New OsiChannelAllCollection(OsiChannels)
     End Sub
 
-    Public ReadOnly Property AllOsiChannels() As IOsiChannelCollection
+    Public ReadOnly Property AllOsiChannels() As IOsiChannelCollection Implements INTERFACEs.IOsiControl.AllOsiChannels
         <DebuggerNonUserCode()>
         Get
             Return _OsiChannelAllCollection
@@ -225,7 +225,7 @@ Partial Public Class DaldatorOsiControl
     ''' <see cref="DaldatorOsiControl.BackupSampleData"/>
     ''' </summary>
     ''' <remarks>Folgender Source kontenschonend da sehr oft gerufen wird</remarks>
-    Public Overridable Sub ShiftPointArrays()
+    Public Overridable Sub ShiftPointArrays() Implements INTERFACEs.IOsiControl.ShiftPointArrays
         For Each c As IOsiChannel In Me.OsiChannels(UniqueState.Both)
             ' Only concrete OsiChannel instances are shifted; other IOsiChannel
             ' implementations are skipped.
@@ -251,7 +251,7 @@ Partial Public Class DaldatorOsiControl
     ''' <summary>
     ''' Aktuelle Frame-Werte auf Null setzen
     ''' </summary>
-    Public Sub ClearClipBoard()
+    Public Sub ClearClipBoard() Implements INTERFACEs.IOsiControl.ClearClipBoard
         For Each Ch As IOsiChannel In OsiChannels
             Ch.ClearClipBoard()
         Next
@@ -265,7 +265,7 @@ Partial Public Class DaldatorOsiControl
     ''' Gerufen von:
     ''' <see cref="DaldatorOsiControl.Dispose(System.Boolean)"/>
     ''' </summary>
-    Public Overridable Function Close() As Boolean
+    Public Overridable Function Close() As Boolean Implements INTERFACEs.IOsiControl.Close
         Dim released As Boolean
         Try
             released = releaseChannels()
@@ -350,7 +350,7 @@ Partial Public Class DaldatorOsiControl
     ''' <see cref="DaldatorOsiControl.releaseChannels"/>
     ''' </summary>
     <DebuggerNonUserCode()>
-    Protected Overridable Function OnClosing(ByVal e As OsiControlCancelEventArgs) As Boolean Implements IOsiControl.OnClosing
+    Protected Overridable Function OnClosing(ByVal e As OsiControlCancelEventArgs) As Boolean
         ' Every handler sees the same arguments, so any one of them can set Cancel; the final
         ' value is returned.
         RaiseEvent _Closing(Me, e)
@@ -364,7 +364,7 @@ Partial Public Class DaldatorOsiControl
     ''' <see cref="DaldatorOsiControl.releaseChannels"/>
     ''' </summary>
     <DebuggerNonUserCode()>
-    Protected Overridable Sub OnClosed(ByVal e As System.EventArgs) Implements IOsiControl.OnClosed
+    Protected Overridable Sub OnClosed(ByVal e As System.EventArgs)
         RaiseEvent _Closed(Me, e)
     End Sub
 
@@ -443,7 +443,7 @@ Partial Public Class DaldatorOsiControl
     Public Overridable Overloads Function CopyChannelsTotalViewClip(ByVal unique As UniqueState, _
                                                        ByVal imageWidth As UShort, _
                                                        ByVal imageHeight As UShort, _
-                                                       Optional ByVal userImage As Drawing.Bitmap = Nothing) As Bitmap
+                                                       Optional ByVal userImage As Drawing.Bitmap = Nothing) As Bitmap Implements INTERFACEs.IOsiControl.CopyChannelsTotalViewClip
         ' The sizes are UShort, so these checks reject only 0.
         If imageWidth <= 0 Then Return Nothing
         If imageHeight <= 0 Then Return Nothing
@@ -544,7 +544,7 @@ Partial Public Class DaldatorOsiControl
     ''' <see cref="DaldatorOsiControl.Paint"/>
     ''' <see cref="DaldatorOsiControl.DrawTitleArea"/>
     ''' </summary>
-    Public Overridable Sub DrawChannels()
+    Public Overridable Sub DrawChannels() Implements INTERFACEs.IOsiControl.DrawChannels
         If Me.Enabled AndAlso Me.Visible Then
             ' The control's current Graphics is assigned before each draw, because SetGraphics
             ' may have redirected the channels to another target such as a bitmap. Nothing is
@@ -559,7 +559,7 @@ Partial Public Class DaldatorOsiControl
     ''' <summary>
     ''' Schnittttitel anzeigen
     ''' </summary>
-    Public Overridable Sub DrawTitles()
+    Public Overridable Sub DrawTitles() Implements INTERFACEs.IOsiControl.DrawTitles
         If Me.Enabled AndAlso Me.Visible Then
             DrawTitleX()
             DrawTitleY()

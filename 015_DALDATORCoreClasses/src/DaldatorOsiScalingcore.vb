@@ -71,12 +71,12 @@ Partial Public MustInherit Class DaldatorOsiScalingcore
       Me._mouseScaleInfoShown = False
    End Sub
 
-   Public Overrides Sub DrawScalingY(ByVal foreColor As System.Drawing.Color, ByVal backColor As System.Drawing.Color, Optional ByVal grids() As Double = Nothing, Optional ByVal tickOption As Enums.ScalingTickOption = Enums.ScalingTickOption.AddAndLines, Optional ByVal vTextAlign As System.Drawing.ContentAlignment = System.Drawing.ContentAlignment.MiddleCenter)
+   Public Overrides Sub DrawScalingY(ByVal foreColor As System.Drawing.Color, ByVal backColor As System.Drawing.Color, Optional ByVal grids() As Double = Nothing, Optional ByVal tickOption As Enums.ScalingTickOption = Enums.ScalingTickOption.Near, Optional ByVal vTextAlign As System.Drawing.ContentAlignment = System.Drawing.ContentAlignment.MiddleCenter)
       MyBase.DrawScalingY(foreColor, backColor, grids, tickOption, vTextAlign)
       Me.drawEditImages()
    End Sub
 
-   Public Overrides Sub DrawScalingX(ByVal foreColor As System.Drawing.Color, ByVal backColor As System.Drawing.Color, Optional ByVal grids() As Double = Nothing, Optional ByVal tickOption As Enums.ScalingTickOption = Enums.ScalingTickOption.AddAndLines, Optional ByVal vTextAlign As System.Drawing.ContentAlignment = System.Drawing.ContentAlignment.MiddleCenter)
+   Public Overrides Sub DrawScalingX(ByVal foreColor As System.Drawing.Color, ByVal backColor As System.Drawing.Color, Optional ByVal grids() As Double = Nothing, Optional ByVal tickOption As Enums.ScalingTickOption = Enums.ScalingTickOption.Near, Optional ByVal vTextAlign As System.Drawing.ContentAlignment = System.Drawing.ContentAlignment.MiddleCenter)
       MyBase.DrawScalingX(foreColor, backColor, grids, tickOption, vTextAlign)
       Me.drawEditImages()
    End Sub
@@ -929,11 +929,6 @@ Partial Public MustInherit Class DaldatorOsiScalingcore
    Private _mouseDownMousPosition As Point
    Private _startValue As Single
    Private _startRange As RangeF
-   Private _startValue_scrollBarHistory As Double
-   Private _startValue_xZoom As Double
-   Private _startRange_xZoom As RangeF
-   Private _startValue_history As Double
-   Private _startRange_history As RangeF
 
    ''' <summary>
    ''' Start values of an X drag that moves the zoom range or scrolls history. getMouseCarSystem

@@ -22,7 +22,7 @@ Public Class DaldatorOsiScrollBarHistory
 		OnLanguageChanged(New EventArgs.LanguageChangedEventArgs(Language))
 	End Sub
 
-	Public Sub SetLanguage(ByVal value As Interfaces.ILanguage)
+	Public Sub SetLanguage(ByVal value As Interfaces.ILanguage) Implements INTERFACEs.ILanguageProperty.SetLanguage
 		If (Object.ReferenceEquals(_Language, value)) Then Return
 		_Language = value
 		OnLanguageChanged(New EventArgs.LanguageChangedEventArgs(value))

@@ -22,7 +22,6 @@ Public Class DaldatorTrendControl : Inherits DaldatorOsiControl : Implements ITr
 
 #Region " Declarations "
 
-    <NonSerialized()> _
     Private _ZoomImage As Bitmap = My.Resources.ZoomFrame_16
 
     Private _TrendCollection As TrendChannelCollection
@@ -94,7 +93,7 @@ Public Class DaldatorTrendControl : Inherits DaldatorOsiControl : Implements ITr
     Public Overloads Sub RefreshSample(ByVal channelIndex As UInt16, _
                                        ByVal sampleDate As Date, _
                                        ByVal sampleValue As Single, _
-                                       ByVal refreshInterval As UInt32)
+                                       ByVal refreshInterval As UInt32) Implements ITrendControl.RefreshSample
 
         SetSample(channelIndex, sampleDate, sampleValue)
 
@@ -125,7 +124,7 @@ Public Class DaldatorTrendControl : Inherits DaldatorOsiControl : Implements ITr
 
 #Region " Channels "
 
-    Public ReadOnly Property TrendChannel(ByVal index As UInt16) As ITrendChannel
+    Public ReadOnly Property TrendChannel(ByVal index As UInt16) As ITrendChannel Implements INTERFACEs.ITrendControl.TrendChannel
         <DebuggerNonUserCode()> _
         Get
             If Me.TrendChannels Is Nothing Then Return Nothing
@@ -280,7 +279,7 @@ Public Class DaldatorTrendControl : Inherits DaldatorOsiControl : Implements ITr
 
     Private _isBusy_Invalidate As Boolean
 
-    Public Overridable Sub InvalidateTrends()
+    Public Overridable Sub InvalidateTrends() Implements INTERFACEs.ITrendControl.InvalidateTrends
 
         SyncLock Me
 

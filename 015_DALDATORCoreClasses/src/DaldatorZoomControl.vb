@@ -53,7 +53,7 @@ Partial Public Class DaldatorZoomControl
 #Region " XYdata / ASixSystemControl / ACarSystemPaintControl "
 
 
-  Public ReadOnly Property ZoomNetRectangle() As System.Drawing.RectangleF
+  Public ReadOnly Property ZoomNetRectangle() As System.Drawing.RectangleF Implements INTERFACEs.IZoomControl.ZoomNetRectangle
     Get
       Return DrawingEx.GetNormalizedRectangle(ZoomNetStartPoint, ZoomNetCurPoint)
     End Get
@@ -254,7 +254,7 @@ Partial Public Class DaldatorZoomControl
 
   Private pPrevCursor As Windows.Forms.Cursor
   ''' <summary>Changes and remembers current cursor style.</summary>
-  Public Overridable Function SetStateCursor() As Windows.Forms.Cursor Implements IZoomControl.SetStateCursor
+  Public Overridable Function SetStateCursor() As Windows.Forms.Cursor
 
     Dim vCurCursor As Windows.Forms.Cursor = Me.Cursor
 
@@ -781,7 +781,7 @@ Partial Public Class DaldatorZoomControl
     Me.SetRangeX(rg)
   End Sub
 
-  Public Overridable Sub SetRangeXtimeSpan(ByVal value As Double)
+  Public Overridable Sub SetRangeXtimeSpan(ByVal value As Double) Implements INTERFACEs.IZoomControl.SetRangeXtimeSpan
     ' CInt rounds to whole milliseconds with halves going to even (2.5 becomes 2) and throws
     ' OverflowException outside the Integer range.
     Dim tspan As New TimeSpan(0, 0, 0, 0, CInt(value))
@@ -861,7 +861,7 @@ Partial Public Class DaldatorZoomControl
   Friend _ZoomScrollBarX As INTERFACEs.IZoomScrollBar
   Friend _ZoomScrollBarY As INTERFACEs.IZoomScrollBar
 
-  Public Sub SetZoomScrollBarX(ByVal value As IZoomScrollBar)
+  Public Sub SetZoomScrollBarX(ByVal value As IZoomScrollBar) Implements INTERFACEs.IZoomControl.SetZoomScrollBarX
     If Me._ZoomScrollBarX Is value Then
       Exit Sub
     End If
@@ -879,7 +879,7 @@ Partial Public Class DaldatorZoomControl
 
   End Sub
 
-  Public Sub SetZoomScrollBarY(ByVal value As IZoomScrollBar)
+  Public Sub SetZoomScrollBarY(ByVal value As IZoomScrollBar) Implements INTERFACEs.IZoomControl.SetZoomScrollBarY
     If Me._ZoomScrollBarY Is value Then
       Exit Sub
     End If
@@ -897,7 +897,7 @@ Partial Public Class DaldatorZoomControl
 
   Friend _ZoomViewer As INTERFACEs.IZoomViewer
 
-  Public Sub SetZoomViewer(ByVal value As IZoomViewer, Optional ByVal vLimitedIfOutOfRange As Boolean = True)
+  Public Sub SetZoomViewer(ByVal value As IZoomViewer, Optional ByVal vLimitedIfOutOfRange As Boolean = True) Implements INTERFACEs.IZoomControl.SetZoomViewer
     If Me._ZoomViewer Is value Then
       Exit Sub
     End If
@@ -913,19 +913,19 @@ Partial Public Class DaldatorZoomControl
     value.SetZoomControl(Me, vLimitedIfOutOfRange)
   End Sub
 
-  Public ReadOnly Property ZoomScrollBarX() As IZoomScrollBar
+  Public ReadOnly Property ZoomScrollBarX() As IZoomScrollBar Implements INTERFACEs.IZoomControl.ZoomScrollBarX
     Get
       Return Me._ZoomScrollBarX
     End Get
   End Property
 
-  Public ReadOnly Property ZoomScrollBarY() As IZoomScrollBar
+  Public ReadOnly Property ZoomScrollBarY() As IZoomScrollBar Implements INTERFACEs.IZoomControl.ZoomScrollBarY
     Get
       Return Me._ZoomScrollBarY
     End Get
   End Property
 
-  Public ReadOnly Property ZoomViewer() As IZoomViewer
+  Public ReadOnly Property ZoomViewer() As IZoomViewer Implements INTERFACEs.IZoomControl.ZoomViewer
     Get
       Return Me._ZoomViewer
     End Get
@@ -1231,6 +1231,28 @@ Partial Public Class DaldatorZoomControl
   End Function
 
   ''' <summary>
+  ''' Overrides the Y range with syncRange (True) or goes back to the stored total (False); the
+  ''' placeholder keeps SetRangeY from stopping at its "unchanged" check.
+  ''' </summary>
+  Public Overridable Function SetRangeYoverrided(ByVal value As Boolean, ByVal syncRange As RangeF) As Boolean Implements IZoomControl.SetRangeYoverrided
+    If Me._RangeYoverrided = value AndAlso syncRange = Nothing Then Return False
+    If Me._RangeYoverrided = value AndAlso Me.RangeY = syncRange Then Return False
+    Me._RangeYoverrided = value
+    Dim vChanged As Boolean
+    If value Then
+      Me._RangeYsyncRange = New RangeF(-2147483648.0, -2147483648.0)
+      vChanged = Me.SetRangeY(syncRange)
+    Else
+      Dim tmp As RangeF = Me.RangeY
+      Me._RangeY_TOTAL = New RangeF(-2147483648.0, -2147483648.0)
+      vChanged = Me.SetRangeY(tmp)
+    End If
+    If Not vChanged Then Return False
+    Me.OnRangeYoverridedChanged(New AxisEventArgs(Me, Enums.Axis.Y))
+    Return vChanged
+  End Function
+
+  ''' <summary>
   ''' While overridden, the base total is stored silently, with no zoom reset and no event,
   ''' because RangeY does not read it then.
   ''' </summary>
@@ -1338,7 +1360,7 @@ Partial Public Class DaldatorZoomControl
     Me.SetRangeY(rg)
   End Sub
 
-  Public Overridable Sub SetRangeYtimeSpan(ByVal value As Double)
+  Public Overridable Sub SetRangeYtimeSpan(ByVal value As Double) Implements INTERFACEs.IZoomControl.SetRangeYtimeSpan
     Dim tspan As New TimeSpan(0, 0, 0, 0, CInt(value))
     Me.SetRangeYtimeSpan(tspan)
   End Sub

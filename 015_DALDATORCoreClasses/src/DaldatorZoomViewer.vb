@@ -47,7 +47,7 @@ Public Class DaldatorZoomViewer
 
 	Friend _LimitedIfMousePositionOutOfRange As Boolean
 
-	Public Sub SetZoomControl(ByVal value As DALDATOR.Core.INTERFACEs.IZoomControl, Optional ByVal vLimitedIfMousePositionOutOfRange As Boolean = True)
+	Public Sub SetZoomControl(ByVal value As DALDATOR.Core.INTERFACEs.IZoomControl, Optional ByVal vLimitedIfMousePositionOutOfRange As Boolean = True) Implements INTERFACEs.IZoomViewer.SetZoomControl
 		' Re-linking is skipped only when both the control and the limit flag are unchanged.
 		If _zoomControl Is value AndAlso vLimitedIfMousePositionOutOfRange = _LimitedIfMousePositionOutOfRange Then
 			Return
@@ -151,7 +151,7 @@ Public Class DaldatorZoomViewer
 		End If
 
 	End Sub
-	Public ReadOnly Property ZoomControl As IZoomControl
+	Public ReadOnly Property ZoomControl As IZoomControl Implements INTERFACEs.IZoomViewer.ZoomControl
 
 		Get
 			Return _zoomControl

@@ -74,7 +74,7 @@ Public Class OsiChannelCollection
         MyBase.RemoveAt(index)
     End Sub
 
-    Public Overloads Function Remove(osiChannel As IOsiChannel) As Boolean
+    Public Overloads Function Remove(osiChannel As IOsiChannel) As Boolean Implements INTERFACEs.IOsiChannelCollection.Remove
         Return MyBase.Remove(osiChannel)
     End Function
 
@@ -96,7 +96,7 @@ Public Class OsiChannelCollection
     ''' Removes the first channel through Remove, so RemoveItem also takes it off the control,
     ''' then calls itself until the list is empty. Each channel adds one nested call.
     ''' </summary>
-    Protected Overrides Sub ClearItems()
+    Protected Overrides Sub ClearItems() Implements INTERFACEs.IOsiChannelCollection.ClearItems
         'Remove OsiChannel from Enumeration
         For Each _osiChannel As OsiChannel In Me
             Remove(_osiChannel)
@@ -115,7 +115,7 @@ Public Class OsiChannelCollection
 #End Region
 
 #Region "Elements"
-    Default Public Overloads ReadOnly Property Item(index As Integer) As IOsiChannel
+    Default Public Overloads ReadOnly Property Item(index As Integer) As IOsiChannel Implements INTERFACEs.IOsiChannelCollection.Item
         Get
             Return MyBase.Item(index)
         End Get

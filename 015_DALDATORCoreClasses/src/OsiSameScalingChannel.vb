@@ -243,7 +243,7 @@ Friend Class OsiSameScalingChannel : Inherits OsiChannel : Implements IOsiSameSc
 
 #Region ":: Get"
 
-  Public Overloads Function SetRangeY() As Boolean
+  Public Overloads Function SetRangeY() As Boolean Implements INTERFACEs.IOsiSameScaling.SetRangeY
     Return SyncSameScaling()
   End Function
 

@@ -97,7 +97,7 @@ Partial Public Class OsiChannel
 
 #Region " old data "
 
-    Public Overridable Sub SetPointArray(value As OsiPointF())
+    Public Overridable Sub SetPointArray(value As OsiPointF()) Implements INTERFACEs.IOsiChannel.SetPointArray
         ' Replaces all points; a Nothing array just empties the channel. The Sampled event
         ' carries xCur and yCur as they are after the clear, not the last added point.
         ClearPointArray()
@@ -150,7 +150,7 @@ remvaAll:
 
     End Sub
 
-    Public Overridable Sub ClearClipBoard() 'reset to track original
+    Public Overridable Sub ClearClipBoard() Implements INTERFACEs.IOsiChannel.ClearClipBoard 'reset to track original
         ' No-op on an empty channel. Otherwise the window moves to start at the current sample
         ' and all points are dropped. SetRangeXshift may already trim points before the clear.
         If PointCount = 0 Then Exit Sub
@@ -243,23 +243,23 @@ remvaAll:
     Private _backupEmptyClipMousePointSample As OsiSampleData
     Private _backupCopyClipMousePointSample As OsiSampleData
     Private _backupCopyClipMousePointSampleAvailable As Boolean
-    Public Overridable Function BackupCopyClipMousePointSampleData() As Boolean
+    Public Overridable Function BackupCopyClipMousePointSampleData() As Boolean Implements INTERFACEs.IOsiChannel.BackupCopyClipMousePointSampleData
         _backupCopyClipMousePointSample = GetMouseNeighborPointSample()
         _backupCopyClipMousePointSampleAvailable = True
         ' Always returns False.
         Return Nothing
     End Function
 
-    Public Overridable Sub ResetCopyClipMousePointSample()
+    Public Overridable Sub ResetCopyClipMousePointSample() Implements INTERFACEs.IOsiChannel.ResetCopyClipMousePointSample
         _backupCopyClipMousePointSample = _backupEmptyClipMousePointSample
         _backupCopyClipMousePointSampleAvailable = False
     End Sub
-    Public Overridable ReadOnly Property BackupCopyClipMousePointSample As OsiSampleData
+    Public Overridable ReadOnly Property BackupCopyClipMousePointSample As OsiSampleData Implements INTERFACEs.IOsiChannel.BackupCopyClipMousePointSample
         Get
             Return _backupCopyClipMousePointSample
         End Get
     End Property
-    Public Overridable ReadOnly Property BackupCopyClipMousePointSampleAvailable As Boolean
+    Public Overridable ReadOnly Property BackupCopyClipMousePointSampleAvailable As Boolean Implements INTERFACEs.IOsiChannel.BackupCopyClipMousePointSampleAvailable
         Get
             Return _backupCopyClipMousePointSampleAvailable
         End Get
@@ -286,7 +286,7 @@ remvaAll:
     End Function
 
     Public Overridable Function CopyChannelTotalViewClip(imageWidth As UShort, imageHeight As UShort,
-                                                         Optional userImage As Bitmap = Nothing) As Bitmap
+                                                         Optional userImage As Bitmap = Nothing) As Bitmap Implements INTERFACEs.IOsiChannel.CopyChannelTotalViewClip
         ' A zero width or height returns Nothing without touching any state.
         If imageWidth < 1 Then Return Nothing
         If imageHeight < 1 Then Return Nothing
@@ -395,12 +395,12 @@ remvaAll:
 
 #Region " Channel zeichnen funktionen "
 
-    Public Overridable Sub DrawChannel(pointMarked As Boolean)
+    Public Overridable Sub DrawChannel(pointMarked As Boolean) Implements INTERFACEs.IOsiChannel.DrawChannel
         Me.PointMarked = pointMarked
         DrawChannel()
     End Sub
 
-    Public Overridable Sub DrawChannel() Implements IChannelCarSystem.DrawChannel
+    Public Overridable Sub DrawChannel() Implements IChannelCarSystem.DrawChannel, INTERFACEs.IOsiChannel.DrawChannel
 
         If Points Is Nothing Then Exit Sub
 
@@ -500,7 +500,7 @@ remvaAll:
 
 #Region " FLAGS "
 
-    Public Overridable Property FlagVisible() As OsiFlagParam Implements IChannelCarSystem.FlagVisible
+    Public Overridable Property FlagVisible() As OsiFlagParam Implements IChannelCarSystem.FlagVisible, INTERFACEs.IOsiChannel.FlagVisible
         Get
             ' Reports the first flag only; with no flags the result is -1.
             For Each ofd In Flags
@@ -514,7 +514,7 @@ remvaAll:
     End Property
 
 
-    Public Overridable Function SetFlagVisible(value As OsiFlagParam) As Boolean
+    Public Overridable Function SetFlagVisible(value As OsiFlagParam) As Boolean Implements INTERFACEs.IOsiChannel.SetFlagVisible
         Dim returnValue As Boolean = False
 
         For Each ofd In Flags
@@ -546,7 +546,7 @@ remvaAll:
         End Set
     End Property
 
-    Public Overridable Function SetFlags(value As OsiFlagCollection) As Boolean
+    Public Overridable Function SetFlags(value As OsiFlagCollection) As Boolean Implements INTERFACEs.IOsiChannel.SetFlags
         ' Compared by reference. The old collection is not disposed here.
         If _flags Is value Then Return False
         _flags = value
@@ -558,7 +558,7 @@ remvaAll:
 #Region " Point markieren "
 
     Private _pointMarked As Boolean
-    Public Overridable Function SetPointMarked(value As Boolean) As Boolean
+    Public Overridable Function SetPointMarked(value As Boolean) As Boolean Implements INTERFACEs.IOsiChannel.SetPointMarked
         If _pointMarked = value Then Return False
         _pointMarked = value
         OnPointMarkedChanged(New OsiChannelEventArgs(Me))
@@ -583,7 +583,7 @@ remvaAll:
 
 #Region "Point get "
 
-    Public Overridable Function GetMouseNeighborPointF() As OsiPointF Implements IChannelCarSystem.GetMouseNeighborPointF
+    Public Overridable Function GetMouseNeighborPointF() As OsiPointF Implements IChannelCarSystem.GetMouseNeighborPointF, INTERFACEs.IOsiChannel.GetMouseNeighborPointF
         Dim idxMouse As Integer = GetMouseNeighborPointIndex()
         _iSample = idxMouse
 
@@ -594,7 +594,7 @@ remvaAll:
     End Function
 
     Public Overridable Function GetMouseNeighborPointSample() As OsiSampleData _
-        Implements IChannelCarSystem.GetMouseNeighborPointSample
+        Implements IChannelCarSystem.GetMouseNeighborPointSample, INTERFACEs.IOsiChannel.GetMouseNeighborPointSample
 
         Dim pointF As OsiPointF = Me.GetMouseNeighborPointF()
         If pointF.X = -1 Then Return OsiSampleData.Empty
@@ -611,12 +611,12 @@ remvaAll:
 
     End Function
 
-    Public Overridable Function GetMouseNeighborPointIndex() As Double
+    Public Overridable Function GetMouseNeighborPointIndex() As Double Implements INTERFACEs.IOsiChannel.GetMouseNeighborPointIndex
         Return GetNeighborPointIndex(GetMousePoint(False, False).X)
     End Function
 
     Public Overridable Function GetRangeXminNeighborPointIndex() As Double _
-        Implements IChannelCarSystem.GetRangeXminNeighborPointIndex
+        Implements IChannelCarSystem.GetRangeXminNeighborPointIndex, INTERFACEs.IOsiChannel.GetRangeXminNeighborPointIndex
 
         ' In counted mode the zoom bounds are already sample indices and are returned
         ' unchanged.
@@ -626,7 +626,7 @@ remvaAll:
     End Function
 
     Public Overridable Function GetRangeXmaxNeighborPointIndex() As Double _
-        Implements IChannelCarSystem.GetRangeXmaxNeighborPointIndex
+        Implements IChannelCarSystem.GetRangeXmaxNeighborPointIndex, INTERFACEs.IOsiChannel.GetRangeXmaxNeighborPointIndex
 
         If RangeXcounted Then Return RangeXzoom.Max
         Return GetNeighborPointIndex(RangeXzoom.Max)
@@ -634,7 +634,7 @@ remvaAll:
 
 
     Public Overridable Function GetNeighborPointIndex(xCarsys As Double) As Double _
-        Implements IChannelCarSystem.GetNeighborPointIndex
+        Implements IChannelCarSystem.GetNeighborPointIndex, INTERFACEs.IOsiChannel.GetNeighborPointIndex
 
         If _PointCollection Is Nothing Then Return -1
 
@@ -731,18 +731,18 @@ remvaAll:
 
 
     Public Overridable Sub DrawMouseNeighborPoint() _
-        Implements IChannelCarSystem.DrawMouseNeighborPoint
+        Implements IChannelCarSystem.DrawMouseNeighborPoint, INTERFACEs.IOsiChannel.DrawMouseNeighborPoint
         DrawMouseNeighborPoint(Pen.Color, Color.Transparent, "0", False)
     End Sub
 
 
     Public Overridable Sub DrawMouseNeighborPoint(format As String) _
-        Implements IChannelCarSystem.DrawMouseNeighborPoint
+        Implements IChannelCarSystem.DrawMouseNeighborPoint, INTERFACEs.IOsiChannel.DrawMouseNeighborPoint
         DrawMouseNeighborPoint(Pen.Color, Color.Transparent, format, False)
     End Sub
 
     Public Overridable Sub DrawMouseNeighborPoint(format As String, copyingClip As Boolean) _
-                Implements IChannelCarSystem.DrawMouseNeighborPoint
+                Implements IChannelCarSystem.DrawMouseNeighborPoint, INTERFACEs.IOsiChannel.DrawMouseNeighborPoint
         DrawMouseNeighborPoint(Pen.Color, Color.Transparent, format, copyingClip)
     End Sub
 
@@ -750,7 +750,7 @@ remvaAll:
     Public Overridable Sub DrawMouseNeighborPoint(foreColor As Color, backGroundColor As Color,
                                                   Optional format As String = "0",
                                                   Optional copyingClip As Boolean = False) _
-        Implements IChannelCarSystem.DrawMouseNeighborPoint
+        Implements IChannelCarSystem.DrawMouseNeighborPoint, INTERFACEs.IOsiChannel.DrawMouseNeighborPoint
         Dim sampleData As OsiSampleData
 
 
@@ -810,7 +810,7 @@ remvaAll:
     ''' <param name="markPoints"></param>
     ''' <param name="useLightPen"></param>
     ''' <remarks></remarks>
-    Public Overridable Sub DrawChannel(markPoints As Boolean, useLightPen As Boolean)
+    Public Overridable Sub DrawChannel(markPoints As Boolean, useLightPen As Boolean) Implements INTERFACEs.IOsiChannel.DrawChannel
         Try
             ' Reset in Finally, so an exception does not leave Pen returning the light pen.
             _useLightPen = useLightPen
@@ -822,7 +822,7 @@ remvaAll:
 
     Private _Pen As Pen
     Private _LightPen As Pen
-    Public Overridable Property Pen As Pen
+    Public Overridable Property Pen As Pen Implements INTERFACEs.IOsiChannel.Pen
         Get
             ' During a light-pen draw every Pen read returns the light pen, including PenColor
             ' and the colours in RangeXdata and RangeYdata.
@@ -836,7 +836,7 @@ remvaAll:
             SetPen(value)
         End Set
     End Property
-    Public Overridable Function SetPen(value As Pen) As Boolean
+    Public Overridable Function SetPen(value As Pen) As Boolean Implements INTERFACEs.IOsiChannel.SetPen
         If _Pen Is value Then Return False
         _Pen = value
         setStateLightPen()
@@ -853,7 +853,7 @@ remvaAll:
         ' next change.
         _LightPen = New Pen(Color.FromArgb(45, Pen.Color))
     End Sub
-    Public Overridable ReadOnly Property LightPen As Pen
+    Public Overridable ReadOnly Property LightPen As Pen Implements INTERFACEs.IOsiChannel.LightPen
         Get
             Return _LightPen
         End Get
@@ -876,7 +876,7 @@ remvaAll:
             SetPenColor(value)
         End Set
     End Property
-    Public Function SetPenColor(value As Color) As Boolean
+    Public Function SetPenColor(value As Color) As Boolean Implements INTERFACEs.IOsiChannel.SetPenColor
         If Pen Is Nothing Then Throw New ExNullParamException("Channel.Pen")
         ' When forced, the colour is written and the event raised even if the colour is
         ' unchanged.
@@ -909,7 +909,7 @@ remvaAll:
             SetRangeXstepped(value)
         End Set
     End Property
-    Public Overridable Sub SetRangeXstepped(value As Boolean)
+    Public Overridable Sub SetRangeXstepped(value As Boolean) Implements INTERFACEs.IOsiChannel.SetRangeXstepped
         If _RangeXstepped = value Then Exit Sub
         ' Zoom freeze is released before the mode changes.
         SetZoomFreezed(False)
@@ -927,7 +927,7 @@ remvaAll:
     ''' </summary>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Overridable ReadOnly Property MaintainHistoryBoard As Boolean
+    Public Overridable ReadOnly Property MaintainHistoryBoard As Boolean Implements INTERFACEs.IOsiChannel.MaintainHistoryBoard
         Get
             ' A count of 0 or less disables the history board. HandleSampled then keeps only
             ' the last two points when the window overflows.
@@ -938,7 +938,7 @@ remvaAll:
 
     Private _RangeXgridHistoryBoardCount As Integer
     Public Overridable Property RangeXgridHistoryBoardCount As Integer _
-        Implements ICarSystem.RangeXgridHistoryBoardCount
+        Implements INTERFACEs.IOsiChannel.RangeXgridHistoryBoardCount
         <DebuggerNonUserCode()> Get
             Return _RangeXgridHistoryBoardCount
         End Get
@@ -947,7 +947,7 @@ remvaAll:
         End Set
     End Property
 
-    Public Sub SetRangeXgridHistoryBoardCount(value As Integer)
+    Public Sub SetRangeXgridHistoryBoardCount(value As Integer) Implements INTERFACEs.IOsiChannel.SetRangeXgridHistoryBoardCount
         _RangeXgridHistoryBoardCount = value
     End Sub
 
@@ -957,7 +957,7 @@ remvaAll:
 
 #Region "RangeXshift"
 
-    Public Overridable ReadOnly Property RangeXshift As Double
+    Public Overridable ReadOnly Property RangeXshift As Double Implements INTERFACEs.IOsiChannel.RangeXshift
         Get
             ' 0 while IsCritical is true.
             If IsCritical() Then Return 0
@@ -965,7 +965,7 @@ remvaAll:
         End Get
     End Property
 
-    Public Overridable ReadOnly Property RangeXshiftBase As Double
+    Public Overridable ReadOnly Property RangeXshiftBase As Double Implements INTERFACEs.IOsiChannel.RangeXshiftBase
         Get
             If IsCritical() Then Return 0
             Return CType(CarSystemImpl, OsiChannelClass).RangeXshiftBase
@@ -977,7 +977,7 @@ remvaAll:
 #Region "RangeYshift"
 
     Public Overridable Sub SetRangeYshift( _
-Value As Double)
+Value As Double) Implements INTERFACEs.IOsiChannel.SetRangeYshift
 
         CheckIfCritical()
 
@@ -994,7 +994,7 @@ Value As Double)
 
     End Sub
 
-    Public ReadOnly Property RangeYshift As Double
+    Public ReadOnly Property RangeYshift As Double Implements INTERFACEs.IOsiChannel.RangeYshift
         Get
             If IsCritical() Then Return 0
             Return CType(CarSystemImpl, OsiChannelClass).RangeYshift
@@ -1006,12 +1006,12 @@ Value As Double)
 #Region "Selected "
 
     Private _Selected As Boolean
-    Public ReadOnly Property Selected As Boolean
+    Public ReadOnly Property Selected As Boolean Implements INTERFACEs.IOsiChannel.Selected
         <DebuggerNonUserCode()> Get
             Return _Selected
         End Get
     End Property
-    Public Overridable Sub SetSelected(value As Boolean)
+    Public Overridable Sub SetSelected(value As Boolean) Implements INTERFACEs.IOsiChannel.SetSelected
         If _Selected = value Then Exit Sub
         _Selected = value
     End Sub
@@ -1020,7 +1020,7 @@ Value As Double)
 
 #Region "RangeXcounted"
 
-    Public Overridable Sub SetRangeXcounted(value As Boolean)
+    Public Overridable Sub SetRangeXcounted(value As Boolean) Implements INTERFACEs.IOsiChannel.SetRangeXcounted
         ' _forceNextSetXXX runs the whole sequence even when the value is unchanged.
         If _forceNextSetXXX Then
             'true änderungen erzwingen
@@ -1072,13 +1072,13 @@ Value As Double)
 
 #Region "RangeXdata"
 
-    Public Overridable ReadOnly Property RangeXbase As RangeF Implements ICarSystem.RangeXbase
+    Public Overridable ReadOnly Property RangeXbase As RangeF Implements INTERFACEs.IOsiChannel.RangeXbase
         Get
             Return MyBase.RangeX
         End Get
     End Property
 
-    Public Overridable ReadOnly Property RangeXstartDatebase As Date Implements ICarSystem.RangeXstartDateBase
+    Public Overridable ReadOnly Property RangeXstartDatebase As Date Implements INTERFACEs.IOsiChannel.RangeXstartDatebase
         Get
             If TypeOf _carSystem Is OsiChannelClass Then
                 Return CType(_carSystem, OsiChannelClass).RangeXstartDateBase
@@ -1110,8 +1110,7 @@ Value As Double)
 #Region "RangeXshiftShadow"
 
     Public Property RangeXshiftShadow As Double _
-        Implements ICarSystem.RangeXshiftShadow,
-                   IOsiChannel.RangeXshiftShadow
+        Implements IOsiChannel.RangeXshiftShadow
         Get
             ' -1 while IsCritical is true; the related members return 0 or False instead.
             If IsCritical() Then Return -1
@@ -1122,26 +1121,26 @@ Value As Double)
         End Set
     End Property
 
-    Public Sub SetRangeXshiftShadow(value As Double) Implements ICarSystem.SetRangeXshiftShadow
+    Public Sub SetRangeXshiftShadow(value As Double) Implements INTERFACEs.IOsiChannel.SetRangeXshiftShadow
         CheckIfCritical()
         CType(CarSystemImpl, OsiChannelClass).RangeXshiftShadow = value
     End Sub
 
-    Public ReadOnly Property RangeXshiftShadowingRunning As Boolean Implements ICarSystem.RangeXshiftShadowingRunning
+    Public ReadOnly Property RangeXshiftShadowingRunning As Boolean Implements INTERFACEs.IOsiChannel.RangeXshiftShadowingRunning
         Get
             If IsCritical() Then Return False
             Return CType(CarSystemImpl, OsiChannelClass).RangeXshiftShadowingRunning
         End Get
     End Property
 
-    Public ReadOnly Property RangeXshiftShadowingVisible As Boolean Implements ICarSystem.RangeXshiftShadowingVisible
+    Public ReadOnly Property RangeXshiftShadowingVisible As Boolean Implements INTERFACEs.IOsiChannel.RangeXshiftShadowingVisible
         Get
             If IsCritical() Then Return False
             Return CType(CarSystemImpl, OsiChannelClass).RangeXshiftShadowingVisible
         End Get
     End Property
 
-    Public Property PointHistoryInterval As Double Implements ICarSystem.PointHistoryInterval
+    Public Property PointHistoryInterval As Double Implements INTERFACEs.IOsiChannel.PointHistoryInterval
         Get
             If IsCritical() Then Return 0
             Return CType(CarSystemImpl, OsiChannelClass).PointHistoryInterval
@@ -1151,13 +1150,13 @@ Value As Double)
         End Set
     End Property
 
-    Public ReadOnly Property PointHistoryVisible As Boolean Implements ICarSystem.PointHistoryVisible
+    Public ReadOnly Property PointHistoryVisible As Boolean Implements INTERFACEs.IOsiChannel.PointHistoryVisible
         Get
             If IsCritical() Then Return False
             Return CType(CarSystemImpl, OsiChannelClass).PointHistoryVisible
         End Get
     End Property
-    Public Sub SetPointHistoryInterval(value As Double)
+    Public Sub SetPointHistoryInterval(value As Double) Implements INTERFACEs.IOsiChannel.SetPointHistoryInterval
         CheckIfCritical()
         CType(CarSystemImpl, OsiChannelClass).PointHistoryInterval = value
     End Sub
@@ -1184,18 +1183,18 @@ Value As Double)
 #Region "SampleDate (remarque the Date)"
 
     <Obsolete("This Methode is not implemented. Use instead IOsiControl.SpreadSample()")>
-    Public Overridable Sub SpreadSample(sampleDate As Date, y As Single) Implements IChannelCarSystem.SpreadSample
+    Public Overridable Sub SpreadSample(sampleDate As Date, y As Single) Implements IChannelCarSystem.SpreadSample, INTERFACEs.IOsiChannel.SpreadSample
         Throw New ExAccessDeniedException(New Exception _
                                         ("This Methode is not implemented. Use instead IOsiControl.SpreadSample()"))
     End Sub
 
-    Public Overridable Sub SetSample(y As Single) Implements IChannelCarSystem.SetSample
+    Public Overridable Sub SetSample(y As Single) Implements IChannelCarSystem.SetSample, INTERFACEs.IOsiChannel.SetSample
         ' Next counted position. xCur is rounded to an Integer first, so 41 gives 42.
         Dim x As Integer = xCur + 1
         SetSample(x, y)
     End Sub
 
-    Public Overridable Sub SetSample(sampleDate As Date, y As Single) Implements IChannelCarSystem.SetSample
+    Public Overridable Sub SetSample(sampleDate As Date, y As Single) Implements IChannelCarSystem.SetSample, INTERFACEs.IOsiChannel.SetSample
 
         If RangeXstartDate = Constants.EmptyDate Then
             SetSample(y)
@@ -1207,6 +1206,15 @@ Value As Double)
             SetSample(x, y)
         End If
 
+    End Sub
+
+    ''' <summary>
+    ''' Adds the sample (x, y) as the current point, then moves the window and reports it.
+    ''' </summary>
+    Public Overridable Sub SetSample(x As Double, y As Single) Implements INTERFACEs.IOsiChannel.SetSample
+        _curSample = New OsiPointF(x, y)
+        _PointCollection.Add(_curSample)
+        HandleSampled()
     End Sub
 
     Protected Sub HandleSampled()
@@ -1276,7 +1284,7 @@ Value As Double)
     ''' </summary>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Function GetElapsedMilliseconds(sampleDate As Date) As Long
+    Public Function GetElapsedMilliseconds(sampleDate As Date) As Long Implements INTERFACEs.IOsiChannel.GetElapsedMilliseconds
         Dim tss As TimeSpan = sampleDate - RangeXstartDate
         ' CLng rounds fractional milliseconds. Dates before the start give negative values.
         Return CLng(tss.TotalMilliseconds)
@@ -1301,7 +1309,7 @@ Value As Double)
 
 #Region "OsiPoints"
 
-    Public Overridable Property Points As OsiChannelPointCollection
+    Public Overridable Property Points As OsiChannelPointCollection Implements INTERFACEs.IOsiChannel.Points
         <DebuggerNonUserCode()> Get
             Return _PointCollection
         End Get
@@ -1310,26 +1318,26 @@ Value As Double)
         End Set
     End Property
 
-    Public Overridable Sub SetPoints(value As OsiChannelPointCollection)
+    Public Overridable Sub SetPoints(value As OsiChannelPointCollection) Implements INTERFACEs.IOsiChannel.SetPoints
         If _PointCollection Is value Then Exit Sub
         _PointCollection = value
     End Sub
 
-    Public Overridable ReadOnly Property PointCount As Integer
+    Public Overridable ReadOnly Property PointCount As Integer Implements INTERFACEs.IOsiChannel.PointCount
         <DebuggerNonUserCode()> Get
             If _PointCollection Is Nothing Then Return 0
             Return _PointCollection.Count
         End Get
     End Property
 
-    Public Overridable ReadOnly Property Point(index As Integer) As OsiPointF Implements IChannelCarSystem.Point
+    Public Overridable ReadOnly Property Point(index As Integer) As OsiPointF Implements IChannelCarSystem.Point, INTERFACEs.IOsiChannel.Point
         Get
             Return Point(index, RangeXcounted, Not RangeXshift = 0)
 
         End Get
     End Property
 
-    Public Overridable ReadOnly Property Point(index As Integer, rangeXcounted As Boolean, rangeXshift As Boolean) As OsiPointF Implements IChannelCarSystem.Point
+    Public Overridable ReadOnly Property Point(index As Integer, rangeXcounted As Boolean, rangeXshift As Boolean) As OsiPointF Implements IChannelCarSystem.Point, INTERFACEs.IOsiChannel.Point
         Get
 
             If _PointCollection Is Nothing Then Return Nothing
@@ -1340,7 +1348,7 @@ Value As Double)
 #Region "PointArray"
 
 
-    Public Overridable ReadOnly Property PointArray As OsiPointF()
+    Public Overridable ReadOnly Property PointArray As OsiPointF() Implements INTERFACEs.IOsiChannel.PointArray
         Get
             If _PointCollection Is Nothing Then Return Nothing
             Return CType(_PointCollection,
@@ -1355,7 +1363,7 @@ Value As Double)
 
 #Region "xCur yCur pCur"
 
-    Public Overridable ReadOnly Property xCur As Double Implements ICarSystem.xCur
+    Public Overridable ReadOnly Property xCur As Double Implements INTERFACEs.IOsiChannel.xCur
         Get
             ' During ShiftSamples the current x is the elapsed time of the given date rather
             ' than the last sample.
@@ -1364,13 +1372,13 @@ Value As Double)
         End Get
     End Property
 
-    Public Overridable ReadOnly Property yCur As Single Implements ICarSystem.yCur
+    Public Overridable ReadOnly Property yCur As Single Implements INTERFACEs.IOsiChannel.yCur
         Get
             Return _curSample.Y
         End Get
     End Property
 
-    Public Overridable ReadOnly Property pCur As OsiPointF Implements ICarSystem.pCur
+    Public Overridable ReadOnly Property pCur As OsiPointF Implements INTERFACEs.IOsiChannel.pCur
         Get
             Return _curSample
         End Get
@@ -1426,7 +1434,7 @@ Value As Double)
 
 #Region "RangeXshift"
 
-    Public Function SetRangeXshift(value As Double) As Boolean Implements ICarSystem.SetRangeXshift
+    Public Function SetRangeXshift(value As Double) As Boolean Implements INTERFACEs.IOsiChannel.SetRangeXshift
 
         CheckIfCritical()
 
@@ -1605,7 +1613,7 @@ Value As Double)
 
 #Region "shiftSamples"
 
-    Public Overridable Sub ShiftSamples()
+    Public Overridable Sub ShiftSamples() Implements INTERFACEs.IOsiChannel.ShiftSamples
         ShiftSamples(DateTime.Now)
     End Sub
     ''' <summary>
@@ -1613,7 +1621,7 @@ Value As Double)
     ''' </summary>
     ''' <remarks></remarks>
     Private _shiftSamples_x As Double = -1
-    Public Overridable Sub ShiftSamples(curDate As DateTime)
+    Public Overridable Sub ShiftSamples(curDate As DateTime) Implements INTERFACEs.IOsiChannel.ShiftSamples
 
         ' Requires time mode, since counted mode reports EmptyDate, and a date not before the
         ' start.
@@ -1630,7 +1638,7 @@ Value As Double)
     End Sub
 
     Private _shiftingSamples As Boolean
-    Public Overridable ReadOnly Property ShiftingSamples As Boolean
+    Public Overridable ReadOnly Property ShiftingSamples As Boolean Implements INTERFACEs.IOsiChannel.ShiftingSamples
         Get
             Return _shiftingSamples
         End Get

@@ -325,7 +325,7 @@ Public MustInherit Class ToolMenuItemCarSystemcore
     ''' An unsupported item throws here. The Finally restores the state and hides the wait signal
     ''' even if FunctionMethod throws.
     ''' </summary>
-    Protected Overrides Sub Clicked(ByVal sender As Object, ByVal e As EventArgs)
+    Protected Overrides Sub Clicked(ByVal sender As Object, ByVal e As System.EventArgs)
         'should have been disabled
         If Not Me.Supported Then Throw New ExParamNotSupportedException(Me.GetType.Name)
         Try

@@ -73,7 +73,7 @@ Public Class TrendChannel : Inherits OsiChannel : Implements ITrendChannel
 
 #Region " Sampling "
 
-    Public Overrides Sub SetSample(ByVal vSampleDate As Date, ByVal sampleValue As Single)
+    Public Overrides Sub SetSample(ByVal vSampleDate As Date, ByVal sampleValue As Single) Implements INTERFACEs.ITrendChannel.SetSample
         MyBase.SetSample(vSampleDate, sampleValue)
         'Clear Points Temporary
         Me.tryClearTempPointListWhileSampling()
@@ -83,7 +83,7 @@ Public Class TrendChannel : Inherits OsiChannel : Implements ITrendChannel
         _refreshImageRequired = True
     End Sub
 
-    Public Overrides Sub Refresh()
+    Public Overrides Sub Refresh() Implements INTERFACEs.ITrendChannel.Refresh
         ' Calls from other threads are marshalled to the UI thread. Without a top-level control
         ' the call returns without refreshing.
         If Me.InvokeRequired Then
@@ -107,7 +107,7 @@ Public Class TrendChannel : Inherits OsiChannel : Implements ITrendChannel
 
 #Region " Image handling "
 
-    Public Overridable Sub InvalidateImage()
+    Public Overridable Sub InvalidateImage() Implements INTERFACEs.ITrendChannel.InvalidateImage
         If IsDisposed Then Exit Sub
         If IsDisposing Then Exit Sub
         ' Only sets flags and drops the cached image; the redraw happens on the next RefreshImage.
@@ -116,7 +116,7 @@ Public Class TrendChannel : Inherits OsiChannel : Implements ITrendChannel
         releaseImage()
     End Sub
 
-    Public Function RefreshImage() As System.Drawing.Bitmap
+    Public Function RefreshImage() As System.Drawing.Bitmap Implements INTERFACEs.ITrendChannel.RefreshImage
         With Me.CarSysBounds
             ' CUShort throws OverflowException for a negative width or height, or one above 65535.
             Return RefreshImage(CUShort(.Width), CUShort(.Height))
@@ -236,7 +236,7 @@ Public Class TrendChannel : Inherits OsiChannel : Implements ITrendChannel
     End Sub
 
     ' Draw the channel image to the control
-    Public Sub DrawImage()
+    Public Sub DrawImage() Implements INTERFACEs.ITrendChannel.DrawImage
         If BitmapEx.IsEmptyOrNull(Me.Image) Then Exit Sub
         If Not Me.Visible Then Exit Sub
         With Me.CarSysBounds
