@@ -1,0 +1,196 @@
+Imports System.Drawing
+Imports System.IO
+Imports DALDATOR.Core.Classes
+Imports DALDATOR.Core.Enums
+Imports DALDATOR.Core.Structures
+Imports NUnit.Framework
+
+''' <summary>008's file readers and writers on files written by the project's own writers.</summary>
+<TestFixture>
+Public Class ViewerTests
+
+    Private _files As New List(Of String)
+
+    Private Function TempFile(ByVal extension As String) As String
+        Dim f As String = Path.Combine(Path.GetTempPath(), "viewer_" & Guid.NewGuid().ToString("N") & extension)
+        _files.Add(f)
+        Return f
+    End Function
+
+    <TearDown>
+    Public Sub DeleteFiles()
+        For Each f As String In _files
+            If File.Exists(f) Then File.Delete(f)
+        Next
+        _files.Clear()
+    End Sub
+
+    Private Shared ReadOnly StartDate As New Date(2026, 12, 14, 10, 0, 0)
+
+    ''' <summary>A 2-channel, 3-sample data log: sample s of channel c is s*10+c, s*100 ms after the start.</summary>
+    Private Function WriteDataLog() As String
+        Dim f As String = TempFile(".dl.txt")
+        Using dl As New DataLogger
+            dl.OpenStreamWriter(Nothing, f)
+            dl.WriteStreamHeader(Nothing, 2, 3, StartDate, StartDate.AddMilliseconds(200),
+                                 {New RangeF(0, 100), New RangeF(-10, 10)}, {"C", "%"}, {"Temp", "Emis"},
+                                 {New Pen(Color.Red), New Pen(Color.Blue)}, {UniqueState.NonUnique, UniqueState.Unique}, Nothing)
+            For s As Integer = 1 To 3
+                For c As Integer = 1 To 2
+                    dl.WriteStreamSample(Nothing, c, s, (s - 1) * 100, CSng(s * 10 + c))
+                Next
+            Next
+            dl.CloseStreamWriter()
+        End Using
+        Return f
+    End Function
+
+    Private Shared Sub ReadHeader(ByVal dl As DataLogger, ByRef channelCount As Integer, ByRef samplesCount As Integer, ByRef startDate As Date, ByRef endDate As Date, ByRef ranges() As RangeF, ByRef units() As String, ByRef names() As String, ByRef pens() As Pen, ByRef uniques() As UniqueState)
+        Dim flags()() As OsiFlagData = Nothing
+        Dim attached() As Object = Nothing
+        dl.ReadStreamHeader(Nothing, channelCount, samplesCount, startDate, endDate, ranges, units, names, pens, uniques, flags, attached)
+    End Sub
+
+    <Test>
+    Public Sub DataLog_WrittenFileReadsBackHeaderAndSamples()
+        Dim f As String = WriteDataLog()
+        Using dl As New DataLogger
+            dl.OpenStreamReader(Nothing, f)
+            Dim channelCount, samplesCount As Integer
+            Dim start, [end] As Date
+            Dim ranges() As RangeF = Nothing, units() As String = Nothing, names() As String = Nothing
+            Dim pens() As Pen = Nothing, uniques() As UniqueState = Nothing
+            ReadHeader(dl, channelCount, samplesCount, start, [end], ranges, units, names, pens, uniques)
+            Assert.AreEqual(2, channelCount)
+            Assert.AreEqual(3, samplesCount)
+            Assert.AreEqual(StartDate, start)
+            Assert.AreEqual(-10.0, ranges(1).Min)
+            Assert.AreEqual("%", units(1))
+            Assert.AreEqual("Emis", names(1))
+            Assert.AreEqual(Color.Blue.ToArgb, pens(1).Color.ToArgb)
+            Assert.AreEqual(UniqueState.Unique, uniques(1))
+
+            Dim sampleDate As Date, value As Single, attached() As Object = Nothing
+            For s As Integer = 1 To 3
+                For c As Integer = 1 To 2
+                    dl.ReadStreamSample(Nothing, c, s, sampleDate, value, attached)
+                    Assert.AreEqual(CSng(s * 10 + c), value)
+                    Assert.AreEqual(StartDate.AddMilliseconds((s - 1) * 100), sampleDate)
+                Next
+            Next
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub DataLog_SamplesMustBeReadInFileOrder()
+        Dim f As String = WriteDataLog()
+        Using dl As New DataLogger
+            dl.OpenStreamReader(Nothing, f)
+            Dim channelCount, samplesCount As Integer, start, [end] As Date
+            Dim ranges() As RangeF = Nothing, units() As String = Nothing, names() As String = Nothing
+            Dim pens() As Pen = Nothing, uniques() As UniqueState = Nothing
+            ReadHeader(dl, channelCount, samplesCount, start, [end], ranges, units, names, pens, uniques)
+            Dim sampleDate As Date, value As Single, attached() As Object = Nothing
+            Assert.Throws(Of Exception)(Sub() dl.ReadStreamSample(Nothing, 2, 1, sampleDate, value, attached))
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub DataLog_RangeExportRenumbersAndRebasesTheSamples()
+        Dim source As String = WriteDataLog()
+        Dim target As String = TempFile(".dl.txt")
+        Using dl As New DataLogger
+            ' Reversed bounds are swapped: samples 2..3 are copied.
+            dl.SaveStreamAsFile(source, target, 3, 2, New ProgressData)
+        End Using
+        Using dl As New DataLogger
+            dl.OpenStreamReader(Nothing, target)
+            Dim channelCount, samplesCount As Integer, start, [end] As Date
+            Dim ranges() As RangeF = Nothing, units() As String = Nothing, names() As String = Nothing
+            Dim pens() As Pen = Nothing, uniques() As UniqueState = Nothing
+            ReadHeader(dl, channelCount, samplesCount, start, [end], ranges, units, names, pens, uniques)
+            Assert.AreEqual(2, samplesCount)
+            Assert.AreEqual(StartDate.AddMilliseconds(100), start)
+            Dim sampleDate As Date, value As Single, attached() As Object = Nothing
+            dl.ReadStreamSample(Nothing, 1, 1, sampleDate, value, attached)
+            Assert.AreEqual(21.0F, value)
+            Assert.AreEqual(start, sampleDate)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub DataLog_RangeExportRejectsSamplesOutsideTheFile()
+        Dim source As String = WriteDataLog()
+        Using dl As New DataLogger
+            Assert.Throws(Of ArgumentOutOfRangeException)(Sub() dl.SaveStreamAsFile(source, TempFile(".dl.txt"), 1, 4, New ProgressData))
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub Schmiede_HeaderFindsCountDatesAndRangesOfBothChannels()
+        Dim f As String = TempFile(".schmiede.txt")
+        File.WriteAllLines(f, {"Auftrag: 4711", "Artikel: Welle",
+                               "14.12.2026 10:00:01 1 = 850 = 900",
+                               "14.12.2026 10:00:02 2 = 870 = 910",
+                               "Bemerkung ohne Messwert",
+                               "14.12.2026 10:00:03 3 = 860 = 950"})
+        Using reader As New SchmiedeReader
+            reader.OpenStreamReader(Nothing, f)
+            Dim channelCount, samplesCount As Integer, start, [end] As Date
+            Dim ranges() As RangeF = Nothing, units() As String = Nothing, names() As String = Nothing
+            Dim pens() As Pen = Nothing, uniques() As UniqueState = Nothing, flags()() As OsiFlagData = Nothing, attached() As Object = Nothing
+            reader.ReadStreamHeader(Nothing, channelCount, samplesCount, start, [end], ranges, units, names, pens, uniques, flags, attached)
+            Assert.AreEqual(2, channelCount)
+            Assert.AreEqual(3, samplesCount)
+            Assert.AreEqual(New Date(2026, 12, 14, 10, 0, 1), start)
+            Assert.AreEqual(New Date(2026, 12, 14, 10, 0, 3), [end])
+            Assert.IsTrue(ranges(0).Min < 850 AndAlso ranges(0).Max > 870)
+            Assert.AreEqual("Temp 2", names(1))
+            ' Text lines between samples are skipped when samples are read.
+            Dim sampleDate As Date, value As Single
+            For s As Integer = 1 To 3
+                reader.ReadStreamSample(Nothing, 1, s, sampleDate, value, attached)
+                reader.ReadStreamSample(Nothing, 2, s, sampleDate, value, attached)
+            Next
+            Assert.AreEqual(950.0F, value)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub RoiD_TabSeparatedRecordGivesChannelsFromItsHeaderLine()
+        Dim f As String = TempFile(".RoiD")
+        File.WriteAllLines(f, {"Date" & vbTab & "Time" & vbTab & "Sec after 00:00" & vbTab & "Pyrometer" & vbTab & "Emissivity",
+                               "2026-12-14" & vbTab & "10:00:00" & vbTab & "36000250" & vbTab & "850" & vbTab & "95",
+                               "2026-12-14" & vbTab & "10:00:01" & vbTab & "36001500" & vbTab & "870" & vbTab & "96"})
+        Dim reader As DALDATOR.Core.INTERFACEs.IPointStreamReader = New RoiDReader
+        reader.OpenStreamReader(Nothing, f)
+        Dim channelCount, samplesCount As Integer, start, [end] As Date
+        Dim ranges() As RangeF = Nothing, units() As String = Nothing, names() As String = Nothing
+        Dim pens() As Pen = Nothing, uniques() As UniqueState = Nothing, flags()() As OsiFlagData = Nothing, attached() As Object = Nothing
+        reader.ReadStreamHeader(Nothing, channelCount, samplesCount, start, [end], ranges, units, names, pens, uniques, flags, attached)
+        Assert.AreEqual(2, channelCount)
+        Assert.AreEqual(2, samplesCount)
+        Assert.AreEqual({"Pyrometer", "Emissivity"}, names)
+        ' A pyrometer record: the temperature channel is not unique, the others are.
+        Assert.AreEqual({UniqueState.False, UniqueState.True}, uniques)
+        Assert.AreEqual(New Date(2026, 12, 14, 10, 0, 0).AddMilliseconds(250), start)
+        Dim sampleDate As Date, value As Single
+        reader.ReadStreamSample(Nothing, 2, 1, sampleDate, value, attached)
+        Assert.AreEqual(95.0F, value)
+        reader.CloseStreamReader()
+    End Sub
+
+    <Test>
+    Public Sub RoiD_FileWithoutTheDateTimeColumnsIsRejected()
+        Dim f As String = TempFile(".RoiD")
+        File.WriteAllLines(f, {"Time" & vbTab & "Date" & vbTab & "x"})
+        Dim reader As DALDATOR.Core.INTERFACEs.IPointStreamReader = New RoiDReader
+        reader.OpenStreamReader(Nothing, f)
+        Dim channelCount, samplesCount As Integer, start, [end] As Date
+        Dim ranges() As RangeF = Nothing, units() As String = Nothing, names() As String = Nothing
+        Dim pens() As Pen = Nothing, uniques() As UniqueState = Nothing, flags()() As OsiFlagData = Nothing, attached() As Object = Nothing
+        Assert.Throws(Of NotSupportedException)(Sub() reader.ReadStreamHeader(Nothing, channelCount, samplesCount, start, [end], ranges, units, names, pens, uniques, flags, attached))
+        reader.CloseStreamReader()
+    End Sub
+
+End Class
