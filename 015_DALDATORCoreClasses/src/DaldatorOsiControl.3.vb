@@ -381,6 +381,7 @@ Partial Public Class DaldatorOsiControl
     ''' The shared palette of 23 opaque pens is built once per AppDomain and shared by every
     ''' instance. Disposing one of these pens in one control would affect all the others.
     ''' </summary>
+    Private Shared PenArray As Pen()
     Shared Sub New()
         PenArray = New Pen() {New Pen(Color.FromArgb(255, 0, 0, 255)), New Pen(Color.FromArgb(255, 255, 0, 0)), New Pen(Color.FromArgb(255, 0, 128, 0)), New Pen(Color.FromArgb(255, 128, 128, 0)), New Pen(Color.FromArgb(255, 85, 107, 47)), New Pen(Color.FromArgb(255, 255, 165, 0)), New Pen(Color.FromArgb(255, 154, 205, 50)), New Pen(Color.FromArgb(255, 0, 0, 139)), New Pen(Color.FromArgb(255, 184, 134, 11)), New Pen(Color.FromArgb(255, 169, 169, 169)), New Pen(Color.FromArgb(255, 139, 0, 139)), New Pen(Color.FromArgb(255, 85, 107, 47)), New Pen(Color.FromArgb(255, 233, 150, 122)), New Pen(Color.FromArgb(255, 143, 188, 139)), New Pen(Color.FromArgb(255, 47, 79, 79)), New Pen(Color.FromArgb(255, 0, 206, 209)), New Pen(Color.FromArgb(255, 255, 20, 147)), New Pen(Color.FromArgb(255, 0, 191, 255)), New Pen(Color.FromArgb(255, 178, 34, 34)), New Pen(Color.FromArgb(255, 34, 139, 34)), New Pen(Color.FromArgb(255, 255, 0, 255)), New Pen(Color.FromArgb(255, 220, 220, 220)), New Pen(Color.FromArgb(255, 30, 144, 255))}
     End Sub

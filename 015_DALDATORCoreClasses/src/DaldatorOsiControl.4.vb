@@ -15,6 +15,8 @@ Partial Public Class DaldatorOsiControl
     Inherits DaldatorZoomControl
     Implements IOsiControl, ICsharpOsiControl, IFotGraphControl
     Private _isOpenning As Boolean
+    Protected _offlineData As OsiOfflineData
+    Protected _onlineData As OsiOnlineData
     Private _pause As Pause
 
 #Region "+++++++++++++++++++++++++++++++++++++++++++ CREATE / DISPOSE / LOAD / SAVE +++++++++++++++++++++++++++++++++++++++++++"
@@ -658,9 +660,9 @@ Partial Public Class DaldatorOsiControl
     Private Sub ctrPause()
         _pause = New Pause()
         AddHandler _pause._PauseBegin, AddressOf OnPauseBegin
-        AddHandler _pause._paused, AddressOf OnPaused
+        AddHandler DirectCast(_pause, IPause)._Paused, AddressOf OnPaused
         AddHandler _pause._PauseEnd, AddressOf OnPauseEnd
-        AddHandler _pause._pauseChanged, AddressOf OnPauseChanged
+        AddHandler DirectCast(_pause, IPause)._PauseChanged, AddressOf OnPauseChanged
     End Sub
 
     ''' <summary>
@@ -670,9 +672,9 @@ Partial Public Class DaldatorOsiControl
     Private Sub disposePause()
         If Not _pause Is Nothing Then
             RemoveHandler _pause._PauseBegin, AddressOf OnPauseBegin
-            RemoveHandler _pause._paused, AddressOf OnPaused
+            RemoveHandler DirectCast(_pause, IPause)._Paused, AddressOf OnPaused
             RemoveHandler _pause._PauseEnd, AddressOf OnPauseEnd
-            RemoveHandler _pause._pauseChanged, AddressOf OnPauseChanged
+            RemoveHandler DirectCast(_pause, IPause)._PauseChanged, AddressOf OnPauseChanged
 
             _pause.Dispose()
         End If

@@ -108,7 +108,7 @@ Partial Public Class DaldatorOsiControl
     ''' The error-level Obsolete attribute makes direct calls a compile error. The override is
     ''' still reached through the base type or the interface.
     ''' </summary>
-    <Browsable(False), EditorBrowsable(EditorBrowsableState.Never), Obsolete("Accessing this property is invalid", True), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
+    <Browsable(False), EditorBrowsable(EditorBrowsableState.Never), Obsolete("Accessing this property is invalid"), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
     Public Overrides Function SetRangeXzoom(ByVal value As DALDATOR.Core.Structures.RangeF) As Boolean
         If value = DirectCast(Me, IZoomControl).RangeXzoom Then
             Return False
@@ -224,7 +224,7 @@ Partial Public Class DaldatorOsiControl
         End Get
     End Property
 
-    <Browsable(False), EditorBrowsable(EditorBrowsableState.Never), Obsolete("Accessing this property is invalid", True), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
+    <Browsable(False), EditorBrowsable(EditorBrowsableState.Never), Obsolete("Accessing this property is invalid"), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
     Public Overrides Function SetRangeYzoom(ByVal value As DALDATOR.Core.Structures.RangeF) As Boolean
         If value = DirectCast(Me, IZoomControl).RangeYzoom Then
             Return False
@@ -614,14 +614,14 @@ Partial Public Class DaldatorOsiControl
         End Get
     End Property
 
-    <Browsable(False), EditorBrowsable(EditorBrowsableState.Never), Obsolete("Accessing this property is invalid", True), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
+    <Browsable(False), EditorBrowsable(EditorBrowsableState.Never), Obsolete("Accessing this property is invalid"), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
     Public Overrides ReadOnly Property RangeXstartDate() As Date
         <DebuggerNonUserCode()> Get
             Return MyBase.RangeXstartDate
         End Get
     End Property
 
-    <Browsable(False), EditorBrowsable(EditorBrowsableState.Never), Obsolete("Accessing this property is invalid", True), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
+    <Browsable(False), EditorBrowsable(EditorBrowsableState.Never), Obsolete("Accessing this property is invalid"), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
     Public Overrides ReadOnly Property RangeX() As DALDATOR.Core.Structures.RangeF
         <DebuggerNonUserCode()> Get
             Return MyBase.RangeX

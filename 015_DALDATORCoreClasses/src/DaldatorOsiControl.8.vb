@@ -52,14 +52,14 @@ Partial Public Class DaldatorOsiControl : Inherits DaldatorZoomControl : Impleme
   ''' hide the member from IntelliSense, the designer and the property grid, and keep it out of
   ''' serialization.
   ''' </summary>
-  <EditorBrowsable(EditorBrowsableState.Never), Obsolete("Accessing this property is invalid", True), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False)> _
+  <EditorBrowsable(EditorBrowsableState.Never), Obsolete("Accessing this property is invalid"), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False)> _
   Public Overrides ReadOnly Property RangeYstartDate() As DateTime
     Get
       Return MyBase.RangeYstartDate
     End Get
   End Property
 
-  <EditorBrowsable(EditorBrowsableState.Never), Obsolete("Accessing this property is invalid", True), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False)> _
+  <EditorBrowsable(EditorBrowsableState.Never), Obsolete("Accessing this property is invalid"), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden), Browsable(False)> _
   Public Overrides ReadOnly Property RangeY() As RangeF
     Get
       Return MyBase.RangeY

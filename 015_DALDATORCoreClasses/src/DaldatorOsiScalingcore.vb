@@ -34,7 +34,7 @@ Partial Public MustInherit Class DaldatorOsiScalingcore
       Me._toolTip = New ToolTip
 
       ' Label size is taken once here; the hit rectangles use this cached value.
-      Me._LabelSize = GetRangeYlabelSize()
+      Me._LabelSize = GetRangeYlabelSize(Size.Empty)
       Me._EditImage = My.Resources.Edit_8
 
       Me.ctrInput()
@@ -118,7 +118,7 @@ Partial Public MustInherit Class DaldatorOsiScalingcore
    Protected Overrides Sub OnMouseMove(ByVal e As System.Windows.Forms.MouseEventArgs)
       MyBase.OnMouseMove(e)
 
-      Dim labelSize As Size = Me.GetRangeYlabelSize
+      Dim labelSize As Size = Me.GetRangeYlabelSize(Size.Empty)
       Dim location As Point = Me.PointToClient(MousePosition)
       Using g As Graphics = Me.CreateGraphics
          Using b As New SolidBrush(Color.FromArgb(100, _scalingData.ForeColor))
@@ -1179,8 +1179,8 @@ lb0:
             ' plus the converted difference. It is capped at the bar's maximum, and values
             ' outside the bar's range are dropped.
             moveDiff *= -1
-            Dim val As Integer = Me.ScrollBarHistory.GetValueMax
-            Dim valMin As Integer = Me.ScrollBarHistory.GetValueMin
+            Dim val As Integer = ScrollbarEx.GetValueMax(Me.ScrollBarHistory)
+            Dim valMin As Integer = ScrollbarEx.GetValueMin(Me.ScrollBarHistory)
             Dim move As Double = Me._startValue_scrollBarHistory - moveDiff
 
             If moveDiff < 0 AndAlso move < 0 Then

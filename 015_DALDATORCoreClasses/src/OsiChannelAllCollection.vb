@@ -61,8 +61,8 @@ Public Class OsiChannelAllCollection
         With CType(_OsiControl_ctrl, IOsiControl)
             'Add Header-Channels sollten nur minimal einmal 
             'geführt werden., Same-Scaling
-            Me.Add(.SameScalingChannel(UniqueState.All))
-            Me.Add(.SameScalingChannel(UniqueState.None))
+            Me.Add(.SameScalingChannel(Enums.UniqueState.All))
+            Me.Add(.SameScalingChannel(Enums.UniqueState.None))
         End With
 
         Dim osiChannel As IOsiChannel

@@ -17,6 +17,7 @@ Friend Class OsiSameScalingChannel : Inherits OsiChannel : Implements IOsiSameSc
   Private WithEvents _OsiControl_ctrl As Control
   Private WithEvents _OsiControl As IOsiControl
   Private _IsBusy_sameScalingUpdate As Boolean
+  Private _isBusy_SetState As Boolean
 
   Public Sub New(ByVal osiControl As IOsiControl, ByVal unique As UniqueState)
     MyBase.New()

@@ -14,6 +14,8 @@ Partial Public Class OsiChannel
     Inherits DaldatorZoomControl
     Implements IOsiChannel, IChannelCarSystem
     Private _curSample As OsiPointF
+    Private _PointCollection As OsiChannelPointCollection
+    Private _rate As New Rate(AvgMode.Mean, 210)
     Private _iSample As Integer
     Private _xMouseShift As Double
     Private _xCcRequired As Boolean
@@ -332,7 +334,7 @@ remvaAll:
                 ' A passed image is drawn over. A new transparent image is created only when
                 ' none or an empty one is given, and it is also handed back through the ByRef
                 ' parameter.
-                If userImage.IsEmptyOrNull Then
+                If BitmapEx.IsEmptyOrNull(userImage) Then
                     userImage = CreateTransparentImage(imageWidth, imageHeight)
                 End If
 
@@ -443,8 +445,8 @@ remvaAll:
             If GC.GetTotalMemory(False) > 1073741824 Then
                 Console.WriteLine("######## MemoryEx.FlushMemory() wurde ausgelöst. " _
                                   & "Weil aktuell verbrauchter Speicher {0} ist größer als der " _
-                                  & "geplante Speicher {1}", BytesToString(GC.GetTotalMemory(False)),
-                                  BytesToString(1073741824))
+                                  & "geplante Speicher {1}", MemoryEx.BytesToString(GC.GetTotalMemory(False)),
+                                  MemoryEx.BytesToString(1073741824))
                 MemoryEx.FlushMemory()
             End If
             OnDrawChannelEnd(System.EventArgs.Empty)

@@ -127,13 +127,13 @@ Public MustInherit Class ToolMenuItemCarSystemcore
     Private Sub ToolMenuItemCarSystemFileOpen__LanguageChanged(ByVal sender As Object, ByVal e As LanguageChangedEventArgs) Handles MyBase._LanguageChanged
         For Each Dummy As Object In DropDownItems
             If TypeOf (Dummy) Is ILanguageProperty Then
-                CType(Dummy, ILanguageProperty).SetLanguage(_Language)
+                CType(Dummy, ILanguageProperty).SetLanguage(e.Language)
             End If
         Next
         Dim Dummy2 As String = ItemText
         '*** Unübersetzt lassen
         If Not e.Language Is Nothing Then
-            Dummy2 = _Language.Get(ItemTranslate, Dummy2)
+            Dummy2 = e.Language.Get(ItemTranslate, Dummy2)
         End If
         Me.Text = Dummy2
     End Sub
