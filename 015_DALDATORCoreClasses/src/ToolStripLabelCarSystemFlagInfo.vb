@@ -109,6 +109,16 @@ Partial Public Class ToolMenuItemCarSystemFlagInfo
         AddHandler Me.DropDownOpening, AddressOf ToolMenuItemCarSystemFlagInfo_DropDownOpening
     End Sub
 
+    ''' <summary>
+    ''' When the menu opens, each choice updates its check mark from the viewer's current flag
+    ''' display.
+    ''' </summary>
+    Private Sub ToolMenuItemCarSystemFlagInfo_DropDownOpening(ByVal sender As Object, ByVal e As System.EventArgs)
+        For Each item As ToolStripItem In DropDownItems
+            If TypeOf item Is IToolStateFunction Then DirectCast(item, IToolStateFunction).SetState()
+        Next
+    End Sub
+
     Public Overrides ReadOnly Property ItemImage() As System.Drawing.Bitmap
         Get
             Return My.Resources.info_16
