@@ -123,7 +123,7 @@ Public Class CommentRectangle
     ''' This is the single place that raises _TextChanged. Derived classes can override it to react
     ''' to text changes before or after the event.
     ''' </summary>
-    Protected Overridable Sub OnTextChanged(e As EventArgs)
+    Protected Overridable Sub OnTextChanged(e As System.EventArgs)
         RaiseEvent _TextChanged(Me, e)
     End Sub
 
@@ -311,7 +311,7 @@ Public Class CommentEllipse
         End Set
     End Property
 
-    Protected Overridable Sub OnTextChanged(e As EventArgs)
+    Protected Overridable Sub OnTextChanged(e As System.EventArgs)
         RaiseEvent _TextChanged(Me, e)
     End Sub
 
@@ -486,7 +486,7 @@ Public Class CommentPolygon
         End Set
     End Property
 
-    Protected Overridable Sub OnTextChanged(e As EventArgs)
+    Protected Overridable Sub OnTextChanged(e As System.EventArgs)
         RaiseEvent _TextChanged(Me, e)
     End Sub
 

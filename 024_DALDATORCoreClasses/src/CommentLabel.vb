@@ -103,10 +103,10 @@ Public Class CommentLabel
             OnTextChanged(EventArgs.Empty)
         End Set
     End Property
-    Protected Overridable Sub OnTextChanged(ByVal e As EventArgs)
+    Protected Overridable Sub OnTextChanged(ByVal e As System.EventArgs)
         RaiseEvent _TextChanged(Me, e)
     End Sub
-    Public Event _TextChanged(ByVal sender As Object, ByVal e As EventArgs) Implements INTERFACEs.IPointStreamCommentObject._TextChanged
+    Public Event _TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Implements INTERFACEs.IPointStreamCommentObject._TextChanged
     Public Overrides Property Selected() As Boolean
         Get
             ' A read-only label always reports not selected, so OnDraw never draws its

@@ -103,11 +103,11 @@ Public Class CommentPoint
         End Set
     End Property
 
-    Protected Overridable Sub OnTextChanged(e As EventArgs)
+    Protected Overridable Sub OnTextChanged(e As System.EventArgs)
         RaiseEvent _TextChanged(Me, e)
     End Sub
 
-    Public Event _TextChanged(sender As Object, e As EventArgs) Implements IPointStreamCommentObject._TextChanged
+    Public Event _TextChanged(sender As Object, e As System.EventArgs) Implements IPointStreamCommentObject._TextChanged
 
     'Set ReadOnly-Property
     Public Overrides Property Selected As Boolean
@@ -195,11 +195,11 @@ Public Class CommentPoint
         CommentObject.OnTextBoxKeyUp(Me, e)
     End Sub
 
-    Public Sub ShowEdit(drawArea As Control) Implements INTERFACEs.IDrawObject.ShowEdit
+    Public Sub ShowEdit(drawArea As Control) Implements INTERFACEs.IPointStreamCommentObject.ShowEdit
         CommentObject.ShowEdit(Me, drawArea)
     End Sub
 
-    Public Sub HideEdit() Implements INTERFACEs.IDrawObject.HideEdit
+    Public Sub HideEdit() Implements INTERFACEs.IPointStreamCommentObject.HideEdit
         CommentObject.HideEdit(Me)
     End Sub
 

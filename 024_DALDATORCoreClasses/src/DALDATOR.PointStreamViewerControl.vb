@@ -327,7 +327,7 @@ Public Class DaldatorPointStreamTrendViewerOnline
     End Sub
 
 
-    Public Sub DrawBars(Optional ByVal barWidth As Integer = 10)
+    Public Sub DrawBars(Optional ByVal barWidth As Integer = 10) Implements INTERFACEs.IPointStreamViewerOnline.DrawBars
         DrawBars(UniqueState.Active, barWidth)
     End Sub
 
@@ -335,7 +335,7 @@ Public Class DaldatorPointStreamTrendViewerOnline
     ''' Every channel of the state takes a slot, visible or not, and the first sits at the right
     ''' edge. ShowBars is not checked here.
     ''' </summary>
-    Public Sub DrawBars(ByVal unique As UniqueState, Optional ByVal barWidth As Integer = 10)
+    Public Sub DrawBars(ByVal unique As UniqueState, Optional ByVal barWidth As Integer = 10) Implements INTERFACEs.IPointStreamViewerOnline.DrawBars
         Dim _CopyingClip As Boolean = CopyingClip
 
         Dim channelIndex As Integer = 0
@@ -378,7 +378,7 @@ Public Class DaldatorPointStreamTrendViewerOnline
         Return onlineChannel.DrawBar(fillColor, OnlineBarAlign.Left, String.Format("{0}{1}", onlineChannel.yCurAvg.ToString("0.00"), onlineChannel.RangeYunit), Me.Font, barWidth, barOffset)
     End Function
 
-    Public Function SetShowBars(ByVal value As Boolean) As Boolean
+    Public Function SetShowBars(ByVal value As Boolean) As Boolean Implements INTERFACEs.IPointStreamViewerOnline.SetShowBars
         SetShowBars = Not _ShowBars = value
         _ShowBars = value
     End Function

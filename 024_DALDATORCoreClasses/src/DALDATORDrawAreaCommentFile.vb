@@ -23,7 +23,7 @@ Public Class DALDATORDrawAreaCommentFile
         End Try
     End Sub
 
-    Public Overloads Property ActiveTool(ByVal vUnique As Boolean) As DrawToolType
+    Public Overloads Property ActiveTool(ByVal vUnique As Boolean) As DrawToolType Implements INTERFACEs.IPointStreamViewerDrawArea.ActiveTool
         Get
             Return MyBase.ActiveTool
         End Get
@@ -34,7 +34,7 @@ Public Class DALDATORDrawAreaCommentFile
         End Set
     End Property
 
-    ReadOnly Property Unique() As Boolean Implements IPointStreamViewerDrawArea.Unique
+    ReadOnly Property Unique() As Boolean
         Get
             Return _Unique
         End Get

@@ -84,7 +84,7 @@ Public Class DaldatorPointStreamTrendViewerComment
     End With
   End Sub
 
-  Public ReadOnly Property IsCommentMode As Boolean
+  Public ReadOnly Property IsCommentMode As Boolean Implements INTERFACEs.IPointStreamViewerComment.IsCommentMode
     Get
       ' Comment mode is the exact opposite of the draw area's read-only state; IsZoomMode
       ' reports the same flag the other way round.
@@ -93,7 +93,7 @@ Public Class DaldatorPointStreamTrendViewerComment
     End Get
   End Property
 
-  Public ReadOnly Property IsZoomMode As Boolean
+  Public ReadOnly Property IsZoomMode As Boolean Implements INTERFACEs.IPointStreamViewerComment.IsZoomMode
     Get
       Return DirectCast(DrawArea, IDrawAreaFile).ReadOnly
     End Get
@@ -210,7 +210,7 @@ Public Class DaldatorPointStreamTrendViewerComment
     End Set
   End Property
 
-  Public Overridable ReadOnly Property IsUnique As Boolean
+  Public Overridable ReadOnly Property IsUnique As Boolean Implements INTERFACEs.IPointStreamViewerComment.IsUnique
     Get
       Return _IsUnique
     End Get
@@ -230,7 +230,7 @@ Public Class DaldatorPointStreamTrendViewerComment
   ''' Returns Nothing for a zero width or height. Transparent leaves the new image transparent;
   ''' any other colour fills it first.
   ''' </summary>
-  Public Overridable Function CopyClipComment(imageWidth As UShort, imageHeight As UShort, backGroundColor As Color) As Bitmap
+  Public Overridable Function CopyClipComment(imageWidth As UShort, imageHeight As UShort, backGroundColor As Color) As Bitmap Implements INTERFACEs.IPointStreamViewerComment.CopyClipComment
 
     If imageWidth < 1 Then Return Nothing
     If imageHeight < 1 Then Return Nothing
@@ -251,7 +251,7 @@ Public Class DaldatorPointStreamTrendViewerComment
   ''' back to the control size. An empty or missing bitmap comes back unchanged. The same bitmap
   ''' is drawn onto and returned.
   ''' </summary>
-  Public Overridable Function CopyClipComment(userImage As Bitmap) As Bitmap
+  Public Overridable Function CopyClipComment(userImage As Bitmap) As Bitmap Implements INTERFACEs.IPointStreamViewerComment.CopyClipComment
     If BitmapEx.IsEmptyOrNull(userImage) Then Return userImage
     Dim previousSize = SavedDrawAreaSize
     Try
@@ -332,7 +332,7 @@ Public Class DaldatorPointStreamTrendViewerComment
     FitDrawObjects()
   End Sub
 
-  Private Sub DaldatorPointStreamTrendViewerComment__SameScalingForAllChannelsEnabledChanged(sender As Object, e As EventArgs) Handles Me._SameScalingForAllChannelsEnabledChanged
+  Private Sub DaldatorPointStreamTrendViewerComment__SameScalingForAllChannelsEnabledChanged(sender As Object, e As System.EventArgs) Handles Me._SameScalingForAllChannelsEnabledChanged
     FitDrawObjects()
   End Sub
 
@@ -352,7 +352,7 @@ Public Class DaldatorPointStreamTrendViewerComment
   ''' still down the flag stays set, so the mouse-up handler repeats the capture with the final
   ''' position.
   ''' </summary>
-  Public Overridable Sub FitCommentBounds()
+  Public Overridable Sub FitCommentBounds() Implements INTERFACEs.IPointStreamViewerComment.FitCommentBounds
     FitCommentBounds(True)
     FitCommentBounds(False)
     If MouseButtons = Windows.Forms.MouseButtons.Left Then Return
@@ -363,9 +363,9 @@ Public Class DaldatorPointStreamTrendViewerComment
   ''' The Y range is reversed here and reversed again inside PointToCarSystem. FitDrawObjects does
   ''' the same, so both directions must keep this pair matched.
   ''' </summary>
-  Public Overridable Sub FitCommentBounds(unique As Boolean)
-    Dim rangeX As RangeF
-    Dim rangeY As RangeF
+  Public Overridable Sub FitCommentBounds(unique As Boolean) Implements INTERFACEs.IPointStreamViewerComment.FitCommentBounds
+    Dim rangeX As Structures.RangeF
+    Dim rangeY As Structures.RangeF
     Dim zControl As IZoomControl = SelectedChannel(CType(unique, UniqueState))
     If zControl Is Nothing Then Return
     rangeX = zControl.RangeXzoom
@@ -380,7 +380,7 @@ Public Class DaldatorPointStreamTrendViewerComment
   ''' only point 1. The Finally block records the size even on an early return.
   ''' </summary>
   Public Overridable Sub FitCommentBounds(drawAreaSize As Size, _
-                                          carSystemRangeXzoom As RangeF, carSystemRangeYzoom As RangeF, unique As Boolean)
+                                          carSystemRangeXzoom As Structures.RangeF, carSystemRangeYzoom As Structures.RangeF, unique As Boolean) Implements INTERFACEs.IPointStreamViewerComment.FitCommentBounds
     Try
       Dim drawObjects = DrawArea.DrawList.Items
       If drawObjects Is Nothing Then Return
@@ -418,12 +418,12 @@ Public Class DaldatorPointStreamTrendViewerComment
     End Try
   End Sub
 
-  Public Overridable Sub FitDrawObjects()
+  Public Overridable Sub FitDrawObjects() Implements INTERFACEs.IPointStreamViewerComment.FitDrawObjects
     FitDrawObjects(True)
     FitDrawObjects(False)
   End Sub
 
-  Public Overridable Sub FitDrawObjects(unique As Boolean)
+  Public Overridable Sub FitDrawObjects(unique As Boolean) Implements INTERFACEs.IPointStreamViewerComment.FitDrawObjects
     FitDrawObjects(DirectCast(DrawArea, Control).Size, unique)
   End Sub
 
@@ -431,9 +431,9 @@ Public Class DaldatorPointStreamTrendViewerComment
   ''' When the selected channel is not in this group's list, X comes from the group's first
   ''' channel, while Y still comes from the selected channel.
   ''' </summary>
-  Public Overridable Sub FitDrawObjects(drawAreaSize As Size, unique As Boolean)
-    Dim rangeX As RangeF
-    Dim rangeY As RangeF
+  Public Overridable Sub FitDrawObjects(drawAreaSize As Size, unique As Boolean) Implements INTERFACEs.IPointStreamViewerComment.FitDrawObjects
+    Dim rangeX As Structures.RangeF
+    Dim rangeY As Structures.RangeF
     Dim zControl As IZoomControl = SelectedChannel(CType(unique, UniqueState))
     If zControl Is Nothing Then Return
     rangeX = zControl.RangeXzoom
@@ -449,7 +449,7 @@ Public Class DaldatorPointStreamTrendViewerComment
   End Sub
 
   Public Overridable Sub FitDrawObjects(drawAreaSize As Size, _
-                                        carSystemRangeXzoom As RangeF, carSystemRangeYzoom As RangeF, unique As Boolean)
+                                        carSystemRangeXzoom As Structures.RangeF, carSystemRangeYzoom As Structures.RangeF, unique As Boolean) Implements INTERFACEs.IPointStreamViewerComment.FitDrawObjects
     ' These checks sit before the Try, so a zero range or size leaves SavedDrawAreaSize
     ' unchanged.
     If carSystemRangeXzoom.Diff = 0 Then Return
@@ -536,7 +536,7 @@ Public Class DaldatorPointStreamTrendViewerComment
   End Property
 
   Public Overridable Function PointToDrawArea(ByRef carSystemPoint As PointF, _
-                                                    carSystemRangeXzoom As RangeF, carSystemRangeYzoom As RangeF, _
+                                                    carSystemRangeXzoom As Structures.RangeF, carSystemRangeYzoom As Structures.RangeF, _
                                                     drawAreaSizeNow As Size, drawAreaSizeBefore As Size) As Point
     Dim initValueNeeded = (drawAreaSizeBefore <> drawAreaSizeNow) AndAlso drawAreaSizeBefore <> New Size(-1, -1)
 
@@ -550,7 +550,7 @@ Public Class DaldatorPointStreamTrendViewerComment
   ''' Before the first paint these bounds are an empty rectangle.
   ''' </summary>
   Protected Function PointToDrawArea(carSystemPoint As PointF, _
-                                     carSystemRangeXzoom As RangeF, carSystemRangeYzoom As RangeF, _
+                                     carSystemRangeXzoom As Structures.RangeF, carSystemRangeYzoom As Structures.RangeF, _
                                      drawAreaSize As Size) As Point
     Dim result As Point
     result.X = CInt(DirectCast(Me.Renderer, CarSystemRenderer).GetPositionX(_drawAreaBounds, carSystemRangeXzoom, carSystemPoint.X))
@@ -559,7 +559,7 @@ Public Class DaldatorPointStreamTrendViewerComment
   End Function
 
   Protected Function PointToCarSystem(drawAreaPoint As Point, drawAreaSize As Size, _
-                                      carSystemRangeXzoom As RangeF, carSystemRangeYzoom As RangeF) As PointF
+                                      carSystemRangeXzoom As Structures.RangeF, carSystemRangeYzoom As Structures.RangeF) As PointF
     Dim result As PointF
     result.X = CSng(DirectCast(Me.Renderer, CarSystemRenderer).GetCarSysX(_drawAreaBounds, carSystemRangeXzoom, drawAreaPoint.X, False))
     result.Y = CSng(DirectCast(Me.Renderer, CarSystemRenderer).GetCarSysY(_drawAreaBounds, carSystemRangeYzoom.Reverse, drawAreaPoint.Y, False))
@@ -664,7 +664,7 @@ Public Class DaldatorPointStreamTrendViewerComment
   ''' The overlay covers the chart, so these events are forwarded to keep the viewer's own
   ''' handlers firing.
   ''' </summary>
-  Private Sub _DrawArea_Click(sender As Object, e As EventArgs) Handles _DrawArea.Click
+  Private Sub _DrawArea_Click(sender As Object, e As System.EventArgs) Handles _DrawArea.Click
     OnClick(e)
   End Sub
 
@@ -672,15 +672,15 @@ Public Class DaldatorPointStreamTrendViewerComment
     OnMouseClick(e)
   End Sub
 
-  Private Sub _DrawArea_MouseEnter(sender As Object, e As EventArgs) Handles _DrawArea.MouseEnter
+  Private Sub _DrawArea_MouseEnter(sender As Object, e As System.EventArgs) Handles _DrawArea.MouseEnter
     OnMouseEnter(e)
   End Sub
 
-  Private Sub _DrawArea_MouseHover(sender As Object, e As EventArgs) Handles _DrawArea.MouseHover
+  Private Sub _DrawArea_MouseHover(sender As Object, e As System.EventArgs) Handles _DrawArea.MouseHover
     OnMouseHover(e)
   End Sub
 
-  Private Sub _DrawArea_MouseLeave(sender As Object, e As EventArgs) Handles _DrawArea.MouseLeave
+  Private Sub _DrawArea_MouseLeave(sender As Object, e As System.EventArgs) Handles _DrawArea.MouseLeave
     OnMouseLeave(e)
   End Sub
 
@@ -688,7 +688,7 @@ Public Class DaldatorPointStreamTrendViewerComment
     OnMouseWheel(e)
   End Sub
 
-  Private Sub _DrawArea_Move(sender As Object, e As EventArgs) Handles _DrawArea.Move
+  Private Sub _DrawArea_Move(sender As Object, e As System.EventArgs) Handles _DrawArea.Move
     OnMove(e)
   End Sub
 
@@ -723,19 +723,19 @@ Public Class DaldatorPointStreamTrendViewerComment
     End Get
   End Property
 
-  Public Overridable Function MoveCommentSelectionLeft(Optional deltaPixel As Integer = +1) As Boolean
+  Public Overridable Function MoveCommentSelectionLeft(Optional deltaPixel As Integer = +1) As Boolean Implements INTERFACEs.IPointStreamViewerComment.MoveCommentSelectionLeft
     Return try2MoveSelectedDrawObjects(-deltaPixel, 0)
   End Function
 
-  Public Overridable Function MoveCommentSelectionRight(Optional deltaPixel As Integer = +1) As Boolean
+  Public Overridable Function MoveCommentSelectionRight(Optional deltaPixel As Integer = +1) As Boolean Implements INTERFACEs.IPointStreamViewerComment.MoveCommentSelectionRight
     Return try2MoveSelectedDrawObjects(+deltaPixel, 0)
   End Function
 
-  Public Overridable Function MoveCommentSelectionDown(Optional deltaPixel As Integer = +1) As Boolean
+  Public Overridable Function MoveCommentSelectionDown(Optional deltaPixel As Integer = +1) As Boolean Implements INTERFACEs.IPointStreamViewerComment.MoveCommentSelectionDown
     Return try2MoveSelectedDrawObjects(0, +deltaPixel)
   End Function
 
-  Public Overridable Function MoveCommentSelectionUp(Optional deltaPixel As Integer = +1) As Boolean
+  Public Overridable Function MoveCommentSelectionUp(Optional deltaPixel As Integer = +1) As Boolean Implements INTERFACEs.IPointStreamViewerComment.MoveCommentSelectionUp
     Return try2MoveSelectedDrawObjects(0, -deltaPixel)
   End Function
 
@@ -748,7 +748,7 @@ Public Class DaldatorPointStreamTrendViewerComment
     Return True
   End Function
 
-  Public Overridable ReadOnly Property MoveCommentSelectionPossible As Boolean
+  Public Overridable ReadOnly Property MoveCommentSelectionPossible As Boolean Implements INTERFACEs.IPointStreamViewerComment.MoveCommentSelectionPossible
     Get
       If ActiveTool = DrawToolType.None Then Return False
       If DrawArea.DrawList.SelectionCount = 0 Then Return False
@@ -809,7 +809,7 @@ Public Class DaldatorPointStreamTrendViewerComment
     End Get
   End Property
 
-  Private Sub DaldatorPointStreamTrendViewerDrawer__LoadEnd(sender As Object, e As EventArgs) Handles Me._LoadEnd
+  Private Sub DaldatorPointStreamTrendViewerDrawer__LoadEnd(sender As Object, e As System.EventArgs) Handles Me._LoadEnd
     HandleLoadEnd()
   End Sub
   Private Sub HandleLoadEnd()
@@ -832,7 +832,7 @@ Public Class DaldatorPointStreamTrendViewerComment
     End If
   End Sub
 
-  Public Overridable Function LoadCommentFile() As Boolean
+  Public Overridable Function LoadCommentFile() As Boolean Implements INTERFACEs.IPointStreamViewerComment.LoadCommentFile
     Return LoadCommentFile(CommentFullFilename)
   End Function
 
@@ -840,7 +840,7 @@ Public Class DaldatorPointStreamTrendViewerComment
   ''' Loads only after the recording loaded successfully; a missing file or any exception returns
   ''' False. Loaded comments are refitted from their chart coordinates before showing.
   ''' </summary>
-  Public Overridable Function LoadCommentFile(commentsFile As String) As Boolean
+  Public Overridable Function LoadCommentFile(commentsFile As String) As Boolean Implements INTERFACEs.IPointStreamViewerComment.LoadCommentFile
     If IsLoadSuccess = False Then Return False
     If Not My.Computer.FileSystem.FileExists(commentsFile) Then Return False
 
@@ -888,11 +888,11 @@ Public Class DaldatorPointStreamTrendViewerComment
     End Try
   End Sub
 
-  Public Overridable Function SaveCommentFile() As Boolean
+  Public Overridable Function SaveCommentFile() As Boolean Implements INTERFACEs.IPointStreamViewerComment.SaveCommentFile
     Return SaveCommentFile(CommentFullFilename)
   End Function
 
-  Public Function SaveCommentFile(commentsFile As String) As Boolean
+  Public Function SaveCommentFile(commentsFile As String) As Boolean Implements INTERFACEs.IPointStreamViewerComment.SaveCommentFile
     ' An empty name throws; other unmet preconditions return False.
     If String.IsNullOrEmpty(commentsFile) Then Throw New ExNullParamException("commentsFile")
     If IsLoadSuccess = False Then Return False
@@ -915,7 +915,7 @@ Public Class DaldatorPointStreamTrendViewerComment
     Return DirectCast(DrawArea, IDrawAreaFile).SaveFile(commentsFile)
   End Function
 
-  Public Overridable ReadOnly Property CommentFullFilename As String
+  Public Overridable ReadOnly Property CommentFullFilename As String Implements INTERFACEs.IPointStreamViewerComment.CommentFullFilename
     Get
       ' Nothing when no recording file is known.
       If String.IsNullOrEmpty(FullFilename) Then Return Nothing

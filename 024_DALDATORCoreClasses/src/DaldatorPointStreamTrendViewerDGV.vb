@@ -702,7 +702,7 @@ Partial Public Class DaldatorPointStreamTrendViewerDGV
     ''' mouse changed. A Nothing viewer clears the grid. Loading, zooming, an empty grid or a
     ''' stale index array skip the update.
     ''' </summary>
-    Public Sub SetStateDataGridViewCells() Implements IPointStreamInfo.SetStateDataGridViewCells
+    Public Sub SetStateDataGridViewCells()
         If Me._viewer Is Nothing Then
             Call ClearColumnsRows()
             Exit Sub
@@ -1110,7 +1110,7 @@ Partial Public Class DaldatorPointStreamTrendViewerDGV
     ''' while it is hidden under a parent whose handle exists. Calls from other threads are
     ''' marshalled synchronously to the UI thread.
     ''' </summary>
-    Public Sub SetState() Implements IPointStreamInfo.SetState
+    Public Sub SetState()
         If Me.Parent Is Nothing Then Exit Sub
         If Me.Parent.IsHandleCreated AndAlso Not Me.Visible Then Exit Sub
 

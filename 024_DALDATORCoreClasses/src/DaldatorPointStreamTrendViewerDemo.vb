@@ -43,7 +43,7 @@ Public Class DaldatorPointStreamTrendViewerDemo
         LoadDemoFileAsync(New OsiDemoData(demoFullFilename, 10, SleepMode.ParameterDisabled, 10000, 100, 0, OsiSamplingMode.SpreadSamples, Nothing, 0, True, False, defaultTabpageSettings, historyTabpageSettings, OsiHistoryStandardSource.Permanent, 3, Integer.MaxValue, "{time}/{date}/{sw}", 1000))
     End Sub
 
-    Public Overridable Sub LoadDemoFileAsync(ByVal demoData As OsiDemoData)
+    Public Overridable Sub LoadDemoFileAsync(ByVal demoData As OsiDemoData) Implements INTERFACEs.IPointStreamViewerDemo.LoadDemoFileAsync
 
         ' Runs before Open so that a load still in progress has ended before _demoGenerator is
         ' replaced.

@@ -106,7 +106,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
         End Get
     End Property
 
-    Public Sub AddReader(value As IPointStreamReader)
+    Public Sub AddReader(value As IPointStreamReader) Implements INTERFACEs.IPointStreamViewerExplorer.AddReader
         ' ReaderCollection is reached through the viewer type rather than an instance, so a
         ' reader added here is shared by every viewer of that type.
         DaldatorPointStreamTrendViewerOffline.ReaderCollection.Add(value)
@@ -116,7 +116,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
     ''' Opening always creates a new tab from the data's tab settings and selects it before Open
     ''' runs, so the viewer is already attached and visible while loading starts.
     ''' </summary>
-    Public Overridable Function OpenViewer(ByVal offlineData As OsiOfflineData) As IPointStreamViewerOffline
+    Public Overridable Function OpenViewer(ByVal offlineData As OsiOfflineData) As IPointStreamViewerOffline Implements INTERFACEs.IPointStreamViewerExplorer.OpenViewer
 
         If offlineData Is Nothing Then Throw New ExNullParamException("offlineData")
 
@@ -126,7 +126,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
         Return viewer
     End Function
 
-    Public Overridable Function AddViewer(ByVal tabPageText As String, ByVal toolTipText As String) As IPointStreamViewerOffline
+    Public Overridable Function AddViewer(ByVal tabPageText As String, ByVal toolTipText As String) As IPointStreamViewerOffline Implements INTERFACEs.IPointStreamViewerExplorer.AddViewer
         ' The settings object is disposed as soon as AddViewer returns, so anything the viewer
         ' or tab page needs from it must be read during that call.
         Using tabPageSettings As OsiTabpageSettings = New OsiTabpageSettings(tabPageText, toolTipText, True, DefaultTabpageTextStartColor, DefaultTabpageTextEndColor, Nothing)
@@ -134,19 +134,19 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
         End Using
     End Function
 
-    Public Overridable Function AddViewer(ByVal viewer As IPointStreamViewerOffline, tabPageText As String, ByVal toolTipText As String) As IPointStreamViewerOffline
+    Public Overridable Function AddViewer(ByVal viewer As IPointStreamViewerOffline, tabPageText As String, ByVal toolTipText As String) As IPointStreamViewerOffline Implements INTERFACEs.IPointStreamViewerExplorer.AddViewer
         Using tabPageSettings As OsiTabpageSettings = New OsiTabpageSettings(tabPageText, toolTipText, True, DefaultTabpageTextStartColor, DefaultTabpageTextEndColor, Nothing)
             Return AddViewer(viewer, tabPageSettings)
         End Using
     End Function
 
-    Public Overridable Function AddViewer(ByVal tabPageSettings As OsiTabpageSettings) As IPointStreamViewerOffline
+    Public Overridable Function AddViewer(ByVal tabPageSettings As OsiTabpageSettings) As IPointStreamViewerOffline Implements INTERFACEs.IPointStreamViewerExplorer.AddViewer
         ' CreateViewer must return an IPointStreamViewerOffline; otherwise this cast throws
         ' InvalidCastException.
         Return AddViewer(DirectCast(CreateViewer(), IPointStreamViewerOffline), tabPageSettings)
     End Function
 
-    Public Overridable Function AddViewer(ByVal viewer As IPointStreamViewerOffline, ByVal tabPageSettings As OsiTabpageSettings) As IPointStreamViewerOffline
+    Public Overridable Function AddViewer(ByVal viewer As IPointStreamViewerOffline, ByVal tabPageSettings As OsiTabpageSettings) As IPointStreamViewerOffline Implements INTERFACEs.IPointStreamViewerExplorer.AddViewer
         If viewer Is Nothing Then Throw New ExNullParamException("Viewer")
 
         With viewer
@@ -248,7 +248,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
 
     End Function
 
-    Public Overridable Sub CloseViewer(ByVal viewer As IPointStreamViewerOffline)
+    Public Overridable Sub CloseViewer(ByVal viewer As IPointStreamViewerOffline) Implements INTERFACEs.IPointStreamViewerExplorer.CloseViewer
 
         If viewer Is Nothing Then Exit Sub
 

@@ -375,7 +375,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
     ''' Setzt die Channel-Anzahl wo Trend und Tabelle getrennt werden sollen.
     ''' z.B Bei > 15 kanäle wird 1-seitig Trend gedruck und die restlichen Kanäle als tabelle auf der 2. seite.
     ''' </summary>
-    Public Overridable Function SetCopyClipChannelSplittTableCount(ByVal value As Integer) As Boolean
+    Public Overridable Function SetCopyClipChannelSplittTableCount(ByVal value As Integer) As Boolean Implements INTERFACEs.IPointStreamViewerExplorer.SetCopyClipChannelSplittTableCount
         ' An unchanged value returns False and raises no event.
         If Me._copyClipChannelSplittTableCount = value Then Return False
         Me._copyClipChannelSplittTableCount = value
@@ -395,7 +395,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
         End Set
     End Property
 
-    Protected Overridable Sub OnCopyClipChannelSplittTableCountChanged(ByVal e As EventArgs)
+    Protected Overridable Sub OnCopyClipChannelSplittTableCountChanged(ByVal e As System.EventArgs)
         RaiseEvent _CopyClipChannelSplittTableCountChanged(Me, e)
     End Sub
 
@@ -669,7 +669,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
     ''' Other code can read this to tell whether a copy is a single image, part of a paged print, or
     ''' not in progress.
     ''' </summary>
-    Public ReadOnly Property CopingMode() As PointStreamTrendCopingMode
+    Public ReadOnly Property CopingMode() As PointStreamTrendCopingMode Implements INTERFACEs.IPointStreamViewerExplorer.CopingMode
         Get
             Return Me._CopingMode
         End Get

@@ -574,7 +574,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
         MyClass.SetDoubleFormat("0.00")
     End Sub
 
-    Public Overridable Sub SetDoubleFormat(ByVal value As String)
+    Public Overridable Sub SetDoubleFormat(ByVal value As String) Implements INTERFACEs.IPointStreamViewerExplorer.SetDoubleFormat
         _DoubleFormat = value
     End Sub
 

@@ -245,7 +245,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
     ''' Re-raises the change with the current language. Use this to relabel after texts change while
     ''' the language object stays the same.
     ''' </summary>
-    Public Sub PerformLanguageChanged()
+    Public Sub PerformLanguageChanged() Implements INTERFACEs.ILanguageProperty.PerformLanguageChanged
         OnLanguageChanged(New LanguageChangedEventArgs(Language))
     End Sub
 
@@ -263,7 +263,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
 
 #Region " events in extern class viewer file "
 
-    Public ReadOnly Property Language() As INTERFACEs.ILanguage Implements INTERFACEs.ILanguageGet.Language
+    Public ReadOnly Property Language() As INTERFACEs.ILanguage Implements INTERFACEs.ILanguageProperty.Language
         Get
             Return _language
         End Get
@@ -398,11 +398,11 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
         e.Cancel = CType(sender, IPointStreamViewerOffline).Logo Is LogoTemplate
     End Sub
 
-    Public Sub SetLogoTemplate(ByVal value As Bitmap)
+    Public Sub SetLogoTemplate(ByVal value As Bitmap) Implements INTERFACEs.IPointStreamViewerExplorer.SetLogoTemplate
         _LogoTemplate = value
     End Sub
 
-    Public ReadOnly Property LogoTemplate() As Bitmap
+    Public ReadOnly Property LogoTemplate() As Bitmap Implements INTERFACEs.IPointStreamViewerExplorer.LogoTemplate
         Get
             Return _LogoTemplate
         End Get

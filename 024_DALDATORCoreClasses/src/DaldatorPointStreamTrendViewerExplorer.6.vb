@@ -143,7 +143,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
   ''' <summary>
   ''' The value is always stored. The result is True only when it differs from the previous value.
   ''' </summary>
-  Public Function SetDefaultTabpageTextEndColor(ByVal value As Color) As Boolean
+  Public Function SetDefaultTabpageTextEndColor(ByVal value As Color) As Boolean Implements INTERFACEs.IPointStreamViewerExplorer.SetDefaultTabpageTextEndColor
     Dim flagResult As Boolean = (_defaultTabpageTextEndColor <> value)
     _defaultTabpageTextEndColor = value
     Return flagResult
@@ -162,7 +162,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
   ''' <summary>
   ''' The value is always stored. The result is True only when it differs from the previous value.
   ''' </summary>
-  Public Function SetDefaultTabpageTextStartColor(ByVal value As Color) As Boolean
+  Public Function SetDefaultTabpageTextStartColor(ByVal value As Color) As Boolean Implements INTERFACEs.IPointStreamViewerExplorer.SetDefaultTabpageTextStartColor
     Dim flagResult As Boolean = (_defaultTabpageTextStartColor <> value)
     _defaultTabpageTextStartColor = value
     Return flagResult
@@ -359,7 +359,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
   ''' <summary>
   ''' Nothing before construction and after disposal.
   ''' </summary>
-  Public ReadOnly Property Viewers() As PointStreamViewerCollection
+  Public ReadOnly Property Viewers() As PointStreamViewerCollection Implements INTERFACEs.IPointStreamViewerExplorer.Viewers
     Get
       Return Me._ViewerCollection
     End Get
@@ -431,7 +431,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
   ''' This only stores the flag. Visibility changes at the next selection change or channel
   ''' creation.
   ''' </summary>
-  Public Sub SetScalingYautoVisible(ByVal value As Boolean)
+  Public Sub SetScalingYautoVisible(ByVal value As Boolean) Implements INTERFACEs.IPointStreamViewerExplorer.SetScalingYautoVisible
     ' test value
     If Me._scalingYautoVisible = value Then Exit Sub
     ' set value
@@ -492,7 +492,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
     End Get
   End Property
 
-  Public ReadOnly Property ScalingYautoVisible() As Boolean
+  Public ReadOnly Property ScalingYautoVisible() As Boolean Implements INTERFACEs.IPointStreamViewerExplorer.ScalingYautoVisible
     <DebuggerNonUserCode()>
     Get
       Return Me._scalingYautoVisible

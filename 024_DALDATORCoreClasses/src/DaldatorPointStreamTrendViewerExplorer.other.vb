@@ -6,7 +6,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
     Inherits UserControl
     Implements DALDATOR.Core.INTERFACEs.IPointStreamViewerExplorer
 
-    Public ReadOnly Property ScrollBarHistory() As DaldatorOsiScrollBarHistory Implements DALDATOR.Core.INTERFACEs.IPointStreamViewerExplorer.ScrollBarHistory
+    Public ReadOnly Property ScrollBarHistory() As DaldatorOsiScrollBarHistory
         Get
             Return _ScrollBarHistory
         End Get

@@ -69,7 +69,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
     Private Const _constUnknownColumn As Integer = -1
     ' work around, I dont know the reason of instability of Typecast to IPointStreamViewerOffline
 
-    Private _TrendsTotalViewImage As Drawing.Bitmap
+    Private _TrendsTotalViewImage As System.Drawing.Bitmap
     Private _SelectingViewerFlag As Boolean
 
     Private _DoubleFormat As String
@@ -132,7 +132,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
     Public Event _ViewerClosed As DALDATOR.Core.INTERFACEs.IPointStreamViewerExplorer._ViewerClosedEventHandler Implements DALDATOR.Core.INTERFACEs.IPointStreamViewerExplorer._ViewerClosed
     Public Event _ViewerChannelsCreated As DALDATOR.Core.INTERFACEs.IPointStreamViewerExplorer._ViewerChannelsCreatedEventHandler Implements DALDATOR.Core.INTERFACEs.IPointStreamViewerExplorer._ViewerChannelsCreated
 
-    Private _LogoTemplate As Drawing.Bitmap
+    Private _LogoTemplate As System.Drawing.Bitmap
 
     Public Event _ViewerPauseChanged As DALDATOR.Core.INTERFACEs.IPointStreamViewerExplorer._ViewerPauseChangedEventHandler Implements DALDATOR.Core.INTERFACEs.IPointStreamViewerExplorer._ViewerPauseChanged
 

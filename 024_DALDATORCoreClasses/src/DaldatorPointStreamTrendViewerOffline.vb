@@ -86,18 +86,18 @@ Public Class DaldatorPointStreamTrendViewerOffline
     ''' </summary>
     ''' <param name="value"></param>
     ''' <remarks></remarks>
-    Public Overridable Sub SetCommentText(ByVal value As String)
+    Public Overridable Sub SetCommentText(ByVal value As String) Implements INTERFACEs.IPointStreamViewerOffline.SetCommentText
         Me._CommentText = value
     End Sub
 
-    Public ReadOnly Property CommentText() As String
+    Public ReadOnly Property CommentText() As String Implements INTERFACEs.IPointStreamViewerOffline.CommentText
         Get
             Return Me._CommentText
         End Get
     End Property
 
 #Region "ShowCursors"
-    Public Function SetShowCursors(ByVal value As Boolean) As Boolean
+    Public Function SetShowCursors(ByVal value As Boolean) As Boolean Implements INTERFACEs.IPointStreamViewerOffline.SetShowCursors
         ' An unchanged value returns False and raises no event.
         If Me._showCursors = value Then Return False
         Me._showCursors = value
@@ -122,11 +122,11 @@ Public Class DaldatorPointStreamTrendViewerOffline
         Me.SetDoubleFormat("0.00")
     End Sub
 
-    Public Overridable Sub SetDoubleFormat(ByVal value As String)
+    Public Overridable Sub SetDoubleFormat(ByVal value As String) Implements INTERFACEs.IPointStreamViewerOffline.SetDoubleFormat
         Me._DoubleFormat = value
     End Sub
 
-    Public ReadOnly Property DoubleFormat() As String
+    Public ReadOnly Property DoubleFormat() As String Implements INTERFACEs.IPointStreamViewerOffline.DoubleFormat
         Get
             Return Me._DoubleFormat
         End Get
@@ -254,7 +254,7 @@ Public Class DaldatorPointStreamTrendViewerOffline
         Me.LoadFileAsync(fullFilename, Nothing)
     End Sub
 
-    Public Overridable Sub LoadFileAsync(ByVal fullFilename As String, ByVal tabpageSettings As OsiTabpageSettings)
+    Public Overridable Sub LoadFileAsync(ByVal fullFilename As String, ByVal tabpageSettings As OsiTabpageSettings) Implements INTERFACEs.IPointStreamViewerOffline.LoadFileAsync
         If Me._loadFileRequired Then Throw New Exception("loading starting wait...")
         If Me._loadFileThread IsNot Nothing Then Throw New Exception("loading running")
 
@@ -514,7 +514,7 @@ Public Class DaldatorPointStreamTrendViewerOffline
         reader.CloseStreamReader()
     End Sub
 
-    Public Overridable Sub CancelLoadingAndWaitForExit()
+    Public Overridable Sub CancelLoadingAndWaitForExit() Implements INTERFACEs.IPointStreamViewerOffline.CancelLoadingAndWaitForExit
         Try
             If Me._loadFileThread Is Nothing Then Exit Sub
             ' _loadFileThread is also set during saves, so this aborts a running save as well as a
@@ -540,7 +540,7 @@ Public Class DaldatorPointStreamTrendViewerOffline
         MyBase.Open(onlineData)
     End Sub
 
-    Public Overrides Function Close() As Boolean
+    Public Overrides Function Close() As Boolean Implements INTERFACEs.IPointStreamViewerOffline.Close
         Me.CancelLoadingAndWaitForExit()
         Return MyBase.Close
     End Function
@@ -700,7 +700,7 @@ Public Class DaldatorPointStreamTrendViewerOffline
     ''' </summary>
     ''' <param name="value"></param>
     ''' <remarks></remarks>
-    Public Sub SetLogo(ByVal value As Bitmap)
+    Public Sub SetLogo(ByVal value As Bitmap) Implements INTERFACEs.IPointStreamViewerOffline.SetLogo
         Me._Logo = value
     End Sub
 
@@ -755,7 +755,7 @@ Public Class DaldatorPointStreamTrendViewerOffline
         Return e.Cancel
     End Function
 
-    Public ReadOnly Property Logo() As Bitmap
+    Public ReadOnly Property Logo() As Bitmap Implements INTERFACEs.IPointStreamViewerOffline.Logo
         Get
             Return Me._Logo
         End Get
@@ -781,7 +781,7 @@ Public Class DaldatorPointStreamTrendViewerOffline
         End Try
     End Sub
 
-    Public Overridable Function SaveToFile(ByVal targetFullFilename As String) As Boolean Implements INTERFACEs.IPointStreamViewerOffline.SaveToFile
+    Public Overridable Function SaveToFile(ByVal targetFullFilename As String) As Boolean
         ' A target that ends with the current reader's extension is saved through that reader.
         ' Otherwise the data logger's format is used, and any other extension raises a
         ' FormatException naming the extension.
@@ -933,13 +933,13 @@ Public Class DaldatorPointStreamTrendViewerOffline
         Me.OnSaveEnd(New DALDATOR.Core.EventArgs.PointStreamViewerOfflineSaveEndEventArgs(Me, targetFullFilename, succeed))
     End Sub
 
-    Public ReadOnly Property IsSaving As Boolean
+    Public ReadOnly Property IsSaving As Boolean Implements INTERFACEs.IPointStreamViewerOffline.IsSaving
         Get
             Return Me._isSaving
         End Get
     End Property
 
-    Public ReadOnly Property SavingFullFilename As String
+    Public ReadOnly Property SavingFullFilename As String Implements INTERFACEs.IPointStreamViewerOffline.SavingFullFilename
         Get
             Return Me._savingFullFilename
         End Get
@@ -1083,7 +1083,7 @@ Public Class DaldatorPointStreamTrendViewerOffline
     ''' <summary>
     ''' Returns the shared array itself. Changing its elements affects every viewer.
     ''' </summary>
-    Public Overridable ReadOnly Property SymbolArray() As Bitmap()
+    Public Overridable ReadOnly Property SymbolArray() As Bitmap() Implements INTERFACEs.IPointStreamViewerOffline.SymbolArray
         Get
             Return _sharedSymbolArray
         End Get

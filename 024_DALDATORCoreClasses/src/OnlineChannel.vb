@@ -24,7 +24,7 @@ Public Class OnlineChannel
     ''' <summary>
     ''' The cast requires any builder set here to implement IDisposable.
     ''' </summary>
-    Private Sub OnlineChannel_Disposed(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnlineChannel_Disposed(ByVal sender As Object, ByVal e As System.EventArgs)
         If _avgBuilder IsNot Nothing Then
             CType(_avgBuilder, IDisposable).Dispose()
         End If
@@ -41,7 +41,7 @@ Public Class OnlineChannel
         End Get
     End Property
 
-    Public Property AvgBuilder As IAvgBuilder
+    Public Property AvgBuilder As IAvgBuilder Implements INTERFACEs.IOnlineChannel.AvgBuilder
         Get
             Return _avgBuilder
         End Get
@@ -50,7 +50,7 @@ Public Class OnlineChannel
         End Set
     End Property
 
-    Public Overridable Function SetAvgBuilder(ByVal value As IAvgBuilder) As Boolean
+    Public Overridable Function SetAvgBuilder(ByVal value As IAvgBuilder) As Boolean Implements INTERFACEs.IOnlineChannel.SetAvgBuilder
         SetAvgBuilder = Not (value Is _avgBuilder)
         _avgBuilder = value
     End Function
@@ -95,11 +95,11 @@ Public Class OnlineChannel
     ''' <summary>
     ''' Calls through IOnlineChannel, so an override of ClearAvg runs.
     ''' </summary>
-    Public Overridable Sub ResetBar()
+    Public Overridable Sub ResetBar() Implements INTERFACEs.IOnlineChannel.ResetBar
         CType(Me, IOnlineChannel).ClearAvg()
     End Sub
 
-    Public Overridable Sub HideBar()
+    Public Overridable Sub HideBar() Implements INTERFACEs.IOnlineChannel.HideBar
         _drawBar_hideValue = True
     End Sub
 
