@@ -76,7 +76,7 @@ Public Class DALDATORPaletteClass
         Return vBytes
     End Function
 
-    Default Public ReadOnly Property Color(ByVal vIndex As Integer) As System.Drawing.Color
+    Default Public ReadOnly Property Color(ByVal vIndex As Integer) As System.Drawing.Color Implements IPalette.Color
         Get
             Return System.Drawing.Color.FromArgb(_vColorByteArray(vIndex, 0), _vColorByteArray(vIndex, 1), _vColorByteArray(vIndex, 2))
         End Get

@@ -21,14 +21,14 @@ Public Class DALDATORPalettesClass
 	''' <summary>
 	''' You could use OnSelectedPaletteChanged() to RaiseEvent _ESelectedPaletteChanged with ByVal e As PaletteChangedEventArgs if something changed.
 	''' </summary>
-	Public Overridable Sub OnSelectedPaletteChanged(ByVal e As PaletteChangedEventArgs)
+	Public Overridable Sub OnSelectedPaletteChanged(ByVal e As PaletteChangedEventArgs) Implements IPalettesEvents.OnSelectedPaletteChanged
 		RaiseEvent _ESelectedPaletteChanged(Me, e)
 	End Sub
 
 	''' <summary>
 	''' Raised when the selected palette has been disposed.
 	''' </summary>
-	Public Event _ESelectedPaletteDisposed As IPaletteEvents._EDisposedEventHandler
+	Public Event _ESelectedPaletteDisposed As IPaletteEvents._EDisposedEventHandler Implements IPaletteEvents._EDisposed
 
 #End Region ' EVENTs
 
@@ -37,7 +37,7 @@ Public Class DALDATORPalettesClass
 	''' <summary>
 	''' You could use OnDisposed() To RaiseEvent _ESelectedPaletteDisposed With ByVal e As PaletteChangedEventArgs if something changed.
 	''' </summary>
-	Public Overridable Sub OnDisposed(e As PaletteChangedEventArgs)
+	Public Overridable Sub OnDisposed(e As PaletteChangedEventArgs) Implements IPaletteEvents.OnDisposed
 		RaiseEvent _ESelectedPaletteDisposed(Me, e)
 	End Sub
 
@@ -189,7 +189,7 @@ Public Class DALDATORPalettesClass
 
 	End Sub
 
-	Public Sub PerformSelectedPaletteChanged()
+	Public Sub PerformSelectedPaletteChanged() Implements IPalettes.PerformSelectedPaletteChanged
 
 		' For the user palette, the dialog's current data string is stored on the palette
 		' before listeners are notified.

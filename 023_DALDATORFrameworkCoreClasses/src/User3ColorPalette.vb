@@ -74,21 +74,21 @@ Public Class User3ColorPalette
 		If _vUser3ColorPaletteData.ColorSchemaIndex = value Then Exit Sub
 		Me.SetUser3ColorPaletteData(New User3ColorPaletteData(Me._vUser3ColorPaletteData, value))
     End Sub
-	Public Sub SetPyrometerRange(ByVal value As Range)
+	Public Sub SetPyrometerRange(ByVal value As Range) Implements IUser3ColorPalette.SetPyrometerRange
 		If _vUser3ColorPaletteData.PyrometerRange = value Then Exit Sub
 		Me.SetUser3ColorPaletteData(New User3ColorPaletteData(Me._vUser3ColorPaletteData, value, User3ColorPaletteDataInputRangeName.ThermalReference))
 	End Sub
-	Public Sub SetTMB(ByVal value As Range)
+	Public Sub SetTMB(ByVal value As Range) Implements IUser3ColorPalette.SetTMB
 		If _vUser3ColorPaletteData.TMB = value Then Exit Sub
 		Me.SetUser3ColorPaletteData(New User3ColorPaletteData(Me._vUser3ColorPaletteData, value, User3ColorPaletteDataInputRangeName.TMB))
 	End Sub
-	Public Sub SetThresholdRange(ByVal value As Range)
+	Public Sub SetThresholdRange(ByVal value As Range) Implements IUser3ColorPalette.SetThresholdRange
 		If _vUser3ColorPaletteData.ThresholdRange = value Then Exit Sub
 		If value.Diff <= 0 Then Throw New ExNullParamException("@User3ColorPalette.SetThresholdRange(ByVal value As Range)")
 		value.Intersect(_vUser3ColorPaletteData.PyrometerRange)
 		Me.SetUser3ColorPaletteData(New User3ColorPaletteData(Me._vUser3ColorPaletteData, value, User3ColorPaletteDataInputRangeName.ThresholdRange))
 	End Sub
-	Public Sub LoadFromSettings(ByVal vSettings As IBaseSettings)
+	Public Sub LoadFromSettings(ByVal vSettings As IBaseSettings) Implements IUser3ColorPalette.LoadFromSettings
 		Dim vUser3ColorPaletteData As User3ColorPaletteData = _vUser3ColorPaletteData
 		Dim vThresholdTop As Integer = vSettings.Get(ThermalImagingKeys.VideoPalette_ThresholdTop, vUser3ColorPaletteData.PyrometerRange.Max)
 		Dim vThresholdBtm As Integer = vSettings.Get(ThermalImagingKeys.VideoPalette_ThresholdBtm, vUser3ColorPaletteData.PyrometerRange.Min)
@@ -98,7 +98,7 @@ Public Class User3ColorPalette
 		Me.SetUser3ColorPaletteData(New User3ColorPaletteData(vSchemaIdx, _vUser3ColorPaletteData.PyrometerRange, _vUser3ColorPaletteData.TMB, vThresholdRange))
 Out:
 	End Sub
-	Public Sub SaveToSettings(ByVal vSettings As IBaseSettings)
+	Public Sub SaveToSettings(ByVal vSettings As IBaseSettings) Implements IUser3ColorPalette.SaveToSettings
 		vSettings.Set(ThermalImagingKeys.VideoPalette_ThresholdTop, Me._vUser3ColorPaletteData.ThresholdRange.Max.ToString())
 		vSettings.Set(ThermalImagingKeys.VideoPalette_ThresholdBtm, Me._vUser3ColorPaletteData.ThresholdRange.Min.ToString())
 		vSettings.Set(ThermalImagingKeys.VideoPalette_SchemaIdx, Me._vUser3ColorPaletteData.ColorSchemaIndex.ToString())
@@ -106,7 +106,7 @@ Out:
 #End Region
 
 #Region "INTERFACE (ColorByteArray)"
-    Public Sub SetUser3ColorPaletteData(ByVal value As User3ColorPaletteData)
+    Public Sub SetUser3ColorPaletteData(ByVal value As User3ColorPaletteData) Implements IUser3ColorPalette.SetUser3ColorPaletteData
         If value.IsEmpty Then Exit Sub
         If _vUser3ColorPaletteData = value Then Exit Sub
         Me._vUser3ColorPaletteData = value
@@ -161,7 +161,7 @@ Out:
 #End Region
 
 #Region "SetState"
-	Public Sub SetState()
+	Public Sub SetState() Implements IUser3ColorPalette.SetState
 		Me.SetState_Trackbar()
 		Me.SetState_Scaling()
 		Me.SetState_Button()
@@ -302,7 +302,7 @@ Out:
 
 #Region "Enums"
 #Region "ColorSchema"
-	Public Overridable ReadOnly Property ColorSchemaArray() As Color()()
+	Public Overridable ReadOnly Property ColorSchemaArray() As Color()() Implements IUser3ColorPalette.ColorSchemaArray
 		Get
             Dim vColorSchemaArray(1)() As Color
             vColorSchemaArray(0) = New Color() {Color.FromArgb(0, 0, 255), Color.FromArgb(0, 255, 0), Color.FromArgb(255, 0, 0)}
@@ -311,27 +311,27 @@ Out:
 		End Get
 	End Property
 #Region "Colors"
-	Public ReadOnly Property ColorTop() As Color
+	Public ReadOnly Property ColorTop() As Color Implements IUser3ColorPalette.ColorTop
 		Get
 			Return ColorSchemaArray(Me.ColorSchemaIndex)(2)
 		End Get
 	End Property
-    Public ReadOnly Property ColorTopUndefined() As Color
+    Public ReadOnly Property ColorTopUndefined() As Color Implements IUser3ColorPalette.ColorTopUndefined
         Get
             Return Color.White
         End Get
     End Property
-	Public ReadOnly Property ColorMiddle() As Color
+	Public ReadOnly Property ColorMiddle() As Color Implements IUser3ColorPalette.ColorMiddle
 		Get
 			Return ColorSchemaArray(Me.ColorSchemaIndex)(1)
 		End Get
 	End Property
-	Public ReadOnly Property ColorBottom() As Color
+	Public ReadOnly Property ColorBottom() As Color Implements IUser3ColorPalette.ColorBottom
 		Get
 			Return ColorSchemaArray(Me.ColorSchemaIndex)(0)
 		End Get
 	End Property
-    Public ReadOnly Property ColorBottomUndefined() As Color
+    Public ReadOnly Property ColorBottomUndefined() As Color Implements IUser3ColorPalette.ColorBottomUndefined
         Get
             Return Color.Black
         End Get
@@ -341,17 +341,17 @@ Out:
 #End Region
 
 #Region "Properties"
-	Public ReadOnly Property User3ColorPaletteData() As User3ColorPaletteData
+	Public ReadOnly Property User3ColorPaletteData() As User3ColorPaletteData Implements IUser3ColorPalette.User3ColorPaletteData
 		Get
 			Return _vUser3ColorPaletteData
         End Get
     End Property
-    Public Overridable ReadOnly Property ColorSchemaIndex() As Integer
+    Public Overridable ReadOnly Property ColorSchemaIndex() As Integer Implements IUser3ColorPalette.ColorSchemaIndex
 		Get
 			Return Me._vUser3ColorPaletteData.ColorSchemaIndex
 		End Get
 	End Property
-    Public Overridable ReadOnly Property ColorByteArray() As Byte(,)
+    Public Overridable ReadOnly Property ColorByteArray() As Byte(,) Implements IUser3ColorPalette.ColorByteArray
 		Get
 			Return Me._vColorByteArray
 		End Get

@@ -22,11 +22,11 @@ Namespace Classes
             _vTimeOutEventArgs = New DALDATOR.Core.EventArgs.TimeOutEventArgs(Me)
         End Sub
 
-        Public Overridable Sub SetTimeOutImpl(ByVal vTimeOutImpl As ITimeOut)
+        Public Overridable Sub SetTimeOutImpl(ByVal vTimeOutImpl As ITimeOut) Implements ITimeOut.SetTimeOutImpl
 
         End Sub
 
-        Public Overridable Sub SetTimeOut(ByVal vTimeOut As Integer)
+        Public Overridable Sub SetTimeOut(ByVal vTimeOut As Integer) Implements ITimeOutFunction.SetTimeOut
             ' The limit is frozen while running so value and Maximum stay consistent during a
             ' count. Zero passes here, but Progress never starts a count with it.
             If IsRunning Then Throw New Exception("Timeout value cannot be changed while running")
@@ -34,7 +34,7 @@ Namespace Classes
             _vTimeOut = vTimeOut
         End Sub
 
-        Public Function Exceed(ByRef vIgnore As Boolean) As Boolean
+        Public Function Exceed(ByRef vIgnore As Boolean) As Boolean Implements ITimeOutFunction.Exceed
 
             If Not IsRunning Then Throw New Exception("Please start """ & GetType(DALDATORErrorClass).Name & """ before exceeding it")
             Return Progress(TimeOut, vIgnore)
@@ -45,16 +45,16 @@ Namespace Classes
         ''' If a count is already running, the new timeout is ignored and the call only reports
         ''' progress. It never restarts the count.
         ''' </summary>
-        Public Function Start(ByVal vTimeOut As Integer) As Object
+        Public Function Start(ByVal vTimeOut As Integer) As Object Implements ITimeOutFunction.Start
             Dim vIgnore As Boolean = False
             Return Progress(vTimeOut, vIgnore)
         End Function
 
-        Public Function Start(ByVal vTimeOut As Integer, ByRef vIgnore As Boolean) As Object
+        Public Function Start(ByVal vTimeOut As Integer, ByRef vIgnore As Boolean) As Object Implements ITimeOutFunction.Start
             Return Progress(vTimeOut, vIgnore)
         End Function
 
-        Public Function Start() As Object
+        Public Function Start() As Object Implements ITimeOutFunction.Start
             Dim vIgnore As Boolean = False
             Return Progress(TimeOut, vIgnore)
         End Function
@@ -63,7 +63,7 @@ Namespace Classes
         ''' Stops a running count and raises TimeOutIgnored. When nothing is running, nothing
         ''' happens.
         ''' </summary>
-        Public Overridable Sub Ignore()
+        Public Overridable Sub Ignore() Implements ITimeOutFunction.Ignore
             Dim vIgnore As Boolean = True
             Progress(TimeOut, vIgnore)
         End Sub
@@ -72,7 +72,7 @@ Namespace Classes
         ''' value is clamped to TimeOut, so this is True once elapsed time reaches the limit. For
         ''' example, a limit of 500 with 730 ms elapsed gives value 500.
         ''' </summary>
-        Public Function TimeOutExceeded() As Boolean
+        Public Function TimeOutExceeded() As Boolean Implements ITimeOutFunction.TimeOutExceeded
             Return IsRunning AndAlso (value = TimeOut)
         End Function
 
@@ -81,7 +81,7 @@ Namespace Classes
         ''' vTimeOut is above zero; otherwise no event is raised. When running, ignore takes
         ''' precedence over expiry. Returns False once stopped by ignore or expiry.
         ''' </summary>
-        Public Function Progress(ByVal vTimeOut As Integer, ByRef vIgnore As Boolean) As Boolean
+        Public Function Progress(ByVal vTimeOut As Integer, ByRef vIgnore As Boolean) As Boolean Implements ITimeOutFunction.Progress
             If Not IsRunning Then ' Subito prima dell'inizio
                 If vIgnore Then
                 Else
@@ -113,7 +113,7 @@ Namespace Classes
             Return TimeOut
         End Function
 
-        Public Overridable ReadOnly Property TimeOut As Integer
+        Public Overridable ReadOnly Property TimeOut As Integer Implements ITimeOutProperty.TimeOut
             Get
                 Return _vTimeOut
             End Get
@@ -159,29 +159,29 @@ Namespace Classes
 
         Public Event _ETimeOutExceedBegin(ByVal sender As Object,
                                           ByVal e As DALDATOR.Core.EventArgs.TimeOutEventArgs) Implements ITimeOutEvents._ETimeOutExceedBegin
-        Public Overridable Sub OnTimeOutExceedBegin(ByVal e As DALDATOR.Core.EventArgs.TimeOutEventArgs)
-            Debug.WriteLine(Me, ClassName & "." & System.Reflection.MethodBase.GetCurrentMethod.Name)
+        Public Overridable Sub OnTimeOutExceedBegin(ByVal e As DALDATOR.Core.EventArgs.TimeOutEventArgs) Implements ITimeOutEvents.OnTimeOutExceedBegin
+            DALDATOR.Core.Classes.Debug.WriteLine(Me, ClassName & "." & System.Reflection.MethodBase.GetCurrentMethod.Name)
             RaiseEvent _ETimeOutExceedBegin(Me, e)
         End Sub
 
         Public Event _ETimeOutExceeded(ByVal sender As Object,
                                        ByVal e As DALDATOR.Core.EventArgs.TimeOutEventArgs) Implements ITimeOutEvents._ETimeOutExceeded
-        Public Overridable Sub OnTimeOutExceeded(ByVal e As DALDATOR.Core.EventArgs.TimeOutEventArgs)
-            Debug.WriteLine(Me, ClassName & "." & System.Reflection.MethodBase.GetCurrentMethod.Name)
+        Public Overridable Sub OnTimeOutExceeded(ByVal e As DALDATOR.Core.EventArgs.TimeOutEventArgs) Implements ITimeOutEvents.OnTimeOutExceeded
+            DALDATOR.Core.Classes.Debug.WriteLine(Me, ClassName & "." & System.Reflection.MethodBase.GetCurrentMethod.Name)
             RaiseEvent _ETimeOutExceeded(Me, e)
         End Sub
 
         Public Event _ETimeOutExceeding(ByVal sender As Object,
                                         ByVal e As DALDATOR.Core.EventArgs.TimeOutEventArgs) Implements ITimeOutEvents._ETimeOutExceeding
-        Public Overridable Sub OnTimeOutExceeding(ByVal e As DALDATOR.Core.EventArgs.TimeOutEventArgs)
-            Debug.WriteLine(Me, ClassName & "." & System.Reflection.MethodBase.GetCurrentMethod.Name & " " & e.value & "-" & e.Maximum)
+        Public Overridable Sub OnTimeOutExceeding(ByVal e As DALDATOR.Core.EventArgs.TimeOutEventArgs) Implements ITimeOutEvents.OnTimeOutExceeding
+            DALDATOR.Core.Classes.Debug.WriteLine(Me, ClassName & "." & System.Reflection.MethodBase.GetCurrentMethod.Name & " " & e.value & "-" & e.Maximum)
             RaiseEvent _ETimeOutExceeding(Me, e)
         End Sub
 
         Public Event _ETimeOutIgnored(ByVal sender As Object,
                                       ByVal e As DALDATOR.Core.EventArgs.TimeOutEventArgs) Implements ITimeOutEvents._ETimeOutIgnored
-        Public Overridable Sub OnTimeOutIgnored(ByVal e As DALDATOR.Core.EventArgs.TimeOutEventArgs)
-            Debug.WriteLine(Me, ClassName & "." & System.Reflection.MethodBase.GetCurrentMethod.Name)
+        Public Overridable Sub OnTimeOutIgnored(ByVal e As DALDATOR.Core.EventArgs.TimeOutEventArgs) Implements ITimeOutEvents.OnTimeOutIgnored
+            DALDATOR.Core.Classes.Debug.WriteLine(Me, ClassName & "." & System.Reflection.MethodBase.GetCurrentMethod.Name)
             RaiseEvent _ETimeOutIgnored(Me, e)
         End Sub
 
