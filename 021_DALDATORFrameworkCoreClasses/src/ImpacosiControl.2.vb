@@ -11,7 +11,6 @@ Namespace DALDATOR.Framework.Core.Classes
 
 
     ''' <summary>Definiert die DALDATOR-Osizilloskop Control</summary>
-    <Drawing.ToolboxBitmap("C:\DALDATOR\FrameWork\CarSystemControl\Control\Resources\OsiControl16x16.png"), DebuggerDisplay("{ToString}"), System.ComponentModel.TypeConverter(GetType(System.ComponentModel.ExpandableObjectConverter))> _
     Partial Public Class ImpacosiControl
         Inherits DaldatorZoomControl
         Implements ICsharpOsiControl
@@ -507,7 +506,7 @@ Namespace DALDATOR.Framework.Core.Classes
         ''' A UniqueState other than Left, Right or Both reaches the end without a Return and gives
         ''' False.
         ''' </summary>
-        Public Overloads Function SetRangeY(ByVal value As RangeF, ByVal unique As UniqueState) As Boolean Implements IZoomControl.SetRangeY
+        Public Overloads Function SetRangeY(ByVal value As RangeF, ByVal unique As UniqueState) As Boolean Implements IOsiControl.SetRangeY
 
             Dim channel As IOsiChannel
 

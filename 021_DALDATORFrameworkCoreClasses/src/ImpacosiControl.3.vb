@@ -7,9 +7,6 @@ Imports DALDATOR.Framework.Core.INTERFACEs
 Imports DALDATOR.Framework.Core.STRUCTUREs
 
 Namespace DALDATOR.Framework.Core.Classes
-<System.ComponentModel.TypeConverter(GetType(System.ComponentModel.ExpandableObjectConverter))>
-<DebuggerDisplay("{ToString}")>
-<ToolboxBitmap("C:\DALDATOR\FrameWork\CarSystemControl\Control\Resources\OsiControl16x16.png")>
 Partial Public Class ImpacosiControl
     Inherits DaldatorZoomControl
     Implements ICsharpOsiControl, IFotGraphControl, IOsiControl

@@ -12,9 +12,6 @@ Imports DALDATOR.Framework.Core.Reflection
 
 Namespace DALDATOR.Framework.Core.Classes
 
-  <Drawing.ToolboxBitmap("C:\DALDATOR\FrameWork\CarSystemControl\Control\Resources\OsiControl16x16.png"), _
-  DebuggerDisplay("{ToString}"), _
-  TypeConverter(GetType(ExpandableObjectConverter))> _
   Public Class ImpacosiControl
     Inherits DaldatorZoomControl
     Implements ICsharpOsiControl, IFotGraphControl, IOsiControl

@@ -8,9 +8,6 @@ Imports System.Drawing
 
 Namespace DALDATOR.Framework.Core.Classes
   ''' <inheritdoc/>
-  <DebuggerDisplay("{ToString}")>
-  <TypeConverter(GetType(ExpandableObjectConverter))>
-  <ToolboxBitmap("C:\DALDATOR\FrameWork\CarSystemControl\Control\Resources\OsiControl16x16.png")>
   Partial Public Class ImpacosiControl
     Inherits DaldatorZoomControl
     Implements ICsharpOsiControl, IFotGraphControl, IOsiControl

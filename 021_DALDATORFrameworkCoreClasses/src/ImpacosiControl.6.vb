@@ -12,9 +12,6 @@ Imports DALDATOR.Framework.Core.EventArgs
 
 Namespace DALDATOR.Framework.Core.Classes
 
-   <ToolboxBitmap("C:\DALDATOR\FrameWork\CarSystemControl\Control\Resources\OsiControl16x16.png")>
-   <DebuggerDisplay("{ToString}")>
-   <TypeConverter(GetType(ExpandableObjectConverter))>
    Partial Public Class ImpacosiControl
       Inherits DaldatorZoomControl
       Implements ICsharpOsiControl ' just for Intellisense 

@@ -8,9 +8,6 @@ Imports DALDATOR.Framework.Core.Structures
 Imports DALDATOR.Framework.Core.Classes
 
 Namespace DALDATOR.Framework.Core.Classes
-<DebuggerDisplay("{ToString}")> _
-<ToolboxBitmap("C:\DALDATOR\FrameWork\CarSystemControl\Control\Resources\OsiControl16x16.png")> _
-<TypeConverter(GetType(System.ComponentModel.ExpandableObjectConverter))> _
 Partial Public Class ImpacosiControl
     Inherits DaldatorZoomControl
     Implements ICsharpOsiControl, IFotGraphControl, IOsiControl

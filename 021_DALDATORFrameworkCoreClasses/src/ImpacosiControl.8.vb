@@ -13,9 +13,6 @@ Imports System.Windows.Forms.Design
 Imports DALDATOR.Framework.Core.Converters
 
 Namespace DALDATOR.Framework.Core.Classes
-<TypeConverter(GetType(ExpandableObjectConverter))> _
-<System.Diagnostics.DebuggerDisplay("{ToString}")> _
-<ToolboxBitmap("C:\DALDATOR\FrameWork\CarSystemControl\Control\Resources\OsiControl16x16.png")> _
 Partial Public Class ImpacosiControl
     Inherits DaldatorZoomControl
     Implements IOsiControl, IFotGraphControl, ICsharpOsiControl

@@ -22,9 +22,6 @@ Imports DALDATOR.FrameWork.Enums
 
 Namespace DALDATOR.Framework.Core.Classes
 
-  <TypeConverter(GetType(ExpandableObjectConverter))> _
-  <DebuggerDisplay("{ToString}")> _
-  <ToolboxBitmap("C:\DALDATOR\FrameWork\CarSystemControl\Control\Resources\OsiControl16x16.png")> _
   Partial Public Class ImpacosiControl : Inherits DALDATOR.Core.Classes.DaldatorZoomControl
     Implements DALDATOR.Core.INTERFACEs.ICsharpOsiControl, DALDATOR.Core.INTERFACEs.IFotGraphControl, DALDATOR.Core.INTERFACEs.IOsiControl
 

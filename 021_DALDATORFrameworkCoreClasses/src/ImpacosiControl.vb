@@ -58,7 +58,7 @@ Partial Public Class ImpacosiControl
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Shadows ReadOnly Property OsiChannels_Left() As OsiChannelPointCollection Implements IOsiControl.OsiChannels_Left
+    Public Shadows ReadOnly Property OsiChannels_Left() As OsiChannelPointCollection Implements ICsharpOsiControl.OsiChannels_Left
         Get
             Return OsiChannels(UniqueState.LeftOnly)
         End Get
@@ -69,7 +69,7 @@ Partial Public Class ImpacosiControl
     ''' <value></value>
     ''' <returns></returns>
     ''' <remarks></remarks>
-    Public Shadows ReadOnly Property OsiChannels_Right() As OsiChannelPointCollection Implements IOsiControl.OsiChannels_Right
+    Public Shadows ReadOnly Property OsiChannels_Right() As OsiChannelPointCollection Implements ICsharpOsiControl.OsiChannels_Right
         Get
             Return OsiChannels(UniqueState.RightOnly)
         End Get
@@ -78,7 +78,7 @@ Partial Public Class ImpacosiControl
     ''' <summary>
     ''' Liefert den SameScalingChannel der linken Seite
     ''' </summary>
-    Public Shadows ReadOnly Property SameScalingChannel_Left() As IOsiSameScaling Implements IOsiControl.SameScalingChannel_Left
+    Public Shadows ReadOnly Property SameScalingChannel_Left() As IOsiSameScaling Implements ICsharpOsiControl.SameScalingChannel_Left
         Get
             Return SameScalingChannel(UniqueState.LeftOnly)
         End Get
@@ -86,7 +86,7 @@ Partial Public Class ImpacosiControl
     ''' <summary>
     ''' Liefert den SameScalingChannel der rechten Seite
     ''' </summary>
-    Public Shadows ReadOnly Property SameScalingChannel_Right() As IOsiSameScaling Implements IOsiControl.SameScalingChannel_Right
+    Public Shadows ReadOnly Property SameScalingChannel_Right() As IOsiSameScaling Implements ICsharpOsiControl.SameScalingChannel_Right
         Get
             Return SameScalingChannel(UniqueState.RightOnly)
         End Get

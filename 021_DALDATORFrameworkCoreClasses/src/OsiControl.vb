@@ -11,9 +11,6 @@ Imports System.ComponentModel
 
 
 Namespace DALDATOR.Framework.Core.Classes
-  <System.ComponentModel.TypeConverter(GetType(System.ComponentModel.ExpandableObjectConverter))>
-  <DebuggerDisplay("{ToString}")>
-  <ToolboxBitmap("C:\DALDATOR\FrameWork\CarSystemControl\Control\Resources\OsiControl16x16.png")>
   Partial Public Class ImpacosiControl
     Inherits DaldatorZoomControl
     Implements ICsharpOsiControl, IFotGraphControl, IOsiControl
@@ -326,7 +323,7 @@ wh:
 #Region "implements Lower RangeY BoundsControl"
 
     <System.ComponentModel.Browsable(False)> _
-<System.ComponentModel.EditorBrowsable(ComponentModel.EditorBrowsableState.Never)> _
+<System.ComponentModel.EditorBrowsable(System.ComponentModel.EditorBrowsableState.Never)> _
 <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
     <System.Obsolete("Accessing this property is invalid", True)> _
     Public Overrides Function SetRangeYzoom(value As DALDATOR.Core.Structures.RangeF) As Boolean Implements IZoomControl.SetRangeYzoom
@@ -369,7 +366,7 @@ wh:
 #Region "Implements RangeX"
 
     <System.ComponentModel.Browsable(False)> _
-<System.ComponentModel.EditorBrowsable(ComponentModel.EditorBrowsableState.Never)> _
+<System.ComponentModel.EditorBrowsable(System.ComponentModel.EditorBrowsableState.Never)> _
 <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
     <System.Obsolete("Accessing this property is invalid", True)> _
 Public Overrides Function SetRangeXzoom(value As DALDATOR.Core.Structures.RangeF) As Boolean
@@ -536,7 +533,7 @@ Public Overrides Function SetRangeXzoom(value As DALDATOR.Core.Structures.RangeF
 #Region "Implements RangeX ZoomMinDif"
 
     <System.ComponentModel.Browsable(False)> _
-    <System.ComponentModel.EditorBrowsable(ComponentModel.EditorBrowsableState.Never)> _
+    <System.ComponentModel.EditorBrowsable(System.ComponentModel.EditorBrowsableState.Never)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
     Public Overrides Sub SetRangeXzoomMinDif(ByVal value As Integer)
       MyBase.SetRangeXzoomMinDif(value)
