@@ -313,6 +313,14 @@ Partial Public MustInherit Class DeviceButton(Of Tsettings)
 
 
     ''' <summary>
+    ''' The work of the control on click, run with its settings.
+    ''' </summary>
+    Protected MustOverride Sub RunFunction(settings As DALDATOR.Devices.Forms.Settings.DevicePresentationSettings)
+    ''' <summary>
+    ''' Whether the control can run its function now; drives Enabled or Visible.
+    ''' </summary>
+    Protected MustOverride ReadOnly Property IsEnabled As Boolean
+    ''' <summary>
     ''' Runs the function of the device if the button is clicked.
     ''' The button is disabled and the wait cursor is shown while the function runs.
     ''' </summary>

@@ -186,6 +186,14 @@ Namespace DALDATOR.Devices.Forms
             ctr()
         End Sub
 
+        ''' <summary>
+        ''' The work of the control on click, run with its settings.
+        ''' </summary>
+        Protected MustOverride Sub RunFunction(settings As DALDATOR.Devices.Forms.Settings.DevicePresentationSettings)
+        ''' <summary>
+        ''' Whether the control can run its function now; drives Enabled or Visible.
+        ''' </summary>
+        Protected MustOverride ReadOnly Property IsEnabled As Boolean
         Protected Overridable Sub ctr()
             Cursor = Cursors.Hand
         End Sub

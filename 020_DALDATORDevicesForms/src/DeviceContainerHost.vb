@@ -10,7 +10,7 @@ Namespace DALDATOR.Devices.Forms
         Implements IDeviceDesignModeProperty
         Implements IDevicePresentationTool, IDevicePresentationToolSettings(Of DeviceParameterContainerSettings)
 #Region "Property IDeviceDesignModeProperty"
-        Protected Overridable ReadOnly Property ToControl As Control Implements IDevicePresentationToolSettings(Of DeviceParameterContainerSettings).ToControl
+        Protected Overridable ReadOnly Property ToControl As Control
             Get
                 Return Me
             End Get
@@ -28,7 +28,7 @@ Namespace DALDATOR.Devices.Forms
 
 #Region "Property Settings"
 
-        Public Overridable ReadOnly Property DiscoverSettings As DevicePresentationSettings Implements IDevicePresentationToolSettings(Of DeviceParameterContainerSettings).DiscoverSettings
+        Public Overridable ReadOnly Property DiscoverSettings As DevicePresentationSettings
             Get
                 Return Settings
             End Get

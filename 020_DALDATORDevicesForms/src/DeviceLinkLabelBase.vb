@@ -29,7 +29,7 @@ Public MustInherit Class DeviceLinkLabelBase
     End Property
 
     <DebuggerNonUserCode()>
-    Public Overridable ReadOnly Property DiscoverSettings As Settings.DevicePresentationSettings Implements Interfaces.IDevicePresentationToolSettings(Of Settings.DevicePresentationSettings).DiscoverSettings
+    Public Overridable ReadOnly Property DiscoverSettings As Settings.DevicePresentationSettings
         Get
             Return Settings
         End Get

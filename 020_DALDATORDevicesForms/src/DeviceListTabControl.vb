@@ -60,7 +60,7 @@ Shared __ctrcounter As Integer = 0
       ' Stored as text; keep this key in step with the loading handler.
       DirectCast(e, FileStreamSaveEventArgs).Save(String.Format("{0}_selectedindex", Me.GetType.Name), CStr(Me.SelectedIndex))
     End Sub
-    Protected Overridable Sub _presentation_SourceObjectRaisingEvent(ByVal e As Framework.Events.RaiseEventArgs) Handles _presentation.SourceObjectRaisingEvent
+    Protected Overridable Sub _presentation_SourceObjectRaisingEvent(ByVal e As DALDATOR.Devices.RaiseEventArgs) Handles _presentation.SourceObjectRaisingEvent
       If Me.InvokeRequired Then
         ' Invoke is synchronous, so the loading or saving thread waits until the selected index
         ' has been read or written on the UI thread.

@@ -87,7 +87,7 @@ Namespace DALDATOR.Devices.Forms
                 End If
             End Set
         End Property
-        Public Overridable ReadOnly Property DiscoverSettings As DevicePresentationSettings Implements IDevicePresentationToolSettings(Of DevicePresentationSettings).DiscoverSettings
+        Public Overridable ReadOnly Property DiscoverSettings As DevicePresentationSettings
             Get
                 Return Settings
             End Get

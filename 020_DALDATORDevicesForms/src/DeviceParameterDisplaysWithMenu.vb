@@ -215,7 +215,7 @@ Public Class DeviceParameterDisplaysWithMenu
     ''' <summary>
     ''' Returns the host control, not the inner displays.
     ''' </summary>
-    Protected Overridable ReadOnly Property ToControl As Control Implements IDevicePresentationToolSettings(Of DeviceParameterContainerSettings).ToControl
+    Protected Overridable ReadOnly Property ToControl As Control
         Get
             Return Me
         End Get

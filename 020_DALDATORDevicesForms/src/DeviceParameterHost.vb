@@ -17,7 +17,7 @@ Namespace DALDATOR.Devices.Forms
         Inherits UserControl
         Implements IDeviceDesignModeProperty, IDevicePresentationTool, IDeviceParameterPresentationTool, IDevicePresentationToolSettings(Of DeviceParameterSettings)
 
-        Protected Overridable ReadOnly Property ToControl() As Control Implements IDevicePresentationTool.ToControl
+        Protected Overridable ReadOnly Property ToControl() As Control
             <DebuggerNonUserCode()> Get
                 Return Me
             End Get
@@ -35,7 +35,7 @@ Namespace DALDATOR.Devices.Forms
         ''' <summary>
         ''' This returns the typed Settings, so it is Nothing in the same cases.
         ''' </summary>
-        Public Overridable ReadOnly Property DiscoverSettings() As DevicePresentationSettings Implements IDevicePresentationToolSettings.DiscoverSettings
+        Public Overridable ReadOnly Property DiscoverSettings() As DevicePresentationSettings
             <DebuggerNonUserCode()> Get
                 Return Settings
             End Get
@@ -94,7 +94,7 @@ Namespace DALDATOR.Devices.Forms
 
         Friend WithEvents _presentation As DeviceParameterPresentation
 
-        Public Overridable Property PresentedObject() As Object Implements IDeviceParameterPresentationTool.PresentedObject
+        Public Overridable Property PresentedObject() As Object
             <DebuggerNonUserCode()> Get
                 If Presentation IsNot Nothing Then
                     Return Presentation.PresentedObject
@@ -129,7 +129,7 @@ Namespace DALDATOR.Devices.Forms
             End Set
         End Property
 
-        Public ReadOnly Property PresentedParameterHeader() As ParameterHeader Implements IDeviceParameterPresentationTool.PresentedParameterHeader
+        Public ReadOnly Property PresentedParameterHeader() As ParameterHeader
             <DebuggerNonUserCode()> Get
                 If Presentation Is Nothing Then
                     Return Nothing
@@ -162,7 +162,7 @@ Namespace DALDATOR.Devices.Forms
         <Browsable(False)> _
      <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
      <EditorBrowsable(EditorBrowsableState.Never)> _
-        Public Shadows Property Visible() As Boolean Implements IDevicePresentationTool.Visible
+        Public Shadows Property Visible() As Boolean
             <DebuggerNonUserCode()> Get
                 Return MyBase.Visible
             End Get
@@ -182,18 +182,17 @@ Namespace DALDATOR.Devices.Forms
 
         Public Event PresentationSourceObjectRaiseEvent(sender As Object, e As RaiseEventArgs) Implements IDevicePresentationTool.PresentationSourceObjectRaiseEvent
 
-        Public Overridable Sub RaisePresentationChanged() Implements IDevicePresentationTool.RaisePresentationChanged
+        Public Overridable Sub RaisePresentationChanged()
             RaiseEvent PresentationChanged(Me, EventArgs.Empty)
         End Sub
 
         Public Event PresentationChanged(sender As System.Object, e As System.EventArgs) Implements IDevicePresentationTool.PresentationChanged
 
-        Public Overridable Sub RaisePresentedObjectChanged() Implements IDeviceParameterPresentationTool.RaisePresentedObjectChanged
+        Public Overridable Sub RaisePresentedObjectChanged()
             RaiseEvent PresentedObjectChanged(Me, EventArgs.Empty)
         End Sub
 
-        Public Event PresentedObjectChanged(sender As Object, e As EventArgs) Implements IDeviceParameterPresentationTool.PresentedObjectChanged
-
+        Public Event PresentedObjectChanged(sender As Object, e As EventArgs)
         ''' <summary>
         ''' ToolSettingChanged is handled twice, here and in _presentation_ToolSettingChanged_2.
         ''' Each notification therefore raises both PresentationSettingChanged and
@@ -204,24 +203,24 @@ Namespace DALDATOR.Devices.Forms
         End Sub
 
 
-        Public Overridable Sub RaisePresentationSettingChanged(e As DevicePresentationSettingChangedEventArgs) Implements IDevicePresentationTool.RaisePresentationSettingChanged
+        Public Overridable Sub RaisePresentationSettingChanged(e As DevicePresentationSettingChangedEventArgs)
             RaiseEvent PresentationSettingChanged(Me, e)
         End Sub
 
         Public Event PresentationSettingChanged(sender As System.Object, e As Settings.DevicePresentationSettingChangedEventArgs) Implements IDevicePresentationTool.PresentationSettingChanged
 
-        Public Overridable Sub RaisePresentationSettingsChanged() Implements IDevicePresentationTool.RaisePresentationSettingsChanged
+        Public Overridable Sub RaisePresentationSettingsChanged()
             RaiseEvent PresentationSettingsChanged(Me, EventArgs.Empty)
         End Sub
 
         Public Event PresentationSettingsChanged(sender As System.Object, e As System.EventArgs) Implements IDevicePresentationTool.PresentationSettingsChanged
-        Public Overridable Sub RaisePresentedParameterChanged() Implements IDeviceParameterPresentationTool.RaisePresentedParameterChanged
+        Public Overridable Sub RaisePresentedParameterChanged()
             RaiseEvent PresentedParameterChanged(Me, EventArgs.Empty)
         End Sub
 
         Public Event PresentedParameterChanged(sender As Object, e As EventArgs) Implements IDeviceParameterPresentationTool.PresentedParameterChanged
 
-        Public Overridable Sub RaisePresentedParameterPropertyChanged() Implements IDeviceParameterPresentationTool.RaisePresentedParameterPropertyChanged
+        Public Overridable Sub RaisePresentedParameterPropertyChanged()
             RaiseEvent PresentedParameterPropertyChanged(Me, EventArgs.Empty)
         End Sub
 
@@ -243,25 +242,25 @@ Namespace DALDATOR.Devices.Forms
             RaiseParameterValueChanged(e)
         End Sub
 
-        Public Overridable Sub RaiseQueueParameterTaskRequired(ByVal e As Devices.RaiseEventArgs) Implements IDeviceParameterPresentationTool.RaiseQueueParameterTaskRequired
+        Public Overridable Sub RaiseQueueParameterTaskRequired(ByVal e As Devices.RaiseEventArgs)
             RaiseEvent QueueParameterTaskRequired(Me, e)
         End Sub
 
         Public Event QueueParameterTaskRequired(sender As System.Object, e As Devices.RaiseEventArgs) Implements IDeviceParameterPresentationTool.QueueParameterTaskRequired
 
-        Public Overridable Sub RaiseReadParameterCompleted(ByVal e As Devices.RaiseEventArgs) Implements IDeviceParameterPresentationTool.RaiseReadParameterCompleted
+        Public Overridable Sub RaiseReadParameterCompleted(ByVal e As Devices.RaiseEventArgs)
             RaiseEvent ReadParameterCompleted(Me, e)
         End Sub
 
         Public Event ReadParameterCompleted(sender As System.Object, e As Devices.RaiseEventArgs) Implements IDeviceParameterPresentationTool.ReadParameterCompleted
 
-        Public Overridable Sub RaisePresentingData(ByVal e As Devices.RaiseEventArgs) Implements IDeviceParameterPresentationTool.RaisePresentingData
+        Public Overridable Sub RaisePresentingData(ByVal e As Devices.RaiseEventArgs)
             RaiseEvent PresentingData(Me, e)
         End Sub
 
         Public Event PresentingData(sender As System.Object, e As Devices.RaiseEventArgs) Implements IDeviceParameterPresentationTool.PresentingData
 
-        Public Overridable Sub RaiseParameterValueChanged(ByVal e As Devices.RaiseEventArgs) Implements IDeviceParameterPresentationTool.RaiseParameterValueChanged
+        Public Overridable Sub RaiseParameterValueChanged(ByVal e As Devices.RaiseEventArgs)
             RaiseEvent ParameterValueChanged(Me, e)
         End Sub
 

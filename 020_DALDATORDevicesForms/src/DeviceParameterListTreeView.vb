@@ -73,7 +73,7 @@ Public Class DeviceParameterListTreeView
         value = CStr(True)
     End Sub
 
-    Private Sub _presentation_SourceObjectRaisingEvent(ByVal e As Framework.Core.RaiseEventArgs) Handles _presentation.SourceObjectRaisingEvent
+    Private Sub _presentation_SourceObjectRaisingEvent(ByVal e As DALDATOR.Devices.RaiseEventArgs) Handles _presentation.SourceObjectRaisingEvent
         ' Skips the rebuild when there is nothing to show. Only Init and PropertyChanged from the
         ' source object rebuild the list.
         If Me.IsVisible = False Then Return
@@ -254,12 +254,12 @@ Implements IDevicePresentationTool.Presentation
     End Property
 
 
-    Protected Overridable Sub _presentation__sourceobjectraisingEvent(ByVal e As Framework.Core.RaiseEventArgs) Handles _presentation.__sourceobjectraisingEvent
+    Protected Overridable Sub _presentation__sourceobjectraisingEvent(ByVal e As DALDATOR.Devices.RaiseEventArgs) Handles _presentation.__sourceobjectraisingEvent
         ' Forwarded even while IsVisible is False, unlike the rebuild handler above.
         RaiseEvent PresentationSourceObjectRaiseEvent(Me, e)
     End Sub
 
-    Event PresentationSourceObjectRaiseEvent(ByVal sender As Object, ByVal e As Framework.Core.RaiseEventArgs) _
+    Event PresentationSourceObjectRaiseEvent(ByVal sender As Object, ByVal e As DALDATOR.Devices.RaiseEventArgs) _
     Implements IDevicePresentationTool.PresentationSourceObjectRaiseEvent
 
     Overridable Sub RaisePresentationChanged()

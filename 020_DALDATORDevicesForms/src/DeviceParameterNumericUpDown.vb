@@ -186,7 +186,7 @@ Public Class DeviceParameterNumericUpDown
     _presentation.Accept(CStr(Me.Value))
   End Sub
 
-  Public Overridable ReadOnly Property DiscoverSettings() As DevicePresentationSettings Implements IDevicePresentationToolSettings(Of DevicePresentationSettings).DiscoverSettings
+  Public Overridable ReadOnly Property DiscoverSettings() As DevicePresentationSettings
     Get
       Return Me.Settings
     End Get

@@ -34,7 +34,7 @@ Public Class DeviceParameterParametrizingComboBoxV1
 
 
     Private Sub DeviceParameterParametrizingComboBoxV1_PresentationSourceObjectRaiseEvent(ByVal sender As Object, _
-                                                                                        ByVal e As DALDATOR.Devices.Forms.RaiseEventArgs) Handles Me.PresentationSourceObjectRaiseEvent
+                                                                                        ByVal e As DALDATOR.Devices.RaiseEventArgs) Handles Me.PresentationSourceObjectRaiseEvent
         Select Case e.EventName
             Case DALDATOR.Devices.Forms.Enums.EventName.ParameterHeaderCollectionChanged
                 ' Only header changes that match this parameter, property and mask refresh the

@@ -67,6 +67,13 @@ Public Class DevicePresentation
         End Get
     End Property
     ''' <summary>
+    ''' A presentation has no loop of its own to wait for; it is disposed at once.
+    ''' </summary>
+    Public Function DisposeAsync() As Boolean Implements DALDATOR.Devices.Interfaces.IDisposable.DisposeAsync
+        Dispose()
+        Return False
+    End Function
+    ''' <summary>
     ''' Steps below raise events and clear the parent. Any call back into Dispose while it runs
     ''' returns at once because _disposing is set.
     ''' </summary>

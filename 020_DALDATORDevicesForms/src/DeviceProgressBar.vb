@@ -66,7 +66,7 @@ Public MustInherit Class DeviceProgressBar
     ''' bar, such as the Discover bar, reacts only to IF_PROGRESS and IF_LOAD, and only while a
     ''' device collection is presented.
     ''' </summary>
-    Protected Overridable Sub _presentation_SourceObjectRaisingEvent(e As Devices.Forms.Interfaces.RaiseEventArgs) Handles _presentation.SourceObjectRaisingEvent
+    Protected Overridable Sub _presentation_SourceObjectRaisingEvent(e As DALDATOR.Devices.RaiseEventArgs) Handles _presentation.SourceObjectRaisingEvent
         If Me.InvokeRequired Then
             Me.Invoke(New Threading.WaitCallback(AddressOf _presentation_SourceObjectRaisingEvent), e)
         Else
@@ -344,7 +344,7 @@ Public MustInherit Class DeviceProgressBar
     End Sub
 
 
-    Protected Overridable ReadOnly Property ToControl As Control Implements DALDATOR.Devices.Forms.Interfaces.IDevicePresentationToolSettings(Of DALDATOR.Devices.Forms.Settings.DevicePresentationSettings).ToControl
+    Protected Overridable ReadOnly Property ToControl As Control
         Get
             Return Me
         End Get
@@ -420,10 +420,10 @@ Public MustInherit Class DeviceProgressBar
         End Set
     End Property
 
-    Protected Overridable Sub _presentation__sourceobjectraisingEvent(e As Devices.Forms.Interfaces.RaiseEventArgs) Handles _presentation.__sourceobjectraisingEvent
+    Protected Overridable Sub _presentation__sourceobjectraisingEvent(e As DALDATOR.Devices.RaiseEventArgs) Handles _presentation.__sourceobjectraisingEvent
         RaiseEvent PresentationSourceObjectRaiseEvent(Me, e)
     End Sub
-    Public Event PresentationSourceObjectRaiseEvent(sender As Object, e As Devices.Forms.Interfaces.RaiseEventArgs) Implements DALDATOR.Devices.Forms.Interfaces.IDevicePresentationTool.PresentationSourceObjectRaiseEvent
+    Public Event PresentationSourceObjectRaiseEvent(sender As Object, e As DALDATOR.Devices.RaiseEventArgs) Implements DALDATOR.Devices.Forms.Interfaces.IDevicePresentationTool.PresentationSourceObjectRaiseEvent
 
     ''' <summary>
     ''' Visible is hidden from the property grid and editor and is not serialized by the designer.

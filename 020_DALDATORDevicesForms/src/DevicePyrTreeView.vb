@@ -34,7 +34,7 @@ Namespace DALDATOR.Devices.Forms
 #Region " Implementation of IDevicePresentationToolSettings "
 
         ' Specific settings that can be used globally
-        Public Overridable ReadOnly Property DiscoverSettings As DevicePresentationSettings Implements IDevicePresentationToolSettings(Of DevicePyrSettings).DiscoverSettings
+        Public Overridable ReadOnly Property DiscoverSettings As DevicePresentationSettings
             Get
                 Return Me.Settings
             End Get

@@ -31,7 +31,7 @@ Public MustInherit Class DeviceTabControlHost
             Return MyBase.DesignMode
         End Get
     End Property
-    Public Overridable ReadOnly Property DiscoverSettings() As DevicePresentationSettings Implements IDevicePresentationToolSettings(Of DevicePresentationSettings).DiscoverSettings
+    Public Overridable ReadOnly Property DiscoverSettings() As DevicePresentationSettings
         Get
             Return Settings
         End Get

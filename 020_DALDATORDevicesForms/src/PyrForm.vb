@@ -168,7 +168,7 @@ Public Class DevicePyrForm
     If _autoresetevent IsNot Nothing Then _autoresetevent.Set()
     _autoresetevent = Nothing
   End Sub
-  Protected Overridable ReadOnly Property ToControl() As Control Implements Interfaces.IDevicePresentationToolSettings(Of DevicePyrSettings).ToControl
+  Protected Overridable ReadOnly Property ToControl() As Control
     Get
       Return DevicePyrControl1
     End Get
@@ -182,7 +182,7 @@ Public Class DevicePyrForm
     End Get
   End Property
 #End Region
-  Public Overridable ReadOnly Property DiscoverSettings() As DevicePresentationSettings Implements Interfaces.IDevicePresentationToolSettings(Of DevicePyrSettings).DiscoverSettings
+  Public Overridable ReadOnly Property DiscoverSettings() As DevicePresentationSettings
     Get
       Return Settings
     End Get

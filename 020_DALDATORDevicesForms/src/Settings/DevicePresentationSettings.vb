@@ -561,13 +561,13 @@ Namespace DALDATOR.Devices.Forms.Settings
       MyBase.LoadBeginFromStream(e)
 
       ' SortByPort is read in the begin phase of loading, not in LoadFromStream. e must actually
-      ' be a DALDATOR.FileStreamLoadEventArgs, otherwise DirectCast throws InvalidCastException.
+      ' be a DALDATOR.Devices.FileStreamLoadEventArgs, otherwise DirectCast throws InvalidCastException.
       ' The key must match the one written in SaveToStream; for example, a StreamingKey of "List1"
       ' gives "List1_SortByPort".
-      SortByPort = CType(DirectCast(e, DALDATOR.FileStreamLoadEventArgs).Load(String.Format("{0}_SortByPort", StreamingKey), SortByPort), Boolean)
+      SortByPort = CType(DirectCast(e, DALDATOR.Devices.FileStreamLoadEventArgs).Load(String.Format("{0}_SortByPort", StreamingKey), SortByPort), Boolean)
     End Sub
 
-    Public Overrides Sub SaveToStream(e As DALDATOR.FileStreamSaveEventArgs)
+    Public Overrides Sub SaveToStream(e As DALDATOR.Devices.FileStreamSaveEventArgs)
       MyBase.SaveToStream(e)
 
       ' SortByPort is the only list setting this class itself writes to the stream. CheckBoxes,
@@ -693,17 +693,17 @@ Namespace DALDATOR.Devices.Forms.Settings
 
         ' Each assignment goes through the property setter, so every value that differs from the
         ' current one raises its own change event during loading. e must be a
-        ' DALDATOR.FileStreamLoadEventArgs for the DirectCast to succeed.
-        ThresholdUserHotValue = CType(DirectCast(e, DALDATOR.FileStreamLoadEventArgs).Load(String.Format("{0}_ThresholdHot", StreamingKey), ThresholdUserHotValue),
+        ' DALDATOR.Devices.FileStreamLoadEventArgs for the DirectCast to succeed.
+        ThresholdUserHotValue = CType(DirectCast(e, DALDATOR.Devices.FileStreamLoadEventArgs).Load(String.Format("{0}_ThresholdHot", StreamingKey), ThresholdUserHotValue),
                                       Integer)
-        ThresholdUserCldValue = CType(DirectCast(e, DALDATOR.FileStreamLoadEventArgs).Load(String.Format("{0}_ThresholdCold", StreamingKey), ThresholdUserCldValue),
+        ThresholdUserCldValue = CType(DirectCast(e, DALDATOR.Devices.FileStreamLoadEventArgs).Load(String.Format("{0}_ThresholdCold", StreamingKey), ThresholdUserCldValue),
                                       Integer)
-        ThresholdUserHotHyst = CType(DirectCast(e, DALDATOR.FileStreamLoadEventArgs).Load(String.Format("{0}_ThresholdHotHyst", StreamingKey),
+        ThresholdUserHotHyst = CType(DirectCast(e, DALDATOR.Devices.FileStreamLoadEventArgs).Load(String.Format("{0}_ThresholdHotHyst", StreamingKey),
                                                                                        ThresholdUserHotHyst), Integer)
-        ThresholdUserCldHyst = CType(DirectCast(e, DALDATOR.FileStreamLoadEventArgs).Load(String.Format("{0}_ThresholdColdHyst", StreamingKey),
+        ThresholdUserCldHyst = CType(DirectCast(e, DALDATOR.Devices.FileStreamLoadEventArgs).Load(String.Format("{0}_ThresholdColdHyst", StreamingKey),
                                                                                        ThresholdUserCldHyst), Integer)
         ThresholdSelectColorPaletteIndex =
-          CType(DirectCast(e, DALDATOR.FileStreamLoadEventArgs).Load(String.Format("{0}_ThresholdSelectColorPaletteIndex", StreamingKey),
+          CType(DirectCast(e, DALDATOR.Devices.FileStreamLoadEventArgs).Load(String.Format("{0}_ThresholdSelectColorPaletteIndex", StreamingKey),
                                                                   ThresholdSelectColorPaletteIndex), Integer)
 
         ' LoadedFromFile counts as set only when the loaded hot and cold thresholds differ. For

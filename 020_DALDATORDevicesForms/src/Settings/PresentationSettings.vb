@@ -1,4 +1,5 @@
 Imports DALDATOR.Devices.Forms.Settings
+Imports System.ComponentModel
 Imports System.Drawing.Design
 Imports DALDATOR.Framework.Core.Serialization
 
@@ -11,7 +12,7 @@ Namespace DALDATOR.Devices.Forms.Settings
   ''' </summary>
   <DebuggerDisplay("{ToString}"), TypeConverter(GetType(ExpandableObjectConverter))>
   Public Class DevicePresentationSettings
-    Implements IDisposable
+    Implements System.IDisposable
 
     Public Event SettingChanged(sender As Object, e As DevicePresentationSettingChangedEventArgs)
     ''' <summary>
@@ -264,7 +265,7 @@ Namespace DALDATOR.Devices.Forms.Settings
       End Get
     End Property
 
-    Public Overridable Sub Dispose() Implements IDisposable.Dispose
+    Public Overridable Sub Dispose() Implements System.IDisposable.Dispose
       _parent = Nothing
       __presentation = Nothing
     End Sub
