@@ -26,10 +26,10 @@ Namespace DALDATOR.Devices.Forms
         ''' The casts to Py route both overloads to the Py constructor.
         ''' </summary>
         Public Sub New(dev As Device)
-            Me.New(CType(DirectCast(dev, DALDATOR.Py), Global.DALDATOR.Py))
+            Me.New(CType(DirectCast(dev, DALDATOR.Devices.Py), Global.DALDATOR.Py))
         End Sub
         Public Sub New(sen As Sensor)
-            Me.New(CType(DirectCast(sen, DALDATOR.Py), Global.DALDATOR.Py))
+            Me.New(CType(DirectCast(sen, DALDATOR.Devices.Py), Global.DALDATOR.Py))
         End Sub
 
 
@@ -46,7 +46,7 @@ Namespace DALDATOR.Devices.Forms
             LoadSettingsFromMySettings()
         End Sub
 
-        Public Sub New(py As DALDATOR.Py)
+        Public Sub New(py As DALDATOR.Devices.Py)
             MyBase.New()
             Presentation = New DevicePresentation(Me, py, New DeviceControlSettings)
             PresentedObject = py
@@ -81,7 +81,7 @@ Namespace DALDATOR.Devices.Forms
                     For Each control As Control In collection
                         If TypeOf control Is Interfaces.IDevicePresentationTool Then
                             With DirectCast(control, Interfaces.IDevicePresentationTool)
-                                If Not (TypeOf .PresentedObject Is DALDATOR.Py) Then
+                                If Not (TypeOf .PresentedObject Is DALDATOR.Devices.Py) Then
                                     .PresentedObject = Presentation.PresentedObject
                                 End If
                             End With

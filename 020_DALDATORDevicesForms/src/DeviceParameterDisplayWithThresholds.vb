@@ -181,7 +181,7 @@ Partial Public Class DeviceParameterDisplayWithThresholds
 
     End Sub
 
-    Friend Sub Display__PresentingData(ByVal e As DALDATOR.Devices.Forms.PresentingDataEventArgs)
+    Friend Sub Display__PresentingData(ByVal e As DALDATOR.Devices.PresentingDataEventArgs)
 
         ' Any data arrival ends the outstanding request started in ReadParameterCompleted.
         _padt_busy = False

@@ -26,7 +26,7 @@ Namespace DALDATOR.Devices.Forms
             End Get
         End Property
 
-        Public Overridable ReadOnly Property DiscoverSettings As Forms.Settings.DevicePresentationSettings Implements Forms.Interfaces.IDevicePresentationToolSettings(Of Forms.Settings.DevicePresentationSettings).DiscoverSettings
+        Public Overridable ReadOnly Property DiscoverSettings As Forms.Settings.DevicePresentationSettings
             <System.Diagnostics.DebuggerNonUserCode()>
             Get
                 Return Settings

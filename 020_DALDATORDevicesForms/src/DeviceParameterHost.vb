@@ -94,7 +94,7 @@ Namespace DALDATOR.Devices.Forms
 
         Friend WithEvents _presentation As DeviceParameterPresentation
 
-        Public Overridable Property PresentedObject() As Object
+        Public Overridable Property PresentedObject() As Object Implements IDevicePresentationTool.PresentedObject
             <DebuggerNonUserCode()> Get
                 If Presentation IsNot Nothing Then
                     Return Presentation.PresentedObject
@@ -192,7 +192,7 @@ Namespace DALDATOR.Devices.Forms
             RaiseEvent PresentedObjectChanged(Me, EventArgs.Empty)
         End Sub
 
-        Public Event PresentedObjectChanged(sender As Object, e As EventArgs)
+        Public Event PresentedObjectChanged(sender As Object, e As EventArgs) Implements IDevicePresentationTool.PresentedObjectChanged
         ''' <summary>
         ''' ToolSettingChanged is handled twice, here and in _presentation_ToolSettingChanged_2.
         ''' Each notification therefore raises both PresentationSettingChanged and

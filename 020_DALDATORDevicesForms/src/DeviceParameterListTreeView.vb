@@ -9,7 +9,7 @@ Namespace DALDATOR.Devices.Forms
 ''' <summary>
 ''' The TypeConverter attribute reuses the one registered for TreeView.
 ''' </summary>
-<ComponentModel.TypeConverter(GetType(TreeView))> _
+<System.ComponentModel.TypeConverter(GetType(TreeView))> _
 Public Class DeviceParameterListTreeView
     Inherits TreeView
     Implements IDeviceDesignModeProperty
@@ -189,8 +189,8 @@ Public Class DeviceParameterListTreeView
         End Set
     End Property
 
-    <ComponentModel.Browsable(False)> _
-    <System.ComponentModel.DesignerSerializationVisibility(ComponentModel.DesignerSerializationVisibility.Hidden)> _
+    <System.ComponentModel.Browsable(False)> _
+    <System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Hidden)> _
     Overridable Property Presentation() As DevicePresentation _
 Implements IDevicePresentationTool.Presentation
         Get

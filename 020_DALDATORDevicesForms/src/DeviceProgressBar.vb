@@ -4,7 +4,7 @@ Public Class DeviceProgressBarConnect
     Public Sub New()
         MyBase.New()
     End Sub
-    Public Sub New(py As DALDATOR.API.Py.Py)
+    Public Sub New(py As DALDATOR.Devices.Py)
         MyBase.New(py)
     End Sub
     Protected Overrides ReadOnly Property IsVisible As Boolean
@@ -21,7 +21,7 @@ Public Class DeviceProgressBarDiscover
     Public Sub New()
         MyBase.New()
     End Sub
-    Public Sub New(py As DALDATOR.API.Py.Py)
+    Public Sub New(py As DALDATOR.Devices.Py)
         MyBase.New(py)
     End Sub
     Protected Overrides Sub OnPaint(e As System.Windows.Forms.PaintEventArgs)
@@ -48,7 +48,7 @@ Public MustInherit Class DeviceProgressBar
         Me.Presentation = New DevicePresentation(Me, Nothing)
         ctr()
     End Sub
-    Public Sub New(py As DALDATOR.API.Py.Py)
+    Public Sub New(py As DALDATOR.Devices.Py)
         MyBase.New()
         Me.Presentation = New DevicePresentation(Me, py, Nothing)
         ctr()
@@ -89,7 +89,7 @@ Public MustInherit Class DeviceProgressBar
         End If
     End Sub
 
-    Public Sub UpdateProgressStateBySourceObject(e As Forms.Interfaces.RaiseEventArgs)
+    Public Sub UpdateProgressStateBySourceObject(e As DALDATOR.Devices.RaiseEventArgs)
         ' This is stored before the bar updates, because IsVisible4Connect/Load/Pyr and
         ' ProgressText2 read state from this object.
         _connecting_sourceobject = Presentation.GetSourceObjectFromRaisedEvent(e)
@@ -106,7 +106,7 @@ Public MustInherit Class DeviceProgressBar
     ''' This starts as True, so the bar is not suppressed before the first event arrives.
     ''' </summary>
     Friend _e_tool_visible As Boolean = True
-    Protected _connecting_sourceobject As API.Py.Py
+    Protected _connecting_sourceobject As DALDATOR.Devices.Py
     Protected Overridable Sub UpdatePresentation4Pyr(e As API.Pyr.Pyr.PyrSaveLoadEventArgs)
         If Me.InvokeRequired Then
             Me.Invoke(New Threading.WaitCallback(AddressOf UpdatePresentation4Pyr), e)
@@ -147,7 +147,7 @@ Public MustInherit Class DeviceProgressBar
     ''' This does not marshal to the UI thread itself. Callers must already be on it, as the event
     ''' handler's Else branch is.
     ''' </summary>
-    Protected Overridable Sub UpdatePresentation(e As DALDATOR.API.ProgressedEventArgs)
+    Protected Overridable Sub UpdatePresentation(e As DALDATOR.Devices.ProgressedEventArgs)
         Me.Maximum = e.ProgressMaximum
         Me.Minimum = e.ProgressMinimum
         Me.Value = e.ProgressValue

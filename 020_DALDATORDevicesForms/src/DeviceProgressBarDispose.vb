@@ -19,7 +19,7 @@ Namespace DALDATOR.Devices.Forms
             MyBase.New(py)
         End Sub
 
-        Public Sub New(ByVal devs As Collections.DeviceCollection)
+        Public Sub New(ByVal devs As DALDATOR.Devices.DeviceCollection)
             MyBase.new
             PresentedObject = devs
         End Sub
@@ -90,10 +90,10 @@ Namespace DALDATOR.Devices.Forms
             Return String.Format("{0} {1}%", PresentedObject.ToString, Value)
         End Function
 
-        Protected Overrides Sub UpdatePresentation(e As Devices.Interfaces.ProgressedEventArgs)
+        Protected Overrides Sub UpdatePresentation(e As DALDATOR.Devices.ProgressedEventArgs)
             If InvokeRequired Then
                 ' Marshals onto the UI thread and blocks the caller until the update is done.
-                Invoke(New WaitCallback(Sub(a) UpdatePresentation(DirectCast(a, Devices.Interfaces.ProgressedEventArgs))), e)
+                Invoke(New WaitCallback(Sub(a) UpdatePresentation(DirectCast(a, DALDATOR.Devices.ProgressedEventArgs))), e)
                 Return
             End If
 

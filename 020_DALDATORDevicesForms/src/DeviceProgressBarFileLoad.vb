@@ -10,7 +10,7 @@ Public Class DeviceProgressBarFileLoad
     Private _running As Boolean
 
     Private _file As String
-    Private _e As Framework.Core.FileLoadProgressedEventArgs
+    Private _e As DALDATOR.Devices.FileLoadProgressedEventArgs
 
     Private _tooltip As ToolTip
 
@@ -44,7 +44,7 @@ Public Class DeviceProgressBarFileLoad
     ''' May be raised off the UI thread. The tooltip is set through Invoke, which needs the
     ''' control's handle to exist.
     ''' </summary>
-    Friend Sub Devices_FileLoadBegin(ByVal sender As Object, ByVal e As Framework.Core.FileLoadBeginEventArgs)
+    Friend Sub Devices_FileLoadBegin(ByVal sender As Object, ByVal e As DALDATOR.Devices.FileLoadBeginEventArgs)
         _e = Nothing
         _running = True
         _file = e.FullFileName
@@ -58,7 +58,7 @@ Public Class DeviceProgressBarFileLoad
         _tooltip.SetToolTip(Me, _file)
     End Sub
 
-    Friend Sub Devices_FileLoadCompleted(ByVal sender As Object, ByVal e As Framework.Core.FileLoadCompletedEventArgs)
+    Friend Sub Devices_FileLoadCompleted(ByVal sender As Object, ByVal e As DALDATOR.Devices.FileLoadCompletedEventArgs)
         ' The final progress values are applied while the bar is being hidden. Only then is the
         ' progress data dropped.
         _running = False
@@ -66,7 +66,7 @@ Public Class DeviceProgressBarFileLoad
         _e = Nothing
     End Sub
 
-    Friend Sub Devices_FileLoadProgressed(ByVal sender As Object, ByVal e As Framework.Core.FileLoadProgressedEventArgs)
+    Friend Sub Devices_FileLoadProgressed(ByVal sender As Object, ByVal e As DALDATOR.Devices.FileLoadProgressedEventArgs)
         _e = e
         UpdatePresentation()
     End Sub

@@ -95,13 +95,13 @@ Partial Public Class DevicePyrApp
 #Region "Contract.IDevicePresentationToolSettings(Of DiscoverSettings)"
 
     Public Overridable ReadOnly Property DiscoverSettings() _
-        As DevicePresentationSettings Implements [Interfaces].IDevicePresentationToolSettings(Of DevicePresentationSettings).Settings
+        As DevicePresentationSettings
         Get
             Return Settings
         End Get
     End Property
 
-    Public Overridable Property Settings() As DevicePresentationSettings
+    Public Overridable Property Settings() As DevicePresentationSettings Implements [Interfaces].IDevicePresentationToolSettings(Of DevicePresentationSettings).Settings
         Get
             ' Returns Nothing rather than failing when there is no presentation or its settings
             ' are of another type.

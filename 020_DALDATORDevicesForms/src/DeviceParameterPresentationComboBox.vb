@@ -1,0 +1,35 @@
+Namespace DALDATOR.Devices.Forms
+    ''' <summary>
+    ''' Presentation of one parameter in a list or edit control (combo box, numeric box, text box):
+    ''' it tells the control when new data is asked for (PresentingParameterDataPreparing) and when
+    ''' the data of the presented parameter arrived (PresentingDataComboBox).
+    ''' </summary>
+    <DebuggerDisplay("{ToString}")>
+    Public Class DeviceParameterPresentationComboBox
+        Inherits DeviceParameterPresentation
+
+        ''' <summary>
+        ''' While the source object connects, or when there is none, the control stays visible.
+        ''' </summary>
+        Public Class BlockVisibleFalse
+            Public Const IsVisibleTrue As Boolean = True
+        End Class
+
+        Public Event PresentingParameterDataPreparing(e As EventArgs)
+        Public Event PresentingDataComboBox(e As PresentingDataEventArgs)
+
+        Public Sub New(parent As Control)
+            MyBase.New(parent, Nothing, Nothing, API.Parameter.Parameter.ParameterProperty.ItemValu)
+        End Sub
+        Public Sub New(parent As Control, py As Py, presentedparameter As String)
+            MyBase.New(parent, py, presentedparameter, API.Parameter.Parameter.ParameterProperty.ItemValu)
+        End Sub
+
+        Private Sub Me_QueueParameterTaskRequired(e As RaiseEventArgs) Handles Me.QueueParameterTaskRequired
+            RaiseEvent PresentingParameterDataPreparing(EventArgs.Empty)
+        End Sub
+        Private Sub Me_PresentingData(e As RaiseEventArgs) Handles Me.PresentingData
+            RaiseEvent PresentingDataComboBox(DirectCast(e.e, PresentingDataEventArgs))
+        End Sub
+    End Class
+End Namespace
