@@ -54,7 +54,7 @@ Public Class Device : Inherits Py
 
   Private _devicecollection As DeviceCollection
   Private _sensors As New SensorCollection
-  Protected Friend _doeventsgenerator As DoEventsGenerator
+  Protected Friend WithEvents _doeventsgenerator As DoEventsGenerator
 
 #Region "ctr"
   Public Sub New(port As String, Optional devadr As String = "00", Optional baud As Integer = 19200, Optional tout As Integer = 1000, Optional senadr As String = "")
@@ -237,6 +237,10 @@ Public Class Device : Inherits Py
 #End Region
 
 #Region "DoEvents"
+  Public Event DoEventsRaised As DeviceCollection.DoEventsRaisedEventHandler
+  Private Sub _doeventsgenerator_DoEventRaised(sender As Object, e As SourceObjectEventArgs) Handles _doeventsgenerator.DoEventRaised
+    RaiseEvent DoEventsRaised(Me, e)
+  End Sub
   ''' <summary>
   ''' The queues of the sensors are worked off with the device's.
   ''' </summary>

@@ -1194,6 +1194,14 @@ Partial Public MustInherit Class Py
   End Function
   Public Overridable Function RunPyrTask(task As PyrTask, ByRef file As String, bshowdialog As Boolean, basync As Boolean, Optional autoresetevent As AutoResetEvent = Nothing) As DialogResult
 
+    Select Case task
+      Case PyrTask.LoadPyrs, PyrTask.SavePyrs
+        If Me.DeviceCollection Is Nothing Then Throw New Exceptions.Exceptions.DeviceCollectionRequired()
+        Me.DeviceCollection.RunPyrTask(True, If(task = PyrTask.LoadPyrs, PyrTask.LoadPyr, PyrTask.SavePyr), basync, autoresetevent)
+        Return DialogResult.OK
+    End Select
+    task = ResolvePyrTask(task)
+
     If bshowdialog Then
       Dim dlg As FileDialog
 
@@ -1241,6 +1249,25 @@ Partial Public MustInherit Class Py
 
   End Function
 
+
+  ''' <summary>
+  ''' The general tasks (Auto, Backup, Restore, Delete, Print) as the .sen task of a sensor or the
+  ''' .pyr task of a device; any other task is returned as it is.
+  ''' </summary>
+  Protected Friend Function ResolvePyrTask(task As PyrTask) As PyrTask
+    Select Case task
+      Case PyrTask.SaveAuto, PyrTask.BackupAuto, PyrTask.Backup, PyrTask.BackupAs
+        Return If(IsSensor, PyrTask.SaveSen, PyrTask.SavePyr)
+      Case PyrTask.LoadAuto, PyrTask.RestoreAuto, PyrTask.Restore, PyrTask.RestoreAs
+        Return If(IsSensor, PyrTask.LoadSen, PyrTask.LoadPyr)
+      Case PyrTask.DeleteAuto, PyrTask.DeleteBackupAuto, PyrTask.Delete, PyrTask.DeleteAs
+        Return If(IsSensor, PyrTask.DeleteSen, PyrTask.DeletePyr)
+      Case PyrTask.PrintAuto, PyrTask.PrintBackupAuto, PyrTask.Print, PyrTask.PrintAs
+        Return If(IsSensor, PyrTask.PrintSen, PyrTask.PrintPyr)
+      Case Else
+        Return task
+    End Select
+  End Function
 
   Private Sub RunPyrTaskThread(obj As Object)
     Try
@@ -2599,8 +2626,8 @@ Partial Public MustInherit Class Py
   End Class
 
   ''' <summary>
-  ''' RunPyrTask and RunPyrApiForThisPy handle only values 1 to 8; the others throw
-  ''' NotImplementedException there.
+  ''' RunPyrApiForThisPy handles only values 1 to 8; RunPyrTask first turns the general tasks into
+  ''' one of them (see ResolvePyrTask), the others throw NotImplementedException.
   ''' </summary>
   Public Enum PyrTask
     None = 0
@@ -2624,6 +2651,44 @@ Partial Public MustInherit Class Py
     RestoreAuto = 18
     DeleteBackupAuto = 19
     PrintBackupAuto = 20
+    ''' <summary>
+    ''' The .pyr backups of all devices of the collection.
+    ''' </summary>
+    LoadPyrs = 21
+    SavePyrs = 22
+    ''' <summary>
+    ''' General tasks: the .sen task for a sensor, the .pyr task for a device.
+    ''' </summary>
+    Backup = 23
+    BackupAs = 24
+    Restore = 25
+    RestoreAs = 26
+    Delete = 27
+    DeleteAs = 28
+    Print = 29
+    PrintAs = 30
+    ''' <summary>
+    ''' Tasks the pyr tools run on the collection or through the Auto functions of a Py.
+    ''' </summary>
+    BackupCollection = 31
+    RestoreCollection = 32
+    DeleteCollection = 33
+    PrintCollection = 34
+    BackupScan = 35
+    RestoreScan = 36
+    DeleteScan = 37
+    PrintScan = 38
+    SavePyrFile = 39
+    LoadPyrFile = 40
+    DeletePyrFile = 41
+    PrintPyrFile = 42
+    BackupForAllDevices = 43
+    RestoreForAllDevices = 44
+    DeleteForAllDevices = 45
+    PrintForAllDevices = 46
+    DeleteBackup = 47
+    PrintBackup = 48
+    Undefined = None
   End Enum
 #End Region
 

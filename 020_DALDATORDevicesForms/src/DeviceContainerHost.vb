@@ -9,6 +9,11 @@ Namespace DALDATOR.Devices.Forms
         Inherits Panel
         Implements IDeviceDesignModeProperty
         Implements IDevicePresentationTool, IDevicePresentationToolSettings(Of DeviceParameterContainerSettings)
+        ''' <summary>
+        ''' Whether the container shows parameter controls, and the parameters it shows.
+        ''' </summary>
+        Public MustOverride ReadOnly Property CanPresentParameters As Boolean
+        Public MustOverride ReadOnly Property PresentedParameters As ParameterHeader()
 #Region "Property IDeviceDesignModeProperty"
         Protected Overridable ReadOnly Property ToControl As Control
             Get

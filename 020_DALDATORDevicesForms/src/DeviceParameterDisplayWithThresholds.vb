@@ -802,7 +802,7 @@ Partial Public Class DeviceParameterDisplayWithThresholds
 
     <System.Reflection.DefaultMember("Text")>
     Partial Friend Class Label
-        Implements IDisposable
+        Implements System.IDisposable
 
         Friend WithEvents _tool As DeviceParameterDisplayWithThresholds
 
@@ -815,7 +815,7 @@ Partial Public Class DeviceParameterDisplayWithThresholds
             Dispose()
         End Sub
 
-        Public Overridable Sub Dispose() Implements IDisposable.Dispose
+        Public Overridable Sub Dispose() Implements System.IDisposable.Dispose
             Dispose(True)
             GC.SuppressFinalize(Me)
         End Sub

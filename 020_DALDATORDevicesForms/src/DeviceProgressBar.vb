@@ -41,6 +41,7 @@ Public MustInherit Class DeviceProgressBar
     Inherits DeviceProgressBarText
     Implements DALDATOR.Devices.Forms.Interfaces.IDeviceDesignModeProperty
     Implements DALDATOR.Devices.Forms.Interfaces.IDevicePresentationTool
+    Implements DALDATOR.Devices.Forms.Interfaces.IDevicePresentationSettings
     Implements DALDATOR.Devices.Forms.Interfaces.IDevicePresentationToolSettings(Of DALDATOR.Devices.Forms.Settings.DevicePresentationSettings)
 
     Public Sub New()

@@ -570,7 +570,7 @@ Namespace DALDATOR.Devices.Forms
         ''' With no error and no operation flag set, the default value 0 (ok16) is returned. The
         ''' fore and back colour properties return Color.Empty in that case.
         ''' </summary>
-        Default Private ReadOnly Property PyrNodeImageIndex(ByVal errcnt As Integer, ByVal epyr As PyrSaveLoadEventArgs, Optional ByVal bparamchanged As Boolean = False) As img
+        Default Friend ReadOnly Property PyrNodeImageIndex(ByVal errcnt As Integer, ByVal epyr As PyrSaveLoadEventArgs, Optional ByVal bparamchanged As Boolean = False) As img
             Get
                 If errcnt > 0 Then
                     Return img.err16
@@ -646,7 +646,7 @@ Namespace DALDATOR.Devices.Forms
         ''' The values are used directly as ImageIndex, so their order must match the control's
         ''' ImageList.
         ''' </summary>
-        Private Enum img As Integer
+        Friend Enum img As Integer
             ok16
             err16
             wait16

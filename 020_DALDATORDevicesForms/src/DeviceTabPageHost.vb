@@ -31,7 +31,7 @@ Namespace DALDATOR.Devices.Forms
             MyBase.Dispose(disposing)
         End Sub
 
-        Friend WithEvents _menu As MenuStrip
+        Friend WithEvents _menu As System.Windows.Forms.MenuStrip
 
         ''' <summary>
         ''' Docking is laid out from the last child index first. Moving the menu there after every

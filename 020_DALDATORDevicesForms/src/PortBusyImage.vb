@@ -21,7 +21,7 @@ Public Class PortBusyImage
 #Region " Interface "
 
 #Region " IDevicePresentationToolBase "
-    Protected Overridable ReadOnly Property ToControl As Control Implements IDevicePresentationToolBase.ToControl
+    Protected Overridable ReadOnly Property ToControl As Control
         Get
             Return Me
         End Get
@@ -35,7 +35,7 @@ Public Class PortBusyImage
 #End Region
 
 #Region " IDevicePresentationToolSettingsBase "
-    Overridable ReadOnly Property DiscoverSettings As DevicePresentationSettings Implements IDevicePresentationToolSettingsBase(Of DevicePresentationSettings).DiscoverSettings
+    Overridable ReadOnly Property DiscoverSettings As DevicePresentationSettings
         Get
             Return Settings
         End Get

@@ -31,12 +31,12 @@ Namespace DALDATOR.Devices.Forms.MenuStrip
     <ToolboxItem(False)>
     Public MustInherit Class DevicePyrMenuStripItemCommon
         Inherits DeviceToolStripMenuItem
-        Private _task As PyrTask
+        Private _task As Py.PyrTask
         Protected _lbl As ToolStripMenuItem
-        Public Sub New(parent As Control, task As PyrTask)
+        Public Sub New(parent As Control, task As Py.PyrTask)
             Me.New(parent, task, Nothing)
         End Sub
-        Public Sub New(parent As Control, task As PyrTask, lbl As ToolStripMenuItem)
+        Public Sub New(parent As Control, task As Py.PyrTask, lbl As ToolStripMenuItem)
             MyBase.New(parent)
             _task = task
             _lbl = lbl
@@ -60,16 +60,16 @@ Namespace DALDATOR.Devices.Forms.MenuStrip
             Dim s = """{0}"""
             If Me._presentation.PresentedSourceObject.IsDevice Then
                 Select Case _task
-                    Case PyrTask.LoadPyr, PyrTask.SavePyr
-                        r = String.Format(s, DirectCast(Me._presentation.PresentedSourceObject.ToDevice, IDaldatorPyrDevice).HeaderName)
-                    Case PyrTask.LoadPyrs, PyrTask.SavePyrs
+                    Case Py.PyrTask.LoadPyr, Py.PyrTask.SavePyr
+                        r = String.Format(s, Me._presentation.PresentedSourceObject.ToDevice.HeaderName)
+                    Case Py.PyrTask.LoadPyrs, Py.PyrTask.SavePyrs
                         r = String.Format(s, Me._presentation.PresentedSourceObject.ToDevice.ToString)
                 End Select
             ElseIf Me._presentation.PresentedSourceObject.IsSensor Then
                 Select Case _task
-                    Case PyrTask.LoadPyr, PyrTask.SavePyr
-                        r = String.Format(s, DirectCast(Me._presentation.PresentedSourceObject.ToSensor, IDaldatorPyrDevice).HeaderName)
-                    Case PyrTask.LoadPyrs, PyrTask.SavePyrs
+                    Case Py.PyrTask.LoadPyr, Py.PyrTask.SavePyr
+                        r = String.Format(s, Me._presentation.PresentedSourceObject.ToSensor.HeaderName)
+                    Case Py.PyrTask.LoadPyrs, Py.PyrTask.SavePyrs
                         r = String.Format(s, Me._presentation.PresentedSourceObject.ToSensor.Device.ToString)
                 End Select
             End If
@@ -90,10 +90,10 @@ Namespace DALDATOR.Devices.Forms.MenuStrip
         Public Overrides ReadOnly Property MyText As String
             Get
                 Select Case _task
-                    Case PyrTask.LoadPyrs : Return $"Load {GetLabelText()} settings from *.pyrs"
-                    Case PyrTask.LoadPyr : Return $"Load {GetLabelText()} settings from *.pyr"
-                    Case PyrTask.SavePyr : Return $"Save {GetLabelText()} settings as *.pyr"
-                    Case PyrTask.SavePyrs : Return $"Save {GetLabelText()} settings as *.pyrs"
+                    Case Py.PyrTask.LoadPyrs : Return $"Load {GetLabelText()} settings from *.pyrs"
+                    Case Py.PyrTask.LoadPyr : Return $"Load {GetLabelText()} settings from *.pyr"
+                    Case Py.PyrTask.SavePyr : Return $"Save {GetLabelText()} settings as *.pyr"
+                    Case Py.PyrTask.SavePyrs : Return $"Save {GetLabelText()} settings as *.pyrs"
                     ' Any other task value throws.
                     Case Else : Throw New NotImplementedException
                 End Select
@@ -108,12 +108,40 @@ Namespace DALDATOR.Devices.Forms.MenuStrip
                 If Me._presentation.PresentedSourceObject.IsDevice Then Return True
                 If Me._presentation.PresentedSourceObject.IsSensor Then
                     Select Case _task
-                        Case PyrTask.LoadPyr, PyrTask.SavePyr : Return True
+                        Case Py.PyrTask.LoadPyr, Py.PyrTask.SavePyr : Return True
                         Case Else
                     End Select
                 End If
             End Get
         End Property
+    End Class
+
+    ''' <summary>
+    ''' The four entries of the pyrometer menu.
+    ''' </summary>
+    <ToolboxItem(False)>
+    Public Class DevicePyrMenuStripItemLoadPyr : Inherits DevicePyrMenuStripItemCommon
+        Public Sub New(parent As Control)
+            MyBase.New(parent, Py.PyrTask.LoadPyr)
+        End Sub
+    End Class
+    <ToolboxItem(False)>
+    Public Class DevicePyrMenuStripItemSavePyr : Inherits DevicePyrMenuStripItemCommon
+        Public Sub New(parent As Control)
+            MyBase.New(parent, Py.PyrTask.SavePyr)
+        End Sub
+    End Class
+    <ToolboxItem(False)>
+    Public Class DevicePyrMenuStripItemLoadPyrs : Inherits DevicePyrMenuStripItemCommon
+        Public Sub New(parent As Control)
+            MyBase.New(parent, Py.PyrTask.LoadPyrs)
+        End Sub
+    End Class
+    <ToolboxItem(False)>
+    Public Class DevicePyrMenuStripItemSavePyrs : Inherits DevicePyrMenuStripItemCommon
+        Public Sub New(parent As Control)
+            MyBase.New(parent, Py.PyrTask.SavePyrs)
+        End Sub
     End Class
 
 End Namespace

@@ -259,6 +259,32 @@ Namespace DALDATOR.Devices.Forms.Settings
     End Sub
 #End Region
 
+    ''' <summary>
+    ''' Takes over the discover and parent settings of another settings object.
+    ''' </summary>
+    Public Overridable Sub Copy(settings As DevicePresentationSettings)
+      bKeepPortOpened = settings.bKeepPortOpened
+      bAutoSelectSourceObject = settings.bAutoSelectSourceObject
+      bAutoSelectParameter = settings.bAutoSelectParameter
+      DiscDevMax = settings.DiscDevMax
+      DiscPort = settings.DiscPort
+      DiscPortType = settings.DiscPortType
+      bRefreshSensorCount = settings.bRefreshSensorCount
+      b7Bits = settings.b7Bits
+      DiscAdr = settings.DiscAdr
+      DiscBaud = settings.DiscBaud
+      bMenuStripVisible = settings.bMenuStripVisible
+      ParentActivitateProperty = settings.ParentActivitateProperty
+    End Sub
+    ''' <summary>
+    ''' A new settings object of the same type holding a copy of these settings.
+    ''' </summary>
+    Public Overridable Function CreateBackup() As DevicePresentationSettings
+      Dim backup = DirectCast(Activator.CreateInstance(Me.GetType()), DevicePresentationSettings)
+      backup.Copy(Me)
+      Return backup
+    End Function
+
     Public ReadOnly Property [To] As DevicePresentationSettingsCast
       Get
         Return New DevicePresentationSettingsCast(Me)
