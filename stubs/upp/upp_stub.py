@@ -12,6 +12,9 @@ memory, so an upload changes the next read. The temperature "ms" drifts around t
   --pty LINK     serve a serial pty and symlink LINK to it (Mono lists /dev/ttyUSB*; run the
                  program with LD_PRELOAD=stubs/upp/ptyshim.so so Mono can open the pty)
   --address AA   device address (default 00); 99 is answered as well (the broadcast address)
+  --pi6000       be a PI6000 controller (address 99) with this pyrometer behind it at address 01:
+                 ve/vs/fh/pa, Xe (17 chars: run flag, setpoint, Ymax*10, Ti/10ms, Kp*10, hex) and
+                 Ym (Ycur*10, temperature*10, hex) as the controller heats towards its setpoint
   --series600    be a Series 600 sensor instead: bare commands without address (R0, R1, OC, GC,
                  FC, ZC, re, IX, C0, FR), 8 hex characters, an upload echoes the value it took
 """
@@ -49,6 +52,7 @@ PARAMS = {
     'ut': ['0000', 4, (0, 9999)],
     'as': ['0', 1, (0, 3)],
     'ax': ['012C0BB8', 8, None],
+    'la': ['0', 1, (0, 1)],               # aiming light
     'R0': ['00000000', 8, None],          # Series 600 sensor discovery: no reply wanted from a UPP
 }
 S600 = {'R0': '0001A2B3', 'R1': '0001A2B4', 'OC': '00000000', 'GC': '00010000', 'FC': '00000000',
@@ -57,9 +61,10 @@ ETH = {'$BR': ['2', 1, (0, 4)], '$TI': ['00100', 5, (0, 60000)], '$DP': ['02001'
 
 
 class Device:
-    def __init__(self, address, series600=False):
-        self.address = address
+    def __init__(self, address, series600=False, pi6000=False):
+        self.address = '01' if pi6000 else address
         self.series600 = dict(S600) if series600 else None
+        self.pi = {'Xe': '0' + '01F4' + '03E8' + '0032' + '000A', 'temp': 250.0, 't': time.time()} if pi6000 else None
         self.params = {k: list(v) for k, v in PARAMS.items()}
         self.eth = {k: list(v) for k, v in ETH.items()}
         self.lock = threading.Lock()
@@ -85,6 +90,38 @@ class Device:
             return 'no'
         return ('%0*d%0*d' % (width, rng[0], width, rng[1])) if width else 'no'
 
+    def _pi6000(self, req):
+        pi = self.pi
+        run, setpoint = pi['Xe'][0] == '1', int(pi['Xe'][1:5], 16)
+        now = time.time()
+        target = setpoint * 10.0 if run else 250.0   # tenths of degC: heats to the setpoint, cools to 25.0
+        pi['temp'] += (target - pi['temp']) * min(1.0, (now - pi['t']) / 5.0)
+        pi['t'] = now
+        cmd, rest = req[:2], req[2:]
+        if cmd == 've':
+            return '810623'
+        if cmd == 'vs':
+            return '01.00.00 01.24'
+        if cmd == 'fh':
+            return 'ok'
+        if cmd == 'pa':
+            return self.address
+        if cmd == 'Xe':
+            if not rest:
+                return pi['Xe']
+            if rest == '0':
+                pi['Xe'] = '0' + pi['Xe'][1:]
+                return 'ok'
+            if len(rest) == 17 and rest[0] in '01' and all(c in '0123456789ABCDEFabcdef' for c in rest[1:]):
+                pi['Xe'] = rest.upper()
+                return 'ok'
+            return 'no'
+        if cmd == 'Ym':
+            ymax = int(pi['Xe'][5:9], 16)
+            ycur = min(ymax, max(0, int((target - pi['temp']) * 2))) if run else 0
+            return '%04X%04X' % (ycur, int(pi['temp']))
+        return 'no'
+
     def answer(self, line):
         """One request without its CR; returns the reply without CR, or None for no reply."""
         with self.lock:
@@ -95,6 +132,8 @@ class Device:
                 if rest:
                     self.series600[cmd] = rest
                 return self.series600[cmd]
+            if self.pi is not None and line[:2] == '99':
+                return self._pi6000(line[2:])
             if line[:3] in self.eth:
                 cmd, rest = line[:3], line[3:]
                 return self._range(self.eth[cmd]) if rest == '?' else (self._upload(self.eth[cmd], rest) if rest else self.eth[cmd][0])
@@ -175,8 +214,9 @@ def main():
     ap.add_argument('--pty')
     ap.add_argument('--address', default='00')
     ap.add_argument('--series600', action='store_true')
+    ap.add_argument('--pi6000', action='store_true')
     a = ap.parse_args()
-    dev = Device(a.address, a.series600)
+    dev = Device(a.address, a.series600, a.pi6000)
     if a.tcp:
         srv = socket.socket(socket.AF_INET, socket.SOCK_STREAM)
         srv.setsockopt(socket.SOL_SOCKET, socket.SO_REUSEADDR, 1)
