@@ -1,0 +1,184 @@
+Imports DALDATOR.Core.Classes
+Imports DALDATOR.Core.Enums
+Imports DALDATOR.Core.Structures
+Imports NUnit.Framework
+
+''' <summary>
+''' 025's UPP device classes as DALDATOR.exe joins them, against the stand-in pyrometer of
+''' stubs/upp (TCP on 127.0.0.1, discovery answered only to 127.0.0.0/8).
+''' </summary>
+<TestFixture, NonParallelizable>
+Public Class ProgramTests
+
+    Private _stub As Process
+    Private _tcpPort As Integer
+
+    ''' <summary>Starts stubs/upp/upp_stub.py on a free port of 127.0.0.1 and waits until it serves.</summary>
+    Private Shared Function StartStub(ByVal args As String, ByRef tcpPort As Integer) As Process
+        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        l.Start() : tcpPort = CType(l.LocalEndpoint, Net.IPEndPoint).Port : l.Stop()
+        Dim script = IO.Path.Combine(TestContext.CurrentContext.TestDirectory, "..", "stubs", "upp", "upp_stub.py")
+        Dim p = Process.Start(New ProcessStartInfo("python3", String.Format("""{0}"" --tcp {1} {2}", script, tcpPort, args)) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        p.StandardOutput.ReadLine() ' "UPP stand-in ready"
+        Return p
+    End Function
+
+    <OneTimeSetUp>
+    Public Sub StartStandIn()
+        _stub = StartStub("--udp", _tcpPort)
+    End Sub
+
+    <OneTimeTearDown>
+    Public Sub StopStandIn()
+        If _stub IsNot Nothing AndAlso Not _stub.HasExited Then _stub.Kill()
+    End Sub
+
+    Private Function OpenDevice() As DaldatorDevice
+        Dim dev As New DaldatorDevice(New DaldatorTcpPort("127.0.0.1", _tcpPort), "00", 19200)
+        dev.PORT.Open()
+        Return dev
+    End Function
+
+    <Test>
+    Public Sub Discover_OnTcp_FindsTheDeviceAndLoadsItsHeader()
+        Dim template As New DaldatorDevice()
+        Dim progress As New DiscoverAsyncProgress()
+        Dim mainPort As New DaldatorTcpPort("127.0.0.1", -1)
+        Dim subPorts = template.GetDiscoverSubPorts(progress, mainPort, New DeviceCollection From {template})
+        Assert.AreEqual(1, subPorts.Length)
+        Assert.AreEqual(_tcpPort, subPorts(0).ToTCP.Portnumber)
+        subPorts(0).Open()
+        Try
+            template.doDiscover(progress, subPorts(0))
+        Finally
+            subPorts(0).Close()
+        End Try
+        Assert.AreEqual(1, progress.FoundDevices.Count)
+        Dim found = CType(progress.FoundDevices(0), DaldatorDevice)
+        Assert.IsTrue(found.DeviceHeaderLoaded)
+        Assert.AreEqual("STANDIN UPP", found.DeviceName.DeviceName)
+        Assert.IsTrue(subPorts(0).ToTCP_DALDATOR.IsCLAdapter)
+    End Sub
+
+    <Test>
+    Public Sub DeviceFound_Cancelled_IsNotAdded()
+        Dim template As New DaldatorDevice()
+        Dim progress As New DiscoverAsyncProgress()
+        AddHandler progress.DeviceFound, Sub(s, e) e.Cancel = True
+        Dim port As New DaldatorTcpPort("127.0.0.1", _tcpPort)
+        port.Open()
+        Try
+            template.doDiscover(progress, port)
+        Finally
+            port.Close()
+        End Try
+        Assert.AreEqual(0, progress.FoundDevices.Count)
+    End Sub
+
+    <Test>
+    Public Sub LoadDeviceHeader_ReadsIdSerialNameAndFirmware()
+        Dim dev = OpenDevice()
+        Try
+            Assert.AreEqual(PortRequestResult.SUCCESS, dev.LoadDeviceHeader(2000).Result)
+            Assert.AreEqual(25, dev.ID)
+            Assert.AreEqual(New Version(1, 2, 3), dev.DeviceFirmwareVersion.FirmwareVersion)
+            StringAssert.Contains("SNo 12345", dev.DisplayText)
+        Finally
+            dev.PORT.Close()
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub ConnectDevice_LoadsTheSupportedParameters()
+        Dim dev = OpenDevice()
+        Try
+            dev.LoadDeviceHeader(2000)
+            dev.ConnectDevice()
+            Assert.IsFalse(dev.TemperatureUnit.LoadRequired)
+            Assert.AreEqual("°C", dev.TemperatureUnit.ParamValueToDisplayText)
+            Assert.AreEqual(800.0, Val(dev.Temperature.ParamValueToDisplayText), 5.0)
+        Finally
+            dev.PORT.Close()
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub UploadParam_ChangesTheNextRead_AndAValueOutOfRangeIsRefused()
+        Dim dev = OpenDevice()
+        Try
+            dev.LoadDeviceHeader(2000)
+            Assert.AreEqual(PortRequestResult.SUCCESS, dev.TemperatureUnit.UploadParam("1").Result)
+            dev.TemperatureUnit.LoadParam()
+            Assert.AreEqual("°F", dev.TemperatureUnit.ParamValueToDisplayText)
+            Assert.Throws(Of ParamUploadFailedWithNoException)(Sub() dev.TemperatureUnit.UploadParam("5"))
+            dev.TemperatureUnit.UploadParam("0")
+        Finally
+            dev.PORT.Close()
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub Measurement_OfSelectedParams_DeliversValuesPausesAndStops()
+        Dim manager As New DeviceManager()
+        Dim dev As New DaldatorDevice(New DaldatorTcpPort("127.0.0.1", _tcpPort), "00", 19200)
+        dev.PORT.Open() : dev.LoadDeviceHeader(2000) : dev.PORT.Close()
+        manager.SelectedParams.Add(New ParamSelect(0, dev.Temperature))
+        Dim values As New List(Of Single)
+        Dim stopped As New Threading.ManualResetEvent(False)
+        AddHandler manager.Measurement.MeasureAvailable, Sub(s, e)
+                                                             SyncLock values
+                                                                 values.Add(e.MeasureValue)
+                                                             End SyncLock
+                                                         End Sub
+        AddHandler manager.Measurement.MeasurementStopped, Sub(s, e) stopped.Set()
+        manager.Measurement.MeasuringStart()
+        Threading.Thread.Sleep(500)
+        manager.Measurement.MeasuringPause()
+        Assert.IsTrue(manager.Measurement.MeasuringPaused)
+        Threading.Thread.Sleep(100)
+        Dim countPaused As Integer
+        SyncLock values : countPaused = values.Count : End SyncLock
+        Threading.Thread.Sleep(300)
+        SyncLock values : Assert.AreEqual(countPaused, values.Count) : End SyncLock
+        manager.Measurement.MeasuringStop()
+        Assert.IsTrue(stopped.WaitOne(5000))
+        Assert.IsFalse(manager.Measurement.MeasuringRunning)
+        Assert.IsFalse(dev.PORT.IsOpen)
+        Assert.Greater(countPaused, 0)
+        Assert.AreEqual(800.0, values(0), 5.0)
+    End Sub
+
+    <Test>
+    Public Sub Series600Sensor_AnswersR0_IsDiscovered()
+        Dim port600 As Integer
+        Dim stub600 = StartStub("--series600", port600)
+        Try
+            Dim progress As New DiscoverAsyncProgress()
+            Dim port As New DaldatorTcpPort("127.0.0.1", port600)
+            port.Open()
+            Try
+                Call New Series600SensorDevice().doDiscover(progress, port)
+            Finally
+                port.Close()
+            End Try
+            Assert.AreEqual(1, progress.FoundDevices.Count)
+            Assert.IsInstanceOf(Of Series600SensorDevice)(progress.FoundDevices(0))
+        Finally
+            stub600.Kill()
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub UppSpeaker_DoesNotAnswerR0_NoSeries600Found()
+        Dim progress As New DiscoverAsyncProgress()
+        Dim port As New DaldatorTcpPort("127.0.0.1", _tcpPort)
+        port.Open()
+        Try
+            Call New Series600SensorDevice().doDiscover(progress, port)
+        Finally
+            port.Close()
+        End Try
+        Assert.AreEqual(0, progress.FoundDevices.Count)
+    End Sub
+
+End Class
