@@ -92,7 +92,7 @@ Partial Class pi6000Control
         Me._inputTextBox_Kp.CancelOnEscape = False
         Me._inputTextBox_Kp.CancelOnLostFocus = False
         Me._inputTextBox_Kp.Digits = 1
-        Me._inputTextBox_Kp.InputMode = DALDATOR.Core.Enums.TextBoxInputMode.[Decimal]
+        Me._inputTextBox_Kp.InputMode = DALDATOR.Core.Enums.TextBoxInputMode.Float
         Me._inputTextBox_Kp.Location = New System.Drawing.Point(186, 20)
         Me._inputTextBox_Kp.MinusAllowed = True
         Me._inputTextBox_Kp.Name = "_inputTextBox_Kp"
@@ -140,7 +140,7 @@ Partial Class pi6000Control
         Me._inputTextBox_Ymax.CancelOnEscape = False
         Me._inputTextBox_Ymax.CancelOnLostFocus = False
         Me._inputTextBox_Ymax.Digits = 1
-        Me._inputTextBox_Ymax.InputMode = DALDATOR.Core.Enums.TextBoxInputMode.[Decimal]
+        Me._inputTextBox_Ymax.InputMode = DALDATOR.Core.Enums.TextBoxInputMode.Float
         Me._inputTextBox_Ymax.Location = New System.Drawing.Point(0, 20)
         Me._inputTextBox_Ymax.MinusAllowed = True
         Me._inputTextBox_Ymax.Name = "_inputTextBox_Ymax"
