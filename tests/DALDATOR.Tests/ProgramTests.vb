@@ -103,6 +103,25 @@ Public Class ProgramTests
     End Sub
 
     <Test>
+    Public Sub ParamPanel_LoadParameters_LoadsTheSupportedParamsIntoTheirMasks()
+        Dim dev As New DaldatorDevice(New DaldatorTcpPort("127.0.0.1", _tcpPort), "00", 19200)
+        dev.PORT.Open() : dev.LoadDeviceHeader(2000) : dev.PORT.Close()
+        Try
+            Dim panel = CType(dev.ParamPanel, ParamPanel)
+            Dim completed As Boolean
+            AddHandler panel.LoadParametersCompleted, Sub(s, e) completed = True
+            Assert.AreEqual(PortRequestResult.SUCCESS, panel.LoadParameters(0).Result)
+            Assert.IsTrue(completed)
+            Assert.IsFalse(dev.PORT.IsOpen)
+            Assert.IsFalse(dev.TemperatureUnit.LoadRequired)
+            Assert.IsNotNull(dev.TemperatureUnit.ParamMask.Parent)
+            Assert.IsNull(dev.Emisivity.ParamMask.Parent) ' not supported by this device: no mask shown
+        Finally
+            dev.Dispose() ' the panel answers the uploads of every device until its device is gone
+        End Try
+    End Sub
+
+    <Test>
     Public Sub UploadParam_ChangesTheNextRead_AndAValueOutOfRangeIsRefused()
         Dim dev = OpenDevice()
         Try
@@ -114,6 +133,23 @@ Public Class ProgramTests
             dev.TemperatureUnit.UploadParam("0")
         Finally
             dev.PORT.Close()
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub TcpAdapter_ParamDevice_LoadsAndUploadsItsDollarParams()
+        Dim port As New DaldatorTcpPort("127.0.0.1", _tcpPort) With {.IsCLAdapter = True}
+        Dim adapter = CType(port.ParamDevice, DaldatorTcpPortParamDevice)
+        port.Open()
+        Try
+            Assert.AreEqual(PortRequestResult.SUCCESS, adapter.Param_SampleTime.LoadParam().Result)
+            Assert.AreEqual(100, adapter.Param_SampleTime.SampleTime)
+            Assert.AreEqual(PortRequestResult.SUCCESS, adapter.Param_SampleTime.UploadParam(250).Result)
+            adapter.Param_SampleTime.LoadParam()
+            Assert.AreEqual(250, adapter.Param_SampleTime.SampleTime)
+        Finally
+            adapter.Param_SampleTime.UploadParam(100)
+            port.Close()
         End Try
     End Sub
 
