@@ -89,7 +89,7 @@ Partial Public MustInherit Class Param
     Protected Overridable Overloads Sub Dispose(ByVal disposing As Boolean)
         If Not _isDisposed Then
             If disposing Then
-                If ParamMask IsNot Nothing AndAlso Not ParamMask.IsDisposed Then ParamMask.Dispose()
+                If _paramMask IsNot Nothing AndAlso Not _paramMask.IsDisposed Then _paramMask.Dispose()
                 ' Cleared through the setters, so ParamSettingChanged is raised for Measurement
                 ' and Device while disposing.
                 Measurement = Nothing
