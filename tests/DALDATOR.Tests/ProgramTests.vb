@@ -89,6 +89,21 @@ Public Class ProgramTests
     End Sub
 
     <Test>
+    Public Sub LoadDeviceHeader_WithoutAnUppAnswer_Fails()
+        Dim port600 As Integer
+        Dim stub600 = StartStub("--series600", port600) ' answers only bare Series 600 commands
+        Dim dev As New DaldatorDevice(New DaldatorTcpPort("127.0.0.1", port600), "00", 19200)
+        dev.PORT.Open()
+        Try
+            Assert.AreEqual(PortRequestResult.FAILED, dev.LoadDeviceHeader(2000).Result)
+            Assert.IsFalse(dev.DeviceHeaderLoaded)
+        Finally
+            dev.PORT.Close()
+            stub600.Kill()
+        End Try
+    End Sub
+
+    <Test>
     Public Sub ConnectDevice_LoadsTheSupportedParameters()
         Dim dev = OpenDevice()
         Try
@@ -182,6 +197,13 @@ Public Class ProgramTests
         Assert.IsFalse(dev.PORT.IsOpen)
         Assert.Greater(countPaused, 0)
         Assert.AreEqual(800.0, values(0), 5.0)
+    End Sub
+
+    <Test>
+    Public Sub Measurement_WithNothingSelected_DoesNotStart()
+        Dim manager As New DeviceManager()
+        manager.Measurement.MeasuringStart()
+        Assert.IsFalse(manager.Measurement.MeasuringRunning)
     End Sub
 
     <Test>
