@@ -569,12 +569,12 @@ Partial Public MustInherit Class Device
     End Property
 
 
-    Friend _deviceImage As Drawing.Bitmap
-    Public Overridable Property DeviceImage As Drawing.Bitmap Implements IDevice.DeviceImage
+    Friend _deviceImage As System.Drawing.Bitmap
+    Public Overridable Property DeviceImage As System.Drawing.Bitmap Implements IDevice.DeviceImage
         Get
             Return _deviceImage
         End Get
-        Set(value As Drawing.Bitmap)
+        Set(value As System.Drawing.Bitmap)
             _deviceImage = value
         End Set
     End Property

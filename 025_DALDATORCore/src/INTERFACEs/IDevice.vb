@@ -38,7 +38,7 @@ Public Interface IDevice
 
 
 #Region " Members callers reach through the interface "
-    Property DeviceImage As Drawing.Bitmap
+    Property DeviceImage As System.Drawing.Bitmap
     ReadOnly Property DeviceSensors As IPARAM
     ReadOnly Property DeviceSensorsIsNotNothing As Boolean
     ReadOnly Property DisplayText As String
