@@ -46,14 +46,15 @@ Public Class Device : Inherits Py
                              onportopened As API.Port.Port.OnPortOpenedDelegate, onportclosing As API.Port.Port.OnPortClosingDelegate, onportclosed As API.Port.Port.OnPortClosedDelegate,
                              ondiscbegin As API.Discover.DiscoverModule.OnDiscoverBeginDelegate, ondiscprogressed As API.Discover.DiscoverModule.OnDiscoverProgressedDelegate,
                              ondiscfound As API.Discover.DiscoverModule.OnDiscoverFoundDelegate, ondisccompleted As API.Discover.DiscoverModule.OnDiscoverCompletedDelegate)
-    Dim errmsg As String = API.Discover.DiscoverModule.Discover(devmax, discport, porttype, brefreshSensorCount, b7BITS, discAdr, discbaud, onportopened, onportclosing, onportclosed, ondiscbegin, ondiscprogressed, ondiscfound, ondisccompleted)
+    Dim devcnt As Integer = 0
+    Dim errmsg As String = API.Discover.DiscoverModule.Discover(devcnt, devmax, discport, porttype, CInt(discAdr), discbaud, brefreshSensorCount, If(b7BITS, 1, 0), ondiscbegin, ondiscprogressed, ondiscfound, ondisccompleted, onportopened, onportclosing, onportclosed)
     If Not String.IsNullOrEmpty(errmsg) Then Throw New Exception(errmsg)
   End Sub
 #End Region
 
   Private _devicecollection As DeviceCollection
   Private _sensors As New SensorCollection
-  Protected Friend _doeventsgenerator As DoEventsGenerator
+  Protected Friend WithEvents _doeventsgenerator As DoEventsGenerator
 
 #Region "ctr"
   Public Sub New(port As String, Optional devadr As String = "00", Optional baud As Integer = 19200, Optional tout As Integer = 1000, Optional senadr As String = "")
@@ -236,6 +237,10 @@ Public Class Device : Inherits Py
 #End Region
 
 #Region "DoEvents"
+  Public Event DoEventsRaised As DeviceCollection.DoEventsRaisedEventHandler
+  Private Sub _doeventsgenerator_DoEventRaised(sender As Object, e As SourceObjectEventArgs) Handles _doeventsgenerator.DoEventRaised
+    RaiseEvent DoEventsRaised(Me, e)
+  End Sub
   ''' <summary>
   ''' The queues of the sensors are worked off with the device's.
   ''' </summary>

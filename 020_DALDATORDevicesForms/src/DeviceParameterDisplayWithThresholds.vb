@@ -181,7 +181,7 @@ Partial Public Class DeviceParameterDisplayWithThresholds
 
     End Sub
 
-    Friend Sub Display__PresentingData(ByVal e As DALDATOR.Devices.Forms.PresentingDataEventArgs)
+    Friend Sub Display__PresentingData(ByVal e As DALDATOR.Devices.PresentingDataEventArgs)
 
         ' Any data arrival ends the outstanding request started in ReadParameterCompleted.
         _padt_busy = False
@@ -802,7 +802,7 @@ Partial Public Class DeviceParameterDisplayWithThresholds
 
     <System.Reflection.DefaultMember("Text")>
     Partial Friend Class Label
-        Implements IDisposable
+        Implements System.IDisposable
 
         Friend WithEvents _tool As DeviceParameterDisplayWithThresholds
 
@@ -815,7 +815,7 @@ Partial Public Class DeviceParameterDisplayWithThresholds
             Dispose()
         End Sub
 
-        Public Overridable Sub Dispose() Implements IDisposable.Dispose
+        Public Overridable Sub Dispose() Implements System.IDisposable.Dispose
             Dispose(True)
             GC.SuppressFinalize(Me)
         End Sub
