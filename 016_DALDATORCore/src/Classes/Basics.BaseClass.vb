@@ -148,6 +148,48 @@ Namespace Classes
 
 #End Region
 
+#Region "Threads, pixels and time"
+
+        ''' <summary>
+        ''' Completely resets an exception a thread caught: a ThreadAbortException (from closing
+        ''' the thread) is cancelled, so the thread ends normally.
+        ''' </summary>
+        Public Shared Sub ResetException(ByVal ex As Exception)
+            If TypeOf ex Is Threading.ThreadAbortException Then Threading.Thread.ResetAbort()
+        End Sub
+
+        ''' <summary>
+        ''' Index of a pixel in an array with one byte per pixel, row by row; with bottomTop the
+        ''' rows are counted from the bottom of the bitmap.
+        ''' </summary>
+        Public Shared Function ConvertPixelFromPointToIndexInByteArray(ByVal bitmapSize As Size, ByVal point As Point, ByVal bottomTop As Boolean) As Integer
+            Dim row As Integer = If(bottomTop, bitmapSize.Height - 1 - point.Y, point.Y)
+            Return row * bitmapSize.Width + point.X
+        End Function
+
+        ''' <summary>
+        ''' Elapsed time from startDate to valueDate in short form; the grid spacing (milliseconds)
+        ''' decides the smallest unit shown: milliseconds below a second, seconds below a minute,
+        ''' else minutes.
+        ''' </summary>
+        Public Shared Function GetElapsedDateToShortDate(ByVal startDate As Date, ByVal valueDate As Date, ByVal gridDiff As Double) As String
+            Dim span As TimeSpan = valueDate - startDate
+            Dim sign As String = If(span.Ticks < 0, "-", "")
+            span = span.Duration()
+            Dim grid As TimeSpan = TimeSpan.FromMilliseconds(Math.Abs(gridDiff))
+            Dim text As String
+            If grid < TimeSpan.FromSeconds(1) Then
+                text = String.Format("{0}:{1:00}.{2:000}", Math.Floor(span.TotalMinutes), span.Seconds, span.Milliseconds)
+            ElseIf grid < TimeSpan.FromMinutes(1) Then
+                text = String.Format("{0}:{1:00}:{2:00}", Math.Floor(span.TotalHours), span.Minutes, span.Seconds)
+            Else
+                text = String.Format("{0}:{1:00}", Math.Floor(span.TotalHours), span.Minutes)
+            End If
+            Return sign & text
+        End Function
+
+#End Region
+
 #Region "Device values"
 
         ''' <summary>

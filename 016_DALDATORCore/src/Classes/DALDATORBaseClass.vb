@@ -1306,6 +1306,14 @@ Namespace Classes
             RaiseEvent _ENew(Me, System.EventArgs.Empty)
         End Sub
 
+        ''' <summary>
+        ''' For a class that is its own derived class, named after the given type.
+        ''' </summary>
+        Public Sub New(ByVal vClassType As System.Type)
+            Me.New(True)
+            SetClassType(vClassType)
+        End Sub
+
 #End Region
 
 

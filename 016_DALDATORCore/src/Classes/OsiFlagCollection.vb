@@ -101,7 +101,15 @@ Public Class OsiFlagCollection
     Inherits System.Collections.Generic.List(Of OsiFlagData)
     Implements DALDATOR.Core.INTERFACEs.IDisposableEx
 
-    Public Shared TemperaturFlags As OsiFlagCollection = DALDATOR.Core.Classes.Pyrometry.Temperature.FlagData
+    ''' <summary>
+    ''' Temperature's flag table, read when asked: a copy taken while the two classes initialise
+    ''' each other would stay Nothing.
+    ''' </summary>
+    Public Shared ReadOnly Property TemperaturFlags As OsiFlagCollection
+        Get
+            Return DALDATOR.Core.Classes.Pyrometry.Temperature.FlagData
+        End Get
+    End Property
     ''' <summary>
     ''' With these values DetectValue becomes -1998, so every value at or below -1998 counts as
     ''' inside the flag range.

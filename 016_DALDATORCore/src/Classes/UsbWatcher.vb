@@ -42,13 +42,14 @@ Namespace Classes
 #Region "Constructors"
 
         Public Sub New()
-            _EventUsbAdd = New EventQuery(ABFRAGEAdd)
-            _EventUsbRemoved = New EventQuery(ABFRAGERemoved)
-            _usbAddWatcherObj = New ManagementEventWatcher(_EventUsbAdd)
-            _usbRemovedWatcherObj = New ManagementEventWatcher(_EventUsbRemoved)
-            ' If either Start throws, the exception is swallowed and Monitoring stays False, even
-            ' though the add watcher may already be running.
+            ' If a watcher cannot be made (no WMI, as under Mono) or either Start throws, the
+            ' exception is swallowed and Monitoring stays False, even though the add watcher may
+            ' already be running.
             Try
+                _EventUsbAdd = New EventQuery(ABFRAGEAdd)
+                _EventUsbRemoved = New EventQuery(ABFRAGERemoved)
+                _usbAddWatcherObj = New ManagementEventWatcher(_EventUsbAdd)
+                _usbRemovedWatcherObj = New ManagementEventWatcher(_EventUsbRemoved)
                 _usbAddWatcherObj.Start()
                 _usbRemovedWatcherObj.Start()
                 _monitoring = True
@@ -64,8 +65,8 @@ Namespace Classes
         ''' Call at most once: the watcher fields are set to Nothing after disposal.
         ''' </summary>
         Public Sub Dispose() Implements IDisposable.Dispose
-            _usbAddWatcherObj.Stop()
-            _usbRemovedWatcherObj.Stop()
+            _usbAddWatcherObj?.Stop()
+            _usbRemovedWatcherObj?.Stop()
             ObjectEx.Dispose(_usbAddWatcherObj)
             ObjectEx.Dispose(_usbRemovedWatcherObj)
             _usbAddWatcherObj = Nothing

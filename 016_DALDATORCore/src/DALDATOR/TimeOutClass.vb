@@ -19,7 +19,7 @@ Namespace Global.DALDATOR
 
     Public Sub New()
 
-        MyBase.New(True)
+        MyBase.New(GetType(TimeOutClass))
 
         _vStopwatch = New System.Diagnostics.Stopwatch()
         ' One event args instance is shared by every event, and it reads live values from this

@@ -34,5 +34,6 @@ Public Enum AvgMode
     AMdefault = Standard11nd
     Moving = Standard11nd
     FIFO = Standard11nd
+    Mean = Standard11nd
 End Enum
 End Namespace

@@ -9,5 +9,9 @@ Public Enum Axis
     XY
     Both = XY
     None = -1
+    HorizontalX = X
+    VerticalY = Y
+    XAchse = X
+    YAchse = Y
 End Enum
 End Namespace

@@ -7,5 +7,6 @@ Public Enum ByteUnit
     ''' GByte is 1073741824, which still fits in Integer.
     ''' </summary>
     GByte = 1024 * 1024 * 1024
+    MB = MByte
 End Enum
 End Namespace

@@ -6,5 +6,10 @@ Public Enum DeInterlace
     Off
     Even
     Odd
+    UseEven
+    UseOdd
+    SimpleField
+    BlendingField
+    First
 End Enum
 End Namespace

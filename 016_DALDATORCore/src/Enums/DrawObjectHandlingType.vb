@@ -24,5 +24,12 @@ Public Enum DrawObjectHandlingType
     MoveToFront
     MoveToBack
     Proprties
+    Create
+    [Edit]
+    Remove
+    EditMoveSelectionToFront
+    EditMoveSelectionToBack
+    EditShowPropertie
+    EditCopy
 End Enum
 End Namespace

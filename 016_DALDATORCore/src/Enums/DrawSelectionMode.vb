@@ -8,5 +8,11 @@ Public Enum DrawSelectionMode
     Move
     [Size]
     Copy
+    NO_DRAW_MODE
+    NET_DRAW_MODE
+    RESIZE_DRAW_MODE
+    COMMIT_DRAW_MODE
+    COPY_DRAW_MODE
+    Area
 End Enum
 End Namespace

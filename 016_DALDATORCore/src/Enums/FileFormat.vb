@@ -10,5 +10,7 @@ Public Enum FileFormat
     TheSameAsFileExtention
     i12New  'DANGER: SHOULD ONLY BE IN HERE
     i12Old   'DANGER: SHOULD ONLY BE IN HERE
+    Format5
+    Noformat
 End Enum
 End Namespace

@@ -9,5 +9,11 @@ Public Enum OsiFlagParam
     ''' All is 7, the Or of Ellipse, Text and Image (1 + 2 + 4).
     ''' </summary>
     All = 7
+    NichtSichtbar = None
+    kreisSichtbar = Ellipse
+    imageSichtbar = Image
+    CaptionSichtbar = Text
+    MultiSelect = 1 << 3
+    Undefined = -1
 End Enum
 End Namespace

@@ -10,5 +10,8 @@ Public Enum OsiHistorySource
     ''' </summary>
     File
     RAM
+    Permanent
+    Temporary
+    RamTable
 End Enum
 End Namespace

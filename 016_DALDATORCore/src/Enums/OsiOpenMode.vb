@@ -12,5 +12,27 @@ Public Enum OsiOpenMode
     Offline
     Demo
     History
+    [Default]
+    DemoFileOpened
+    FileOffline
+    HistoryCopied
+    Metric
+    StreamOfflineHistoryOffline
+    StreamOfflineHistoryOnline
+    StreamOnlineHistoryOffline
+    StreamOnlineHistoryOnline
+    Undefined
+    OpenPositioning
+    OpenOnline
+    OpenOnlinePositioning
+    [open]
+    import
+    new_
+    OpenAsHistory
+    Sequential_toPutBack
+    Preview
+    Review
+    BingDBView
+    BinFileView
 End Enum
 End Namespace

@@ -5,5 +5,8 @@ Public Enum OsiRamPointsRange
     ''' </summary>
     AllPoints = -1
     ZoomedPoints = 0
+    All = AllPoints
+    Offline = 1
+    NotSet = -2
 End Enum
 End Namespace

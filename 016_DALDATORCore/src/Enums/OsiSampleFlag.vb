@@ -6,5 +6,6 @@ Public Enum OsiSampleFlag
     Empty = -2000
     Pause = -1999
     Threshold = -1998
+    sync_C = -1997
 End Enum
 End Namespace

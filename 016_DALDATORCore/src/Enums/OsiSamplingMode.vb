@@ -19,6 +19,11 @@ Public Enum OsiSamplingMode
     SetSamples
 
     SpreadSamples
+    SingleSamples
+    SingleSamplesComplete
+    SpreadSamplesComplete
+    Fix
+    Spread
 
 End Enum
 End Namespace

@@ -20,5 +20,6 @@ Public Enum OsiSaveFileMode
     ''' </summary>
     ''' <remarks></remarks>
     EachSample
+    SaveSample = EachSample
 End Enum
 End Namespace

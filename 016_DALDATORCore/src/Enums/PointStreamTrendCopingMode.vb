@@ -6,5 +6,7 @@ Public Enum PointStreamTrendCopingMode
     None
     ClipboardCopy
     PrintDocumentCopy
+    SingelCopyClip = ClipboardCopy
+    PagedCopyClipPrint = PrintDocumentCopy
 End Enum
 End Namespace

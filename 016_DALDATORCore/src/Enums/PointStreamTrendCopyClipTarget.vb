@@ -7,5 +7,9 @@ Public Enum PointStreamTrendCopyClipTarget
     [justTrend]
     [justTable]
     TrendAndTable
+    Trend = justTrend
+    Table = justTable
+    ViewControl = 3
+    [Print] = 4
 End Enum
 End Namespace

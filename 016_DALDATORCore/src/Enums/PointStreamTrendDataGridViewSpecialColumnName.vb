@@ -19,5 +19,12 @@ Public Enum PointStreamTrendDataGridViewSpecialColumnName
     tDelta
     SampleDate
     SampleValue
+    Symbol
+    Color
+    CheckBox
+    CommentText
+    [Edit]
+    SET_LtH
+    SET_HtL
 End Enum
 End Namespace

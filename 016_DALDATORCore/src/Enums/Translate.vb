@@ -136,5 +136,6 @@ Public Enum Translate
     DaldatorPointStreamTrendViewerExplorer_RangeXshiftShadow_start_OnMouseOverText_Down
     DaldatorPointStreamTrendViewerExplorer_RangeXshiftShadow_now_OnMouseOverText_Down
     DaldatorPointStreamTrendViewerExplorer_ScrollBarHistory_OnMouseOverText_Down
+    Str_Schreiber_SkalierungWählen
 End Enum
 End Namespace

@@ -300,6 +300,7 @@ Public Interface IOsiControl
     Sub SyncRangeXchannels()
 
     Function FindRangeXwidestChannel() As IOsiChannel
+    Function FindRangeXsync() As RangeF
     Function FindRangeYwidestChannel() As IOsiChannel
     Function FindRangeXrightShiftedChannel() As IOsiChannel
     Function FindRangeXforeChannel() As IOsiChannel

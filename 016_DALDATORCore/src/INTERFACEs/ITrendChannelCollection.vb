@@ -4,6 +4,7 @@ Namespace INTERFACEs
     ''' Channels of a trend control.
     ''' </summary>
     Public Interface ITrendChannelCollection
+        Inherits IOsiChannelCollection
     End Interface
 
 End Namespace
