@@ -114,6 +114,23 @@ Public Class CoreTests
         Assert.AreEqual(CHECKRESULT.Err, DALDATOR.Core.Classes.Basics.GetAnswerResult("no"))
     End Sub
 
+
+    <Test>
+    Public Sub Lut_FitFindsTheCoefficientsOfThePointsCurve()
+        ' S = Ka / e^(Kb / (T + Kc)) - Kd with Ka 100000, Kb 5000, Kc 273, Kd 0.
+        Dim t As Double() = {600, 800, 1000, 1200, 1400}
+        Dim sIn(t.Length - 1) As Double
+        For i As Integer = 0 To t.Length - 1
+            sIn(i) = 100000 / Math.Exp(5000 / (t(i) + 273))
+        Next
+        Dim ka, kb, kc, kd, maxError As Double
+        Assert.AreEqual(5, Lut.CalABCD(sIn, t, ka, kb, kc, kd, maxError))
+        Assert.AreEqual(5000, kb, 50)
+        Assert.AreEqual(273, kc, 5)
+        Assert.Less(Math.Abs(maxError), 1)
+        Assert.Throws(Of Exception)(Sub() Lut.CalABCD(New Double() {1, 2, 3}, New Double() {4, 5, 6}, ka, kb, kc, kd, maxError))
+    End Sub
+
 #End Region
 
 #Region "Math"
@@ -282,6 +299,24 @@ Public Class CoreTests
         Finally
             IO.File.SetAttributes(file, IO.FileAttributes.Normal)
             IO.File.Delete(file)
+        End Try
+    End Sub
+
+
+    <Test>
+    Public Sub FileEx_ZipsAFolderAndUnzipsItAgain()
+        Dim work As String = IO.Path.Combine(IO.Path.GetTempPath(), "daldator-zip-" & Guid.NewGuid.ToString("N"))
+        Dim source As String = IO.Path.Combine(work, "source")
+        IO.Directory.CreateDirectory(source)
+        Try
+            IO.File.WriteAllText(IO.Path.Combine(source, "a.dl.txt"), "1" & vbTab & "812")
+            Dim zip As String = IO.Path.Combine(work, "backup.zip")
+            Assert.IsTrue(FileEx.ZipFolder(source, zip))
+            Dim files As String() = FileEx.UnzipFile(zip, IO.Path.Combine(work, "out"))
+            Dim unpacked As String = IO.Directory.GetFiles(IO.Path.Combine(work, "out"), "a.dl.txt", IO.SearchOption.AllDirectories).Single()
+            Assert.AreEqual("1" & vbTab & "812", IO.File.ReadAllText(unpacked))
+        Finally
+            IO.Directory.Delete(work, True)
         End Try
     End Sub
 
