@@ -268,6 +268,46 @@ Public Class CoreTests
         End Using
     End Sub
 
+
+    <Test>
+    Public Sub CheckMessageBox_ReturnsTheAnswerAndTheDontShowAgainMark()
+        ' The dialog is answered by a timer on the same thread: tick "don't show again", press No.
+        Dim answer As New Timer With {.Interval = 200}
+        AddHandler answer.Tick, Sub()
+                                    For Each f As Form In Application.OpenForms
+                                        If TypeOf f Is CheckMessageBox Then
+                                            answer.Stop()
+                                            Assert.AreEqual("Delete the recording?", f.Controls.Find("Label_text", True)(0).Text)
+                                            DirectCast(f.Controls.Find("CheckBox1", True)(0), CheckBox).Checked = True
+                                            DirectCast(f.Controls.Find("Button_retry_no", True)(0), Button).PerformClick()
+                                            Exit For
+                                        End If
+                                    Next
+                                End Sub
+        answer.Start()
+        Dim dontShowAgain As Boolean = False
+        Dim result As DialogResult = CheckMessageBox.Show("Delete the recording?", dontShowAgain, "DALDATOR", MessageBoxButtons.YesNo)
+        answer.Dispose()
+        Assert.AreEqual(DialogResult.No, result)
+        Assert.IsTrue(dontShowAgain)
+    End Sub
+
+    <Test>
+    Public Sub AsyncProgress_RunsTheWorkAndReportsProgressAndCompletion()
+        Dim reported As Double = 0
+        Dim done As New Threading.ManualResetEvent(False)
+        Dim progress As AsyncProgress = Nothing
+        progress = New AsyncProgress(Sub() progress.ReportProgress(3, 4))
+        Using progress
+            AddHandler progress._ProgressReported, Sub(sender, e) reported = e.Value
+            AddHandler progress._ProgressCompleted, Sub(sender, e) done.Set()
+            progress.Start()
+            Assert.IsTrue(done.WaitOne(20000))
+            Assert.AreEqual(3.0, reported)
+            Assert.IsFalse(progress.IsRunning)
+        End Using
+    End Sub
+
 #End Region
 
 #Region "File helpers and web download"
