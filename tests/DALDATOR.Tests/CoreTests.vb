@@ -171,6 +171,31 @@ Public Class CoreTests
 
 #End Region
 
+
+#Region "Osi data model"
+
+    <Test>
+    Public Sub OsiOnlineData_DecidesItsSaveModeFromFileAndInterval()
+        Dim ranges As RangeF() = {New RangeF(0, 1000), New RangeF(0, 1000)}
+        Using plain As New OsiOnlineData(2, 100, ranges)
+            Assert.AreEqual(2, plain.ChannelCount)
+            Assert.AreEqual(OsiSaveFileMode.None, plain.SaveFileMode)
+        End Using
+        Using eachSample As New OsiOnlineData(2, 100, ranges, saveFullFilename:="run.dl.txt")
+            Assert.AreEqual(OsiSaveFileMode.EachSample, eachSample.SaveFileMode)
+            Assert.Throws(Of Exception)(Sub() eachSample.SaveFileInterval = 10)
+        End Using
+        Using autoSave As New OsiOnlineData(2, 100, ranges, saveFullFilename:="run.dl.txt", saveFileInterval:=60)
+            Assert.AreEqual(OsiSaveFileMode.AutoSave, autoSave.SaveFileMode)
+            autoSave.SaveFileInterval = 30
+            Assert.AreEqual(30, autoSave.SaveFileInterval)
+            Assert.Throws(Of InvalidOperationException)(Sub() autoSave.SaveFileInterval = 0)
+        End Using
+        Assert.Throws(Of ArgumentException)(Sub() Call New OsiOnlineData(2, 100, ranges, pointHistoryInterval:=50).Dispose())
+    End Sub
+
+#End Region
+
 #Region "Bitmaps"
 
     <Test>
@@ -305,6 +330,24 @@ Public Class CoreTests
             Assert.IsTrue(done.WaitOne(20000))
             Assert.AreEqual(3.0, reported)
             Assert.IsFalse(progress.IsRunning)
+        End Using
+    End Sub
+
+
+    <Test>
+    Public Sub InputTextBox_AcceptsTypedTextOrFallsBackOnCancel()
+        Using box As New InputTextBox()
+            box.SetInputMode(TextBoxInputMode.Float)
+            box.SetRange(New RangeF(0, 100))
+            AddHandler box._Accepting, Sub(sender, e) e.Cancel = e.NewValueOutOfRange
+            box.Text = "42"
+            Assert.IsTrue(box.AcceptRequired)
+            Assert.IsTrue(box.Accept())
+            Assert.AreEqual(42.0F, box.Value)
+            box.Text = "500"
+            Assert.IsFalse(box.Accept())
+            Assert.AreEqual(42.0F, box.Value)
+            Assert.AreEqual(42.0F, box.TempValue)
         End Using
     End Sub
 
