@@ -435,6 +435,20 @@ Public Class CoreTests
         End Using
     End Sub
 
+
+    <Test>
+    Public Sub BitmapExUpdater_DrawsAFrameAndAnnouncesIt()
+        Using updater As New BitmapExUpdater(2, 1, Imaging.PixelFormat.Format24bppRgb)
+            Dim announced As Integer = 0
+            AddHandler updater._EBitmapAvailable, Sub(sender, e) announced += 1
+            Dim frame As Byte() = {10, 20, 30, 40, 50, 60, 0, 0}
+            updater.SetBitmapByteArray(frame, False)
+            Assert.AreEqual(1, announced)
+            Assert.AreEqual(Color.FromArgb(30, 20, 10).ToArgb, updater.Bitmap.GetPixel(0, 0).ToArgb)
+            Assert.IsFalse(updater.IsRunning)
+        End Using
+    End Sub
+
 #End Region
 
 #Region "Windows calls through the stand-in (stubs/win)"
@@ -445,6 +459,16 @@ Public Class CoreTests
         Assert.Greater(MemoryEx.TotalPhysical, 0UL)
         Assert.LessOrEqual(MemoryEx.AvaliablePhysical, MemoryEx.TotalPhysical)
         Assert.That(MemoryEx.MemoryLoad, NUnit.Framework.Is.InRange(0, 100))
+    End Sub
+
+
+    <Test>
+    Public Sub UsbWatcher_WithoutWmiDoesNotMonitor()
+        ' Mono has no WMI: the watchers cannot be made, so the watcher reports that it is not
+        ' monitoring and still disposes cleanly.
+        Dim watcher As New UsbWatcher()
+        Assert.IsFalse(watcher.Monitoring)
+        watcher.Dispose()
     End Sub
 
     <Test>
