@@ -245,6 +245,34 @@ Public Class CoreTests
         End Try
     End Sub
 
+
+    <Test>
+    Public Sub LanguageEditDialog_ListsTheKeysAndALanguageSavesItsEdits()
+        Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "daldator-lang-" & Guid.NewGuid.ToString("N"))
+        IO.Directory.CreateDirectory(dir)
+        Try
+            Dim file As String = IO.Path.Combine(dir, "Language_DE.txt")
+            IO.File.WriteAllText(file, "LanguageName" & vbTab & "Deutsch" & vbLf & "File" & vbTab & "Datei" & vbLf)
+            Using manager As New LanguageManager(dir)
+                Dim german As DALDATOR.Core.INTERFACEs.ILanguage = manager.Language("deutsch")
+                manager.SelectLanguage(german)
+                Using dialog As New LanguageEditDialog(manager, New String() {"File", "Open"})
+                    Dim grid As DataGridView = DirectCast(dialog.Controls.Find("_DataGridView", True)(0), DataGridView)
+                    Assert.AreEqual(2, grid.Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow))
+                    Assert.AreEqual("Datei", grid.Rows(0).Cells(1).Value)
+                    Assert.IsNull(grid.Rows(1).Cells(1).Value)
+                End Using
+                CType(german, DALDATOR.Core.INTERFACEs.ILanguageSet).Set("Open", "Öffnen")
+                german.Save(file)
+            End Using
+            Dim reloaded As New Language(file)
+            Assert.AreEqual("Öffnen", reloaded.Get(Translate.Open, "Open"))
+            Assert.AreEqual("Datei", reloaded.Get(Translate.File, "File"))
+        Finally
+            IO.Directory.Delete(dir, True)
+        End Try
+    End Sub
+
 #End Region
 
 #Region "Threading"
