@@ -115,7 +115,7 @@ Public Class CommentRectangle
                 Return
             End If
             MyBase.Text = value
-            OnTextChanged(EventArgs.Empty)
+            OnTextChanged(System.EventArgs.Empty)
         End Set
     End Property
 
@@ -307,7 +307,7 @@ Public Class CommentEllipse
                 Return
             End If
             MyBase.Text = value
-            OnTextChanged(EventArgs.Empty)
+            OnTextChanged(System.EventArgs.Empty)
         End Set
     End Property
 
@@ -482,7 +482,7 @@ Public Class CommentPolygon
                 Return
             End If
             MyBase.Text = value
-            OnTextChanged(EventArgs.Empty)
+            OnTextChanged(System.EventArgs.Empty)
         End Set
     End Property
 

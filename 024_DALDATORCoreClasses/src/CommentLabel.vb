@@ -100,7 +100,7 @@ Public Class CommentLabel
             value = CommentObject.SetText(Me, value)
             If MyBase.Text = value Then Exit Property
             MyBase.Text = value
-            OnTextChanged(EventArgs.Empty)
+            OnTextChanged(System.EventArgs.Empty)
         End Set
     End Property
     Protected Overridable Sub OnTextChanged(ByVal e As System.EventArgs)

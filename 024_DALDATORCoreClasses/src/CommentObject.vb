@@ -56,10 +56,10 @@ Public Class CommentObject
     End Sub
     Public Shared Sub OnDraw(ByVal commentObject As INTERFACEs.IPointStreamCommentObject, ByVal g As System.Drawing.Graphics)
         ' The region is rebuilt on every draw so that it follows the current bounds.
-        commentObject.CreateRegion()
+        DirectCast(commentObject, DrawRegion).CreateRegion()
 
         ' Alpha is 30 when read-only and 50 when editable, so black becomes ARGB(50,0,0,0).
-        Using brush As New SolidBrush(Drawing.Color.FromArgb(IIf(commentObject.ReadOnly, 30, 50), commentObject.Color))
+        Using brush As New SolidBrush(System.Drawing.Color.FromArgb(IIf(commentObject.ReadOnly, 30, 50), commentObject.Color))
             ' Every comment object must derive from DrawRegion, or DirectCast throws
             ' InvalidCastException.
             Dim drawRegion As DrawRegion = DirectCast(commentObject, DrawRegion)

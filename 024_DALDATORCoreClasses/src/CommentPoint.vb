@@ -99,7 +99,7 @@ Public Class CommentPoint
             value = CommentObject.SetText(Me, value)
             If MyBase.Text = value Then Exit Property
             MyBase.Text = value
-            OnTextChanged(EventArgs.Empty)
+            OnTextChanged(System.EventArgs.Empty)
         End Set
     End Property
 

@@ -955,6 +955,20 @@ Partial Public Class DaldatorPointStreamTrendViewerDGV
         Me.Refresh()
 
     End Sub
+    ''' <summary>
+    ''' A changed visibility check box shows or hides its row's channel (the row's Tag); changes in
+    ''' the comment column go to OnCellValueChanged_Comment.
+    ''' </summary>
+    Private Sub DaldatorPointStreamTrendViewerDGV_CellValueChanged(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs)
+        If Me.OnCellValueChanged_Comment(e) Then Exit Sub
+        If e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Exit Sub
+        If Me.Columns(e.ColumnIndex).DataPropertyName <> Me._SpecialColumnName.ChannelVisible Then Exit Sub
+        Dim channel As Control = TryCast(Me.Rows(e.RowIndex).Tag, Control)
+        If channel Is Nothing Then Exit Sub
+        channel.Visible = CBool(Me.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
+        Me.SetStateCheckBoxHeaderCell()
+        Me.handleTrendVisibleChaningEnd()
+    End Sub
     Private Sub DataGridView1_CellContentClick(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles Me.CellContentClick
         If Me.OnCellContentClick_Comment(e) Then Exit Sub
 

@@ -8,6 +8,7 @@ Imports DALDATOR.Core.Structures
 ''' </summary>
 Public Class DaldatorPointStreamTrendViewerDemo
     Inherits DaldatorPointStreamTrendViewerOnline
+    Private _isDemo As Boolean
 
     Implements INTERFACEs.IPointStreamViewerDemo
 

@@ -661,12 +661,12 @@ Public Class DaldatorPointStreamTrendViewerDialog
 
       ' The filter is built from DaldatorPointStreamTrendViewerOffline.ReaderCollection, not from
       ' the readers passed to this dialog.
-      Dim fileExtentionList As New List(Of FileExtention)
+      Dim fileExtentionList As New List(Of Structures.FileExtention)
       For Each pointStreamReader As IPointStreamReader In DaldatorPointStreamTrendViewerOffline.ReaderCollection
-         fileExtentionList.Add(New FileExtention(pointStreamReader.FileExtention, pointStreamReader.FileExtentionDescription))
+         fileExtentionList.Add(New Structures.FileExtention(pointStreamReader.FileExtention, pointStreamReader.FileExtentionDescription))
       Next
       ' "All files" is always the last filter, after one entry per registered reader.
-      fileExtentionList.Add(New FileExtention(".*", "All files"))
+      fileExtentionList.Add(New Structures.FileExtention(".*", "All files"))
       Dim fileExtentionCollection As New FileExtentionCollection(fileExtentionList.ToArray())
 
       Dim filter As String = fileExtentionCollection.Filter

@@ -165,7 +165,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
 
             ' The viewer's own logo is removed first, so every tab shows the explorer's shared
             ' logo template.
-            viewer.Logo.Delete()
+            BitmapEx.Delete(viewer.Logo)
             viewer.SetLogo(LogoTemplate)
             viewer.SetDoubleFormat(DoubleFormat)
 

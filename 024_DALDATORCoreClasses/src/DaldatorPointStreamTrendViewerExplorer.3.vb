@@ -167,7 +167,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
         Return clipList.ToArray
     End Function
 
-    Public Function CopyClip(ByVal imageWidth As Integer, ByVal imageHeight As Integer, Optional ByVal userImage As System.Drawing.Bitmap = Nothing, Optional ByVal commentText As String = "", Optional ByVal target As PointStreamTrendCopyClipTarget = PointStreamTrendCopyClipTarget.Print) As System.Drawing.Bitmap Implements IPointStreamViewerExplorer.CopyClip
+    Public Function CopyClip(ByVal imageWidth As Integer, ByVal imageHeight As Integer, Optional ByVal userImage As System.Drawing.Bitmap = Nothing, Optional ByVal commentText As String = "", Optional ByVal target As PointStreamTrendCopyClipTarget = PointStreamTrendCopyClipTarget.TrendAndTable) As System.Drawing.Bitmap Implements IPointStreamViewerExplorer.CopyClip
         Try
             Me._CopingMode = PointStreamTrendCopingMode.SingelCopyClip
             ' Page number and count of -1 mark a single image that is not part of a paged print.
@@ -379,7 +379,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
         ' An unchanged value returns False and raises no event.
         If Me._copyClipChannelSplittTableCount = value Then Return False
         Me._copyClipChannelSplittTableCount = value
-        Me.OnCopyClipChannelSplittTableCountChanged(EventArgs.Empty)
+        Me.OnCopyClipChannelSplittTableCountChanged(System.EventArgs.Empty)
         Return True
     End Function
     ''' <summary>

@@ -342,7 +342,7 @@ Public Class DaldatorPointStreamTrendViewerOffline
             '!reader reads the header!
             Me._reader.ReadStreamHeader(Me, readerHeaderData.ChannelCount, readerHeaderData.SampleCount, _
                                         readerHeaderData.StartDate, readerHeaderData.EndDate, readerHeaderData.RangeYarray, readerHeaderData.RangeYunitArray, _
-                                        readerHeaderData.RangeYnameArray, readerHeaderData.PenArray, readerHeaderData.UniqueArray, readerHeaderData.flagArray)
+                                        readerHeaderData.RangeYnameArray, readerHeaderData.PenArray, readerHeaderData.UniqueArray, readerHeaderData.flagArray, Nothing)
             ' Checked before the viewer is opened, so a bad header never opens it.
             checkReadStreamHeaderInputs(readerHeaderData)
 
@@ -375,7 +375,7 @@ Public Class DaldatorPointStreamTrendViewerOffline
                 For channelNumber As Integer = 1 To Me._offlineData.ChannelCount
 
                     '!reader reads the sample!
-                    Me._reader.ReadStreamSample(Me, channelNumber, sampleNr, sampleDate, sampleValue)
+                    Me._reader.ReadStreamSample(Me, channelNumber, sampleNr, sampleDate, sampleValue, Nothing)
                     checkReadStreamSampleInputs(sampleNr, sampleDate, sampleValue, pointCount, lastSampleDate)
 
                     ' pointCount holds the sample number of the previous point.

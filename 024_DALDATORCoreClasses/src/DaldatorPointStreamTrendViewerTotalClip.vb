@@ -111,6 +111,20 @@ Partial Public Class DaldatorPointStreamTrendViewerTotalClip
     Private Sub Me_DoubleClick(sender As Object, e As System.EventArgs) Handles Me.DoubleClick
     End Sub
     ' Creates an empty but gradient Image and saves it in the Total Clip Image
+    ''' <summary>
+    ''' Rebuilds the overview image: the viewer's total clip when a viewer with channels of this
+    ''' Unique is set, otherwise the empty gradient; then repaints.
+    ''' </summary>
+    Private Sub SetStateClipImage()
+        If Me.Width <= 0 OrElse Me.Height <= 0 Then Return
+        If Me._viewer Is Nothing OrElse Me._viewer.OsiChannelCount(Me.Unique) = 0 Then
+            Me.createEmptyGradientClipImage()
+        Else
+            Me.createTotalClipImage()
+        End If
+        Me.Invalidate()
+    End Sub
+
     Private Function createEmptyGradientClipImage() As Boolean
         ' The bitmap takes the control's current size. A zero width or height makes the Bitmap
         ' constructor throw.

@@ -107,7 +107,7 @@ Public Class OnlineChannel
     ''' Returns False for a zero-width slot or a channel without points. Returns True otherwise,
     ''' including for a hidden bar or empty text.
     ''' </summary>
-    Public Function DrawBar(ByVal fillColor As Color, Optional ByVal barAlign As OnlineBarAlign = OnlineBarAlign.None, Optional ByVal barText As String = "", Optional ByVal barFont As Font = Nothing, Optional ByVal barWidth As Integer = 10, Optional ByVal barOffset As Integer = 0, Optional ByVal barGradientMode As LinearGradientMode = LinearGradientMode.Vertical) As Boolean Implements IOnlineChannel.DrawBar
+    Public Function DrawBar(ByVal fillColor As Color, Optional ByVal barAlign As OnlineBarAlign = OnlineBarAlign.Left, Optional ByVal barText As String = "", Optional ByVal barFont As Font = Nothing, Optional ByVal barWidth As Integer = 10, Optional ByVal barOffset As Integer = 0, Optional ByVal barGradientMode As LinearGradientMode = LinearGradientMode.Vertical) As Boolean Implements IOnlineChannel.DrawBar
         If barFont Is Nothing Then
             barFont = Me.Font
         End If

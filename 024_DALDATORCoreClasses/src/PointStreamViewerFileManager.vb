@@ -251,7 +251,7 @@ Public Class PointStreamViewerFileManager
         If Me._viewer IsNot Nothing Then
             ' A page narrower or shorter than 100 makes w or h negative, and then CUShort
             ' throws.
-            e.SetPrintImageArray(New Drawing.Bitmap() {DirectCast(Me._viewer, Core.INTERFACEs.ICarSystemControl).CopyClip(CUShort(w), CUShort(h))})
+            e.SetPrintImageArray(New System.Drawing.Bitmap() {DirectCast(Me._viewer, Core.INTERFACEs.ICarSystemControl).CopyClip(CUShort(w), CUShort(h))})
             Return
         ElseIf Me._explorer IsNot Nothing Then
             ' Printing to the printer from a preview reuses the preview's bitmaps when a job
@@ -275,7 +275,7 @@ Public Class PointStreamViewerFileManager
                     Case Else
                         ' For any other action, execution continues and a fresh copy is made
                         ' below.
-                        Debug.WriteLine("PointStreamViewerFileManager_Print: e.PrintAction<>OK".ToUpper)
+                        System.Diagnostics.Debug.WriteLine("PointStreamViewerFileManager_Print: e.PrintAction<>OK".ToUpper)
                 End Select
             Else
                 ' Reset to standard release bitmap collection array.
@@ -283,7 +283,7 @@ Public Class PointStreamViewerFileManager
             End If
 
             ' 1) Copy of the data.
-            Dim bis() As Drawing.Bitmap = Me._explorer.CopyPrintClip(w, h, Not e.PrintFast)
+            Dim bis() As System.Drawing.Bitmap = Me._explorer.CopyPrintClip(w, h, Not e.PrintFast)
 
             ' A null array cancels the print.
             If bis Is Nothing Then
@@ -292,7 +292,7 @@ Public Class PointStreamViewerFileManager
             End If
 
             ' 2) Test copy clip return.
-            For Each bi As Drawing.Bitmap In bis
+            For Each bi As System.Drawing.Bitmap In bis
                 ' A single null bitmap cancels the whole print, and the array is then never
                 ' handed to e.
                 e.Cancel = bi Is Nothing
