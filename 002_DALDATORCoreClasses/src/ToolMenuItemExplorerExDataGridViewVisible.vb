@@ -27,7 +27,7 @@ Public Class ToolMenuItemExplorerExDataGridViewVisible
         ExplorerEx.DataGridViewVisible = Not ExplorerEx.DataGridViewVisible
     End Sub
 
-    Public Overrides ReadOnly Property FunctionSupported() As Boolean
+    Public Overrides ReadOnly Property Supported() As Boolean
         Get
             If ExplorerEx Is Nothing Then
                 Return False

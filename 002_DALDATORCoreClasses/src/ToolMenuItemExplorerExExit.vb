@@ -38,7 +38,7 @@ Public Class ToolMenuItemExplorerExExit
         End Select
     End Sub
 
-    Public Overrides ReadOnly Property FunctionSupported() As Boolean
+    Public Overrides ReadOnly Property Supported() As Boolean
         Get
             If ExplorerEx Is Nothing Then
                 Return False

@@ -8,9 +8,9 @@ Imports DALDATOR.Core.Structures
 ''' </summary>
 Public Class DaldatorPointStreamTrendViewerDemo
     Inherits DaldatorPointStreamTrendViewerOnline
-    Private _isDemo As Boolean
 
     Implements INTERFACEs.IPointStreamViewerDemo
+    Private _isDemo As Boolean
 
 
     Private WithEvents _demoGenerator As INTERFACEs.IPointStreamDemo

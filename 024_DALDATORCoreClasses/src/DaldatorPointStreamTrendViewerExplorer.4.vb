@@ -37,7 +37,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
         '------------------------------------------------------------
         Dim listOfRow_cc As New List(Of List(Of String))
         Dim listOfOsiChannel As New List(Of IOsiChannel)
-        Dim listOfSpecialColumnNames As New List(Of PointStreamTrendDataGridViewSpecialColumnName)
+        Dim listOfSpecialColumnNames As New List(Of Enums.PointStreamTrendDataGridViewSpecialColumnName)
         Dim symbolArray As Bitmap() = SelectedViewer.SymbolArray
         Dim listOfSymbol As New List(Of Bitmap)
         '### serch for max Length from Cells
@@ -76,19 +76,19 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
             _DGVTrend.SetLanguage(Language)
             '#################################################################
             For Each _dgvc As DataGridViewColumn In _DGVTrend.Columns
-                Dim _specialColType As PointStreamTrendDataGridViewSpecialColumnName
+                Dim _specialColType As Enums.PointStreamTrendDataGridViewSpecialColumnName
                 Try
                     ' Enum.Parse throws for names that are not members of the enum, and the Catch
                     ' keeps such columns under -1.
-                    _specialColType = CType(PointStreamTrendDataGridViewSpecialColumnName.Parse(GetType(PointStreamTrendDataGridViewSpecialColumnName), _dgvc.DataPropertyName), PointStreamTrendDataGridViewSpecialColumnName)
+                    _specialColType = CType(Enums.PointStreamTrendDataGridViewSpecialColumnName.Parse(GetType(Enums.PointStreamTrendDataGridViewSpecialColumnName), _dgvc.DataPropertyName), Enums.PointStreamTrendDataGridViewSpecialColumnName)
                     '----------
                     Select Case _specialColType
                         ' Edit columns are never copied. SET_LtH and SET_HtL columns are copied
                         ' only in Online or Demo mode.
-                        Case PointStreamTrendDataGridViewSpecialColumnName.Edit
+                        Case Enums.PointStreamTrendDataGridViewSpecialColumnName.Edit
                             Continue For
-                        Case PointStreamTrendDataGridViewSpecialColumnName.SET_LtH, _
-                             PointStreamTrendDataGridViewSpecialColumnName.SET_HtL
+                        Case Enums.PointStreamTrendDataGridViewSpecialColumnName.SET_LtH, _
+                             Enums.PointStreamTrendDataGridViewSpecialColumnName.SET_HtL
                             If (SelectedViewer.OpenMode <> OsiOpenMode.Online) AndAlso (SelectedViewer.OpenMode <> OsiOpenMode.Demo) Then
                                 Continue For
                             End If
@@ -99,7 +99,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
                 Catch ex As Exception
                     ' Every unparsable column maps to the same value -1, so once one is kept,
                     ' every other unparsable column also passes the Contains check below.
-                    listOfSpecialColumnNames.Add(CType(-1, PointStreamTrendDataGridViewSpecialColumnName))
+                    listOfSpecialColumnNames.Add(CType(-1, Enums.PointStreamTrendDataGridViewSpecialColumnName))
                 End Try
             Next
             ' The header line passes the same filter as the data lines, so header and data cells
@@ -107,11 +107,11 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
             _rowCC = New List(Of String)
             For Each _dgvc As DataGridViewColumn In _DGVTrend.Columns
                 '-----------
-                Dim _specialColType As PointStreamTrendDataGridViewSpecialColumnName
+                Dim _specialColType As Enums.PointStreamTrendDataGridViewSpecialColumnName
                 Try
-                    _specialColType = CType(PointStreamTrendDataGridViewSpecialColumnName.Parse(GetType(PointStreamTrendDataGridViewSpecialColumnName), _dgvc.DataPropertyName), PointStreamTrendDataGridViewSpecialColumnName)
+                    _specialColType = CType(Enums.PointStreamTrendDataGridViewSpecialColumnName.Parse(GetType(Enums.PointStreamTrendDataGridViewSpecialColumnName), _dgvc.DataPropertyName), Enums.PointStreamTrendDataGridViewSpecialColumnName)
                 Catch ex As Exception
-                    _specialColType = CType(-1, PointStreamTrendDataGridViewSpecialColumnName)
+                    _specialColType = CType(-1, Enums.PointStreamTrendDataGridViewSpecialColumnName)
                 End Try
                 '-----------
                 If listOfSpecialColumnNames.Contains(_specialColType) Then
@@ -128,14 +128,14 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
                 '---------------
                 _rowCC = New List(Of String)
                 For Each _dgvc As DataGridViewCell In _dgvr.Cells
-                    Dim _specialColType As PointStreamTrendDataGridViewSpecialColumnName
+                    Dim _specialColType As Enums.PointStreamTrendDataGridViewSpecialColumnName
                     '--------------
                     Try
                         ' The cell's column is looked up in the temporary grid by index, so rows
                         ' taken from _DataGridViewRows must share its column order.
-                        _specialColType = CType(PointStreamTrendDataGridViewSpecialColumnName.Parse(GetType(PointStreamTrendDataGridViewSpecialColumnName), _DGVTrend.Columns(_dgvc.ColumnIndex).DataPropertyName), PointStreamTrendDataGridViewSpecialColumnName)
+                        _specialColType = CType(Enums.PointStreamTrendDataGridViewSpecialColumnName.Parse(GetType(Enums.PointStreamTrendDataGridViewSpecialColumnName), _DGVTrend.Columns(_dgvc.ColumnIndex).DataPropertyName), Enums.PointStreamTrendDataGridViewSpecialColumnName)
                     Catch ex As Exception
-                        _specialColType = CType(-1, PointStreamTrendDataGridViewSpecialColumnName)
+                        _specialColType = CType(-1, Enums.PointStreamTrendDataGridViewSpecialColumnName)
                     End Try
                     '---------
                     If listOfSpecialColumnNames.Contains(_specialColType) Then
@@ -173,7 +173,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
         If addSysmolCell Then
             ' The symbol column goes first in the name list and in every line so that indexes stay
             ' aligned. Data lines get an empty string because printLine draws the bitmap there.
-            listOfSpecialColumnNames.Insert(0, PointStreamTrendDataGridViewSpecialColumnName.Symbol)
+            listOfSpecialColumnNames.Insert(0, Enums.PointStreamTrendDataGridViewSpecialColumnName.Symbol)
             listOfRow_cc(0).Insert(0, _msgSymbol)
             For _rowNr_cc As Integer = 1 To listOfRow_cc.Count - 1
                 listOfRow_cc(_rowNr_cc).Insert(0, String.Empty)
@@ -195,8 +195,8 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
                 Select Case listOfSpecialColumnNames(_cellNr)
                     ' Symbol, colour and check box cells are drawn as graphics, so only the header
                     ' text counts for their width. Data lines are measured as four spaces.
-                    Case PointStreamTrendDataGridViewSpecialColumnName.Symbol, _
-                    PointStreamTrendDataGridViewSpecialColumnName.Color, PointStreamTrendDataGridViewSpecialColumnName.CheckBox
+                    Case Enums.PointStreamTrendDataGridViewSpecialColumnName.Symbol, _
+                    Enums.PointStreamTrendDataGridViewSpecialColumnName.Color, Enums.PointStreamTrendDataGridViewSpecialColumnName.CheckBox
                         If _lineNr_cc = 0 Then
                             _text2draw = _text2draw
                         Else
@@ -230,7 +230,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
     ''' Returns one rectangle per column, sized from its widest text and squeezed toward
     ''' imageBounds.Width only where a comment column allows it.
     ''' </summary>
-    Protected Overridable Function calCellsBounds(ByVal imageBounds As Rectangle, ByVal widestTextArray As String(), ByVal specialColumnNameArray As PointStreamTrendDataGridViewSpecialColumnName()) As Rectangle()
+    Protected Overridable Function calCellsBounds(ByVal imageBounds As Rectangle, ByVal widestTextArray As String(), ByVal specialColumnNameArray As Enums.PointStreamTrendDataGridViewSpecialColumnName()) As Rectangle()
         Dim boundArray_cc As Rectangle() = Nothing
         Array.Resize(boundArray_cc, widestTextArray.Length)
         '--------------------
@@ -256,7 +256,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
             Dim minimumWidth As Integer = 20
             For _cellNr As Integer = 0 To boundArray_cc.Length - 1
                 Select Case specialColumnNameArray(_cellNr)
-                    Case PointStreamTrendDataGridViewSpecialColumnName.Symbol, PointStreamTrendDataGridViewSpecialColumnName.Color, PointStreamTrendDataGridViewSpecialColumnName.CheckBox
+                    Case Enums.PointStreamTrendDataGridViewSpecialColumnName.Symbol, Enums.PointStreamTrendDataGridViewSpecialColumnName.Color, Enums.PointStreamTrendDataGridViewSpecialColumnName.CheckBox
                         symbolWidthProcessed = (boundArray_cc(_cellNr).Width <> minimumWidth)
                         boundArray_cc(_cellNr).Width = minimumWidth
                 End Select
@@ -268,7 +268,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
             Dim _comment_cc As Integer = 0
             For _cellNr As Integer = 0 To boundArray_cc.Length - 1
                 Select Case specialColumnNameArray(_cellNr)
-                    Case PointStreamTrendDataGridViewSpecialColumnName.CommentText
+                    Case Enums.PointStreamTrendDataGridViewSpecialColumnName.CommentText
                         _comment_cc += 1
                     Case Else
                         _comment_cc = _comment_cc
@@ -288,9 +288,9 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
             ' that step.
             For _cellNr As Integer = 0 To boundArray_cc.Length - 1
                 Select Case specialColumnNameArray(_cellNr)
-                    Case PointStreamTrendDataGridViewSpecialColumnName.Symbol, PointStreamTrendDataGridViewSpecialColumnName.Color, _
-                         PointStreamTrendDataGridViewSpecialColumnName.CheckBox, _
-                         PointStreamTrendDataGridViewSpecialColumnName.CommentText
+                    Case Enums.PointStreamTrendDataGridViewSpecialColumnName.Symbol, Enums.PointStreamTrendDataGridViewSpecialColumnName.Color, _
+                         Enums.PointStreamTrendDataGridViewSpecialColumnName.CheckBox, _
+                         Enums.PointStreamTrendDataGridViewSpecialColumnName.CommentText
                         If boundArray_cc(_cellNr).Width > _reductionWidth Then
                             _reductionWidth = boundArray_cc(_cellNr).Width
                             _reductionIndex = _cellNr
@@ -328,7 +328,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
     End Function
 
 
-    Protected Overridable Sub printLine(ByVal g As Graphics, ByVal imageBounds As Rectangle, ByVal lineNr As Integer, ByVal textPen As Pen, ByVal textArray As String(), ByVal cellsBoundArray As Rectangle(), ByVal specialColumnNameArray As PointStreamTrendDataGridViewSpecialColumnName(), ByVal symbolArray As Bitmap(), ByVal minusSymbol As Bitmap)
+    Protected Overridable Sub printLine(ByVal g As Graphics, ByVal imageBounds As Rectangle, ByVal lineNr As Integer, ByVal textPen As Pen, ByVal textArray As String(), ByVal cellsBoundArray As Rectangle(), ByVal specialColumnNameArray As Enums.PointStreamTrendDataGridViewSpecialColumnName(), ByVal symbolArray As Bitmap(), ByVal minusSymbol As Bitmap)
         If cellsBoundArray Is Nothing Then Exit Sub
         If cellsBoundArray.Length = 0 Then Exit Sub
         Dim offsetY As Integer = cellsBoundArray(0).Height * lineNr
@@ -343,15 +343,15 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
             For _cellNr As Integer = 0 To textArray.Length - 1
                 If lineNr <> 0 Then
                     Select Case specialColumnNameArray(_cellNr)
-                        Case PointStreamTrendDataGridViewSpecialColumnName.Symbol
+                        Case Enums.PointStreamTrendDataGridViewSpecialColumnName.Symbol
                             Dim _bmp As Bitmap = symbolArray(lineNr - 1)
                             Dim _bmpRec As New Rectangle(cellsBoundArray(_cellNr).Location + New Point((cellsBoundArray(_cellNr).Width - _bmp.Width) / 2, (cellsBoundArray(_cellNr).Height - _bmp.Height) / 2), New Size(_bmp.Width, _bmp.Height))
                             g.DrawImage(_bmp, _bmpRec)
                             Continue For
-                        Case PointStreamTrendDataGridViewSpecialColumnName.Color
+                        Case Enums.PointStreamTrendDataGridViewSpecialColumnName.Color
                             g.FillRectangle(_backBrush, cellsBoundArray(_cellNr))
                             Continue For
-                        Case PointStreamTrendDataGridViewSpecialColumnName.CheckBox
+                        Case Enums.PointStreamTrendDataGridViewSpecialColumnName.CheckBox
                             Dim _checkBoxState As Boolean = False
                             ' Only text that parses as a Boolean ("True" or "False", any case) is
                             ' drawn as a check box. Anything else falls through and is printed as
