@@ -130,9 +130,9 @@ Public Class ExplorerEx
         SetLanguageManager(lngManager)
 
         ' Alpha 30 of 255 lays about 12 % black over the chart.
-        Explorer.RangeXcontrol.BackColor = Color.FromArgb(30, Color.Black)
-        Explorer.RangeYcontrolLeft.BackColor = Color.FromArgb(30, Color.Black)
-        Explorer.RangeYcontrolRight.BackColor = Color.FromArgb(30, Color.Black)
+        DirectCast(Explorer.RangeXcontrol, Control).BackColor = Color.FromArgb(30, Color.Black)
+        DirectCast(Explorer.RangeYcontrolLeft, Control).BackColor = Color.FromArgb(30, Color.Black)
+        DirectCast(Explorer.RangeYcontrolRight, Control).BackColor = Color.FromArgb(30, Color.Black)
 
         ' The DataGridViewVisible setter is bypassed by writing the field, so the grid is linked
         ' to the explorer by hand here.
@@ -1509,7 +1509,7 @@ Public Class ExplorerEx
     ''' The chart and the grid's default cell style follow the control's font.
     ''' </summary>
     Private Sub handleFontChanged()
-        Me.Explorer.Font = Me.Font
+        DirectCast(Me.Explorer, Control).Font = Me.Font
         Me.DataGridView.DefaultCellStyle.Font = Me.Font
     End Sub
 

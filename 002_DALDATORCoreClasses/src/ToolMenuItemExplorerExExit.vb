@@ -48,7 +48,7 @@ Public Class ToolMenuItemExplorerExExit
             End If
             ' Without a top-level control there is no window to close, so the command is
             ' reported unsupported.
-            If Explorer.TopLevelControl Is Nothing Then
+            If DirectCast(Explorer, Control).TopLevelControl Is Nothing Then
                 Return False
             End If
             Return True
