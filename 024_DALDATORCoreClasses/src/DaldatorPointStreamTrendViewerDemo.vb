@@ -10,6 +10,7 @@ Public Class DaldatorPointStreamTrendViewerDemo
     Inherits DaldatorPointStreamTrendViewerOnline
 
     Implements INTERFACEs.IPointStreamViewerDemo
+    Private _isDemo As Boolean
 
 
     Private WithEvents _demoGenerator As INTERFACEs.IPointStreamDemo
