@@ -1,7 +1,7 @@
 Imports DALDATOR.Framework.Core.Classes.Pyrometry
 Imports DALDATOR.Framework.Core.Enums
 Imports DALDATOR.Framework.Core.INTERFACEs
-Imports DALDATOR.Framework.Core.Obsolete.INTERFACEs
+Imports DALDATOR.Core.Obsolete.INTERFACEs
 Imports DALDATOR.Framework.Core.Structures
 
 Namespace Classes.Pyrom
@@ -12,8 +12,8 @@ Namespace Classes.Pyrom
 
 
         Sub New(vDeviceImpl As IDevice)
-            MyBase.New(vDeviceImpl, ParamName.ID, ParamGroup.Properties)
-            BaseClass.SetClassType(GetType(ID))
+            MyBase.New(vDeviceImpl, DALDATOR.Core.Obsolete.Enums.ParamName.ID, DALDATOR.Core.Obsolete.Enums.ParamGroup.Properties)
+            SetClassType(GetType(ID))
         End Sub
 
 

@@ -11,8 +11,8 @@ Namespace Classes.Pyrom
         Implements Ipa
 
         Sub New(vDeviceImpl As IDevice)
-            MyBase.New(vDeviceImpl, ParamName.pa, ParamGroup.Properties)
-            BaseClass.SetClassType(GetType(pa))
+            MyBase.New(vDeviceImpl, DALDATOR.Core.Obsolete.Enums.ParamName.pa, DALDATOR.Core.Obsolete.Enums.ParamGroup.Properties)
+            SetClassType(GetType(pa))
         End Sub
 
 

@@ -12,8 +12,8 @@ Namespace Classes.Pyrom
         Implements Ist
 
         Sub New(vDeviceImpl As IDevice)
-            MyBase.New(vDeviceImpl, ParamName.st, ParamGroup.Properties)
-            BaseClass.SetClassType(GetType(pa))
+            MyBase.New(vDeviceImpl, DALDATOR.Core.Obsolete.Enums.ParamName.st, DALDATOR.Core.Obsolete.Enums.ParamGroup.Properties)
+            SetClassType(GetType(st))
         End Sub
 
         Protected Overrides ReadOnly Property DoAvailable As Boolean

@@ -12,8 +12,8 @@ Namespace Classes.Pyrom
         Implements Isu
 
         Sub New(vDeviceImpl As IDevice)
-            MyBase.New(vDeviceImpl, ParamName.su, ParamGroup.Properties)
-            BaseClass.SetClassType(GetType(pa))
+            MyBase.New(vDeviceImpl, DALDATOR.Core.Obsolete.Enums.ParamName.su, DALDATOR.Core.Obsolete.Enums.ParamGroup.Properties)
+            SetClassType(GetType(su))
         End Sub
 
         Protected Overrides ReadOnly Property DoAvailable As Boolean
