@@ -46,4 +46,21 @@ Public Class FrameworkTests
         End Using
     End Sub
 
+    Private Class Caption
+        Inherits DALDATOR.Framework.Core.Classes.LanguageProperty
+    End Class
+
+    <Test>
+    Public Sub LanguageProperty_RaisesForANewLanguageAndOnRequestOnly()
+        Dim c As New Caption()
+        Dim seen As New List(Of DALDATOR.Core.INTERFACEs.ILanguage)
+        AddHandler c._LanguageChanged, Sub(s, e) seen.Add(e.Language)
+        Dim language As New DALDATOR.Core.Classes.Language()
+        c.SetLanguage(language)
+        c.SetLanguage(language)
+        c.PerformLanguageChanged()
+        Assert.AreSame(language, c.Language)
+        CollectionAssert.AreEqual(New Object() {language, language}, seen)
+    End Sub
+
 End Class
