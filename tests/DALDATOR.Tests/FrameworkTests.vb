@@ -19,4 +19,48 @@ Public Class FrameworkTests
         Assert.AreEqual(0L, s.Duration)
     End Sub
 
+    <Test>
+    Public Sub DoubleTrackBar_StepsKeepLowBelowHighByMinDiff()
+        Using t As New DALDATOR.Framework.Core.Classes.DALDATORTrackBarDoubleControl()
+            t.SetDefaultValues(10, 0, 6, 4, 2)
+            t.IncrementTHUMBLow()
+            t.DecrementTHUMBHigh()
+            Assert.AreEqual(4, t.ValueLow)
+            Assert.AreEqual(6, t.ValueHigh)
+            t.IncrementTHUMBDiff()
+            Assert.AreEqual(5, t.InnerRange.Min)
+            Assert.AreEqual(7, t.InnerRange.Max)
+            t.IncrementTHUMBHigh()
+            Assert.AreEqual(8, t.ValueHigh)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub DoubleTrackBar_RejectsLowAboveHighAndValuesOutsideTheRange()
+        Using t As New DALDATOR.Framework.Core.Classes.DALDATORTrackBarDoubleControl()
+            t.SetDefaultValues(10, 0, 6, 4, 2)
+            Assert.Throws(Of ArgumentException)(Sub() t.ValueLow = 7)
+            Assert.Throws(Of ArgumentException)(Sub() t.ValueHigh = 11)
+            Assert.Throws(Of ArgumentException)(Sub() t.MinDiff = 0)
+            Assert.AreEqual(4, t.ValueLow)
+        End Using
+    End Sub
+
+    Private Class Caption
+        Inherits DALDATOR.Framework.Core.Classes.LanguageProperty
+    End Class
+
+    <Test>
+    Public Sub LanguageProperty_RaisesForANewLanguageAndOnRequestOnly()
+        Dim c As New Caption()
+        Dim seen As New List(Of DALDATOR.Core.INTERFACEs.ILanguage)
+        AddHandler c._LanguageChanged, Sub(s, e) seen.Add(e.Language)
+        Dim language As New DALDATOR.Core.Classes.Language()
+        c.SetLanguage(language)
+        c.SetLanguage(language)
+        c.PerformLanguageChanged()
+        Assert.AreSame(language, c.Language)
+        CollectionAssert.AreEqual(New Object() {language, language}, seen)
+    End Sub
+
 End Class
