@@ -31,11 +31,11 @@ Public Class Device : Inherits Py
   Public Shared Event FileStreamSaving As DeviceCollection.FileStreamSavingEventHandler
 
   ''' <summary>
-  ''' A single device keeps no configuration file of its own.
+  ''' A single device is loaded with a configuration file of a collection.
   ''' </summary>
   Public Shared ReadOnly Property LoadFileName As String
     Get
-      Return Nothing
+      Return DeviceCollection.LoadFileName
     End Get
   End Property
 
@@ -177,6 +177,34 @@ Public Class Device : Inherits Py
         RemoveHandler py.Disposed, AddressOf devs.Device_Disposed
       End If
     End If
+  End Sub
+#End Region
+
+#Region "File"
+  Private _savefilename As String
+  Public ReadOnly Property SaveFileName As String
+    <DebuggerNonUserCode()> Get
+      Return _savefilename
+    End Get
+  End Property
+  ''' <summary>
+  ''' Saves a device that belongs to no collection as the configuration of a collection holding
+  ''' only it; the device stays alone afterwards.
+  ''' </summary>
+  Public Sub SaveToFile(file As String)
+    If DeviceCollection IsNot Nothing Then
+      DeviceCollection.SaveToFile(file, FileSaveReason.SaveToFile)
+      Exit Sub
+    End If
+    Dim devs As New DeviceCollection(False)
+    Try
+      devs.Add(Me, False)
+      devs.SaveToFile(file, FileSaveReason.SaveToFile)
+      _savefilename = devs.SaveFileName
+    Finally
+      devs.Remove(Me)
+      DeviceCollection.DeviceCollectionList.Remove(devs)
+    End Try
   End Sub
 #End Region
 

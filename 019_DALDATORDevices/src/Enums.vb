@@ -89,5 +89,11 @@ Partial Public Module Enums
         RunFunctionComplete
         PyrSaveLoad
         SelectedChanged
+        ''' <summary>
+        ''' Read states of a parameter; the parameter presentations of 020 let them stop there.
+        ''' </summary>
+        ParameterReadBeginn
+        ParameterReadCompleted
+        ParameterReadAborted
     End Enum
 End Module

@@ -1055,7 +1055,7 @@ Public Class DevicePresentation
         If masked Then
             PresentedSourceObject.QueueParameterTask(DoEventQueueType.ReadParameterProperty, presentedparameter, presentedparameterproperty, newvalue, Nothing)
         Else
-            PresentedSourceObject.QueueParameterTask(DoEventQueueType.ReadParameterProperty_Masked, presentedparameter, presentedparameterproperty, newvalue, Nothing)
+            PresentedSourceObject.QueueParameterTask(DoEventQueueType.ReadParameterPropertyUnmasked, presentedparameter, presentedparameterproperty, newvalue, Nothing)
         End If
     End Sub
     ''' <summary>
@@ -1072,7 +1072,7 @@ Public Class DevicePresentation
             Exit Sub
         End If
 
-        If DeviceCollection.SelectedSourceObject(disposed:=False) Is rargs.SourceObject AndAlso DeviceCollection.SelectedParameterName = presentedparameter Then
+        If DeviceCollection.SelectedSourceObject(False) Is rargs.SourceObject AndAlso DeviceCollection.SelectedParameterName = presentedparameter Then
             Dim forecolor As Color
             Dim backcolor As Color
             If rargs.ParameterHeader.SelectedNumber = 0 Then
@@ -1435,6 +1435,14 @@ Public Class DevicePresentation
     ''' True if Parent or any control above it is sited in a designer; otherwise returns the value
     ''' passed in.
     ''' </summary>
+    ''' <summary>
+    ''' The tools ask Presentation(DesignMode) for their design mode.
+    ''' </summary>
+    Default Public ReadOnly Property Item(Me_DesignMode As Boolean) As Boolean
+        Get
+            Return DesignMode(Me_DesignMode)
+        End Get
+    End Property
     Public ReadOnly Property DesignMode(Me_DesignMode As Boolean) As Boolean
         Get
             Dim p As Control = Parent
@@ -1520,7 +1528,7 @@ Public Class DevicePresentation
                 If pt.Presentation IsNot Nothing Then
                     If pt.Presentation.ToolSettings IsNot Nothing Then
                         If TypeOf pt.Presentation.ToolSettings Is T_settings Then
-                            li.Add(pt.Presentation.ToolSettings)
+                            li.Add(DirectCast(CObj(pt.Presentation.ToolSettings), T_settings))
                         End If
                     End If
                 End If
@@ -1554,7 +1562,7 @@ Public Class DevicePresentation
                 Dim pt As IDevicePresentationTool = ctr
                 If pt.Presentation IsNot Nothing Then
                     If TypeOf pt.Presentation Is T_presentation Then
-                        li.Add(pt.Presentation)
+                        li.Add(DirectCast(CObj(pt.Presentation), T_presentation))
                     End If
                 End If
             End If

@@ -48,7 +48,7 @@ Public Class DeviceMenuStripItemEnum(Of T_ToolSettings, T_enum)
         _mainitemtext = mainitemtext
 
         ' Each child gets mainitemtext, so it reads and writes the same setting as this item.
-        For Each e As String In [Enum].GetValues(Helper_EnumType)
+        For Each e As T_enum In [Enum].GetValues(Helper_EnumType)
             Me.DropDownItems.Add(New DeviceMenuStripItemEnum(Of T_ToolSettings, T_enum)(parent, e, mainitemtext))
         Next
     End Sub
