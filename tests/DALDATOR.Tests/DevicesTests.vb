@@ -99,6 +99,40 @@ Public Class DevicesTests
     End Sub
 
     <Test>
+    Public Sub GeneralPyrTasks_RunAsTheSenTasksOfASensor()
+        _devs.Discover()
+        Dim sen As Sensor = OnComPorts(_devs.ToArray())(1).Sensors(0)
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "devicestests.sen")
+        sen.RunPyrTask(Py.PyrTask.Backup, file, False, False)
+        Assert.IsTrue(IO.File.Exists(file))
+        sen.RunPyrTask(Py.PyrTask.Delete, file, False, False)
+        Assert.IsFalse(IO.File.Exists(file))
+    End Sub
+
+    <Test>
+    Public Sub BackupPyrsAndRestorePyrs_RestoreTheParametersOfAllDevices()
+        Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "devicestests_pyrs")
+        IO.Directory.CreateDirectory(folder)
+        Dim before As String = DALDATOR.MySettings.DllApiSettings.FolderPyr
+        DALDATOR.MySettings.DllApiSettings.FolderPyr = folder
+        Try
+            _devs.Discover()
+            Dim dev As Device = _devs(0)
+            dev.WriteParameterValue("t90", "1")
+            _devs.BackupPyrs(False)
+            Assert.IsTrue(IO.Directory.GetFiles(folder).Length > 0)
+            dev.WriteParameterValue("t90", "5")
+            _devs.RestorePyrs(False)
+            Assert.AreEqual("1", dev.ReadParameterPropertyUnmasked("t90"))
+            _devs.DeletePyrs(False)
+            Assert.AreEqual(0, IO.Directory.GetFiles(folder).Length)
+            Assert.AreEqual(0, _errors.Count, String.Join(vbLf, _errors))
+        Finally
+            DALDATOR.MySettings.DllApiSettings.FolderPyr = before
+        End Try
+    End Sub
+
+    <Test>
     Public Sub SaveToFileAndLoadFromFile_KeepTheDevicesOfTheConfiguration()
         _devs.Discover()
         Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "devicestests.cfg")
