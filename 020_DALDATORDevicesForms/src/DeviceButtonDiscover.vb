@@ -1,5 +1,6 @@
 Namespace DALDATOR.Devices.Forms
 Partial Public MustInherit Class DeviceButtonDiscover : Inherits DeviceButton(Of Settings.DevicePresentationSettings)
+    Private _task As DeviceButtonDiscoverTask
     ''' <summary>
     ''' The task given here fixes which discover action this button runs and which visibility flag
     ''' enables it.

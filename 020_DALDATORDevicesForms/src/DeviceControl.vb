@@ -26,10 +26,10 @@ Namespace DALDATOR.Devices.Forms
         ''' The casts to Py route both overloads to the Py constructor.
         ''' </summary>
         Public Sub New(dev As Device)
-            Me.New(CType(DirectCast(dev, DALDATOR.Devices.Py), Global.DALDATOR.Py))
+            Me.New(CType(DirectCast(dev, DALDATOR.Devices.Py), DALDATOR.Devices.Py))
         End Sub
         Public Sub New(sen As Sensor)
-            Me.New(CType(DirectCast(sen, DALDATOR.Devices.Py), Global.DALDATOR.Py))
+            Me.New(CType(DirectCast(sen, DALDATOR.Devices.Py), DALDATOR.Devices.Py))
         End Sub
 
 
@@ -125,7 +125,7 @@ Namespace DALDATOR.Devices.Forms
         ''' </summary>
         Private Sub _form_FormClosing(sender As Object, e As FormClosingEventArgs) Handles _form.FormClosing
             Try
-                DllApiDebugger.WriteLine(, "TopLevelControl_FormClosing ...")
+                DllApiDebugger.WriteLine(DllApiDebugger.Filter.General, "TopLevelControl_FormClosing ...")
 
                 ' Another FormClosing handler has already cancelled the close, so nothing is saved
                 ' or disposed.
@@ -154,7 +154,7 @@ Namespace DALDATOR.Devices.Forms
                         ' True means disposal goes on in the background; the close then waits for
                         ' the Disposed event.
                         If .DisposeAsync() Then
-                            DllApiDebugger.WriteLine(, "TopLevelControl_FormClosing, Pending ...")
+                            DllApiDebugger.WriteLine(DllApiDebugger.Filter.General, "TopLevelControl_FormClosing, Pending ...")
                             e.Cancel = True
                             _closeme = True
                         End If
@@ -315,12 +315,12 @@ Namespace DALDATOR.Devices.Forms
             ' While an empty file is loading, settings are backed up at LOADEMPTYFILE and restored
             ' at the next LOADFILE. The backup is used once and then cleared.
             Select Case e.EventName
-                Case Enums.EventName.LOADEMPTYFILE, Enums.EventName.LOADFILE
+                Case Enums.EventName.FileLoadBegin, Enums.EventName.FileLoadCompleted
                     If DeviceCollection.LoadEmptyFileRunning Then
                         Select Case e.EventName
-                            Case Enums.EventName.LOADEMPTYFILE
+                            Case Enums.EventName.FileLoadBegin
                                 _backup = Settings.CreateBackup()
-                            Case Enums.EventName.LOADFILE
+                            Case Enums.EventName.FileLoadCompleted
                                 If Not _backup Is Nothing Then
                                     Settings.Copy(_backup)
                                     _backup = Nothing
@@ -332,9 +332,9 @@ Namespace DALDATOR.Devices.Forms
                     ' set. It is set by default in DeviceControlSettings.
                     If Settings.bForceDiscoverForNullLoadedDeviceCount Then
                         Select Case e.EventName
-                            Case Enums.EventName.LOADEMPTYFILE
+                            Case Enums.EventName.FileLoadBegin
 
-                            Case Enums.EventName.LOADFILE
+                            Case Enums.EventName.FileLoadCompleted
                                 If Presentation.PresentedObjectIsDeviceCollection Then
                                     If Presentation.DeviceCollection.Devices.Count = 0 Then
                                         Call DevicePresentationSettings.DiscoverEx(Me, Settings)
@@ -374,9 +374,9 @@ Namespace DALDATOR.Devices.Forms
 
         Private Sub _presentation_SourceObjectRaisingEvent(e As RaiseEventArgs) Handles _presentation.SourceObjectRaisingEvent
             Select Case e.EventName
-                Case Enums.EventName.SAVEFILE
+                Case Enums.EventName.FileSaveCompleted
                     SaveSettingsToFile()
-                Case Enums.EventName.DEVICECOLLECTIONCREATED
+                Case Enums.EventName.DeviceCollectionCreated
                     _presentation_DeviceCollectionCreated(e.e)
             End Select
         End Sub
@@ -428,23 +428,23 @@ Namespace DALDATOR.Devices.Forms
             Presentation.DeviceCollection.SaveToFile(Settings.CfgFile)
             Settings.CfgFile = Presentation.SaveFileName
 
-            ' Window bounds are stored only when a form is known; My.Settings.Save runs in either
+            ' Window bounds are stored only when a form is known; Global.My.Settings.Save runs in either
             ' case.
-            If Not _form Is Nothing Then My.Settings.LOC = _form.Location
-            If Not _form Is Nothing Then My.Settings.SIZ = _form.Size
-            If Not _form Is Nothing Then My.Settings.WS = _form.WindowState
-            My.Settings.Save()
+            If Not _form Is Nothing Then Global.My.Settings.LOC = _form.Location
+            If Not _form Is Nothing Then Global.My.Settings.SIZ = _form.Size
+            If Not _form Is Nothing Then Global.My.Settings.WS = _form.WindowState
+            Global.My.Settings.Save()
         End Sub
 
         Public Sub LoadSettingsFromMySettings()
             If _form Is Nothing Then Return
-            Dim loc = My.Settings.LOC
-            Dim siz = My.Settings.SIZ
-            Dim ws = My.Settings.WS
+            Dim loc = Global.My.Settings.LOC
+            Dim siz = Global.My.Settings.SIZ
+            Dim ws = Global.My.Settings.WS
             ' Location (0,0) together with size 0x0 counts as nothing stored, so the form keeps
             ' its own layout. A form stored at (0,0) with a non-zero size is still restored.
             If loc = New Point(0, 0) AndAlso siz = New Size(0, 0) Then Return
-            Framework.Core.Classes.FormEx.LoadFromSettings(New Framework.Core.Classes.ToolFormRestoreData(_form), loc, siz, ws)
+            DALDATOR.Core.Classes.FormEx.LoadFromSettings(New DALDATOR.Core.Classes.ToolFormRestoreData(_form), loc, siz, ws)
         End Sub
 
 #End Region
@@ -500,14 +500,14 @@ Namespace DALDATOR.Devices.Forms
             ''' </summary>
             Public Overridable Property CfgFile As String
                 Get
-                    If String.IsNullOrEmpty(My.Settings.LoadFileName) Then
+                    If String.IsNullOrEmpty(Global.My.Settings.LoadFileName) Then
                         Return "STANDARD.CFG"
                     End If
-                    Return My.Settings.LoadFileName
+                    Return Global.My.Settings.LoadFileName
                 End Get
                 Set(value As String)
-                    If My.Settings.LoadFileName <> value Then
-                        My.Settings.LoadFileName = value
+                    If Global.My.Settings.LoadFileName <> value Then
+                        Global.My.Settings.LoadFileName = value
                     End If
                 End Set
             End Property

@@ -45,6 +45,9 @@ Namespace DALDATOR.Devices.Forms.Settings
     Public Sub New(bkeepportopened As Boolean)
       _bkeepportopened = bkeepportopened
     End Sub
+    Public Sub New(settings As DevicePresentationSettings)
+      Copy(settings)
+    End Sub
 
     Public Overrides Function ToString() As String
       Return String.Format("{0} {1}", Me.GetType().Name, StreamingKey)
