@@ -95,5 +95,23 @@ Partial Public Module Enums
         ParameterReadBeginn
         ParameterReadCompleted
         ParameterReadAborted
+        ''' <summary>
+        ''' Names the tools of 020 let pass or stop; no source of this library raises them.
+        ''' </summary>
+        PySettingsChanged
+        PropertiesRequired
+        PropertyRequiredBegin
+        DiscoverAborted
+        DiscoverSkipped
+        SourceRemoved
+        SourceRemovedFromList
+        SourceConnected
+        SourceDisconnected
+        GlobalInterfaceSettingsChanged
+        GlobalPresentationToolSettingsChanged
+        GlobalDeviceSettingsChanged
+        GlobalFormSettingsChanged
+        GeneralInterfaceCancelRun
+        PyrSensorGlobalScanFullReset
     End Enum
 End Module

@@ -434,7 +434,7 @@ End Class
     End Get
   End Property
 End Class
-<Serializable()> Public Class FileSaveBeginEventArgs : Inherits FileEventArgs
+<Serializable()> Public Class FileSaveEventArgs : Inherits FileEventArgs
   Private _reason As FileSaveReason
   Public Sub New(file As String, reason As FileSaveReason)
     MyBase.New(file)
@@ -446,7 +446,12 @@ End Class
     End Get
   End Property
 End Class
-<Serializable()> Public Class FileSaveCompletedEventArgs : Inherits FileSaveBeginEventArgs
+<Serializable()> Public Class FileSaveBeginEventArgs : Inherits FileSaveEventArgs
+  Public Sub New(file As String, reason As FileSaveReason)
+    MyBase.New(file, reason)
+  End Sub
+End Class
+<Serializable()> Public Class FileSaveCompletedEventArgs : Inherits FileSaveEventArgs
   Public Sub New(file As String, reason As FileSaveReason)
     MyBase.New(file, reason)
   End Sub

@@ -5,4 +5,5 @@ Public Enum FileSaveReason
     SaveToFile
     SaveAs
     CloseProject
+    PresetFile
 End Enum

@@ -68,6 +68,14 @@ Public Class ConnectingProgressedEventArgs : Inherits ProgressedEventArgs
       Return _padt
     End Get
   End Property
+  ''' <summary>
+  ''' The parameter when it was found supported (a ParameterData), else Nothing.
+  ''' </summary>
+  Public ReadOnly Property SupportedParameterData As ParameterData
+    Get
+      Return TryCast(_padt, ParameterData)
+    End Get
+  End Property
 End Class
 <Serializable()> Public Class DeviceConnectingProgressedEventArgs : Inherits ConnectingProgressedEventArgs
   Public Sub New(py As Py, padt As ParameterHeader, progressvalue As Integer, cancel As Boolean)

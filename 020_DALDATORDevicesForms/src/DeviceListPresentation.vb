@@ -130,7 +130,7 @@ Namespace DALDATOR.Devices.Forms
 
 
     Friend Sub UpatePresentationBySourceObject(py As Py)
-        If ToolDeviceListSettings.ShowOption = Settings.DeviceListShowOption.ShowDevicesWithSensorsAndParameters Then
+        If ToolDeviceListSettings.ShowOption = Settings.DeviceListShowOption.ShowOnlyMeasrableParameters Then
             Me.GetPyNode(py)
         Else
             Me.GetPyNode(py)
@@ -341,7 +341,7 @@ Namespace DALDATOR.Devices.Forms
                 ParentTreeViewReleaseNodes(False)
                 Exit Sub
 
-            Case Enums.EventName.UpdatePresentationRequired
+            Case Enums.EventName.UpdatePresentation
                 Select Case CType(e.e, UpdatePresentationEventArgs).Reason
                     ' Every UpdatePresentationRequired reason falls through to UpatePresentation
                     ' below. A connection notification first clears the tree so it is rebuilt from
@@ -463,7 +463,7 @@ Namespace DALDATOR.Devices.Forms
                 Case Else
                     ' Full view adds only measurable parameters, devices-and-sensors view adds
                     ' none, and any other option adds all.
-                    If ToolDeviceListSettings.ShowOption = Settings.DeviceListShowOption.ShowDevicesWithSensorsAndParameters Then
+                    If ToolDeviceListSettings.ShowOption = Settings.DeviceListShowOption.ShowOnlyMeasrableParameters Then
                         If pahd.Measurable Then
                             _canaddparameter = True
                         Else
@@ -801,6 +801,7 @@ Namespace DALDATOR.Devices.Forms
         ReadOnly Property ExpandAllSupported As Boolean
         ReadOnly Property CheckAllRequired As Boolean
         ReadOnly Property CheckAllSupported As Boolean
+        Property SelectedElementEx As ITreeNodeEx
 
     End Interface
 
@@ -812,6 +813,10 @@ Namespace DALDATOR.Devices.Forms
         ReadOnly Property [Object] As Object
         ReadOnly Property Nodes As Object
         Property UpdateTextRequired As Boolean
+        ReadOnly Property IsPortNode As Boolean
+        ReadOnly Property IsDeviceNode As Boolean
+        ReadOnly Property IsSensorNode As Boolean
+        ReadOnly Property SourceObject As Py
     End Interface
 
 

@@ -334,7 +334,7 @@ Partial Public Class DeviceListTreeView
         End Set
     End Property
 
-    Friend Property SelectedElementEx() As DeviceListPresentation.ITreeNodeEx
+    Friend Property SelectedElementEx() As DeviceListPresentation.ITreeNodeEx Implements DeviceListPresentation.ITreeView.SelectedElementEx
         Get
             Return CType(Me.SelectedNode, DeviceListPresentation.ITreeNodeEx)
         End Get
@@ -1115,13 +1115,13 @@ Partial Public Class DeviceListTreeView
             End Try
         End Sub
 
-        Public ReadOnly Property IsDeviceNode() As Boolean
+        Public ReadOnly Property IsDeviceNode() As Boolean Implements DeviceListPresentation.ITreeNodeEx.IsDeviceNode
             Get
                 Return TypeOf Me._obj Is Device
             End Get
         End Property
 
-        Public ReadOnly Property IsSensorNode() As Boolean
+        Public ReadOnly Property IsSensorNode() As Boolean Implements DeviceListPresentation.ITreeNodeEx.IsSensorNode
             Get
                 Return TypeOf Me._obj Is Sensor
             End Get
@@ -1136,7 +1136,7 @@ Partial Public Class DeviceListTreeView
         ''' <summary>
         ''' Port nodes have no source object. An _obj of any type not listed here makes this throw.
         ''' </summary>
-        Public ReadOnly Property SourceObject() As Py
+        Public ReadOnly Property SourceObject() As Py Implements DeviceListPresentation.ITreeNodeEx.SourceObject
             Get
                 If Me._obj Is Nothing Then
                     Return Nothing
@@ -1179,7 +1179,7 @@ Partial Public Class DeviceListTreeView
             End Get
         End Property
 
-        Public ReadOnly Property IsPortNode() As Boolean
+        Public ReadOnly Property IsPortNode() As Boolean Implements DeviceListPresentation.ITreeNodeEx.IsPortNode
             Get
                 Return TypeOf Me._obj Is DALDATOR.Devices.Settings
             End Get

@@ -12,5 +12,6 @@ Public Enum UpdatePresentationReason
 	ParentChanged
 	SettingChanged
 	SettingsChanged
+	ConnectionNotification
 End Enum
 End Namespace

@@ -58,6 +58,9 @@ Namespace DALDATOR.Devices.Forms.MenuStrip
     <ToolboxItem(False)>
     Public Class DeviceFileMenuStripItemFileLoad
         Inherits DeviceFileMenuStripItem
+        Public Sub New(parent As Control)
+            MyBase.New(parent)
+        End Sub
         Public Overrides Sub RunFunction()
             ' Passes Nothing as the file name. The keep-port-opened flag comes from the discover
             ' settings.
@@ -90,12 +93,15 @@ Namespace DALDATOR.Devices.Forms.MenuStrip
     <ToolboxItem(False)>
     Public Class DeviceFileMenuStripItemSaveAs
         Inherits DeviceFileMenuStripItem
+        Public Sub New(parent As Control)
+            MyBase.New(parent)
+        End Sub
         Public Overrides Sub RunFunction()
             ' Saves the presented collection with SaveAppend. The file name comes from
             ' FullFilename, which is Nothing here and is overridden by Save.
             DirectCast(DirectCast(ParentPresentationTool, IDevicePresentationTool).
                 PresentedObject, DeviceCollection).
-                    SaveToFileAsync(FullFilename, FileSaveReason.SaveAppend)
+                    SaveToFileAsync(FullFilename, FileSaveReason.SaveAs)
         End Sub
         ''' <summary>
         ''' Nothing for Save as. Save returns the loaded file name instead.

@@ -74,7 +74,7 @@ Namespace DALDATOR.Devices.Forms.MenuStrip
             Next
             Me.AddSeparator()
 
-            If filter = Enums.Filter.Devices OrElse filter = 0 Then
+            If filter = Filter.Devices OrElse filter = 0 Then
                 DeviceListMenuStripItemSortByPort = DirectCast(Me.AddMenuItem(New DeviceListMenuStripItemSortByPort(parent)), DeviceListMenuStripItemSortByPort)
             End If
             If filter = 0 Then
@@ -87,7 +87,7 @@ Namespace DALDATOR.Devices.Forms.MenuStrip
             ' Filter.Selection, for example, no entries sit between the two calls, so only one
             ' separator remains.
             Me.AddSeparator()
-            If filter = Enums.Filter.Selection OrElse filter = 0 Then
+            If filter = Filter.Selection OrElse filter = 0 Then
                 DeviceListMenuStripItemCheckAll = DirectCast(Me.AddMenuItem(New DeviceListMenuStripItemCheckAll(parent)), DeviceListMenuStripItemCheckAll)
             End If
             DeviceListMenuStripItemExpandAll = DirectCast(Me.AddMenuItem(New DeviceListMenuStripItemExpandAll(parent)), DeviceListMenuStripItemExpandAll)

@@ -85,7 +85,7 @@ Namespace DALDATOR.Devices.Forms.MenuStrip
         ''' </summary>
         Private Sub _presentation_SourceObjectRaisingEventCompleted(ByVal e As RaiseEventArgs) Handles _presentation.SourceObjectRaisingEventCompleted
             Select Case e.EventName
-                Case DALDATOR.Enums.EventName.GeneralInterfaceCancelRun, DALDATOR.Enums.EventName.PyrSensorGlobalScanFullReset
+                Case DALDATOR.Devices.Enums.EventName.GeneralInterfaceCancelRun, DALDATOR.Devices.Enums.EventName.PyrSensorGlobalScanFullReset
                     Me.InvokeUpdatePresentation()
             End Select
 
