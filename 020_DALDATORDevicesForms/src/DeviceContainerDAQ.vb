@@ -110,10 +110,10 @@ Public Class DeviceContainerDAQ : Inherits DeviceContainerHost
         ' Any other mode adds nothing.
         Select Case InsertControlMode
 
-            Case Settings.DeviceContainerHostInsertControlMode.DockVertical, Settings.DeviceContainerHostInsertControlMode.DockHorizontal
+            Case DALDATOR.Devices.Forms.Settings.DeviceContainerHostInsertControlMode.DockVertical, DALDATOR.Devices.Forms.Settings.DeviceContainerHostInsertControlMode.DockHorizontal
                 MyBase.UpdateChildren()
 
-            Case Settings.DeviceContainerHostInsertControlMode.Grid
+            Case DALDATOR.Devices.Forms.Settings.DeviceContainerHostInsertControlMode.Grid
                 MyBase.AddChildren()
 
         End Select
@@ -184,7 +184,7 @@ Public Class DeviceContainerDAQ : Inherits DeviceContainerHost
                 ElseIf Presentation.SelectParametersRunning Then
                     ' During a multi-select, children are rebuilt once, when progress reaches its
                     ' maximum. For example, this happens at 5 of 5 but not at 3 of 5.
-                    With CType(e.e, SelectedParameterNumberChangedEventArgs)
+                    With CType(e.e, SelectedParameterNumberChangedEventArgs).SourceObject
                         If .SelectParametersRunning AndAlso _
                            .SelectParametersProgress.ProgressValue <> _
                            .SelectParametersProgress.ProgressMaximum _

@@ -73,19 +73,19 @@ Namespace DALDATOR.Devices.Forms
             ' Each setting is copied to the four parameter labels only. The source object name
             ' label keeps its own settings.
             Select Case e.SettingName
-                Case Settings.SettingName.ParamDaq
+                Case DALDATOR.Devices.Forms.Settings.SettingName.ParamDaq
                     Me.lbl_presentedparameter_max.Settings.DAQ = Me.Settings.DAQ
                     Me.lbl_presentedparameter_min.Settings.DAQ = Me.Settings.DAQ
                     Me.lbl_presentedparameter_val.Settings.DAQ = Me.Settings.DAQ
                     Me.lbl_presentedparameter_nam.Settings.DAQ = Me.Settings.DAQ
 
-                Case Settings.SettingName.ParamMasked
+                Case DALDATOR.Devices.Forms.Settings.SettingName.ParamMasked
                     Me.lbl_presentedparameter_max.Settings.Masked = Me.Settings.Masked
                     Me.lbl_presentedparameter_min.Settings.Masked = Me.Settings.Masked
                     Me.lbl_presentedparameter_val.Settings.Masked = Me.Settings.Masked
                     Me.lbl_presentedparameter_nam.Settings.Masked = Me.Settings.Masked
 
-                Case Settings.SettingName.ParamShowPresentedInfo
+                Case DALDATOR.Devices.Forms.Settings.SettingName.ParamShowPresentedInfo
                     Me.lbl_presentedparameter_max.Settings.ShowPresentedInfo = Me.Settings.ShowPresentedInfo
                     Me.lbl_presentedparameter_min.Settings.ShowPresentedInfo = Me.Settings.ShowPresentedInfo
                     Me.lbl_presentedparameter_val.Settings.ShowPresentedInfo = Me.Settings.ShowPresentedInfo
@@ -148,8 +148,8 @@ Namespace DALDATOR.Devices.Forms
             End If
         End Sub
 
-        Private _pres_objec As Object
-        Private _pres_param As String
+        Protected _pres_objec As Object
+        Protected _pres_param As String
         Protected Overridable Sub SyncLabelsWithMyPresentedParameter()
             ' The cached name keeps the labels from being reassigned when nothing changed.
             If _pres_param <> Me.PresentedParameter Then

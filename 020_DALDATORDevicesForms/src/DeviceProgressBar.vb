@@ -102,13 +102,13 @@ Public MustInherit Class DeviceProgressBar
         End Select
     End Sub
 
-    Friend _epyr As API.Pyr.Pyr.PyrSaveLoadEventArgs
+    Friend _epyr As DALDATOR.Devices.PyrSaveLoadEventArgs
     ''' <summary>
     ''' This starts as True, so the bar is not suppressed before the first event arrives.
     ''' </summary>
     Friend _e_tool_visible As Boolean = True
     Protected _connecting_sourceobject As DALDATOR.Devices.Py
-    Protected Overridable Sub UpdatePresentation4Pyr(e As API.Pyr.Pyr.PyrSaveLoadEventArgs)
+    Protected Overridable Sub UpdatePresentation4Pyr(e As DALDATOR.Devices.PyrSaveLoadEventArgs)
         If Me.InvokeRequired Then
             Me.Invoke(New Threading.WaitCallback(AddressOf UpdatePresentation4Pyr), e)
         Else

@@ -17,7 +17,7 @@ Namespace DALDATOR.Devices.Forms
         ''' </summary>
         Public Sub New(menuitems() As ToolStripItem)
             If menuitems IsNot Nothing AndAlso menuitems.Length <> 0 Then
-                _menu = New MenuStrip()
+                _menu = New System.Windows.Forms.MenuStrip()
                 _menu.Dock = DockStyle.Top
                 _menu.Parent = Me
                 _menu.Items.AddRange(menuitems)
