@@ -519,7 +519,8 @@ Public Class DoEventsGenerator
             ' call made from the loop itself.
             Me._doeventsthread = System.Threading.Thread.CurrentThread
             Me._doeventsthread.Priority = ThreadPriority.Highest
-            Me._doeventsthread.Name = String.Format("{0}.{1}()", Me.GetType.Name, System.Reflection.MethodBase.GetCurrentMethod.Name)
+            ' A pool thread keeps the name of an earlier loop; Thread.Name can be set only once.
+            If Me._doeventsthread.Name Is Nothing Then Me._doeventsthread.Name = String.Format("{0}.{1}()", Me.GetType.Name, System.Reflection.MethodBase.GetCurrentMethod.Name)
             Me._doeventsthreadpending = False
             ' Resets any stop request made before this thread started.
             Me._stop_required = False

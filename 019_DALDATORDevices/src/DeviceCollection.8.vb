@@ -40,7 +40,7 @@ Partial Public Class DeviceCollection
 
 		Try
 			__keepportopened = keepportopened
-			If Thread.CurrentThread.IsBackground Then
+			If Thread.CurrentThread.IsBackground AndAlso Thread.CurrentThread.Name Is Nothing Then
 				Thread.CurrentThread.Name = "thread_loadfromfile"
 			End If
 			Using dlg As New OpenFileDialog

@@ -115,7 +115,7 @@ Partial Public Class DeviceCollection
     Private Sub DiscoverAsyncMethod(ByVal args As Object)
         Try
 
-            Threading.Thread.CurrentThread.Name = "thread_devices_DiscoverAsync"
+            If Threading.Thread.CurrentThread.Name Is Nothing Then Threading.Thread.CurrentThread.Name = "thread_devices_DiscoverAsync"
             ' The port type is unboxed as an Integer and converted back to PORT_TYPE by the
             ' parameter, so the enum must stay Integer-based.
             Me.Discover(CBool(args(0)), CBool(args(1)), CBool(args(2)), CBool(args(3)), CInt(args(4)), CStr(args(5)), CType(args(6), Integer), CType(args(7), Integer), CBool(args(8)), CStr(args(9)), CInt(args(10)))

@@ -16,6 +16,13 @@ Namespace DALDATOR.Devices.Forms
 
 Shared __ctrcounter As Integer = 0
 
+    ''' <summary>
+    ''' The tabs share one presentation, which presents nothing until a tool of a tab sets it.
+    ''' </summary>
+    Public Sub New()
+        MyBase.New(New DeviceTabControlPresentation(CType(Nothing, DALDATOR.Devices.Forms.Settings.DevicePresentationSettings)))
+    End Sub
+
 #Region "Properties"
     Public Overridable Shadows Sub AddTabPage(ByVal text As System.String, image As Bitmap, filter As MenuStrip.Filter, ByVal lv As IDevicePresentationTool, ByVal settings As Forms.Settings.DevicePresentationSettings)
       Dim menu As New List(Of ToolStripItem)

@@ -89,6 +89,18 @@ Partial Public Class DeviceListTreeView
         Me.New(Nothing)
     End Sub
 
+    ''' <summary>
+    ''' The tree presents py (Nothing: nothing yet) with the settings of CreateSettings; a change of
+    ''' the selected node goes to the presentation. The menu-driven updates run from here on.
+    ''' </summary>
+    Public Sub New(py As Py)
+        MyBase.New()
+        Presentation = New DeviceListPresentation(Me, py, CreateSettings())
+        AddHandler Me.AfterSelect, AddressOf _presentation._parent_SelectedItemChanged
+        UpdateMySettings()
+        _ctr = True
+    End Sub
+
 #Region "DevicePresentation"
 
     Protected Overridable Function CreateSettings() As Settings.DeviceListSettings
@@ -1115,13 +1127,13 @@ Partial Public Class DeviceListTreeView
             End Try
         End Sub
 
-        Public ReadOnly Property IsDeviceNode() As Boolean Implements DeviceListPresentation.ITreeNodeEx.IsDeviceNode
+        Public ReadOnly Property IsDeviceNode() As Boolean Implements DeviceListPresentation.ITreeNodeEx.IsDeviceNode, IDeviceListToolElement.IsDeviceNode
             Get
                 Return TypeOf Me._obj Is Device
             End Get
         End Property
 
-        Public ReadOnly Property IsSensorNode() As Boolean Implements DeviceListPresentation.ITreeNodeEx.IsSensorNode
+        Public ReadOnly Property IsSensorNode() As Boolean Implements DeviceListPresentation.ITreeNodeEx.IsSensorNode, IDeviceListToolElement.IsSensorNode
             Get
                 Return TypeOf Me._obj Is Sensor
             End Get
@@ -1136,7 +1148,7 @@ Partial Public Class DeviceListTreeView
         ''' <summary>
         ''' Port nodes have no source object. An _obj of any type not listed here makes this throw.
         ''' </summary>
-        Public ReadOnly Property SourceObject() As Py Implements DeviceListPresentation.ITreeNodeEx.SourceObject
+        Public ReadOnly Property SourceObject() As Py Implements DeviceListPresentation.ITreeNodeEx.SourceObject, IDeviceListToolElement.SourceObject
             Get
                 If Me._obj Is Nothing Then
                     Return Nothing
@@ -1179,7 +1191,7 @@ Partial Public Class DeviceListTreeView
             End Get
         End Property
 
-        Public ReadOnly Property IsPortNode() As Boolean Implements DeviceListPresentation.ITreeNodeEx.IsPortNode
+        Public ReadOnly Property IsPortNode() As Boolean Implements DeviceListPresentation.ITreeNodeEx.IsPortNode, IDeviceListToolElement.IsPortNode
             Get
                 Return TypeOf Me._obj Is DALDATOR.Devices.Settings
             End Get

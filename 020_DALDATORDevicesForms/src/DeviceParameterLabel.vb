@@ -317,7 +317,7 @@ Public Class DeviceParameterLabel
     End Sub
 
     Protected Overridable Function CreatePresention(py As Py, presentedparameter As String, presentedparameterproperty As ParameterProperty) As DevicePresentation
-        Return New DeviceParameterPresentation(Me, py, New DeviceParameterSettings(presentedparameter, presentedparameterproperty))
+        Return New DeviceParameterPresentation(Me, py, New DeviceParameterSettings(presentedparameter, presentedparameterproperty, False, True, False))
     End Function
 
     Protected Overridable Function CreateDeviceParameterMenuStripContext() As MenuStrip.DeviceParameterMenuStripContext

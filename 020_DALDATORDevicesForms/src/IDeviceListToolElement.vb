@@ -16,6 +16,10 @@ Public Interface IDeviceListToolElement
 	ReadOnly Property SelectedNodeNumber() As Integer
 
 	ReadOnly Property ReadParameterValueRequired() As Boolean
+	ReadOnly Property SourceObject() As Py
+	ReadOnly Property IsDeviceNode() As Boolean
+	ReadOnly Property IsSensorNode() As Boolean
+	ReadOnly Property IsPortNode() As Boolean
 
 End Interface
 End Namespace

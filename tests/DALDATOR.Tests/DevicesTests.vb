@@ -79,7 +79,7 @@ Public Class DevicesTests
                                                      If e.ParameterName = "tint" Then read = e : done.Set()
                                                  End Sub
         _devs(0).QueueReadParameterProperty("tint", API.Parameter.Parameter.ParameterProperty.ItemValu)
-        Assert.IsTrue(done.WaitOne(5000))
+        Assert.IsTrue(done.WaitOne(5000), String.Join(vbLf, _errors))
         Assert.IsTrue(Single.Parse(read.ParameterReadValue.Replace(",", "."), Globalization.CultureInfo.InvariantCulture) > 0)
     End Sub
 
