@@ -89,5 +89,29 @@ Partial Public Module Enums
         RunFunctionComplete
         PyrSaveLoad
         SelectedChanged
+        ''' <summary>
+        ''' Read states of a parameter; the parameter presentations of 020 let them stop there.
+        ''' </summary>
+        ParameterReadBeginn
+        ParameterReadCompleted
+        ParameterReadAborted
+        ''' <summary>
+        ''' Names the tools of 020 let pass or stop; no source of this library raises them.
+        ''' </summary>
+        PySettingsChanged
+        PropertiesRequired
+        PropertyRequiredBegin
+        DiscoverAborted
+        DiscoverSkipped
+        SourceRemoved
+        SourceRemovedFromList
+        SourceConnected
+        SourceDisconnected
+        GlobalInterfaceSettingsChanged
+        GlobalPresentationToolSettingsChanged
+        GlobalDeviceSettingsChanged
+        GlobalFormSettingsChanged
+        GeneralInterfaceCancelRun
+        PyrSensorGlobalScanFullReset
     End Enum
 End Module
