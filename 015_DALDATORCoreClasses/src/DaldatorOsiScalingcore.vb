@@ -34,7 +34,7 @@ Partial Public MustInherit Class DaldatorOsiScalingcore
       Me._toolTip = New ToolTip
 
       ' Label size is taken once here; the hit rectangles use this cached value.
-      Me._LabelSize = GetRangeYlabelSize()
+      Me._LabelSize = GetRangeYlabelSize(Size.Empty)
       Me._EditImage = My.Resources.Edit_8
 
       Me.ctrInput()
@@ -71,12 +71,12 @@ Partial Public MustInherit Class DaldatorOsiScalingcore
       Me._mouseScaleInfoShown = False
    End Sub
 
-   Public Overrides Sub DrawScalingY(ByVal foreColor As System.Drawing.Color, ByVal backColor As System.Drawing.Color, Optional ByVal grids() As Double = Nothing, Optional ByVal tickOption As Enums.ScalingTickOption = Enums.ScalingTickOption.AddAndLines, Optional ByVal vTextAlign As System.Drawing.ContentAlignment = System.Drawing.ContentAlignment.MiddleCenter)
+   Public Overrides Sub DrawScalingY(ByVal foreColor As System.Drawing.Color, ByVal backColor As System.Drawing.Color, Optional ByVal grids() As Double = Nothing, Optional ByVal tickOption As Enums.ScalingTickOption = Enums.ScalingTickOption.Near, Optional ByVal vTextAlign As System.Drawing.ContentAlignment = System.Drawing.ContentAlignment.MiddleCenter)
       MyBase.DrawScalingY(foreColor, backColor, grids, tickOption, vTextAlign)
       Me.drawEditImages()
    End Sub
 
-   Public Overrides Sub DrawScalingX(ByVal foreColor As System.Drawing.Color, ByVal backColor As System.Drawing.Color, Optional ByVal grids() As Double = Nothing, Optional ByVal tickOption As Enums.ScalingTickOption = Enums.ScalingTickOption.AddAndLines, Optional ByVal vTextAlign As System.Drawing.ContentAlignment = System.Drawing.ContentAlignment.MiddleCenter)
+   Public Overrides Sub DrawScalingX(ByVal foreColor As System.Drawing.Color, ByVal backColor As System.Drawing.Color, Optional ByVal grids() As Double = Nothing, Optional ByVal tickOption As Enums.ScalingTickOption = Enums.ScalingTickOption.Near, Optional ByVal vTextAlign As System.Drawing.ContentAlignment = System.Drawing.ContentAlignment.MiddleCenter)
       MyBase.DrawScalingX(foreColor, backColor, grids, tickOption, vTextAlign)
       Me.drawEditImages()
    End Sub
@@ -118,7 +118,7 @@ Partial Public MustInherit Class DaldatorOsiScalingcore
    Protected Overrides Sub OnMouseMove(ByVal e As System.Windows.Forms.MouseEventArgs)
       MyBase.OnMouseMove(e)
 
-      Dim labelSize As Size = Me.GetRangeYlabelSize
+      Dim labelSize As Size = Me.GetRangeYlabelSize(Size.Empty)
       Dim location As Point = Me.PointToClient(MousePosition)
       Using g As Graphics = Me.CreateGraphics
          Using b As New SolidBrush(Color.FromArgb(100, _scalingData.ForeColor))
@@ -929,11 +929,6 @@ Partial Public MustInherit Class DaldatorOsiScalingcore
    Private _mouseDownMousPosition As Point
    Private _startValue As Single
    Private _startRange As RangeF
-   Private _startValue_scrollBarHistory As Double
-   Private _startValue_xZoom As Double
-   Private _startRange_xZoom As RangeF
-   Private _startValue_history As Double
-   Private _startRange_history As RangeF
 
    ''' <summary>
    ''' Start values of an X drag that moves the zoom range or scrolls history. getMouseCarSystem
@@ -1184,8 +1179,8 @@ lb0:
             ' plus the converted difference. It is capped at the bar's maximum, and values
             ' outside the bar's range are dropped.
             moveDiff *= -1
-            Dim val As Integer = Me.ScrollBarHistory.GetValueMax
-            Dim valMin As Integer = Me.ScrollBarHistory.GetValueMin
+            Dim val As Integer = ScrollbarEx.GetValueMax(Me.ScrollBarHistory)
+            Dim valMin As Integer = ScrollbarEx.GetValueMin(Me.ScrollBarHistory)
             Dim move As Double = Me._startValue_scrollBarHistory - moveDiff
 
             If moveDiff < 0 AndAlso move < 0 Then
