@@ -13,7 +13,7 @@ Namespace Classes
     ''' FAZIT CLASS
     ''' </summary>
     <DebuggerDisplay("{ToString}")> _
-    Partial Public Class DeviceManager
+    Partial Friend Class DeviceManager
         Inherits T
         Implements IDeviceManager
 
