@@ -1,18 +1,19 @@
 Namespace Enums
 ''' <summary>
 ''' Which channels a scaling, selection or view applies to: the unique (own-scaled, right-hand) channels, the others, or all.
+''' The readers mark a unique channel with -1 (CInt(True), CType(-1, UniqueState)) and any other with 0.
 ''' </summary>
 Public Enum UniqueState
     None = 0
-    [False]
-    [True]
-    UniqueYBox
+    [False] = None
+    Unique = -1
+    [True] = Unique
+    UniqueYBox = 1
     All
     Left
     Right
     Both
     DontCare
-    Unique
     NonUnique
     Stand
     Dynamisch
