@@ -165,5 +165,15 @@ Public Interface IPointStreamViewerOffline
 
 #End Region
 
+#Region "TemperatureCorrection"
+    ''' <summary>
+    ''' Both correction inputs (effective wavelength in µm, emissivity in %) are set together and
+    ''' read back through two properties; the viewer shows the history corrected for them.
+    ''' </summary>
+    Sub SetTemperatureCorrectionData(ByVal detectorEffectiveWaveLength As Single, ByVal userEmissivity As Single)
+    ReadOnly Property TemperatureCorrectionDetectorEffectiveWaveLength() As Single
+    ReadOnly Property TemperatureCorrectionUserEmissivity() As Single
+#End Region
+
 End Interface
 End Namespace
