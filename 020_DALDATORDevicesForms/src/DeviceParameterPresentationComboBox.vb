@@ -25,6 +25,15 @@ Namespace DALDATOR.Devices.Forms
             MyBase.New(parent, py, presentedparameter, API.Parameter.Parameter.ParameterProperty.ItemValu)
         End Sub
 
+        ''' <summary>
+        ''' Writes the value the control took to the presented parameter; the write is queued, so the
+        ''' loop of the collection sends it.
+        ''' </summary>
+        Public Sub Accept(value As String)
+            If PresentedSourceObject Is Nothing OrElse String.IsNullOrEmpty(PresentedParameter) Then Exit Sub
+            PresentedSourceObject.QueueWriteParameter(PresentedParameter, value)
+        End Sub
+
         Private Sub Me_QueueParameterTaskRequired(e As RaiseEventArgs) Handles Me.QueueParameterTaskRequired
             RaiseEvent PresentingParameterDataPreparing(EventArgs.Empty)
         End Sub
