@@ -99,6 +99,26 @@ Public Class DevicesTests
     End Sub
 
     <Test>
+    Public Sub DiscoverButton_OfTheFormsStartsTheDiscoveryOfItsCollection()
+        Dim done As New Threading.ManualResetEvent(False)
+        AddHandler _devs.DiscoverCompleted, Sub(sender, e) done.Set()
+        Using form As New Windows.Forms.Form()
+            Dim btn As New DALDATOR.Devices.Forms.DeviceButtonRunDiscover()
+            form.Controls.Add(btn)
+            form.Show()
+            btn.PresentedObject = _devs
+            btn.PerformClick()
+            ' The presentation updates its controls through Invoke: the test thread pumps meanwhile.
+            Dim until As DateTime = DateTime.Now.AddSeconds(10)
+            Do Until done.WaitOne(10) OrElse DateTime.Now > until
+                Windows.Forms.Application.DoEvents()
+            Loop
+            Assert.IsTrue(done.WaitOne(0), String.Join(vbLf, _errors))
+        End Using
+        Assert.AreEqual(3, OnComPorts(_devs.ToArray()).Length)
+    End Sub
+
+    <Test>
     Public Sub GeneralPyrTasks_RunAsTheSenTasksOfASensor()
         _devs.Discover()
         Dim sen As Sensor = OnComPorts(_devs.ToArray())(1).Sensors(0)
