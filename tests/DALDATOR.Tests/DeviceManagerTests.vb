@@ -1,11 +1,176 @@
+Imports DALDATOR.Core.Classes
+Imports DALDATOR.Core.INTERFACEs
 Imports DALDATOR.Core.Structures
+Imports Microsoft.Win32
 Imports NUnit.Framework
 
 ''' <summary>
-''' The USB device manager (018): devcon's answers as the device list reads them.
+''' The USB device manager (018) on this machine: Mono's registry holds the USB keys a test writes,
+''' devcon and DPInst are absent, the Windows folder is a temporary one named by %windir%.
+''' No test reaches DeviceManager.Reboot (only a "reboot required" answer leads there).
 ''' </summary>
 <TestFixture>
 Public Class DeviceManagerTests
+
+    Private Const UsbKey As String = "SYSTEM\CurrentControlSet\Enum\USB\VID_0403&PID_6001"
+    Private folder As String
+    Private previousDir As String
+    Private previousWindir As String
+    Private window As DeviceManagerTabControl
+
+    <OneTimeSetUp>
+    Public Sub OneTimeSetUp()
+        ' Mono's inotify file watchers (the manager watches its folders) can break the test
+        ' agent when its domain unloads; Mono reads this before it makes its first watcher.
+        Environment.SetEnvironmentVariable("MONO_MANAGED_WATCHER", "disabled")
+    End Sub
+
+    <SetUp>
+    Public Sub SetUp()
+        folder = IO.Path.Combine(IO.Path.GetTempPath(), "devmgr-tests-" & Guid.NewGuid.ToString("N"))
+        IO.Directory.CreateDirectory(IO.Path.Combine(folder, "win\INF"))
+        previousWindir = Environment.GetEnvironmentVariable("windir")
+        Environment.SetEnvironmentVariable("windir", IO.Path.Combine(folder, "win"))
+        previousDir = IO.Directory.GetCurrentDirectory()
+        IO.Directory.SetCurrentDirectory(folder)
+    End Sub
+
+    ''' <summary>
+    ''' The USB manager window's tab control builds the manager, once the test's files and keys
+    ''' are in place; its folder and registry watchers are switched off, so the test drives every
+    ''' refresh itself.
+    ''' </summary>
+    Private Function startManager() As DeviceManagerTabControl
+        window = New DeviceManagerTabControl
+        window.DeviceManager.Monitored = False
+        Return window
+    End Function
+
+    <TearDown>
+    Public Sub TearDown()
+        If window IsNot Nothing Then window.Dispose()
+        IO.Directory.SetCurrentDirectory(previousDir)
+        Environment.SetEnvironmentVariable("windir", previousWindir)
+        Registry.LocalMachine.DeleteSubKeyTree(UsbKey, False)
+        IO.Directory.Delete(folder, True)
+    End Sub
+
+    Private Function writeInf(ByVal path As String, ByVal provider As String, ByVal pid As String) As String
+        IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(path))
+        IO.File.WriteAllLines(path, {
+            "[Version]",
+            "Class=Ports",
+            "ClassGuid={4D36E978-E325-11CE-BFC1-08002BE10318}",
+            "Provider=%" & provider & "%",
+            "DriverVer=01/20/2017,2.12.26.0",
+            "[Strings]",
+            provider & "=""" & provider & """",
+            "[FtdiHw]",
+            "%USB\VID_0403&PID_" & pid & ".DeviceDesc%=FtdiPort, USB\VID_0403&PID_" & pid})
+        Return path
+    End Function
+
+    Private Sub writeUsbKey(ByVal serialNo As String, ByVal deviceDesc As String)
+        Using key = Registry.LocalMachine.CreateSubKey(UsbKey & "\" & serialNo)
+            key.SetValue("DeviceDesc", deviceDesc)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub SetupDriverPackages_AreListedFromTheDriverPackageListsOfTheUsbDriversFolder()
+        Dim inf = writeInf(IO.Path.Combine(folder, "usb drivers", "FTDI", "ftdiport.inf"), "FTDI", "6001")
+        IO.File.WriteAllLines(IO.Path.Combine(folder, "usb drivers", "FTDI", "driverPackage.txt"), {"// FTDI serial converter", "x86=" & inf, "x64=" & inf})
+
+        startManager().DeviceManager.DriverPackages__setup.Refresh()
+
+        Assert.AreEqual(1, window.DeviceManager.DriverPackages__setup.Count)
+        Dim package = CType(window.DeviceManager.DriverPackages__setup, IList(Of IDriverPackage))(0)
+        Assert.IsInstanceOf(Of FtdiDriverPackage)(package)
+        Assert.AreEqual("FTDI", package.Provider)
+        Assert.AreEqual(New Version(2, 12, 26, 0), package.DriverVersion)
+        Assert.IsTrue(package.PIDsupported("6001"))
+        Assert.IsFalse(package.PIDsupported("2303"))
+    End Sub
+
+    <Test>
+    Public Sub ProblemNotices_AreRankedErrorsWarningsInfos_WithTheirSolutions()
+        ' The FTDI package needs two .inf files (bus and port); its list names only one.
+        Dim inf = writeInf(IO.Path.Combine(folder, "usb drivers", "FTDI", "ftdiport.inf"), "FTDI", "6001")
+        IO.File.WriteAllLines(IO.Path.Combine(folder, "usb drivers", "FTDI", "driverPackage.txt"), {"x86=" & inf})
+        startManager().DeviceManager.DriverPackages__setup.Refresh()
+
+        Assert.IsTrue(CType(window.DeviceManager, IT).RefreshNotifies())
+
+        Dim notifies = window.DeviceManager.Notifies.Copy
+        Assert.AreEqual({"DriverPackageMissingInfFilePart", "AdminRightsRequired", "DriverPackages_ReadyToInstall"}, notifies.Select(Function(n) n.GetType.Name).ToArray)
+        Assert.AreEqual({DALDATOR.Core.Enums.TNotifyType.Error, DALDATOR.Core.Enums.TNotifyType.Warning, DALDATOR.Core.Enums.TNotifyType.Info}, notifies.Select(Function(n) n.Type).ToArray)
+        Assert.IsFalse(notifies.Item(0).CanFindSolution)
+        Assert.IsTrue(notifies.Item(2).CanFindSolution)
+    End Sub
+
+    <Test>
+    Public Sub FtdiAdapter_IsReadFromItsRegistryKeyAsTheUsbListCreatesIt()
+        writeUsbKey("FT123456", "USB Serial Converter")
+
+        Using usb As New FtdiUsb(startManager().DeviceManager, "FTDI", "HKEY_LOCAL_MACHINE\" & UsbKey & "\FT123456")
+            Assert.AreEqual("0403", usb.VID)
+            Assert.AreEqual("6001", usb.PID)
+            Assert.AreEqual("FT123456", usb.SNo)
+            Assert.IsTrue(usb.Exists)
+            Assert.AreEqual("USB Serial Converter", CType(usb, USB).Registries.RegUSB.DeviceDesc)
+            Assert.IsFalse(usb.Installed)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub VendorTestProgram_IsReportedMissing()
+        writeUsbKey("FT123456", "USB Serial Converter")
+
+        Using usb As New FtdiUsb(startManager().DeviceManager, "FTDI", "HKEY_LOCAL_MACHINE\" & UsbKey & "\FT123456")
+            Dim program As IUsbTestProgram = usb.TestProgram
+            Assert.IsInstanceOf(Of SerialPortTest)(program)
+            Assert.AreEqual("HTerm", program.AppName)
+            Assert.Catch(Of Exception)(Sub() program.ShowDialog())
+            Assert.IsFalse(program.AppShown)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub LanguageMenu_ListsTheLanguagesFolder_AndChecksTheChosenLanguage()
+        Dim languages = IO.Path.Combine(folder, "Languages")
+        IO.Directory.CreateDirectory(languages)
+        IO.File.WriteAllLines(IO.Path.Combine(languages, "Language_DE.txt"), {"LanguageName" & vbTab & "Deutsch", "LanguageCulture" & vbTab & "de-DE"})
+        IO.File.WriteAllLines(IO.Path.Combine(languages, "Language_EN.txt"), {"LanguageName" & vbTab & "English", "LanguageCulture" & vbTab & "en-US"})
+        Dim languageManager As New LanguageManager(languages)
+
+        Using menu As New ToolMenuItemDeviceManager__lng(startManager().DeviceManager, languageManager)
+            Dim items = menu.DropDownItems.OfType(Of ToolStripMenuItem).ToList
+            Assert.AreEqual({"Deutsch", "English"}, items.Select(Function(i) i.Text).OrderBy(Function(t) t).ToArray)
+            items.First(Function(i) i.Text = "English").PerformClick()
+            Assert.AreEqual("English", languageManager.SelectedLanguage.Name)
+            Assert.AreEqual({"English"}, items.Where(Function(i) i.Checked).Select(Function(i) i.Text).ToArray)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub UsbList_StaysEmptyWithoutDevcon_EvenWithAdaptersInTheRegistry()
+        writeUsbKey("FT123456", "USB Serial Converter")
+
+        startManager().DeviceManager.USBs.Refresh()
+
+        Assert.IsFalse(window.DeviceManager.Devcon.CanLaunch)
+        Assert.AreEqual(0, window.DeviceManager.USBs.Count)
+    End Sub
+
+    <Test>
+    Public Sub InstalledDriverPackages_NeedDPInst()
+        writeInf(IO.Path.Combine(folder, "win\INF", "oem1.inf"), "FTDI", "6001")
+
+        startManager().DeviceManager.DriverPackages__installed.Refresh()
+
+        Assert.IsFalse(window.DeviceManager.DPInst.CanLaunch)
+        Assert.AreEqual(0, window.DeviceManager.DriverPackages__installed.Count)
+    End Sub
 
     <Test>
     Public Sub DevconStatus_IsReadFromDevconsOutput()
