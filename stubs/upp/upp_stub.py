@@ -216,6 +216,10 @@ def main():
     ap.add_argument('--series600', action='store_true')
     ap.add_argument('--pi6000', action='store_true')
     a = ap.parse_args()
+    try:
+        os.nice(-10)   # a device answers at once: keep the replies in time on a busy machine
+    except OSError:
+        pass
     dev = Device(a.address, a.series600, a.pi6000)
     if a.tcp:
         srv = socket.socket(socket.AF_INET, socket.SOCK_STREAM)

@@ -7,7 +7,7 @@ Imports NUnit.Framework
 ''' 025's UPP device classes as DALDATOR.exe joins them, against the stand-in pyrometer of
 ''' stubs/upp (TCP on 127.0.0.1, discovery answered only to 127.0.0.0/8).
 ''' </summary>
-<TestFixture, NonParallelizable>
+<TestFixture, NonParallelizable, Order(1)>
 Public Class ProgramTests
 
     Private _stub As Process
@@ -25,7 +25,7 @@ Public Class ProgramTests
 
     <OneTimeSetUp>
     Public Sub StartStandIn()
-        _stub = StartStub("--udp", _tcpPort)
+        _stub = StartStub("", _tcpPort)
     End Sub
 
     <OneTimeTearDown>
@@ -41,23 +41,30 @@ Public Class ProgramTests
 
     <Test>
     Public Sub Discover_OnTcp_FindsTheDeviceAndLoadsItsHeader()
-        Dim template As New DaldatorDevice()
-        Dim progress As New DiscoverAsyncProgress()
-        Dim mainPort As New DaldatorTcpPort("127.0.0.1", -1)
-        Dim subPorts = template.GetDiscoverSubPorts(progress, mainPort, New DeviceCollection From {template})
-        Assert.AreEqual(1, subPorts.Length)
-        Assert.AreEqual(_tcpPort, subPorts(0).ToTCP.Portnumber)
-        subPorts(0).Open()
+        ' Its own stand-in, started just now: on loopback the broadcast reaches only the last
+        ' listener bound to UDP 6601, and another run of these tests may have one.
+        Dim udpPort As Integer
+        Dim udpStub = StartStub("--udp", udpPort)
         Try
-            template.doDiscover(progress, subPorts(0))
+            Dim template As New DaldatorDevice()
+            Dim progress As New DiscoverAsyncProgress()
+            Dim mainPort As New DaldatorTcpPort("127.0.0.1", -1)
+            Dim subPort = template.GetDiscoverSubPorts(progress, mainPort, New DeviceCollection From {template}).OfType(Of PORT).FirstOrDefault(Function(p) p.ToTCP.Portnumber = udpPort)
+            Assert.IsNotNull(subPort)
+            subPort.Open()
+            Try
+                template.doDiscover(progress, subPort)
+            Finally
+                subPort.Close()
+            End Try
+            Assert.AreEqual(1, progress.FoundDevices.Count)
+            Dim found = CType(progress.FoundDevices(0), DaldatorDevice)
+            Assert.IsTrue(found.DeviceHeaderLoaded)
+            Assert.AreEqual("STANDIN UPP", found.DeviceName.DeviceName)
+            Assert.IsTrue(subPort.ToTCP_DALDATOR.IsCLAdapter)
         Finally
-            subPorts(0).Close()
+            udpStub.Kill()
         End Try
-        Assert.AreEqual(1, progress.FoundDevices.Count)
-        Dim found = CType(progress.FoundDevices(0), DaldatorDevice)
-        Assert.IsTrue(found.DeviceHeaderLoaded)
-        Assert.AreEqual("STANDIN UPP", found.DeviceName.DeviceName)
-        Assert.IsTrue(subPorts(0).ToTCP_DALDATOR.IsCLAdapter)
     End Sub
 
     <Test>
@@ -152,13 +159,24 @@ Public Class ProgramTests
     End Sub
 
     <Test>
-    Public Sub TcpAdapter_ParamDevice_LoadsAndUploadsItsDollarParams()
+    Public Sub TcpAdapter_ParamPanel_LoadsItsDollarParams()
+        Dim port As New DaldatorTcpPort("127.0.0.1", _tcpPort) With {.IsCLAdapter = True}
+        Dim adapter = CType(port.ParamDevice, DaldatorTcpPortParamDevice)
+        Try
+            Assert.AreEqual(PortRequestResult.SUCCESS, CType(adapter.ParamPanel, ParamPanel).LoadParameters(0).Result)
+            Assert.AreEqual(100, adapter.Param_SampleTime.SampleTime)
+            Assert.IsFalse(port.IsOpen)
+        Finally
+            adapter.Dispose() ' the panel answers the uploads of every device until its device is gone
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub TcpAdapter_SampleTimeUpload_ChangesTheNextRead()
         Dim port As New DaldatorTcpPort("127.0.0.1", _tcpPort) With {.IsCLAdapter = True}
         Dim adapter = CType(port.ParamDevice, DaldatorTcpPortParamDevice)
         port.Open()
         Try
-            Assert.AreEqual(PortRequestResult.SUCCESS, adapter.Param_SampleTime.LoadParam().Result)
-            Assert.AreEqual(100, adapter.Param_SampleTime.SampleTime)
             Assert.AreEqual(PortRequestResult.SUCCESS, adapter.Param_SampleTime.UploadParam(250).Result)
             adapter.Param_SampleTime.LoadParam()
             Assert.AreEqual(250, adapter.Param_SampleTime.SampleTime)

@@ -55,6 +55,9 @@ Public Class DaldatorTcpPortParamDevice
         MyBase.New()
         Me.PORT = port
         Me.DeviceAddress = ""
+        ' The parameter panel reads the firmware version of every device it shows; an adapter has
+        ' no device ID, so the version is the fixed "none" answer and needs no request.
+        DeviceFirmwareVersion = New DaldatorParam_DeviceFirmwareVersion(Me)
         Param_StreamMode = New DaldatorParam_TcpPort_IF_StreamMode(Me)
         Param_SampleTime = New DaldatorParam_TcpPort_TI_SampleTime(Me)
         Param_DataPort = New DaldatorParam_TcpPort_DP_Dataport(Me)
