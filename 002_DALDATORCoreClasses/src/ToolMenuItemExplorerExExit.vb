@@ -38,7 +38,7 @@ Public Class ToolMenuItemExplorerExExit
         End Select
     End Sub
 
-    Public Overrides ReadOnly Property FunctionSupported() As Boolean
+    Public Overrides ReadOnly Property Supported() As Boolean
         Get
             If ExplorerEx Is Nothing Then
                 Return False
@@ -48,7 +48,7 @@ Public Class ToolMenuItemExplorerExExit
             End If
             ' Without a top-level control there is no window to close, so the command is
             ' reported unsupported.
-            If Explorer.TopLevelControl Is Nothing Then
+            If DirectCast(Explorer, Control).TopLevelControl Is Nothing Then
                 Return False
             End If
             Return True

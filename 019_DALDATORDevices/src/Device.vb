@@ -31,11 +31,11 @@ Public Class Device : Inherits Py
   Public Shared Event FileStreamSaving As DeviceCollection.FileStreamSavingEventHandler
 
   ''' <summary>
-  ''' A single device keeps no configuration file of its own.
+  ''' A single device is loaded with a configuration file of a collection.
   ''' </summary>
   Public Shared ReadOnly Property LoadFileName As String
     Get
-      Return Nothing
+      Return DeviceCollection.LoadFileName
     End Get
   End Property
 
@@ -54,7 +54,7 @@ Public Class Device : Inherits Py
 
   Private _devicecollection As DeviceCollection
   Private _sensors As New SensorCollection
-  Protected Friend _doeventsgenerator As DoEventsGenerator
+  Protected Friend WithEvents _doeventsgenerator As DoEventsGenerator
 
 #Region "ctr"
   Public Sub New(port As String, Optional devadr As String = "00", Optional baud As Integer = 19200, Optional tout As Integer = 1000, Optional senadr As String = "")
@@ -180,6 +180,34 @@ Public Class Device : Inherits Py
   End Sub
 #End Region
 
+#Region "File"
+  Private _savefilename As String
+  Public ReadOnly Property SaveFileName As String
+    <DebuggerNonUserCode()> Get
+      Return _savefilename
+    End Get
+  End Property
+  ''' <summary>
+  ''' Saves a device that belongs to no collection as the configuration of a collection holding
+  ''' only it; the device stays alone afterwards.
+  ''' </summary>
+  Public Sub SaveToFile(file As String)
+    If DeviceCollection IsNot Nothing Then
+      DeviceCollection.SaveToFile(file, FileSaveReason.SaveToFile)
+      Exit Sub
+    End If
+    Dim devs As New DeviceCollection(False)
+    Try
+      devs.Add(Me, False)
+      devs.SaveToFile(file, FileSaveReason.SaveToFile)
+      _savefilename = devs.SaveFileName
+    Finally
+      devs.Remove(Me)
+      DeviceCollection.DeviceCollectionList.Remove(devs)
+    End Try
+  End Sub
+#End Region
+
 #Region "Numbers"
   ''' <summary>
   ''' 1-based position in the collection; a single device is number 1.
@@ -237,6 +265,10 @@ Public Class Device : Inherits Py
 #End Region
 
 #Region "DoEvents"
+  Public Event DoEventsRaised As DeviceCollection.DoEventsRaisedEventHandler
+  Private Sub _doeventsgenerator_DoEventRaised(sender As Object, e As SourceObjectEventArgs) Handles _doeventsgenerator.DoEventRaised
+    RaiseEvent DoEventsRaised(Me, e)
+  End Sub
   ''' <summary>
   ''' The queues of the sensors are worked off with the device's.
   ''' </summary>

@@ -9,8 +9,13 @@ Namespace DALDATOR.Devices.Forms
         Inherits Panel
         Implements IDeviceDesignModeProperty
         Implements IDevicePresentationTool, IDevicePresentationToolSettings(Of DeviceParameterContainerSettings)
+        ''' <summary>
+        ''' Whether the container shows parameter controls, and the parameters it shows.
+        ''' </summary>
+        Public MustOverride ReadOnly Property CanPresentParameters As Boolean
+        Public MustOverride ReadOnly Property PresentedParameters As ParameterHeader()
 #Region "Property IDeviceDesignModeProperty"
-        Protected Overridable ReadOnly Property ToControl As Control Implements IDevicePresentationToolSettings(Of DeviceParameterContainerSettings).ToControl
+        Protected Overridable ReadOnly Property ToControl As Control
             Get
                 Return Me
             End Get
@@ -28,7 +33,7 @@ Namespace DALDATOR.Devices.Forms
 
 #Region "Property Settings"
 
-        Public Overridable ReadOnly Property DiscoverSettings As DevicePresentationSettings Implements IDevicePresentationToolSettings(Of DeviceParameterContainerSettings).DiscoverSettings
+        Public Overridable ReadOnly Property DiscoverSettings As DevicePresentationSettings
             Get
                 Return Settings
             End Get

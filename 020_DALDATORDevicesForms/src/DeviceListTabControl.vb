@@ -16,6 +16,13 @@ Namespace DALDATOR.Devices.Forms
 
 Shared __ctrcounter As Integer = 0
 
+    ''' <summary>
+    ''' The tabs share one presentation, which presents nothing until a tool of a tab sets it.
+    ''' </summary>
+    Public Sub New()
+        MyBase.New(New DeviceTabControlPresentation(CType(Nothing, DALDATOR.Devices.Forms.Settings.DevicePresentationSettings)))
+    End Sub
+
 #Region "Properties"
     Public Overridable Shadows Sub AddTabPage(ByVal text As System.String, image As Bitmap, filter As MenuStrip.Filter, ByVal lv As IDevicePresentationTool, ByVal settings As Forms.Settings.DevicePresentationSettings)
       Dim menu As New List(Of ToolStripItem)
@@ -60,7 +67,7 @@ Shared __ctrcounter As Integer = 0
       ' Stored as text; keep this key in step with the loading handler.
       DirectCast(e, FileStreamSaveEventArgs).Save(String.Format("{0}_selectedindex", Me.GetType.Name), CStr(Me.SelectedIndex))
     End Sub
-    Protected Overridable Sub _presentation_SourceObjectRaisingEvent(ByVal e As Framework.Events.RaiseEventArgs) Handles _presentation.SourceObjectRaisingEvent
+    Protected Overridable Sub _presentation_SourceObjectRaisingEvent(ByVal e As DALDATOR.Devices.RaiseEventArgs) Handles _presentation.SourceObjectRaisingEvent
       If Me.InvokeRequired Then
         ' Invoke is synchronous, so the loading or saving thread waits until the selected index
         ' has been read or written on the UI thread.

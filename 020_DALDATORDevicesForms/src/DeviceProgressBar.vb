@@ -4,7 +4,7 @@ Public Class DeviceProgressBarConnect
     Public Sub New()
         MyBase.New()
     End Sub
-    Public Sub New(py As DALDATOR.API.Py.Py)
+    Public Sub New(py As DALDATOR.Devices.Py)
         MyBase.New(py)
     End Sub
     Protected Overrides ReadOnly Property IsVisible As Boolean
@@ -21,7 +21,7 @@ Public Class DeviceProgressBarDiscover
     Public Sub New()
         MyBase.New()
     End Sub
-    Public Sub New(py As DALDATOR.API.Py.Py)
+    Public Sub New(py As DALDATOR.Devices.Py)
         MyBase.New(py)
     End Sub
     Protected Overrides Sub OnPaint(e As System.Windows.Forms.PaintEventArgs)
@@ -41,6 +41,7 @@ Public MustInherit Class DeviceProgressBar
     Inherits DeviceProgressBarText
     Implements DALDATOR.Devices.Forms.Interfaces.IDeviceDesignModeProperty
     Implements DALDATOR.Devices.Forms.Interfaces.IDevicePresentationTool
+    Implements DALDATOR.Devices.Forms.Interfaces.IDevicePresentationSettings
     Implements DALDATOR.Devices.Forms.Interfaces.IDevicePresentationToolSettings(Of DALDATOR.Devices.Forms.Settings.DevicePresentationSettings)
 
     Public Sub New()
@@ -48,7 +49,7 @@ Public MustInherit Class DeviceProgressBar
         Me.Presentation = New DevicePresentation(Me, Nothing)
         ctr()
     End Sub
-    Public Sub New(py As DALDATOR.API.Py.Py)
+    Public Sub New(py As DALDATOR.Devices.Py)
         MyBase.New()
         Me.Presentation = New DevicePresentation(Me, py, Nothing)
         ctr()
@@ -66,7 +67,7 @@ Public MustInherit Class DeviceProgressBar
     ''' bar, such as the Discover bar, reacts only to IF_PROGRESS and IF_LOAD, and only while a
     ''' device collection is presented.
     ''' </summary>
-    Protected Overridable Sub _presentation_SourceObjectRaisingEvent(e As Devices.Forms.Interfaces.RaiseEventArgs) Handles _presentation.SourceObjectRaisingEvent
+    Protected Overridable Sub _presentation_SourceObjectRaisingEvent(e As DALDATOR.Devices.RaiseEventArgs) Handles _presentation.SourceObjectRaisingEvent
         If Me.InvokeRequired Then
             Me.Invoke(New Threading.WaitCallback(AddressOf _presentation_SourceObjectRaisingEvent), e)
         Else
@@ -89,7 +90,7 @@ Public MustInherit Class DeviceProgressBar
         End If
     End Sub
 
-    Public Sub UpdateProgressStateBySourceObject(e As Forms.Interfaces.RaiseEventArgs)
+    Public Sub UpdateProgressStateBySourceObject(e As DALDATOR.Devices.RaiseEventArgs)
         ' This is stored before the bar updates, because IsVisible4Connect/Load/Pyr and
         ' ProgressText2 read state from this object.
         _connecting_sourceobject = Presentation.GetSourceObjectFromRaisedEvent(e)
@@ -101,13 +102,13 @@ Public MustInherit Class DeviceProgressBar
         End Select
     End Sub
 
-    Friend _epyr As API.Pyr.Pyr.PyrSaveLoadEventArgs
+    Friend _epyr As DALDATOR.Devices.PyrSaveLoadEventArgs
     ''' <summary>
     ''' This starts as True, so the bar is not suppressed before the first event arrives.
     ''' </summary>
     Friend _e_tool_visible As Boolean = True
-    Protected _connecting_sourceobject As API.Py.Py
-    Protected Overridable Sub UpdatePresentation4Pyr(e As API.Pyr.Pyr.PyrSaveLoadEventArgs)
+    Protected _connecting_sourceobject As DALDATOR.Devices.Py
+    Protected Overridable Sub UpdatePresentation4Pyr(e As DALDATOR.Devices.PyrSaveLoadEventArgs)
         If Me.InvokeRequired Then
             Me.Invoke(New Threading.WaitCallback(AddressOf UpdatePresentation4Pyr), e)
         Else
@@ -147,7 +148,7 @@ Public MustInherit Class DeviceProgressBar
     ''' This does not marshal to the UI thread itself. Callers must already be on it, as the event
     ''' handler's Else branch is.
     ''' </summary>
-    Protected Overridable Sub UpdatePresentation(e As DALDATOR.API.ProgressedEventArgs)
+    Protected Overridable Sub UpdatePresentation(e As DALDATOR.Devices.ProgressedEventArgs)
         Me.Maximum = e.ProgressMaximum
         Me.Minimum = e.ProgressMinimum
         Me.Value = e.ProgressValue
@@ -344,7 +345,7 @@ Public MustInherit Class DeviceProgressBar
     End Sub
 
 
-    Protected Overridable ReadOnly Property ToControl As Control Implements DALDATOR.Devices.Forms.Interfaces.IDevicePresentationToolSettings(Of DALDATOR.Devices.Forms.Settings.DevicePresentationSettings).ToControl
+    Protected Overridable ReadOnly Property ToControl As Control
         Get
             Return Me
         End Get
@@ -420,10 +421,10 @@ Public MustInherit Class DeviceProgressBar
         End Set
     End Property
 
-    Protected Overridable Sub _presentation__sourceobjectraisingEvent(e As Devices.Forms.Interfaces.RaiseEventArgs) Handles _presentation.__sourceobjectraisingEvent
+    Protected Overridable Sub _presentation__sourceobjectraisingEvent(e As DALDATOR.Devices.RaiseEventArgs) Handles _presentation.__sourceobjectraisingEvent
         RaiseEvent PresentationSourceObjectRaiseEvent(Me, e)
     End Sub
-    Public Event PresentationSourceObjectRaiseEvent(sender As Object, e As Devices.Forms.Interfaces.RaiseEventArgs) Implements DALDATOR.Devices.Forms.Interfaces.IDevicePresentationTool.PresentationSourceObjectRaiseEvent
+    Public Event PresentationSourceObjectRaiseEvent(sender As Object, e As DALDATOR.Devices.RaiseEventArgs) Implements DALDATOR.Devices.Forms.Interfaces.IDevicePresentationTool.PresentationSourceObjectRaiseEvent
 
     ''' <summary>
     ''' Visible is hidden from the property grid and editor and is not serialized by the designer.

@@ -17,7 +17,7 @@ Namespace DALDATOR.Devices.Forms
         ''' </summary>
         Public Sub New(menuitems() As ToolStripItem)
             If menuitems IsNot Nothing AndAlso menuitems.Length <> 0 Then
-                _menu = New MenuStrip()
+                _menu = New System.Windows.Forms.MenuStrip()
                 _menu.Dock = DockStyle.Top
                 _menu.Parent = Me
                 _menu.Items.AddRange(menuitems)
@@ -31,7 +31,7 @@ Namespace DALDATOR.Devices.Forms
             MyBase.Dispose(disposing)
         End Sub
 
-        Friend WithEvents _menu As MenuStrip
+        Friend WithEvents _menu As System.Windows.Forms.MenuStrip
 
         ''' <summary>
         ''' Docking is laid out from the last child index first. Moving the menu there after every

@@ -115,7 +115,7 @@ Public Class CommentRectangle
                 Return
             End If
             MyBase.Text = value
-            OnTextChanged(EventArgs.Empty)
+            OnTextChanged(System.EventArgs.Empty)
         End Set
     End Property
 
@@ -123,7 +123,7 @@ Public Class CommentRectangle
     ''' This is the single place that raises _TextChanged. Derived classes can override it to react
     ''' to text changes before or after the event.
     ''' </summary>
-    Protected Overridable Sub OnTextChanged(e As EventArgs)
+    Protected Overridable Sub OnTextChanged(e As System.EventArgs)
         RaiseEvent _TextChanged(Me, e)
     End Sub
 
@@ -307,11 +307,11 @@ Public Class CommentEllipse
                 Return
             End If
             MyBase.Text = value
-            OnTextChanged(EventArgs.Empty)
+            OnTextChanged(System.EventArgs.Empty)
         End Set
     End Property
 
-    Protected Overridable Sub OnTextChanged(e As EventArgs)
+    Protected Overridable Sub OnTextChanged(e As System.EventArgs)
         RaiseEvent _TextChanged(Me, e)
     End Sub
 
@@ -482,11 +482,11 @@ Public Class CommentPolygon
                 Return
             End If
             MyBase.Text = value
-            OnTextChanged(EventArgs.Empty)
+            OnTextChanged(System.EventArgs.Empty)
         End Set
     End Property
 
-    Protected Overridable Sub OnTextChanged(e As EventArgs)
+    Protected Overridable Sub OnTextChanged(e As System.EventArgs)
         RaiseEvent _TextChanged(Me, e)
     End Sub
 

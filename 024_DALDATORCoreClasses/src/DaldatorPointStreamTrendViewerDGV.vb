@@ -702,7 +702,7 @@ Partial Public Class DaldatorPointStreamTrendViewerDGV
     ''' mouse changed. A Nothing viewer clears the grid. Loading, zooming, an empty grid or a
     ''' stale index array skip the update.
     ''' </summary>
-    Public Sub SetStateDataGridViewCells() Implements IPointStreamInfo.SetStateDataGridViewCells
+    Public Sub SetStateDataGridViewCells()
         If Me._viewer Is Nothing Then
             Call ClearColumnsRows()
             Exit Sub
@@ -955,6 +955,20 @@ Partial Public Class DaldatorPointStreamTrendViewerDGV
         Me.Refresh()
 
     End Sub
+    ''' <summary>
+    ''' A changed visibility check box shows or hides its row's channel (the row's Tag); changes in
+    ''' the comment column go to OnCellValueChanged_Comment.
+    ''' </summary>
+    Private Sub DaldatorPointStreamTrendViewerDGV_CellValueChanged(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs)
+        If Me.OnCellValueChanged_Comment(e) Then Exit Sub
+        If e.RowIndex < 0 OrElse e.ColumnIndex < 0 Then Exit Sub
+        If Me.Columns(e.ColumnIndex).DataPropertyName <> Me._SpecialColumnName.ChannelVisible Then Exit Sub
+        Dim channel As Control = TryCast(Me.Rows(e.RowIndex).Tag, Control)
+        If channel Is Nothing Then Exit Sub
+        channel.Visible = CBool(Me.Rows(e.RowIndex).Cells(e.ColumnIndex).Value)
+        Me.SetStateCheckBoxHeaderCell()
+        Me.handleTrendVisibleChaningEnd()
+    End Sub
     Private Sub DataGridView1_CellContentClick(sender As Object, e As System.Windows.Forms.DataGridViewCellEventArgs) Handles Me.CellContentClick
         If Me.OnCellContentClick_Comment(e) Then Exit Sub
 
@@ -1110,7 +1124,7 @@ Partial Public Class DaldatorPointStreamTrendViewerDGV
     ''' while it is hidden under a parent whose handle exists. Calls from other threads are
     ''' marshalled synchronously to the UI thread.
     ''' </summary>
-    Public Sub SetState() Implements IPointStreamInfo.SetState
+    Public Sub SetState()
         If Me.Parent Is Nothing Then Exit Sub
         If Me.Parent.IsHandleCreated AndAlso Not Me.Visible Then Exit Sub
 

@@ -167,7 +167,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
         Return clipList.ToArray
     End Function
 
-    Public Function CopyClip(ByVal imageWidth As Integer, ByVal imageHeight As Integer, Optional ByVal userImage As System.Drawing.Bitmap = Nothing, Optional ByVal commentText As String = "", Optional ByVal target As PointStreamTrendCopyClipTarget = PointStreamTrendCopyClipTarget.Print) As System.Drawing.Bitmap Implements IPointStreamViewerExplorer.CopyClip
+    Public Function CopyClip(ByVal imageWidth As Integer, ByVal imageHeight As Integer, Optional ByVal userImage As System.Drawing.Bitmap = Nothing, Optional ByVal commentText As String = "", Optional ByVal target As PointStreamTrendCopyClipTarget = PointStreamTrendCopyClipTarget.TrendAndTable) As System.Drawing.Bitmap Implements IPointStreamViewerExplorer.CopyClip
         Try
             Me._CopingMode = PointStreamTrendCopingMode.SingelCopyClip
             ' Page number and count of -1 mark a single image that is not part of a paged print.
@@ -375,11 +375,11 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
     ''' Setzt die Channel-Anzahl wo Trend und Tabelle getrennt werden sollen.
     ''' z.B Bei > 15 kanäle wird 1-seitig Trend gedruck und die restlichen Kanäle als tabelle auf der 2. seite.
     ''' </summary>
-    Public Overridable Function SetCopyClipChannelSplittTableCount(ByVal value As Integer) As Boolean
+    Public Overridable Function SetCopyClipChannelSplittTableCount(ByVal value As Integer) As Boolean Implements INTERFACEs.IPointStreamViewerExplorer.SetCopyClipChannelSplittTableCount
         ' An unchanged value returns False and raises no event.
         If Me._copyClipChannelSplittTableCount = value Then Return False
         Me._copyClipChannelSplittTableCount = value
-        Me.OnCopyClipChannelSplittTableCountChanged(EventArgs.Empty)
+        Me.OnCopyClipChannelSplittTableCountChanged(System.EventArgs.Empty)
         Return True
     End Function
     ''' <summary>
@@ -395,7 +395,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
         End Set
     End Property
 
-    Protected Overridable Sub OnCopyClipChannelSplittTableCountChanged(ByVal e As EventArgs)
+    Protected Overridable Sub OnCopyClipChannelSplittTableCountChanged(ByVal e As System.EventArgs)
         RaiseEvent _CopyClipChannelSplittTableCountChanged(Me, e)
     End Sub
 
@@ -669,7 +669,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
     ''' Other code can read this to tell whether a copy is a single image, part of a paged print, or
     ''' not in progress.
     ''' </summary>
-    Public ReadOnly Property CopingMode() As PointStreamTrendCopingMode
+    Public ReadOnly Property CopingMode() As PointStreamTrendCopingMode Implements INTERFACEs.IPointStreamViewerExplorer.CopingMode
         Get
             Return Me._CopingMode
         End Get

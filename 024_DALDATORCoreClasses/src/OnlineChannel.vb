@@ -24,7 +24,7 @@ Public Class OnlineChannel
     ''' <summary>
     ''' The cast requires any builder set here to implement IDisposable.
     ''' </summary>
-    Private Sub OnlineChannel_Disposed(ByVal sender As Object, ByVal e As EventArgs)
+    Private Sub OnlineChannel_Disposed(ByVal sender As Object, ByVal e As System.EventArgs)
         If _avgBuilder IsNot Nothing Then
             CType(_avgBuilder, IDisposable).Dispose()
         End If
@@ -41,7 +41,7 @@ Public Class OnlineChannel
         End Get
     End Property
 
-    Public Property AvgBuilder As IAvgBuilder
+    Public Property AvgBuilder As IAvgBuilder Implements INTERFACEs.IOnlineChannel.AvgBuilder
         Get
             Return _avgBuilder
         End Get
@@ -50,7 +50,7 @@ Public Class OnlineChannel
         End Set
     End Property
 
-    Public Overridable Function SetAvgBuilder(ByVal value As IAvgBuilder) As Boolean
+    Public Overridable Function SetAvgBuilder(ByVal value As IAvgBuilder) As Boolean Implements INTERFACEs.IOnlineChannel.SetAvgBuilder
         SetAvgBuilder = Not (value Is _avgBuilder)
         _avgBuilder = value
     End Function
@@ -95,11 +95,11 @@ Public Class OnlineChannel
     ''' <summary>
     ''' Calls through IOnlineChannel, so an override of ClearAvg runs.
     ''' </summary>
-    Public Overridable Sub ResetBar()
+    Public Overridable Sub ResetBar() Implements INTERFACEs.IOnlineChannel.ResetBar
         CType(Me, IOnlineChannel).ClearAvg()
     End Sub
 
-    Public Overridable Sub HideBar()
+    Public Overridable Sub HideBar() Implements INTERFACEs.IOnlineChannel.HideBar
         _drawBar_hideValue = True
     End Sub
 
@@ -107,7 +107,7 @@ Public Class OnlineChannel
     ''' Returns False for a zero-width slot or a channel without points. Returns True otherwise,
     ''' including for a hidden bar or empty text.
     ''' </summary>
-    Public Function DrawBar(ByVal fillColor As Color, Optional ByVal barAlign As OnlineBarAlign = OnlineBarAlign.None, Optional ByVal barText As String = "", Optional ByVal barFont As Font = Nothing, Optional ByVal barWidth As Integer = 10, Optional ByVal barOffset As Integer = 0, Optional ByVal barGradientMode As LinearGradientMode = LinearGradientMode.Vertical) As Boolean Implements IOnlineChannel.DrawBar
+    Public Function DrawBar(ByVal fillColor As Color, Optional ByVal barAlign As OnlineBarAlign = OnlineBarAlign.Left, Optional ByVal barText As String = "", Optional ByVal barFont As Font = Nothing, Optional ByVal barWidth As Integer = 10, Optional ByVal barOffset As Integer = 0, Optional ByVal barGradientMode As LinearGradientMode = LinearGradientMode.Vertical) As Boolean Implements IOnlineChannel.DrawBar
         If barFont Is Nothing Then
             barFont = Me.Font
         End If
