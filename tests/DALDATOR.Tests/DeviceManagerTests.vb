@@ -49,6 +49,7 @@ Public Class DeviceManagerTests
     <TearDown>
     Public Sub TearDown()
         If window IsNot Nothing Then window.Dispose()
+        window = Nothing
         IO.Directory.SetCurrentDirectory(previousDir)
         Environment.SetEnvironmentVariable("windir", previousWindir)
         Registry.LocalMachine.DeleteSubKeyTree(UsbKey, False)
