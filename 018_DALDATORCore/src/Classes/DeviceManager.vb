@@ -13,7 +13,7 @@ Namespace Classes
     ''' FAZIT CLASS
     ''' </summary>
     <DebuggerDisplay("{ToString}")> _
-    Partial Friend Class DeviceManager
+    Partial Public Class DeviceManager
         Inherits T
         Implements IDeviceManager
 
