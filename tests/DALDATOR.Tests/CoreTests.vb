@@ -292,6 +292,30 @@ Public Class CoreTests
         End Using
     End Sub
 
+
+    <Test>
+    Public Sub ProgressWatcher_ReportsTheFolderFillingUp()
+        Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "daldator-watch-" & Guid.NewGuid.ToString("N"))
+        IO.Directory.CreateDirectory(dir)
+        Try
+            Dim percent As Integer = -1
+            Dim reported As New Threading.ManualResetEvent(False)
+            Using watcher As New ProgressWatcher(dir, 1000L)
+                AddHandler watcher._ProgressChanged, Sub(sender, e)
+                                                          percent = e.ProgressPercentage
+                                                          reported.Set()
+                                                      End Sub
+                Using f As New IO.FileStream(IO.Path.Combine(dir, "frame.bin"), IO.FileMode.Create)
+                    f.Write(New Byte(499) {}, 0, 500)
+                End Using
+                Assert.IsTrue(reported.WaitOne(15000))
+                Assert.AreEqual(50, percent)
+            End Using
+        Finally
+            IO.Directory.Delete(dir, True)
+        End Try
+    End Sub
+
     <Test>
     Public Sub TimeOut_StartsRunsAndIsIgnored()
         Using t As New DALDATOR.TimeOutClass()
