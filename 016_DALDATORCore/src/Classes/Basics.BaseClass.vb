@@ -1,5 +1,3 @@
-Imports DALDATOR.Core.INTERFACEs
-
 Namespace Classes
     ''' <summary>
     ''' Helpers the base classes use to find the DALDATORBaseClass and the control behind an object
@@ -13,15 +11,15 @@ Namespace Classes
         ''' The base class an object carries: the object itself when it is one, else the BaseClass of
         ''' its IBaseClassEx wrapper (base form, base user control, …); Nothing otherwise.
         ''' </summary>
-        Public Shared Function GetBaseClass(ByVal value As Object) As IBaseClass
+        Public Shared Function GetBaseClass(ByVal value As Object) As INTERFACEs.IBaseClass
             If value Is Nothing Then Return Nothing
-            If TypeOf value Is IBaseClass Then Return DirectCast(value, IBaseClass)
-            If TypeOf value Is IBaseClassEx Then Return DirectCast(value, IBaseClassEx).BaseClass
+            If TypeOf value Is INTERFACEs.IBaseClass Then Return DirectCast(value, INTERFACEs.IBaseClass)
+            If TypeOf value Is INTERFACEs.IBaseClassEx Then Return DirectCast(value, INTERFACEs.IBaseClassEx).BaseClass
             Return Nothing
         End Function
 
-        Public Shared Function GetBaseClassEx(ByVal value As Object) As IBaseClassEx
-            If TypeOf value Is IBaseClassEx Then Return DirectCast(value, IBaseClassEx)
+        Public Shared Function GetBaseClassEx(ByVal value As Object) As INTERFACEs.IBaseClassEx
+            If TypeOf value Is INTERFACEs.IBaseClassEx Then Return DirectCast(value, INTERFACEs.IBaseClassEx)
             Return Nothing
         End Function
 
@@ -32,7 +30,7 @@ Namespace Classes
         Public Shared Function GetControl(ByVal value As Object) As Control
             If value Is Nothing Then Return Nothing
             If TypeOf value Is Control Then Return DirectCast(value, Control)
-            Dim vBaseClass As IBaseClass = GetBaseClass(value)
+            Dim vBaseClass As INTERFACEs.IBaseClass = GetBaseClass(value)
             If vBaseClass IsNot Nothing AndAlso TypeOf vBaseClass.DerivedClass Is Control Then Return DirectCast(vBaseClass.DerivedClass, Control)
             Return Nothing
         End Function
@@ -41,13 +39,13 @@ Namespace Classes
         ''' True for controls and classes built on the DALDATOR base classes (IBaseClassEx).
         ''' </summary>
         Public Shared Function IsDALDATORFrameworkCompatible(ByVal value As Object) As Boolean
-            Return TypeOf value Is IBaseClassEx
+            Return TypeOf value Is INTERFACEs.IBaseClassEx
         End Function
 
         ''' <summary>
         ''' True when sender is the class parent of the base class.
         ''' </summary>
-        Public Shared Function IsClassParent(ByVal sender As Object, ByVal vBaseClass As IBaseClass) As Boolean
+        Public Shared Function IsClassParent(ByVal sender As Object, ByVal vBaseClass As INTERFACEs.IBaseClass) As Boolean
             If sender Is Nothing OrElse vBaseClass Is Nothing OrElse vBaseClass.ClassParent Is Nothing Then Return False
             Return sender Is vBaseClass.ClassParent OrElse GetBaseClass(sender) Is GetBaseClass(vBaseClass.ClassParent)
         End Function
@@ -55,7 +53,7 @@ Namespace Classes
         ''' <summary>
         ''' True when sender is the derived class (the form or control) of the base class.
         ''' </summary>
-        Public Shared Function IsDerivedClass(ByVal sender As Object, ByVal vBaseClass As IBaseClass) As Boolean
+        Public Shared Function IsDerivedClass(ByVal sender As Object, ByVal vBaseClass As INTERFACEs.IBaseClass) As Boolean
             If sender Is Nothing OrElse vBaseClass Is Nothing OrElse vBaseClass.DerivedClass Is Nothing Then Return False
             Return sender Is vBaseClass.DerivedClass
         End Function
@@ -64,10 +62,10 @@ Namespace Classes
         ''' How sender stands to the base class: "ClassParent", "DerivedClass", "ClassChild" or
         ''' "Class" (none of these).
         ''' </summary>
-        Public Shared Function GetBaseClassControlRelationship(ByVal sender As Object, ByVal vBaseClass As IBaseClass) As String
+        Public Shared Function GetBaseClassControlRelationship(ByVal sender As Object, ByVal vBaseClass As INTERFACEs.IBaseClass) As String
             If IsClassParent(sender, vBaseClass) Then Return "ClassParent"
             If IsDerivedClass(sender, vBaseClass) Then Return "DerivedClass"
-            Dim vSenderBaseClass As IBaseClass = GetBaseClass(sender)
+            Dim vSenderBaseClass As INTERFACEs.IBaseClass = GetBaseClass(sender)
             If vSenderBaseClass IsNot Nothing AndAlso vSenderBaseClass.ClassParent IsNot Nothing AndAlso
                GetBaseClass(vSenderBaseClass.ClassParent) Is vBaseClass Then Return "ClassChild"
             Return "Class"
