@@ -108,7 +108,7 @@ Partial Public Class DaldatorOsiControl
     ''' <summary>
     ''' Sucht das vorderste Ende und das hinterste Ende aller Bereiche und liefert somit einen gemischten Bereich aus beiden Werten.
     ''' </summary>
-    Public Function FindRangeXsync() As Structures.RangeF
+    Public Function FindRangeXsync() As Structures.RangeF Implements IOsiControl.FindRangeXsync
         If OsiChannels Is Nothing Then Return Nothing
         Dim end_ As Double = Double.MinValue
         Dim start_ As Double = Double.MaxValue

@@ -781,6 +781,27 @@ Public Class DaldatorPointStreamTrendViewerOffline
         End Try
     End Sub
 
+    Private _temperatureCorrectionDetectorEffectiveWaveLength As Single
+    Private _temperatureCorrectionUserEmissivity As Single
+    ''' <summary>
+    ''' Keeps the detector's effective wavelength (µm) and the user's emissivity (%) that a
+    ''' temperature-corrected view of the history is loaded with.
+    ''' </summary>
+    Public Sub SetTemperatureCorrectionData(ByVal detectorEffectiveWaveLength As Single, ByVal userEmissivity As Single) Implements INTERFACEs.IPointStreamViewerOffline.SetTemperatureCorrectionData
+        _temperatureCorrectionDetectorEffectiveWaveLength = detectorEffectiveWaveLength
+        _temperatureCorrectionUserEmissivity = userEmissivity
+    End Sub
+    Public ReadOnly Property TemperatureCorrectionDetectorEffectiveWaveLength() As Single Implements INTERFACEs.IPointStreamViewerOffline.TemperatureCorrectionDetectorEffectiveWaveLength
+        Get
+            Return _temperatureCorrectionDetectorEffectiveWaveLength
+        End Get
+    End Property
+    Public ReadOnly Property TemperatureCorrectionUserEmissivity() As Single Implements INTERFACEs.IPointStreamViewerOffline.TemperatureCorrectionUserEmissivity
+        Get
+            Return _temperatureCorrectionUserEmissivity
+        End Get
+    End Property
+
     Public Overridable Function SaveToFile(ByVal targetFullFilename As String) As Boolean
         ' A target that ends with the current reader's extension is saved through that reader.
         ' Otherwise the data logger's format is used, and any other extension raises a

@@ -127,6 +127,30 @@ Public Class ViewerTests
     End Sub
 
     <Test>
+    Public Sub I12_WrittenFileReadsBackHeaderAndSamples()
+        Dim f As String = TempFile(".i12")
+        Dim header As New i12HeaderData(2, 3, {"Pyro A", "Pyro B"}, {"12345", "67890"}, {1000.0F, 2000.0F}, {0.0F, 100.0F},
+                                        StartDate, StartDate.AddSeconds(2), {"1", "2"}, {"C", "C"}, {"0.01", "0.01"}, {"off", "off"},
+                                        i12Channel2Flag.None, FileFormat.i12New)
+        Using w As New i12Writer(f)
+            w.WriteHeader(header)
+            For nr As Integer = 1 To 3
+                For dev As Integer = 1 To 2
+                    w.WriteSample(2, dev, nr, New i12SampleData(nr * 100 + dev, 0, 36000000 + nr * 1000, 950))
+                Next
+            Next
+        End Using
+        Using r As New i12Reader(f)
+            Dim h As i12HeaderData = r.ReadHeader()
+            Assert.AreEqual(2, h.DevicesNrs)
+            Assert.AreEqual(3, h.Count)
+            Assert.AreEqual(StartDate, h.StartDate)
+            Assert.AreEqual(2000.0F, r.ReadMaximum(2))
+            Assert.AreEqual(302.0F, r.ReadSample(2, 2, 3).Temperature)
+        End Using
+    End Sub
+
+    <Test>
     Public Sub Schmiede_HeaderFindsCountDatesAndRangesOfBothChannels()
         Dim f As String = TempFile(".schmiede.txt")
         File.WriteAllLines(f, {"Auftrag: 4711", "Artikel: Welle",
