@@ -596,7 +596,7 @@ Partial Public Class DaldatorOsiControl
                     If _osiChannelCollection_left Is Nothing Then Throw New ExParamNotSupportedException(GetType(OsiChannelUniqueCollection).Name)
                     Return _osiChannelCollection_left
                 Case Else
-                    Return OsiChannels
+                    Return _osiChannelCollection
             End Select
         End Get
     End Property

@@ -132,7 +132,7 @@ Partial Public Class DaldatorOsiControl : Inherits DaldatorZoomControl
                 ' channel.
                 Case Else
 
-                    Return SameScalingChannel
+                    Return _sameScalingChannel_all
             End Select
 
 

@@ -217,4 +217,22 @@ Public Class ViewerTests
         reader.CloseStreamReader()
     End Sub
 
+    <Test>
+    Public Sub OfflineViewer_LoadsADataLogFileIntoItsChannels()
+        Dim f As String = WriteDataLog()
+        Using viewer As New DaldatorPointStreamTrendViewerOffline
+            viewer.Size = New Size(400, 300)
+            viewer.LoadFileAsync(f)
+            Dim until As Date = Date.Now.AddSeconds(20)
+            Do While (viewer.IsLoading OrElse Not viewer.IsOpen) AndAlso Date.Now < until
+                Application.DoEvents()
+                Threading.Thread.Sleep(20)
+            Loop
+            Assert.IsTrue(viewer.IsLoadSuccess)
+            Assert.AreEqual(2, viewer.OsiChannelCount)
+            Assert.AreEqual(3, viewer.OsiChannel(0).PointCount)
+            Assert.AreEqual(32.0F, viewer.OsiChannel(1).PointArray(2).Y)
+        End Using
+    End Sub
+
 End Class
