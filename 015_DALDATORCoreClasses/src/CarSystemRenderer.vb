@@ -35,8 +35,8 @@ Partial Public Class CarSystemRenderer
     ''' </summary>
     Private constMaxPointPerPixel As Integer
 
-    Private _linearEqX As LinearEq
-    Private _LinearEqY As LinearEq
+    Private _linearEqX As New LinearEq
+    Private _LinearEqY As New LinearEq
 
     ''' <summary>
     ''' These are the pixel clamp ranges for GetPositionX and GetPositionY. No clamping happens
