@@ -127,6 +127,30 @@ Public Class ViewerTests
     End Sub
 
     <Test>
+    Public Sub I12_WrittenFileReadsBackHeaderAndSamples()
+        Dim f As String = TempFile(".i12")
+        Dim header As New i12HeaderData(2, 3, {"Pyro A", "Pyro B"}, {"12345", "67890"}, {1000.0F, 2000.0F}, {0.0F, 100.0F},
+                                        StartDate, StartDate.AddSeconds(2), {"1", "2"}, {"C", "C"}, {"0.01", "0.01"}, {"off", "off"},
+                                        i12Channel2Flag.None, FileFormat.i12New)
+        Using w As New i12Writer(f)
+            w.WriteHeader(header)
+            For nr As Integer = 1 To 3
+                For dev As Integer = 1 To 2
+                    w.WriteSample(2, dev, nr, New i12SampleData(nr * 100 + dev, 0, 36000000 + nr * 1000, 950))
+                Next
+            Next
+        End Using
+        Using r As New i12Reader(f)
+            Dim h As i12HeaderData = r.ReadHeader()
+            Assert.AreEqual(2, h.DevicesNrs)
+            Assert.AreEqual(3, h.Count)
+            Assert.AreEqual(StartDate, h.StartDate)
+            Assert.AreEqual(2000.0F, r.ReadMaximum(2))
+            Assert.AreEqual(302.0F, r.ReadSample(2, 2, 3).Temperature)
+        End Using
+    End Sub
+
+    <Test>
     Public Sub Schmiede_HeaderFindsCountDatesAndRangesOfBothChannels()
         Dim f As String = TempFile(".schmiede.txt")
         File.WriteAllLines(f, {"Auftrag: 4711", "Artikel: Welle",
@@ -191,6 +215,24 @@ Public Class ViewerTests
         Dim pens() As Pen = Nothing, uniques() As UniqueState = Nothing, flags()() As OsiFlagData = Nothing, attached() As Object = Nothing
         Assert.Throws(Of NotSupportedException)(Sub() reader.ReadStreamHeader(Nothing, channelCount, samplesCount, start, [end], ranges, units, names, pens, uniques, flags, attached))
         reader.CloseStreamReader()
+    End Sub
+
+    <Test>
+    Public Sub OfflineViewer_LoadsADataLogFileIntoItsChannels()
+        Dim f As String = WriteDataLog()
+        Using viewer As New DaldatorPointStreamTrendViewerOffline
+            viewer.Size = New Size(400, 300)
+            viewer.LoadFileAsync(f)
+            Dim until As Date = Date.Now.AddSeconds(20)
+            Do While (viewer.IsLoading OrElse Not viewer.IsOpen) AndAlso Date.Now < until
+                Application.DoEvents()
+                Threading.Thread.Sleep(20)
+            Loop
+            Assert.IsTrue(viewer.IsLoadSuccess)
+            Assert.AreEqual(2, viewer.OsiChannelCount)
+            Assert.AreEqual(3, viewer.OsiChannel(0).PointCount)
+            Assert.AreEqual(32.0F, viewer.OsiChannel(1).PointArray(2).Y)
+        End Using
     End Sub
 
 End Class
