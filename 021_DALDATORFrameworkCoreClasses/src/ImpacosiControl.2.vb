@@ -175,6 +175,11 @@ Namespace DALDATOR.Framework.Core.Classes
             ShiftSamples(channelIndex, DateTime.Now)
         End Sub
 
+        Public Overridable Sub ShiftSamples(ByVal channelIndex As Integer, ByVal curDate As Date) Implements IOsiControl.ShiftSamples
+            If _spreadSampleCalled Then spreadRangeX()
+            OsiChannel(channelIndex).ShiftSamples(curDate)
+        End Sub
+
 #End Region
 
 #Region "AutoSave"
@@ -419,7 +424,7 @@ Namespace DALDATOR.Framework.Core.Classes
                 SetDataLoggerTemplate(value)
             End Set
         End Property
-        Public Overridable Sub SetDataLoggerTemplate(ByVal value As IPointStreamDataLogger)
+        Public Overridable Sub SetDataLoggerTemplate(ByVal value As IPointStreamDataLogger) Implements IOsiControl.SetDataLoggerTemplate
             _dataLoggerTemplate = value
         End Sub
 
@@ -452,7 +457,7 @@ Namespace DALDATOR.Framework.Core.Classes
         ''' </summary>
         ''' <param name="value">Der x-Achsen-Bereich, der für die Anzeige verwendet werden soll, ausgedrückt als
         ''' ein Zeiger zu System.Drawing.RectangleF-Struktur.</param>
-        Public Overrides Function SetRangeX(ByVal value As RangeF) As Boolean Implements IZoomControl.SetRangeX
+        Public Overrides Function SetRangeX(ByVal value As RangeF) As Boolean Implements IZoomControl.SetRangeX, IOsiControl.SetRangeX
 
             If OsiChannels Is Nothing Then Return False
 
@@ -468,19 +473,19 @@ Namespace DALDATOR.Framework.Core.Classes
             Return valuesChanged
         End Function
 
-        Public Overridable Function SetRangeXpixel(ByVal value As RangeF) As Boolean
+        Public Overridable Function SetRangeXpixel(ByVal value As RangeF) As Boolean Implements IOsiControl.SetRangeXpixel
             ' A range with negative Diff is reversed before it reaches the base. The range goes to
             ' MyBase, not to the channels.
             If value.Diff() < 0 Then value = value.Reverse()
             Return MyBase.SetRangeX(value)
         End Function
 
-        Public Overridable Function SetRangeXzoomPixel(ByVal value As RangeF) As Boolean
+        Public Overridable Function SetRangeXzoomPixel(ByVal value As RangeF) As Boolean Implements IOsiControl.SetRangeXzoomPixel
             If value.Diff() < 0 Then value = value.Reverse()
             Return CType(Me, IZoomControl).SetRangeXzoom(value)
         End Function
 
-        Public Overridable Property RangeXpixel() As RangeF
+        Public Overridable Property RangeXpixel() As RangeF Implements IOsiControl.RangeXpixel
             Get
                 Return MyBase.RangeX
             End Get
@@ -489,7 +494,7 @@ Namespace DALDATOR.Framework.Core.Classes
             End Set
         End Property
 
-        Public Overridable Property RangeXzoomPixel() As RangeF
+        Public Overridable Property RangeXzoomPixel() As RangeF Implements IOsiControl.RangeXzoomPixel
             Get
                 Return MyBase.RangeXzoom
             End Get
@@ -498,7 +503,7 @@ Namespace DALDATOR.Framework.Core.Classes
             End Set
         End Property
 
-        Public Overrides Function SetRangeY(ByVal value As RangeF) As Boolean
+        Public Overrides Function SetRangeY(ByVal value As RangeF) As Boolean Implements IOsiControl.SetRangeY
             Return SetRangeY(value, UniqueState.Both)
         End Function
 
@@ -568,7 +573,7 @@ Namespace DALDATOR.Framework.Core.Classes
         ''' <remarks>Im SameScalingsmodus koennen verschiedene Unique geliefert werden, deswegen darf ich die 
         ''' Range hier nicht anwenden.  Ich muss die Erzeugung der Range dem Aufrufer überlassen!
         ''' </remarks>
-        Protected Overridable ReadOnly Property ScalingChannel(ByVal unique As UniqueState) As IOsiChannel
+        Protected Overridable ReadOnly Property ScalingChannel(ByVal unique As UniqueState) As IOsiChannel Implements IOsiControl.ScalingChannel
             Get
                 ' In same-scaling mode the channel for Both is returned whichever side is asked
                 ' for, so Left and Right give the same channel.
@@ -609,7 +614,7 @@ Namespace DALDATOR.Framework.Core.Classes
             End Get
         End Property
 
-        Public Overridable Function SetRangeYpixel(ByVal value As RangeF) As Boolean
+        Public Overridable Function SetRangeYpixel(ByVal value As RangeF) As Boolean Implements IOsiControl.SetRangeYpixel
             ' This is the opposite condition to SetRangeXpixel: only a range with Diff greater
             ' than zero is reversed.
             If value.Diff() > 0 Then value = value.Reverse()

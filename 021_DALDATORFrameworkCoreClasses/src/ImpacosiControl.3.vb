@@ -246,14 +246,14 @@ Partial Public Class ImpacosiControl
         End If
     End Sub
 
-    Public Overridable Sub SetStatePause()
+    Public Overridable Sub SetStatePause() Implements IPause.SetStatePause
         If _pause Is Nothing Then
             Throw New ExNullParamException("_pause")
         End If
         _pause.SetStatePause()
     End Sub
 
-    Public Overridable Sub SetPaused(value As Boolean)
+    Public Overridable Sub SetPaused(value As Boolean) Implements IPause.SetPaused
         If _pause Is Nothing Then
             Throw New ExNullParamException("_pause")
         End If

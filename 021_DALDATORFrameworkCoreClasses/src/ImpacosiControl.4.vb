@@ -39,7 +39,7 @@ Namespace DALDATOR.Framework.Core.Classes
       End Get
     End Property
 
-    Protected Overridable ReadOnly Property OnlineHistoryAutoSource() As OsiHistorySource
+    Protected Overridable ReadOnly Property OnlineHistoryAutoSource() As OsiHistorySource Implements IOsiControl.OnlineHistoryAutoSource
       Get
         Return OsiHistorySource.History
       End Get
@@ -177,7 +177,7 @@ Namespace DALDATOR.Framework.Core.Classes
 
 #Region "Properties"
 
-    Public Property RangeXshiftShadow() As Double
+    Public Property RangeXshiftShadow() As Double Implements IOsiControl.RangeXshiftShadow
       Get
         ' Getters in this region read the first enabled channel, and setters write to every
         ' enabled channel. With none enabled, Nothing yields 0 for a Double.
@@ -194,13 +194,13 @@ Namespace DALDATOR.Framework.Core.Classes
       End Set
     End Property
 
-    Public Sub SetRangeXshiftShadow(ByVal value As Double)
+    Public Sub SetRangeXshiftShadow(ByVal value As Double) Implements IOsiControl.SetRangeXshiftShadow
       For Each channel As IOsiChannel In OsiChannels(UniqueState.Enabled)
         channel.SetRangeXshiftShadow(value)
       Next
     End Sub
 
-    Public ReadOnly Property RangeXshiftShadowingRunning() As Boolean
+    Public ReadOnly Property RangeXshiftShadowingRunning() As Boolean Implements IOsiControl.RangeXshiftShadowingRunning
       Get
         For Each channel As IOsiChannel In OsiChannels(UniqueState.Enabled)
           Return channel.RangeXshiftShadowingRunning
@@ -209,7 +209,7 @@ Namespace DALDATOR.Framework.Core.Classes
       End Get
     End Property
 
-    Public ReadOnly Property RangeXshiftShadowingVisible() As Boolean
+    Public ReadOnly Property RangeXshiftShadowingVisible() As Boolean Implements IOsiControl.RangeXshiftShadowingVisible
       Get
         For Each channel As IOsiChannel In OsiChannels(UniqueState.Enabled)
           Return channel.RangeXshiftShadowingVisible
@@ -219,7 +219,7 @@ Namespace DALDATOR.Framework.Core.Classes
     End Property
 
 
-    Public Property PointHistoryInterval() As Double
+    Public Property PointHistoryInterval() As Double Implements IOsiControl.PointHistoryInterval
       Get
         For Each channel As IOsiChannel In OsiChannels(UniqueState.Enabled)
           Return channel.PointHistoryInterval
@@ -233,7 +233,7 @@ Namespace DALDATOR.Framework.Core.Classes
       End Set
     End Property
 
-    Public ReadOnly Property PointHistoryVisible() As Boolean
+    Public ReadOnly Property PointHistoryVisible() As Boolean Implements IOsiControl.PointHistoryVisible
       Get
         For Each channel As IOsiChannel In OsiChannels(UniqueState.Enabled)
           Return channel.PointHistoryVisible
@@ -246,7 +246,7 @@ Namespace DALDATOR.Framework.Core.Classes
 
 #Region "Methods"
 
-    Public Sub SetPointHistoryInterval(ByVal value As Double)
+    Public Sub SetPointHistoryInterval(ByVal value As Double) Implements IOsiControl.SetPointHistoryInterval
       For Each channel As IOsiChannel In OsiChannels(UniqueState.Enabled)
         channel.SetPointHistoryInterval(value)
       Next
@@ -263,7 +263,7 @@ Namespace DALDATOR.Framework.Core.Classes
 #Region "Methods"
 
 
-    Public Overridable Sub SetSample(ByVal channelIndex As Integer, ByVal sampleDate As Date, ByVal sampleValue As Single)
+    Public Overridable Sub SetSample(ByVal channelIndex As Integer, ByVal sampleDate As Date, ByVal sampleValue As Single) Implements IOsiControl.SetSample
       If IsOpen = False Then Throw New ExOsiClosedException
       ' This clears the spread mode that SpreadSample sets.
       _spreadSampleCalled = False
@@ -272,11 +272,11 @@ Namespace DALDATOR.Framework.Core.Classes
       If _pause IsNot Nothing Then setStatePause(channelIndex + 1, sampleDate)
     End Sub
 
-    Public Overridable Sub SetSamples(ByVal sampleArray() As OsiDateSample)
+    Public Overridable Sub SetSamples(ByVal sampleArray() As OsiDateSample) Implements IOsiControl.SetSamples
       handelnewSamples(sampleArray, OsiSamplingMode.SetSample)
     End Sub
 
-    Public Overridable Sub SpreadSamples(ByVal sampleArray() As OsiDateSample)
+    Public Overridable Sub SpreadSamples(ByVal sampleArray() As OsiDateSample) Implements IOsiControl.SpreadSamples
       handelnewSamples(sampleArray, OsiSamplingMode.SpreadSample)
     End Sub
 
@@ -320,7 +320,7 @@ Namespace DALDATOR.Framework.Core.Classes
 
     End Sub
 
-    Public Overridable Sub SpreadSample(ByVal channelIndex As Integer, ByVal sampleDate As Date, ByVal sampleValue As Single)
+    Public Overridable Sub SpreadSample(ByVal channelIndex As Integer, ByVal sampleDate As Date, ByVal sampleValue As Single) Implements IOsiControl.SpreadSample
       If IsOpen = False Then Throw New ExOsiClosedException
       _spreadSampleCalled = True
       ' The spread is recomputed before the sample is stored, so the shift reflects the time up to
@@ -373,7 +373,7 @@ Namespace DALDATOR.Framework.Core.Classes
 
 #Region "IDrawPoints"
 
-    Protected Friend Overridable Property DrawPoints_MouseMovement() As Boolean
+    Protected Friend Overridable Property DrawPoints_MouseMovement() As Boolean Implements IOsiControl.DrawPoints_MouseMovement
       Get
         For Each channel As IOsiChannel In OsiChannels(UniqueState.Enabled)
           Return CType(DirectCast(channel, ICarSystem).Renderer, CarSystemRenderer)._drawPoints_mouseMovement
@@ -579,7 +579,7 @@ Namespace DALDATOR.Framework.Core.Classes
       Return True
     End Function
 
-    Protected Overridable ReadOnly Property RangeBounds() As Rectangle
+    Protected Overridable ReadOnly Property RangeBounds() As Rectangle Implements IOsiControl.RangeBounds
       Get
         ' Width comes from RangeX.Max and height from RangeY.Min.
         Return New Rectangle(0, 0, CInt(DirectCast(Me, ICarSystem).RangeX.Max), CInt(DirectCast(Me, ICarSystem).RangeY.Min))

@@ -15,7 +15,7 @@ Namespace DALDATOR.Framework.Core.Classes
 #Region "IZoomControl"
 
     ''' <inheritdoc/>
-    Public Overrides Sub SetRangeYgridCount(value As Integer)
+    Public Overrides Sub SetRangeYgridCount(value As Integer) Implements IOsiControl.SetRangeYgridCount
       For Each channel As IOsiChannel In Me.OsiChannels
         ' Every channel must implement ICarSystem, or the cast throws InvalidCastException.
         CType(channel, ICarSystem).SetRangeYgridCount(value)
@@ -23,21 +23,21 @@ Namespace DALDATOR.Framework.Core.Classes
     End Sub
 
     ''' <inheritdoc/>
-    Public Overrides Sub SetRangeYtimeSpan(value As TimeSpan)
+    Public Overrides Sub SetRangeYtimeSpan(value As TimeSpan) Implements IOsiControl.SetRangeYtimeSpan
       For Each channel As IOsiChannel In Me.OsiChannels
         CType(channel, IZoomControl).SetRangeYtimeSpan(value)
       Next
     End Sub
 
     ''' <inheritdoc/>
-    Public Overrides Sub SetRangeYtimeSpan(value As Double)
+    Public Overrides Sub SetRangeYtimeSpan(value As Double) Implements IOsiControl.SetRangeYtimeSpan
       For Each channel As IOsiChannel In Me.OsiChannels
         CType(channel, IZoomControl).SetRangeYtimeSpan(value)
       Next
     End Sub
 
     ''' <inheritdoc/>
-    Public Overrides Function SetRangeYunit(value As String) As Boolean
+    Public Overrides Function SetRangeYunit(value As String) As Boolean Implements IOsiControl.SetRangeYunit
       SetRangeYunit = False
       For Each channel As IOsiChannel In Me.OsiChannels
         ' Or does not short-circuit, so every channel receives the unit even after one has
@@ -51,35 +51,35 @@ Namespace DALDATOR.Framework.Core.Classes
     <EditorBrowsable(EditorBrowsableState.Never)>
     <Browsable(False)>
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
-    Public Overrides Sub SetRangeYzoomMinDif(value As Integer)
+    Public Overrides Sub SetRangeYzoomMinDif(value As Integer) Implements IOsiControl.SetRangeYzoomMinDif
       ' This setting stays on the control and is not forwarded to the channels, unlike the other
       ' range setters.
       MyBase.SetRangeYzoomMinDif(value)
     End Sub
 
     ''' <inheritdoc/>
-    Public Overrides Sub SetRangeYreversed(value As Boolean)
+    Public Overrides Sub SetRangeYreversed(value As Boolean) Implements IOsiControl.SetRangeYreversed
       For Each channel As IOsiChannel In Me.OsiChannels
         CType(channel, ICarSystem).SetRangeYreversed(value)
       Next
     End Sub
 
     ''' <inheritdoc/>
-    Public Overrides Sub SetRangeYstartDate(value As Date)
+    Public Overrides Sub SetRangeYstartDate(value As Date) Implements IOsiControl.SetRangeYstartDate
       For Each channel As IOsiChannel In Me.OsiChannels
         CType(channel, IScaling).SetRangeYstartDate(value)
       Next
     End Sub
 
     ''' <inheritdoc/>
-    Public Overrides Sub SetRangeYgridUserStep(value As Double)
+    Public Overrides Sub SetRangeYgridUserStep(value As Double) Implements IOsiControl.SetRangeYgridUserStep
       For Each channel As IOsiChannel In Me.OsiChannels
         CType(channel, ICarSystem).SetRangeYgridUserStep(value)
       Next
     End Sub
 
     ''' <inheritdoc/>
-    Public Overrides Sub Refresh()
+    Public Overrides Sub Refresh() Implements IOsiControl.Refresh
       MyBase.Refresh()
     End Sub
 

@@ -131,7 +131,7 @@ Namespace DALDATOR.Framework.Core.Classes
          End If
       End Sub
 
-      Public ReadOnly Property SelectingChannel As Boolean
+      Public ReadOnly Property SelectingChannel As Boolean Implements IOsiControl.SelectingChannel
          <DebuggerNonUserCode>
          Get
             Return _SelectingChannel

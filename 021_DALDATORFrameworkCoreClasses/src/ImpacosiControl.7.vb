@@ -319,7 +319,7 @@ Partial Public Class ImpacosiControl
 #Region " Properties "
 
     <Category("Appearance"), Description("Specifies the primary x-axis label."), DefaultValue("")> _
-    Public ReadOnly Property RangeYunit(ByVal unique As UniqueState) As String Implements IOsiControl.RangeYunit
+    Public Overloads ReadOnly Property RangeYunit(ByVal unique As UniqueState) As String Implements IOsiControl.RangeYunit
         Get
             ' A marker for "no channel seen yet". The result is the unit shared by all channels of
             ' the group. It is empty when the units differ and stays "..ctr" when the group has no
@@ -342,13 +342,13 @@ Partial Public Class ImpacosiControl
     End Property
 
     <Browsable(True)> _
-    Public ReadOnly Property DefaultChannelForeColor As Color
+    Public ReadOnly Property DefaultChannelForeColor As Color Implements IOsiControl.DefaultChannelForeColor
         Get
             Return _defaultChannelForeColor
         End Get
     End Property
 
-    Public Sub SetDefaultChannelForeColor(ByVal value As Color)
+    Public Sub SetDefaultChannelForeColor(ByVal value As Color) Implements IOsiControl.SetDefaultChannelForeColor
         _defaultChannelForeColor = value
     End Sub
 

@@ -60,7 +60,7 @@ Partial Public Class ImpacosiControl
     ''' Online wins over any offline data. History needs both OfflineData and HistoryData. This
     ''' getter never yields Demo.
     ''' </summary>
-    Public Overridable ReadOnly Property OpenMode As OsiOpenMode
+    Public Overridable ReadOnly Property OpenMode As OsiOpenMode Implements IOsiControl.OpenMode
         Get
             If OnlineData IsNot Nothing Then
                 Return OsiOpenMode.Online
@@ -76,7 +76,7 @@ Partial Public Class ImpacosiControl
         End Get
     End Property
 
-    Public Overridable ReadOnly Property OpenData As OsiOpenData
+    Public Overridable ReadOnly Property OpenData As OsiOpenData Implements IOsiControl.OpenData
         Get
             Select Case OpenMode
                 ' Demo shares OnlineData, for overriding classes whose OpenMode returns Demo.
@@ -197,7 +197,7 @@ Partial Public Class ImpacosiControl
     ''' Gets the neighborPoint array of all channels.
     ''' </summary>
     ''' <returns></returns>
-    Function GetMouseNeighborPointIndexArray() As Integer()
+    Function GetMouseNeighborPointIndexArray() As Integer() Implements IOsiControl.GetMouseNeighborPointIndexArray
         ' Returns one entry per channel, in OsiChannels order. With no channels the array is
         ' empty, because Dim res(-1) gives length zero. Every channel must be an OsiChannel, or
         ' the CType throws.
@@ -311,7 +311,7 @@ Partial Public Class ImpacosiControl
     ''' <param name="userImage">Use an allready loaded image inside, which is created as a transparent image with imageWidth and imageHeight</param>
     ''' <returns>Creates a transparent image with imageWidth and imageHeight</returns>
     ''' <remarks></remarks>
-    Overridable Function CopyChannelsTotalViewClip(imageWidth As UShort, imageHeight As UShort, Optional ByVal userImage As Bitmap = Nothing) As Bitmap
+    Overridable Function CopyChannelsTotalViewClip(imageWidth As UShort, imageHeight As UShort, Optional ByVal userImage As Bitmap = Nothing) As Bitmap Implements IOsiControl.CopyChannelsTotalViewClip
         Return Me.CopyChannelsTotalViewClip(UniqueState.Selected, imageWidth, imageHeight, userImage)
     End Function
 
@@ -323,7 +323,7 @@ Partial Public Class ImpacosiControl
     ''' <param name="imageHeight">Height of the picture</param>
     ''' <param name="userImage">Use an allready loaded image inside, which is created as a transparent image with imageWidth and imageHeight</param>
     ''' <returns>Creates a transparent image with imageWidth and imageHeight</returns>
-    Overridable Function CopyChannelsTotalViewClip(unique As UniqueState, imageWidth As UShort, imageHeight As UShort, Optional ByVal userImage As Bitmap = Nothing) As Bitmap
+    Overridable Function CopyChannelsTotalViewClip(unique As UniqueState, imageWidth As UShort, imageHeight As UShort, Optional ByVal userImage As Bitmap = Nothing) As Bitmap Implements IOsiControl.CopyChannelsTotalViewClip
         ' The widths are UShort, so "<= 0" only matches zero. A zero size or no channels yields
         ' Nothing.
         If imageWidth <= 0 Then Return Nothing
@@ -379,7 +379,7 @@ Partial Public Class ImpacosiControl
         Next
     End Sub
 
-    Overridable Sub SetRangeXgridHistoryBoardCount(ByVal value As Integer)
+    Overridable Sub SetRangeXgridHistoryBoardCount(ByVal value As Integer) Implements IOsiControl.SetRangeXgridHistoryBoardCount
         For Each channel As IOsiChannel In OsiChannels
             channel.SetRangeXgridHistoryBoardCount(value)
         Next
@@ -617,7 +617,7 @@ Partial Public Class ImpacosiControl
         End Select
     End Sub
 
-    Public Sub RemoveChannelsHandlers()
+    Public Sub RemoveChannelsHandlers() Implements IOsiControl.RemoveChannelsHandlers
         ' These loops cover whichever channels OsiChannels (or the filtered set) returns at the
         ' time of the call. Channels added later are attached through ControlAdded.
         For Each channel As IOsiChannel In OsiChannels
@@ -625,19 +625,19 @@ Partial Public Class ImpacosiControl
         Next
     End Sub
 
-    Public Sub AddChannelsHandlers()
+    Public Sub AddChannelsHandlers() Implements IOsiControl.AddChannelsHandlers
         For Each channel As IOsiChannel In OsiChannels
             AddChannelHandlers(channel)
         Next
     End Sub
 
-    Public Sub RemoveChannelsHandlers(ByVal unique As UniqueState)
+    Public Sub RemoveChannelsHandlers(ByVal unique As UniqueState) Implements IOsiControl.RemoveChannelsHandlers
         For Each channel As IOsiChannel In OsiChannels(unique)
             RemoveChannelHandlers(channel)
         Next
     End Sub
 
-    Public Sub AddChannelsHandlers(ByVal unique As UniqueState)
+    Public Sub AddChannelsHandlers(ByVal unique As UniqueState) Implements IOsiControl.AddChannelsHandlers
         For Each channel As IOsiChannel In OsiChannels(unique)
             AddChannelHandlers(channel)
         Next
@@ -647,7 +647,7 @@ Partial Public Class ImpacosiControl
     ''' Removing first makes this call repeatable without attaching each handler twice.
     ''' RemoveHandler for a handler that is not attached does nothing.
     ''' </summary>
-    Public Sub AddChannelHandlers(ByVal channel As IOsiChannel)
+    Public Sub AddChannelHandlers(ByVal channel As IOsiChannel) Implements IOsiControl.AddChannelHandlers
         RemoveChannelHandlers(channel)
         AddHandler CType(channel, ICarSystemControl)._EWindowsMessageCreated, AddressOf Me__EWindowsMessageCreated
         AddHandler CType(channel, Control).MouseDoubleClick, AddressOf OsiChannel__MouseDoubleClick

@@ -134,7 +134,7 @@ Namespace DALDATOR.Framework.Core.Classes
     ''' Each delegate must name the same handler that was attached, or the channel stays subscribed
     ''' and keeps this control reachable. Removing a handler that was never added has no effect.
     ''' </summary>
-    Public Sub RemoveChannelHandlers(ByVal channel As DALDATOR.Core.INTERFACEs.IOsiChannel)
+    Public Sub RemoveChannelHandlers(ByVal channel As DALDATOR.Core.INTERFACEs.IOsiChannel) Implements IOsiControl.RemoveChannelHandlers
       RemoveHandler DirectCast(channel, DALDATOR.Core.INTERFACEs.ICarSystemControl)._EWindowsMessageCreated, New DALDATOR.Core.INTERFACEs.ICarSystemControl._EWindowsMessageCreatedEventHandler(AddressOf Me__EWindowsMessageCreated)
       RemoveHandler DirectCast(channel, System.Windows.Forms.Control).MouseDoubleClick, AddressOf OsiChannel__MouseDoubleClick
 
@@ -251,14 +251,14 @@ Namespace DALDATOR.Framework.Core.Classes
       Next
     End Sub
 
-    Overridable Sub SetRangeXsynchronized(ByVal value As Boolean)
+    Overridable Sub SetRangeXsynchronized(ByVal value As Boolean) Implements IOsiControl.SetRangeXsynchronized
       ' Only the stored value changes; no event is raised here.
       If _RangeXsynchronized <> value Then
         _RangeXsynchronized = value
       End If
     End Sub
 
-    Public Overridable ReadOnly Property RangeXsynchronized() As Boolean
+    Public Overridable ReadOnly Property RangeXsynchronized() As Boolean Implements IOsiControl.RangeXsynchronized
       Get
         Return _RangeXsynchronized
       End Get
@@ -290,7 +290,7 @@ Namespace DALDATOR.Framework.Core.Classes
       End If
     End Sub
 
-    Public Overrides Function SetZoomEnabled(ByVal value As Boolean) As Boolean
+    Public Overrides Function SetZoomEnabled(ByVal value As Boolean) As Boolean Implements IOsiControl.SetZoomEnabled
       Return MyBase.SetZoomEnabled(value)
     End Function
 
@@ -378,14 +378,14 @@ Namespace DALDATOR.Framework.Core.Classes
 #Region "Properties"
 
     <DebuggerNonUserCode()> _
-    Overrides ReadOnly Property Zoomed() As Boolean
+    Overrides ReadOnly Property Zoomed() As Boolean Implements IOsiControl.Zoomed
       Get
         Return MyBase.Zoomed
       End Get
     End Property
 
     <DebuggerNonUserCode()> _
-    Overrides ReadOnly Property ZoomEnabled() As Boolean
+    Overrides ReadOnly Property ZoomEnabled() As Boolean Implements IOsiControl.ZoomEnabled
       Get
         Return MyBase.ZoomEnabled
       End Get

@@ -36,7 +36,7 @@ Namespace DALDATOR.Framework.Core.Classes
 
 #Region "Range Common"
 
-    Private Function sync__osiControl_RangePixel(axis As Core.Enums.Axis) As Boolean
+    Private Function sync__osiControl_RangePixel(axis As DALDATOR.Core.Enums.Axis) As Boolean
       Dim range_zoomed As Boolean
       Dim range_original As RangeF
       If OsiChannels Is Nothing Then Return False
@@ -52,14 +52,14 @@ Namespace DALDATOR.Framework.Core.Classes
         '*******************************************************************
         If OsiChannels.Count > 0 Then
           Select Case axis
-            Case Core.Enums.Axis.axis_x
+            Case DALDATOR.Core.Enums.Axis.axis_x
               range_zoomed = Me.RangeXzoomed
               wideRangeChannel = FindRangeXwidestChannel()
               ' The channel's zoom is taken before the pixel range is reset below.
               If (wideRangeChannel Is Nothing) = False Then
                 range_original = wideRangeChannel.RangeXzoom
               End If
-            Case Core.Enums.Axis.axis_y
+            Case DALDATOR.Core.Enums.Axis.axis_y
               range_zoomed = Me.RangeYzoomed
               wideRangeChannel = FindRangeYwidestChannel()
               If (wideRangeChannel Is Nothing) = False Then
@@ -71,11 +71,11 @@ Namespace DALDATOR.Framework.Core.Classes
         '*  Range Pixel des DB-Viewer übernehmen
         '*****************************************
         Select Case axis
-          Case Core.Enums.Axis.axis_x
+          Case DALDATOR.Core.Enums.Axis.axis_x
             ' The pixel range is stored scaled by 10000, so zoom ranges must use the same scale.
             ' For example, width 800 gives 0..8,000,000.
             Me.SetRangeXpixel(New RangeF(0, CDbl(.Width)) * 10000)
-          Case Core.Enums.Axis.axis_y
+          Case DALDATOR.Core.Enums.Axis.axis_y
             Me.SetRangeYpixel(New RangeF(0, CDbl(.Height)) * 10000)
         End Select
         If range_zoomed Then
@@ -126,7 +126,7 @@ Namespace DALDATOR.Framework.Core.Classes
 #End Region
 
 
-    Public Overridable Function Close() As Boolean
+    Public Overridable Function Close() As Boolean Implements IOsiControl.Close
       Dim success As Boolean
       Try
         success = releaseChannels()
@@ -266,7 +266,7 @@ wh:
       RaiseEvent _SameScalingForAllChannelsEnabledChanged(Me, e)
     End Sub
 
-    Public ReadOnly Property SameScalingForAllChannelsEnabled As Boolean
+    Public ReadOnly Property SameScalingForAllChannelsEnabled As Boolean Implements IOsiControl.SameScalingForAllChannelsEnabled
       Get
         Dim osiChn As IOsiChannel = Me.SameScalingChannel(UniqueState.MainChannel)
         If osiChn Is Nothing Then Return False
@@ -343,14 +343,14 @@ wh:
       Return sync_channels_RangeZoom_Y()
     End Function
 
-    Public Overrides ReadOnly Property RangeYzoomEnabled() As Boolean
+    Public Overrides ReadOnly Property RangeYzoomEnabled() As Boolean Implements IOsiControl.RangeYzoomEnabled
       Get
         ' Zoom is only possible while channels are loaded.
         Return OsiChannels IsNot Nothing AndAlso Me.OsiChannels.Count > 0 AndAlso MyBase.RangeYzoomEnabled
       End Get
     End Property
 
-    Public Overrides ReadOnly Property RangeYzoomed() As Boolean
+    Public Overrides ReadOnly Property RangeYzoomed() As Boolean Implements IOsiControl.RangeYzoomed
       <DebuggerNonUserCode>
       Get
         Return MyBase.RangeYzoomed
@@ -450,14 +450,14 @@ Public Overrides Function SetRangeXzoom(value As DALDATOR.Core.Structures.RangeF
 
     End Function
 
-    Public Overrides ReadOnly Property RangeXzoomEnabled() As Boolean
+    Public Overrides ReadOnly Property RangeXzoomEnabled() As Boolean Implements IOsiControl.RangeXzoomEnabled
       Get
         ' Zoom is only possible while channels are loaded.
         Return Me.OsiChannels IsNot Nothing AndAlso Me.OsiChannels.Count > 0 AndAlso MyBase.RangeXzoomEnabled
       End Get
     End Property
 
-    Public Overrides ReadOnly Property RangeXzoomed() As Boolean
+    Public Overrides ReadOnly Property RangeXzoomed() As Boolean Implements IOsiControl.RangeXzoomed
       <DebuggerNonUserCode>
       Get
         Return MyBase.RangeXzoomed
@@ -478,20 +478,20 @@ Public Overrides Function SetRangeXzoom(value As DALDATOR.Core.Structures.RangeF
     End Sub
 #End Region
 #Region "Implements RangeX TicksOption"
-    Public Overrides Sub SetRangeXticksOption(ByVal value As Core.Enums.ScalingTickOption)
+    Public Overrides Sub SetRangeXticksOption(ByVal value As DALDATOR.Core.Enums.ScalingTickOption)
       MyBase.SetRangeXticksOption(value)
     End Sub
 #End Region
 
 #Region "Implements RangeX ZoomEnabled"
-    Public Overrides Function SetRangeXzoomEnabled(ByVal value As Boolean) As Boolean
+    Public Overrides Function SetRangeXzoomEnabled(ByVal value As Boolean) As Boolean Implements IOsiControl.SetRangeXzoomEnabled
       Return MyBase.SetRangeXzoomEnabled(value)
     End Function
 #End Region
 
 #Region "Implements RangeX Gridcount"
 
-    Public Overrides Sub SetRangeXgridCount(ByVal value As Integer)
+    Public Overrides Sub SetRangeXgridCount(ByVal value As Integer) Implements IOsiControl.SetRangeXgridCount
       MyBase.SetRangeXgridCount(value)
       If Me.OsiChannels Is Nothing Then Exit Sub
       For Each osiChn As IOsiChannel In Me.OsiChannels
@@ -501,7 +501,7 @@ Public Overrides Function SetRangeXzoom(value As DALDATOR.Core.Structures.RangeF
 #End Region
 
 #Region "Implements RangeX TimeSpan"
-    Public Overrides Sub SetRangeXtimeSpan(ByVal value As TimeSpan)
+    Public Overrides Sub SetRangeXtimeSpan(ByVal value As TimeSpan) Implements IOsiControl.SetRangeXtimeSpan
       '' weitergabe an Kanäle
       For Each osiChn As IOsiChannel In Me.OsiChannels
         osiChn.SetRangeXtimeSpan(value)
@@ -509,7 +509,7 @@ Public Overrides Function SetRangeXzoom(value As DALDATOR.Core.Structures.RangeF
 
     End Sub
 
-    Public Overrides Sub SetRangeXtimeSpan(value As Double)
+    Public Overrides Sub SetRangeXtimeSpan(value As Double) Implements IOsiControl.SetRangeXtimeSpan
       '' weitergabe an Kanäle
       For Each osiChn As IOsiChannel In Me.OsiChannels
         osiChn.SetRangeXtimeSpan(value)
@@ -519,7 +519,7 @@ Public Overrides Function SetRangeXzoom(value As DALDATOR.Core.Structures.RangeF
 #End Region
 
 #Region "Implements RangeX Unit"
-    Public Overrides Function SetRangeXunit(ByVal value As String) As Boolean
+    Public Overrides Function SetRangeXunit(ByVal value As String) As Boolean Implements IOsiControl.SetRangeXunit
       Dim resultSuccess As Boolean = False
       For Each osiChn As IOsiChannel In Me.OsiChannels
         ' Or, not OrElse, so every channel receives the unit. The result is true if any channel
@@ -535,13 +535,13 @@ Public Overrides Function SetRangeXzoom(value As DALDATOR.Core.Structures.RangeF
     <System.ComponentModel.Browsable(False)> _
     <System.ComponentModel.EditorBrowsable(System.ComponentModel.EditorBrowsableState.Never)> _
     <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    Public Overrides Sub SetRangeXzoomMinDif(ByVal value As Integer)
+    Public Overrides Sub SetRangeXzoomMinDif(ByVal value As Integer) Implements IOsiControl.SetRangeXzoomMinDif
       MyBase.SetRangeXzoomMinDif(value)
     End Sub
 #End Region
 
 #Region "Implements RangeX Reversed"
-    Public Overrides Sub SetRangeXreversed(ByVal value As Boolean)
+    Public Overrides Sub SetRangeXreversed(ByVal value As Boolean) Implements IOsiControl.SetRangeXreversed
       For Each osiChn As IOsiChannel In OsiChannels
         osiChn.SetRangeXreversed(value)
       Next
@@ -550,7 +550,7 @@ Public Overrides Function SetRangeXzoom(value As DALDATOR.Core.Structures.RangeF
 #End Region
 
 #Region "Implements RangeX StartDate"
-    Public Overrides Sub SetRangeXstartDate(value As DateTime)
+    Public Overrides Sub SetRangeXstartDate(value As DateTime) Implements IOsiControl.SetRangeXstartDate
       For Each osiChn As IOsiChannel In OsiChannels
         osiChn.SetRangeXstartDate(value)
       Next
@@ -560,7 +560,7 @@ Public Overrides Function SetRangeXzoom(value As DALDATOR.Core.Structures.RangeF
 
 #Region "Implements RangeX GridUserstep"
 
-    Public Overrides Sub SetRangeXgridUserStep(ByVal value As Double)
+    Public Overrides Sub SetRangeXgridUserStep(ByVal value As Double) Implements IOsiControl.SetRangeXgridUserStep
       For Each osiChn As IOsiChannel In OsiChannels
         osiChn.SetRangeXgridUserStep(value)
       Next
@@ -573,7 +573,7 @@ Public Overrides Function SetRangeXzoom(value As DALDATOR.Core.Structures.RangeF
 
 #Region "Implements RangeX Stepped"
 
-    Public Overridable Sub SetRangeXstepped(value As Boolean)
+    Public Overridable Sub SetRangeXstepped(value As Boolean) Implements IOsiControl.SetRangeXstepped
       '' weitergabe an Kanäle
       For Each osiChn As IOsiChannel In Me.OsiChannels
         osiChn.SetRangeXstepped(value)
@@ -583,7 +583,7 @@ Public Overrides Function SetRangeXzoom(value As DALDATOR.Core.Structures.RangeF
       Me._settingsChannel.SetRangeXstepped(value)
     End Sub
 
-    Public ReadOnly Property RangeXstepped As Boolean
+    Public ReadOnly Property RangeXstepped As Boolean Implements IOsiControl.RangeXstepped
       Get
         For Each osiChn As IOsiChannel In OsiChannels
           ' Reports the first channel's value only. The settings channel is used when no channels
@@ -625,13 +625,13 @@ Public Overrides Function SetRangeXzoom(value As DALDATOR.Core.Structures.RangeF
     End Sub
 #End Region
 #Region "Implements RangeY TicksOption"
-    Public Overrides Sub SetRangeYticksOption(ByVal value As Core.Enums.ScalingTickOption)
+    Public Overrides Sub SetRangeYticksOption(ByVal value As DALDATOR.Core.Enums.ScalingTickOption)
       MyBase.SetRangeYticksOption(value)
     End Sub
 #End Region
 
 #Region "Implements RangeY ZoomEnabled"
-    Public Overrides Function SetRangeYzoomEnabled(ByVal value As Boolean) As Boolean
+    Public Overrides Function SetRangeYzoomEnabled(ByVal value As Boolean) As Boolean Implements IOsiControl.SetRangeYzoomEnabled
       Return MyBase.SetRangeYzoomEnabled(value)
     End Function
 #End Region
