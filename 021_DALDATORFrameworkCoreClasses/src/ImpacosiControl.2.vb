@@ -5,7 +5,7 @@ Imports System.Drawing
 Imports System.Windows.Forms
 Imports DALDATOR.Framework.Core.Enums
 Imports DALDATOR.Framework.Core.Classes
-Imports DALDATOR.Framework.Core.Helper
+Imports DALDATOR.Core.Helper
 
 Namespace DALDATOR.Framework.Core.Classes
 

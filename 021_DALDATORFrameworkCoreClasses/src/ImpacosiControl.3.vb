@@ -204,9 +204,9 @@ Partial Public Class ImpacosiControl
         _pause = New Pause
         ' Pause object events are forwarded as events of this control, with the control as sender.
         AddHandler _pause._PauseBegin, AddressOf OnPauseBegin
-        AddHandler _pause._paused, AddressOf OnPaused
+        AddHandler DirectCast(_pause, IPause)._Paused, AddressOf OnPaused
         AddHandler _pause._PauseEnd, AddressOf OnPauseEnd
-        AddHandler _pause._pauseChanged, AddressOf OnPauseChanged
+        AddHandler DirectCast(_pause, IPause)._PauseChanged, AddressOf OnPauseChanged
     End Sub
 
     Private Sub disposePause()
@@ -214,9 +214,9 @@ Partial Public Class ImpacosiControl
             ' The same handlers are removed before Dispose, so the pause object keeps no reference
             ' to this control.
             RemoveHandler _pause._PauseBegin, AddressOf OnPauseBegin
-            RemoveHandler _pause._paused, AddressOf OnPaused
+            RemoveHandler DirectCast(_pause, IPause)._Paused, AddressOf OnPaused
             RemoveHandler _pause._PauseEnd, AddressOf OnPauseEnd
-            RemoveHandler _pause._pauseChanged, AddressOf OnPauseChanged
+            RemoveHandler DirectCast(_pause, IPause)._PauseChanged, AddressOf OnPauseChanged
             _pause.Dispose()
         End If
         _pause = Nothing

@@ -100,7 +100,7 @@ Namespace DALDATOR.Framework.Core.Classes
 
 #Region "fields"
 
-    Private _dataLogger As IPointStreamWriter
+    Private _dataLogger As IPointStreamDataLogger
     Private _sampleCounter As Integer
     Private _nextUpdateDate As Date
 
@@ -269,7 +269,7 @@ Namespace DALDATOR.Framework.Core.Classes
       _spreadSampleCalled = False
       OsiChannel(channelIndex).SetSample(sampleDate, sampleValue)
       ' The pause state takes a 1-based channel index.
-      If _pause IsNot Nothing Then setStatePause(channelIndex + 1, sampleDate)
+      If _pause IsNot Nothing Then setStatePauseSample(channelIndex + 1, sampleDate)
     End Sub
 
     Public Overridable Sub SetSamples(ByVal sampleArray() As OsiDateSample) Implements IOsiControl.SetSamples
@@ -327,7 +327,7 @@ Namespace DALDATOR.Framework.Core.Classes
       ' this call.
       spreadRangeX()
       OsiChannel(channelIndex).SetSample(sampleDate, sampleValue)
-      If _pause IsNot Nothing Then setStatePause(channelIndex + 1, sampleDate)
+      If _pause IsNot Nothing Then setStatePauseSample(channelIndex + 1, sampleDate)
     End Sub
 
     Private Sub spreadRangeX()
@@ -379,7 +379,7 @@ Namespace DALDATOR.Framework.Core.Classes
           Return CType(DirectCast(channel, ICarSystem).Renderer, CarSystemRenderer)._drawPoints_mouseMovement
         Next
         ' Reaching this point means no channel is enabled; release builds then return False.
-        Debug.Assert(False)
+        System.Diagnostics.Debug.Assert(False)
         Return Nothing
       End Get
       Set(ByVal Value As Boolean)

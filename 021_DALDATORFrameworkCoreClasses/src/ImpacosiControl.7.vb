@@ -112,7 +112,7 @@ Partial Public Class ImpacosiControl
         Try
             _isOpenning = True
 
-            If OnOpenBegin(New ComponentModel.CancelEventArgs) Then Exit Sub
+            If OnOpenBegin(New System.ComponentModel.CancelEventArgs) Then Exit Sub
 
             ccOpenInputParam(channelCount, rangeYunitArray, rangeYnameArray, penArray,
                              uniqueArray)

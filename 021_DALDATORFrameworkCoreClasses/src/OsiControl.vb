@@ -52,14 +52,14 @@ Namespace DALDATOR.Framework.Core.Classes
         '*******************************************************************
         If OsiChannels.Count > 0 Then
           Select Case axis
-            Case DALDATOR.Core.Enums.Axis.axis_x
+            Case DALDATOR.Core.Enums.Axis.X
               range_zoomed = Me.RangeXzoomed
               wideRangeChannel = FindRangeXwidestChannel()
               ' The channel's zoom is taken before the pixel range is reset below.
               If (wideRangeChannel Is Nothing) = False Then
                 range_original = wideRangeChannel.RangeXzoom
               End If
-            Case DALDATOR.Core.Enums.Axis.axis_y
+            Case DALDATOR.Core.Enums.Axis.Y
               range_zoomed = Me.RangeYzoomed
               wideRangeChannel = FindRangeYwidestChannel()
               If (wideRangeChannel Is Nothing) = False Then
@@ -71,11 +71,11 @@ Namespace DALDATOR.Framework.Core.Classes
         '*  Range Pixel des DB-Viewer übernehmen
         '*****************************************
         Select Case axis
-          Case DALDATOR.Core.Enums.Axis.axis_x
+          Case DALDATOR.Core.Enums.Axis.X
             ' The pixel range is stored scaled by 10000, so zoom ranges must use the same scale.
             ' For example, width 800 gives 0..8,000,000.
             Me.SetRangeXpixel(New RangeF(0, CDbl(.Width)) * 10000)
-          Case DALDATOR.Core.Enums.Axis.axis_y
+          Case DALDATOR.Core.Enums.Axis.Y
             Me.SetRangeYpixel(New RangeF(0, CDbl(.Height)) * 10000)
         End Select
         If range_zoomed Then
@@ -94,10 +94,10 @@ Namespace DALDATOR.Framework.Core.Classes
           '********************************************
 
           Select Case axis
-            Case DALDATOR.Core.Enums.Axis.axis_x
+            Case DALDATOR.Core.Enums.Axis.X
               zoomRangePixel.Min = renderer.GetPositionX(zoomBounds, wideRangeChannel.RangeX, range_original.Min)
               zoomRangePixel.Max = renderer.GetPositionX(zoomBounds, wideRangeChannel.RangeX, range_original.Max)
-            Case DALDATOR.Core.Enums.Axis.axis_y
+            Case DALDATOR.Core.Enums.Axis.Y
               zoomRangePixel.Min = renderer.GetPositionY(zoomBounds, wideRangeChannel.RangeY, range_original.Min)
               zoomRangePixel.Max = renderer.GetPositionY(zoomBounds, wideRangeChannel.RangeY, range_original.Max)
           End Select
@@ -106,9 +106,9 @@ Namespace DALDATOR.Framework.Core.Classes
           zoomRangePixel *= 10000
 
           Select Case axis
-            Case DALDATOR.Core.Enums.Axis.axis_x
+            Case DALDATOR.Core.Enums.Axis.X
               Me.SetRangeXzoom(zoomRangePixel)
-            Case DALDATOR.Core.Enums.Axis.axis_y
+            Case DALDATOR.Core.Enums.Axis.Y
               Me.SetRangeYzoom(zoomRangePixel)
           End Select
 
@@ -325,7 +325,7 @@ wh:
     <System.ComponentModel.Browsable(False)> _
 <System.ComponentModel.EditorBrowsable(System.ComponentModel.EditorBrowsableState.Never)> _
 <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    <System.Obsolete("Accessing this property is invalid", True)> _
+    <System.Obsolete("Accessing this property is invalid")> _
     Public Overrides Function SetRangeYzoom(value As DALDATOR.Core.Structures.RangeF) As Boolean Implements IZoomControl.SetRangeYzoom
       ' An unchanged, zero-width or negative zoom is refused without touching the base or the
       ' channels.
@@ -368,7 +368,7 @@ wh:
     <System.ComponentModel.Browsable(False)> _
 <System.ComponentModel.EditorBrowsable(System.ComponentModel.EditorBrowsableState.Never)> _
 <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
-    <System.Obsolete("Accessing this property is invalid", True)> _
+    <System.Obsolete("Accessing this property is invalid")> _
 Public Overrides Function SetRangeXzoom(value As DALDATOR.Core.Structures.RangeF) As Boolean
       If value = CType(Me, IZoomControl).RangeXzoom Then Return False
       If value.Diff = 0 Then Return False
