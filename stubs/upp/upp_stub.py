@@ -8,7 +8,8 @@ memory, so an upload changes the next read. The temperature "ms" drifts around t
   --tcp PORT     serve TCP on 127.0.0.1:PORT (the data port of a network adapter), with the
                  adapter's "$" commands ($BR, $TI, $DP, $IF)
   --udp          answer the network discovery (UDP 6601, reply to the sender's port 6600),
-                 only to senders on 127.0.0.0/8, so nothing leaves the machine
+                 only to senders on 127.0.0.0/8, so nothing leaves the machine; on loopback the
+                 "broadcast" to 127.0.0.255 reaches only the stand-in that bound 6601 last
   --pty LINK     serve a serial pty and symlink LINK to it (Mono lists /dev/ttyUSB*; run the
                  program with LD_PRELOAD=stubs/upp/ptyshim.so so Mono can open the pty)
   --address AA   device address (default 00); 99 is answered as well (the broadcast address)

@@ -113,7 +113,7 @@ Partial Public Class DiscoverTreeView
                 Dim pnode As DiscoverTreeNode = DirectCast(Activator.CreateInstance(nodeTemplateType, e.Port), DiscoverTreeNode)
                 ' Light gray marks a port still being scanned; PortCompleted sets the final
                 ' colour.
-                pnode.ForeColor = Drawing.Color.LightGray
+                pnode.ForeColor = System.Drawing.Color.LightGray
                 pnode.Text = e.Port.DisplayText
                 Dim nodelist As TreeNodeCollection = Me.Nodes
 
@@ -240,19 +240,19 @@ Partial Public Class DiscoverTreeView
                 If e.Exception Is Nothing Then
                     ' Green means the port found at least one device; black means it found none.
                     If pnode.Nodes.Count > 0 Then
-                        pnode.ForeColor = Drawing.Color.Green
+                        pnode.ForeColor = System.Drawing.Color.Green
                     Else
-                        pnode.ForeColor = Drawing.Color.Black
+                        pnode.ForeColor = System.Drawing.Color.Black
                     End If
                     pnode.Text = e.Port.DisplayText
                 Else
                     ' On failure the port keeps its last progress text and gets a red child
                     ' showing the full exception text.
                     Dim exceptionnode As New TreeNode()
-                    exceptionnode.ForeColor = Drawing.Color.Red
+                    exceptionnode.ForeColor = System.Drawing.Color.Red
                     exceptionnode.Text = e.Exception.ToString()
 
-                    pnode.ForeColor = Drawing.Color.Red
+                    pnode.ForeColor = System.Drawing.Color.Red
                     pnode.Nodes.Add(exceptionnode)
                 End If
             Catch ex As Exception
@@ -378,15 +378,15 @@ Partial Public Class DiscoverTreeView
             End If
 
             If e.Node.Checked Then
-                e.Node.BackColor = Drawing.Color.Blue
-                e.Node.ForeColor = Drawing.Color.White
+                e.Node.BackColor = System.Drawing.Color.Blue
+                e.Node.ForeColor = System.Drawing.Color.White
                 ' Contains and Remove get fresh ParamSelect instances, so they match an existing
                 ' entry only if ParamSelect compares by sensor number and param rather than by
                 ' reference. The Contains check keeps duplicates out of the list.
                 If Not Me.DeviceManager.SelectedParams.Contains(New ParamSelect(sensorn, DirectCast(e.Node.Tag, IPARAM))) Then Me.DeviceManager.SelectedParams.Add(New ParamSelect(sensorn, DirectCast(e.Node.Tag, IPARAM)))
             Else
-                e.Node.BackColor = Drawing.Color.White
-                e.Node.ForeColor = Drawing.Color.Blue
+                e.Node.BackColor = System.Drawing.Color.White
+                e.Node.ForeColor = System.Drawing.Color.Blue
                 Me.DeviceManager.SelectedParams.Remove(New ParamSelect(sensorn, DirectCast(e.Node.Tag, IPARAM)))
             End If
 
