@@ -175,6 +175,8 @@ def serve_stream(dev, read, write):
             line, buf = buf.split('\r', 1)
             reply = dev.answer(line.strip('\n'))
             if reply is not None:
+                # a device answers after it has read the request and sent the reply at 19200 baud
+                time.sleep(0.002 + (len(line) + len(reply) + 2) * 10 / 19200)
                 write((reply + '\r').encode('ascii'))
 
 
@@ -217,10 +219,6 @@ def main():
     ap.add_argument('--series600', action='store_true')
     ap.add_argument('--pi6000', action='store_true')
     a = ap.parse_args()
-    try:
-        os.nice(-10)   # a device answers at once: keep the replies in time on a busy machine
-    except OSError:
-        pass
     dev = Device(a.address, a.series600, a.pi6000)
     if a.tcp:
         srv = socket.socket(socket.AF_INET, socket.SOCK_STREAM)
