@@ -114,6 +114,23 @@ Public Class CoreTests
         Assert.AreEqual(CHECKRESULT.Err, DALDATOR.Core.Classes.Basics.GetAnswerResult("no"))
     End Sub
 
+
+    <Test>
+    Public Sub Lut_FitFindsTheCoefficientsOfThePointsCurve()
+        ' S = Ka / e^(Kb / (T + Kc)) - Kd with Ka 100000, Kb 5000, Kc 273, Kd 0.
+        Dim t As Double() = {600, 800, 1000, 1200, 1400}
+        Dim sIn(t.Length - 1) As Double
+        For i As Integer = 0 To t.Length - 1
+            sIn(i) = 100000 / Math.Exp(5000 / (t(i) + 273))
+        Next
+        Dim ka, kb, kc, kd, maxError As Double
+        Assert.AreEqual(5, Lut.CalABCD(sIn, t, ka, kb, kc, kd, maxError))
+        Assert.AreEqual(5000, kb, 50)
+        Assert.AreEqual(273, kc, 5)
+        Assert.Less(Math.Abs(maxError), 1)
+        Assert.Throws(Of Exception)(Sub() Lut.CalABCD(New Double() {1, 2, 3}, New Double() {4, 5, 6}, ka, kb, kc, kd, maxError))
+    End Sub
+
 #End Region
 
 #Region "Math"
@@ -150,6 +167,31 @@ Public Class CoreTests
             Assert.AreEqual("hot", contacts.Find(20).Name)
             Assert.IsNull(contacts.Find(-5))
         End Using
+    End Sub
+
+#End Region
+
+
+#Region "Osi data model"
+
+    <Test>
+    Public Sub OsiOnlineData_DecidesItsSaveModeFromFileAndInterval()
+        Dim ranges As RangeF() = {New RangeF(0, 1000), New RangeF(0, 1000)}
+        Using plain As New OsiOnlineData(2, 100, ranges)
+            Assert.AreEqual(2, plain.ChannelCount)
+            Assert.AreEqual(OsiSaveFileMode.None, plain.SaveFileMode)
+        End Using
+        Using eachSample As New OsiOnlineData(2, 100, ranges, saveFullFilename:="run.dl.txt")
+            Assert.AreEqual(OsiSaveFileMode.EachSample, eachSample.SaveFileMode)
+            Assert.Throws(Of Exception)(Sub() eachSample.SaveFileInterval = 10)
+        End Using
+        Using autoSave As New OsiOnlineData(2, 100, ranges, saveFullFilename:="run.dl.txt", saveFileInterval:=60)
+            Assert.AreEqual(OsiSaveFileMode.AutoSave, autoSave.SaveFileMode)
+            autoSave.SaveFileInterval = 30
+            Assert.AreEqual(30, autoSave.SaveFileInterval)
+            Assert.Throws(Of InvalidOperationException)(Sub() autoSave.SaveFileInterval = 0)
+        End Using
+        Assert.Throws(Of ArgumentException)(Sub() Call New OsiOnlineData(2, 100, ranges, pointHistoryInterval:=50).Dispose())
     End Sub
 
 #End Region
@@ -203,6 +245,34 @@ Public Class CoreTests
         End Try
     End Sub
 
+
+    <Test>
+    Public Sub LanguageEditDialog_ListsTheKeysAndALanguageSavesItsEdits()
+        Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "daldator-lang-" & Guid.NewGuid.ToString("N"))
+        IO.Directory.CreateDirectory(dir)
+        Try
+            Dim file As String = IO.Path.Combine(dir, "Language_DE.txt")
+            IO.File.WriteAllText(file, "LanguageName" & vbTab & "Deutsch" & vbLf & "File" & vbTab & "Datei" & vbLf)
+            Using manager As New LanguageManager(dir)
+                Dim german As DALDATOR.Core.INTERFACEs.ILanguage = manager.Language("deutsch")
+                manager.SelectLanguage(german)
+                Using dialog As New LanguageEditDialog(manager, New String() {"File", "Open"})
+                    Dim grid As DataGridView = DirectCast(dialog.Controls.Find("_DataGridView", True)(0), DataGridView)
+                    Assert.AreEqual(2, grid.Rows.Cast(Of DataGridViewRow).Count(Function(r) Not r.IsNewRow))
+                    Assert.AreEqual("Datei", grid.Rows(0).Cells(1).Value)
+                    Assert.IsNull(grid.Rows(1).Cells(1).Value)
+                End Using
+                CType(german, DALDATOR.Core.INTERFACEs.ILanguageSet).Set("Open", "Öffnen")
+                german.Save(file)
+            End Using
+            Dim reloaded As New Language(file)
+            Assert.AreEqual("Öffnen", reloaded.Get(Translate.Open, "Open"))
+            Assert.AreEqual("Datei", reloaded.Get(Translate.File, "File"))
+        Finally
+            IO.Directory.Delete(dir, True)
+        End Try
+    End Sub
+
 #End Region
 
 #Region "Threading"
@@ -251,6 +321,64 @@ Public Class CoreTests
         End Using
     End Sub
 
+
+    <Test>
+    Public Sub CheckMessageBox_ReturnsTheAnswerAndTheDontShowAgainMark()
+        ' The dialog is answered by a timer on the same thread: tick "don't show again", press No.
+        Dim answer As New Timer With {.Interval = 200}
+        AddHandler answer.Tick, Sub()
+                                    For Each f As Form In Application.OpenForms
+                                        If TypeOf f Is CheckMessageBox Then
+                                            answer.Stop()
+                                            Assert.AreEqual("Delete the recording?", f.Controls.Find("Label_text", True)(0).Text)
+                                            DirectCast(f.Controls.Find("CheckBox1", True)(0), CheckBox).Checked = True
+                                            DirectCast(f.Controls.Find("Button_retry_no", True)(0), Button).PerformClick()
+                                            Exit For
+                                        End If
+                                    Next
+                                End Sub
+        answer.Start()
+        Dim dontShowAgain As Boolean = False
+        Dim result As DialogResult = CheckMessageBox.Show("Delete the recording?", dontShowAgain, "DALDATOR", MessageBoxButtons.YesNo)
+        answer.Dispose()
+        Assert.AreEqual(DialogResult.No, result)
+        Assert.IsTrue(dontShowAgain)
+    End Sub
+
+    <Test>
+    Public Sub AsyncProgress_RunsTheWorkAndReportsProgressAndCompletion()
+        Dim reported As Double = 0
+        Dim done As New Threading.ManualResetEvent(False)
+        Dim progress As AsyncProgress = Nothing
+        progress = New AsyncProgress(Sub() progress.ReportProgress(3, 4))
+        Using progress
+            AddHandler progress._ProgressReported, Sub(sender, e) reported = e.Value
+            AddHandler progress._ProgressCompleted, Sub(sender, e) done.Set()
+            progress.Start()
+            Assert.IsTrue(done.WaitOne(20000))
+            Assert.AreEqual(3.0, reported)
+            Assert.IsFalse(progress.IsRunning)
+        End Using
+    End Sub
+
+
+    <Test>
+    Public Sub InputTextBox_AcceptsTypedTextOrFallsBackOnCancel()
+        Using box As New InputTextBox()
+            box.SetInputMode(TextBoxInputMode.Float)
+            box.SetRange(New RangeF(0, 100))
+            AddHandler box._Accepting, Sub(sender, e) e.Cancel = e.NewValueOutOfRange
+            box.Text = "42"
+            Assert.IsTrue(box.AcceptRequired)
+            Assert.IsTrue(box.Accept())
+            Assert.AreEqual(42.0F, box.Value)
+            box.Text = "500"
+            Assert.IsFalse(box.Accept())
+            Assert.AreEqual(42.0F, box.Value)
+            Assert.AreEqual(42.0F, box.TempValue)
+        End Using
+    End Sub
+
 #End Region
 
 #Region "File helpers and web download"
@@ -282,6 +410,24 @@ Public Class CoreTests
         Finally
             IO.File.SetAttributes(file, IO.FileAttributes.Normal)
             IO.File.Delete(file)
+        End Try
+    End Sub
+
+
+    <Test>
+    Public Sub FileEx_ZipsAFolderAndUnzipsItAgain()
+        Dim work As String = IO.Path.Combine(IO.Path.GetTempPath(), "daldator-zip-" & Guid.NewGuid.ToString("N"))
+        Dim source As String = IO.Path.Combine(work, "source")
+        IO.Directory.CreateDirectory(source)
+        Try
+            IO.File.WriteAllText(IO.Path.Combine(source, "a.dl.txt"), "1" & vbTab & "812")
+            Dim zip As String = IO.Path.Combine(work, "backup.zip")
+            Assert.IsTrue(FileEx.ZipFolder(source, zip))
+            Dim files As String() = FileEx.UnzipFile(zip, IO.Path.Combine(work, "out"))
+            Dim unpacked As String = IO.Directory.GetFiles(IO.Path.Combine(work, "out"), "a.dl.txt", IO.SearchOption.AllDirectories).Single()
+            Assert.AreEqual("1" & vbTab & "812", IO.File.ReadAllText(unpacked))
+        Finally
+            IO.Directory.Delete(work, True)
         End Try
     End Sub
 
@@ -317,6 +463,20 @@ Public Class CoreTests
         End Using
     End Sub
 
+
+    <Test>
+    Public Sub BitmapExUpdater_DrawsAFrameAndAnnouncesIt()
+        Using updater As New BitmapExUpdater(2, 1, Imaging.PixelFormat.Format24bppRgb)
+            Dim announced As Integer = 0
+            AddHandler updater._EBitmapAvailable, Sub(sender, e) announced += 1
+            Dim frame As Byte() = {10, 20, 30, 40, 50, 60, 0, 0}
+            updater.SetBitmapByteArray(frame, False)
+            Assert.AreEqual(1, announced)
+            Assert.AreEqual(Color.FromArgb(30, 20, 10).ToArgb, updater.Bitmap.GetPixel(0, 0).ToArgb)
+            Assert.IsFalse(updater.IsRunning)
+        End Using
+    End Sub
+
 #End Region
 
 #Region "Windows calls through the stand-in (stubs/win)"
@@ -327,6 +487,16 @@ Public Class CoreTests
         Assert.Greater(MemoryEx.TotalPhysical, 0UL)
         Assert.LessOrEqual(MemoryEx.AvaliablePhysical, MemoryEx.TotalPhysical)
         Assert.That(MemoryEx.MemoryLoad, NUnit.Framework.Is.InRange(0, 100))
+    End Sub
+
+
+    <Test>
+    Public Sub UsbWatcher_WithoutWmiDoesNotMonitor()
+        ' Mono has no WMI: the watchers cannot be made, so the watcher reports that it is not
+        ' monitoring and still disposes cleanly.
+        Dim watcher As New UsbWatcher()
+        Assert.IsFalse(watcher.Monitoring)
+        watcher.Dispose()
     End Sub
 
     <Test>
