@@ -8,7 +8,8 @@ memory, so an upload changes the next read. The temperature "ms" drifts around t
   --tcp PORT     serve TCP on 127.0.0.1:PORT (the data port of a network adapter), with the
                  adapter's "$" commands ($BR, $TI, $DP, $IF)
   --udp          answer the network discovery (UDP 6601, reply to the sender's port 6600),
-                 only to senders on 127.0.0.0/8, so nothing leaves the machine
+                 only to senders on 127.0.0.0/8, so nothing leaves the machine; on loopback the
+                 "broadcast" to 127.0.0.255 reaches only the stand-in that bound 6601 last
   --pty LINK     serve a serial pty and symlink LINK to it (Mono lists /dev/ttyUSB*; run the
                  program with LD_PRELOAD=stubs/upp/ptyshim.so so Mono can open the pty)
   --address AA   device address (default 00); 99 is answered as well (the broadcast address)
@@ -174,6 +175,8 @@ def serve_stream(dev, read, write):
             line, buf = buf.split('\r', 1)
             reply = dev.answer(line.strip('\n'))
             if reply is not None:
+                # a device answers after it has read the request and sent the reply at 19200 baud
+                time.sleep(0.002 + (len(line) + len(reply) + 2) * 10 / 19200)
                 write((reply + '\r').encode('ascii'))
 
 
@@ -216,10 +219,6 @@ def main():
     ap.add_argument('--series600', action='store_true')
     ap.add_argument('--pi6000', action='store_true')
     a = ap.parse_args()
-    try:
-        os.nice(-10)   # a device answers at once: keep the replies in time on a busy machine
-    except OSError:
-        pass
     dev = Device(a.address, a.series600, a.pi6000)
     if a.tcp:
         srv = socket.socket(socket.AF_INET, socket.SOCK_STREAM)
