@@ -15,5 +15,6 @@ Public Enum OsiFlagParam
     CaptionSichtbar = Text
     MultiSelect = 1 << 3
     Undefined = -1
+    Unset = -2
 End Enum
 End Namespace

@@ -13,5 +13,7 @@ Public Enum OsiHistorySource
     Permanent
     Temporary
     RamTable
+    History
+    Online
 End Enum
 End Namespace

@@ -34,5 +34,7 @@ Public Enum OsiOpenMode
     Review
     BingDBView
     BinFileView
+    Closed
+    osiOANTrend
 End Enum
 End Namespace

@@ -8,5 +8,7 @@ Public Enum OsiRamPointsRange
     All = AllPoints
     Offline = 1
     NotSet = -2
+    OnlineDataRam = 2
+    OfflineCurrentRam = 3
 End Enum
 End Namespace

@@ -21,5 +21,8 @@ Public Enum OsiSaveFileMode
     ''' <remarks></remarks>
     EachSample
     SaveSample = EachSample
+    Auto = AutoSave
+    Sample = EachSample
+    [Single]
 End Enum
 End Namespace
