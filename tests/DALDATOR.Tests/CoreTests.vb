@@ -112,6 +112,8 @@ Public Class CoreTests
         Assert.AreEqual("0950", DALDATOR.Core.Classes.Basics.EncodeValue(95, 10, CODING.Dec, 4))
         Assert.AreEqual(CHECKRESULT.Ok, DALDATOR.Core.Classes.Basics.CheckWriteAnswer("ok" & vbCr))
         Assert.AreEqual(CHECKRESULT.Err, DALDATOR.Core.Classes.Basics.GetAnswerResult("no"))
+        Assert.AreEqual(CInt(Palettes.MEDICAL1), DALDATOR.Core.Classes.Basics.GetEnumFromName("MEDICAL1", GetType(Palettes)))
+        Assert.AreEqual(-1, DALDATOR.Core.Classes.Basics.GetEnumFromName("USER9", GetType(Palettes)))
     End Sub
 
 

@@ -188,6 +188,18 @@ Namespace Classes
 
 #End Region
 
+#Region "Enums"
+
+        ''' <summary>
+        ''' The value of the member of enumType named name, or -1 when no member has that name.
+        ''' </summary>
+        Public Shared Function GetEnumFromName(ByVal name As String, ByVal enumType As Type) As Integer
+            If name Is Nothing OrElse Not [Enum].IsDefined(enumType, name) Then Return -1
+            Return Convert.ToInt32([Enum].Parse(enumType, name))
+        End Function
+
+#End Region
+
 #Region "Device values"
 
         ''' <summary>
