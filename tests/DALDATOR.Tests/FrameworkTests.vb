@@ -63,4 +63,28 @@ Public Class FrameworkTests
         CollectionAssert.AreEqual(New Object() {language, language}, seen)
     End Sub
 
+
+
+    <Test>
+    Public Sub TimeOut_StartsCountsAndStopsOnExpiryOrIgnore()
+        Using t As New DALDATOR.Framework.Core.Classes.TimeOutClass()
+            Dim raised As New List(Of String)
+            AddHandler t._ETimeOutExceedBegin, Sub(s, e) raised.Add("begin")
+            AddHandler t._ETimeOutExceeding, Sub(s, e) raised.Add("exceeding")
+            AddHandler t._ETimeOutExceeded, Sub(s, e) raised.Add("exceeded")
+            AddHandler t._ETimeOutIgnored, Sub(s, e) raised.Add("ignored")
+            t.Start(40)
+            Assert.IsTrue(t.IsRunning)
+            Assert.Throws(Of Exception)(Sub() t.SetTimeOut(10))
+            t.Start()
+            Threading.Thread.Sleep(60)
+            Assert.IsTrue(t.TimeOutExceeded())
+            Assert.IsFalse(CBool(t.Start()))
+            t.Start(1000)
+            t.Ignore()
+            Assert.IsFalse(t.IsRunning)
+            CollectionAssert.AreEqual(New String() {"begin", "exceeding", "exceeded", "begin", "ignored"}, raised)
+        End Using
+    End Sub
+
 End Class
