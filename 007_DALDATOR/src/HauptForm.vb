@@ -18,7 +18,8 @@ Public Class HauptForm
     Private Sub Form_DeviceParamUPP_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' The window state, ranges and folder saved on the last close come back first.
         _tool = New Core.Classes.ToolFormRestoreData(Me)
-        Core.Classes.FormEx.LoadFromSettings(Me._tool, My.Settings.loc, My.Settings.size, My.Settings.winState)
+        ' Nothing is saved before the first close (size 0, 0), and an empty bounds is refused.
+        If Not My.Settings.size.IsEmpty Then Core.Classes.FormEx.LoadFromSettings(Me._tool, My.Settings.loc, My.Settings.size, My.Settings.winState)
         If My.Settings.userRanges Is Nothing Then My.Settings.userRanges = New Specialized.StringCollection
         If My.Settings.sensorRanges Is Nothing Then My.Settings.sensorRanges = New Specialized.StringCollection
         For i As Integer = 0 To My.Settings.userRanges.Count - 1
