@@ -91,8 +91,8 @@ Public Class MeasurementControl
         Me.ExplorerEx1.ContextMenuStrip.Items.RemoveAt(1) ' // remove separator
         Me.ExplorerEx1.ContextMenuStrip.Items.RemoveAt(1) '    // remove "&Add new Sensor Transfer Function"
         Me._explorer = ExplorerEx1.Explorer
-        Me.ExplorerEx1.Explorer.OsiChannelSelector_Left.DropDownWidth = 3000
-        Me.ExplorerEx1.Explorer.OsiChannelSelector_Right.DropDownWidth = 3000
+        Me._explorer.OsiChannelSelector_Left.DropDownWidth = 3000
+        Me._explorer.OsiChannelSelector_Right.DropDownWidth = 3000
 
         Me.OfflineDir = CurDir()
         Me.OnlineDir = CurDir()
