@@ -162,6 +162,15 @@ Public Class PyrSaveLoadEventArgs : Inherits RaiseEventNameEventArgs
       Return _source
     End Get
   End Property
+  ''' <summary>
+  ''' The device or sensor the file is for.
+  ''' </summary>
+  Public ReadOnly Property Name As String
+    Get
+      If TypeOf _source Is DeviceCollection AndAlso epyr.devno > 0 Then Return CType(_source, DeviceCollection).Pyrometer(CUInt(epyr.devno), CUInt(epyr.senno)).ToString
+      Return String.Format("{0}", _source)
+    End Get
+  End Property
   Public Property Cancel As Boolean
     Get
       Return epyr.bcancel

@@ -6,4 +6,5 @@ Public Enum FileSaveReason
     SaveAs
     CloseProject
     PresetFile
+    Following_FStorageEnum
 End Enum

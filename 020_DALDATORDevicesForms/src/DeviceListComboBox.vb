@@ -28,7 +28,7 @@ Namespace DALDATOR.Devices.Forms
             DropDownHeight = 500
             ' Assigning through the property wires the WithEvents handlers and raises the change
             ' events.
-            Presentation = New DevicePresentation(Me, Nothing)
+            Presentation = New DevicePresentation(Me)
             AddHandler DrawItem, AddressOf DeviceListComboBox_DrawItem
         End Sub
 
@@ -56,13 +56,13 @@ Namespace DALDATOR.Devices.Forms
                          Enums.EventName.DevicesChanged,
                          Enums.EventName.DevicesClear,
                          Enums.EventName.DeviceClear,
-                         Enums.EventName.SensorClear,
+                         Enums.EventName.SensorRemoved,
                          Enums.EventName.DeviceUnlinked,
                          Enums.EventName.DiscoverFound,
                          Enums.EventName.ActiveChanged,
-                         Enums.EventName.RemoveDevices,
-                         Enums.EventName.AddDevice,
-                         Enums.EventName.RemoveDevice,
+                         Enums.EventName.RemoveAllCompleted,
+                         Enums.EventName.DeviceAdded,
+                         Enums.EventName.DeviceRemoved,
                          Enums.EventName.RefreshDevice,
                          Enums.EventName.RefreshDeviceCollection,
                          Enums.EventName.PropertyChanged,
@@ -83,9 +83,9 @@ Namespace DALDATOR.Devices.Forms
                 RemoveHandler SelectedIndexChanged, AddressOf DeviceListComboBox_SelectedIndexChanged
                 Select Case e.EventName
                     Case Enums.EventName.DevicesChanged, Enums.EventName.DeviceNameChanged, Enums.EventName.RecognizeChanged,
-                            Enums.EventName.DevicesClear, Enums.EventName.DeviceClear, Enums.EventName.SensorClear,
+                            Enums.EventName.DevicesClear, Enums.EventName.DeviceClear, Enums.EventName.SensorRemoved,
                             Enums.EventName.DeviceUnlinked, Enums.EventName.ActiveChanged,
-                            Enums.EventName.RemoveDevices, Enums.EventName.AddDevice, Enums.EventName.RemoveDevice,
+                            Enums.EventName.RemoveAllCompleted, Enums.EventName.DeviceAdded, Enums.EventName.DeviceRemoved,
                             Enums.EventName.RefreshDevice, Enums.EventName.RefreshDeviceCollection, Enums.EventName.PropertyChanged,
                             Enums.EventName.ClearSelected
 
@@ -212,6 +212,16 @@ Namespace DALDATOR.Devices.Forms
             e.ItemHeight = e.Graphics.MeasureString(Items(e.Index).ToString, Me.Font).Height
             e.ItemWidth += _yof
             e.ItemHeight += _yof * 2
+        End Sub
+
+        Private Sub DeviceListComboBox_DrawItem(sender As Object, e As DrawItemEventArgs)
+            e.DrawBackground()
+            If e.Index >= 0 Then
+                Using br As New SolidBrush(e.ForeColor)
+                    e.Graphics.DrawString(Items(e.Index).ToString, e.Font, br, e.Bounds.X + _yof \ 2, e.Bounds.Y + _yof)
+                End Using
+            End If
+            e.DrawFocusRectangle()
         End Sub
 
         ''' <summary>

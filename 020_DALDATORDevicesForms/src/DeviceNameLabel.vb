@@ -53,15 +53,15 @@ Namespace DALDATOR.Devices.Forms
 
                 Case Enums.EventName.CustomerEnum
 
-                Case Enums.EventName.File_OpenEnd
+                Case Enums.EventName.FileLoadCompleted
                     ' When a file open ends the parent text is cleared first. The check below may
                     ' then set it again to the presented Py.
                     Me.Presentation.Helper_SetParentText("")
 
-                Case Enums.EventName.File_SaveBegin
+                Case Enums.EventName.FileSaveBegin
                     ' Only saves with reason Following_FStorageEnum clear the parent text. The
                     ' cast throws if e.e is not a FileSaveBeginEventArgs.
-                    If CType(e.e, FileSaveBeginEventArgs).Reason <> Parameter.FileSaveReason.Following_FStorageEnum Then Return
+                    If CType(e.e, FileSaveBeginEventArgs).Reason <> FileSaveReason.Following_FStorageEnum Then Return
                     Me.Presentation.Helper_SetParentText("")
 
                 Case Enums.EventName.Control_Created
@@ -84,8 +84,8 @@ Namespace DALDATOR.Devices.Forms
             ' The parent text is set only for a presented Py, and only on property change, add
             ' end, or file open begin or end. An empty result leaves the text as it is.
             If Me.Presentation.PresentedObjectIsPy AndAlso (e.EventName = Enums.EventName.SourceObject_PropertyChanged OrElse e.EventName = Enums.EventName.SourceObject_Add_PyEnd) Then _perip = Me.Presentation.PresentedSourceObject.ToString
-            If Me.Presentation.PresentedObjectIsPy AndAlso e.EventName = Enums.EventName.File_OpenEnd Then _perip = Me.Presentation.PresentedSourceObject.ToString
-            If Me.Presentation.PresentedObjectIsPy AndAlso e.EventName = Enums.EventName.File_OpenBegin Then _perip = Me.Presentation.PresentedSourceObject.ToString
+            If Me.Presentation.PresentedObjectIsPy AndAlso e.EventName = Enums.EventName.FileLoadCompleted Then _perip = Me.Presentation.PresentedSourceObject.ToString
+            If Me.Presentation.PresentedObjectIsPy AndAlso e.EventName = Enums.EventName.FileLoadBegin Then _perip = Me.Presentation.PresentedSourceObject.ToString
             If _perip <> "" Then Me.Presentation.Helper_SetParentText(_perip)
 
         End Sub

@@ -24,7 +24,7 @@ Partial Friend Class DeviceParameterDisplayWithThresholdsTrackBarDoubleControl
         Me.Button_SwitchContactCld = New System.Windows.Forms.Button
         Me.Button_SwitchContactHot = New System.Windows.Forms.Button
         Me.DaldatorTrackBarDoubleControl1 = New DALDATOR.Framework.Core.Classes.DALDATORTrackBarDoubleControl
-        Me._carsys = New DALDATOR.Framework.Core.Obsolete.Classes._DaldatorCarSystemControl
+        Me._carsys = New DALDATOR.Core.Obsolete.Classes._DaldatorCarSystemControl
         Me.Button_SwitchContactCldHys = New System.Windows.Forms.Button
         Me.Button_SwitchContactHotHys = New System.Windows.Forms.Button
         CType(Me._carsys, System.ComponentModel.ISupportInitialize).BeginInit()
@@ -216,6 +216,6 @@ Partial Friend Class DeviceParameterDisplayWithThresholdsTrackBarDoubleControl
     Public WithEvents Button_SwitchContactCldHys As System.Windows.Forms.Button
     Public WithEvents Button_SwitchContactHotHys As System.Windows.Forms.Button
 
-    Friend WithEvents _carsys As DALDATOR.Framework.Core.Obsolete.Classes._DaldatorCarSystemControl
+    Friend WithEvents _carsys As DALDATOR.Core.Obsolete.Classes._DaldatorCarSystemControl
 End Class
 End Namespace

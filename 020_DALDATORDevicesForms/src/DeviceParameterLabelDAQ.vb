@@ -57,12 +57,12 @@ Public Class DeviceParameterLabelDAQ
     Private Sub DeviceParameterLabelDAQ_QueueParameterTaskRequired(ByVal sender As Object, _
                                                                   ByVal e As System.EventArgs) _
                                                                   Handles Me.QueueParameterTaskRequired
-        Helper_QueueReadParameterProperty(Me, e)
+        Presentation.Helper_QueueReadParameterProperty(Me, e)
     End Sub
 
     Private Sub DeviceParameterLabelDAQ_ReadParameterCompleted(ByVal sender As Object, _
                                                                ByVal e As RaiseEventArgs) Handles Me.ReadParameterCompleted
-        Helper_QueueReadParameterProperty(Me, e)
+        Presentation.Helper_QueueReadParameterProperty(Me, e)
 
 
     End Sub

@@ -79,7 +79,7 @@ Public Class DeviceParameterTabControl
         Else
             Select Case e.EventName
                 Case Enums.EventName.ALL_BUT_REMOVED
-                Case Enums.EventName.DISCOVERPENDING, _
+                Case Enums.EventName.DiscoverBegin, _
                      Enums.EventName.LOADPENDING
                     ' Pending discover, load or unload clears all pages before the new device data
                     ' arrives.

@@ -46,7 +46,7 @@ Public MustInherit Class DeviceProgressBar
 
     Public Sub New()
         MyBase.New()
-        Me.Presentation = New DevicePresentation(Me, Nothing)
+        Me.Presentation = New DevicePresentation(Me)
         ctr()
     End Sub
     Public Sub New(py As DALDATOR.Devices.Py)
@@ -64,7 +64,7 @@ Public MustInherit Class DeviceProgressBar
     ''' <summary>
     ''' Invoke is synchronous, so the thread raising the event waits until the bar has updated. The
     ''' Connect, Load and Pyr bars always go through UpdateProgressStateBySourceObject. Any other
-    ''' bar, such as the Discover bar, reacts only to IF_PROGRESS and IF_LOAD, and only while a
+    ''' bar, such as the Discover bar, reacts only to DiscoverProgressed and LoadProgressed, and only while a
     ''' device collection is presented.
     ''' </summary>
     Protected Overridable Sub _presentation_SourceObjectRaisingEvent(e As DALDATOR.Devices.RaiseEventArgs) Handles _presentation.SourceObjectRaisingEvent
@@ -80,7 +80,7 @@ Public MustInherit Class DeviceProgressBar
                     UpdateProgressStateBySourceObject(e)
                 Else
                     Select Case e.EventName
-                        Case Enums.EventName.IF_PROGRESS, Enums.EventName.IF_LOAD
+                        Case Enums.EventName.DiscoverProgressed, Enums.EventName.LoadProgressed
                             UpdatePresentation(e.e)
                     End Select
                 End If
@@ -95,9 +95,9 @@ Public MustInherit Class DeviceProgressBar
         ' ProgressText2 read state from this object.
         _connecting_sourceobject = Presentation.GetSourceObjectFromRaisedEvent(e)
         Select Case e.EventName
-            Case Enums.EventName.IF_CONNECT, Enums.EventName.IF_LOAD
+            Case Enums.EventName.ConnectingProgressed, Enums.EventName.LoadProgressed
                 UpdatePresentation(e.e)
-            Case Enums.EventName.IF_SAVELOAD_PYR
+            Case Enums.EventName.PyrSaveLoad
                 UpdatePresentation4Pyr(e.e)
         End Select
     End Sub

@@ -64,18 +64,18 @@ Namespace DALDATOR.Devices.Forms
 
 
         ''' <summary>
-        ''' Only PROGRESSED carries values; PROGRESSING and IDISPOSED pass Nothing, which leaves the
+        ''' Only RemoveAllProgressed carries values; RemoveAllBegin and Disposed pass Nothing, which leaves the
         ''' bar as it is.
         ''' </summary>
         Private Sub _presentation_2_SourceObjectRaisingEvent(e As RaiseEventArgs) Handles _presentation_2.SourceObjectRaisingEvent
             Select Case e.EventName
-                Case Enums.EventName.PROGRESSING, Enums.EventName.PROGRESSED, Enums.EventName.IDISPOSED
+                Case Enums.EventName.RemoveAllBegin, Enums.EventName.RemoveAllProgressed, Enums.EventName.Disposed
                     Select Case e.EventName
-                        Case Enums.EventName.IDISPOSED
+                        Case Enums.EventName.Disposed
                             UpdatePresentation(Nothing)
-                        Case Enums.EventName.PROGRESSING
+                        Case Enums.EventName.RemoveAllBegin
                             UpdatePresentation(Nothing)
-                        Case Enums.EventName.PROGRESSED
+                        Case Enums.EventName.RemoveAllProgressed
                             UpdatePresentation(e.e)
 
                             Dim isgooddpth As Boolean = Thread.CurrentThread.IsBackground
@@ -124,8 +124,8 @@ Namespace DALDATOR.Devices.Forms
                     Return False
                 ElseIf Presentation.RemoveAllRunning Then
                     Return True
-                ElseIf TypeOf PresentedObject Is Interfaces.IDisposable Then
-                    Return (CType(PresentedObject, Interfaces.IDisposable)).IsDisposing
+                ElseIf TypeOf PresentedObject Is DALDATOR.Devices.Interfaces.IDisposable Then
+                    Return (CType(PresentedObject, DALDATOR.Devices.Interfaces.IDisposable)).IsDisposing
                 Else
                     Return False
                 End If

@@ -165,7 +165,7 @@ Public Class DevicePyrTaskButton
         Select Case e.EventName
 
             Case Enums.EventName.Deserialized, Enums.EventName.AfterSerialized, Enums.EventName.BeforeDeserialization,
-                  Enums.EventName.LoadingComplete, Enums.EventName.SaveCompleted, Enums.EventName.ReloadCompleted,
+                  Enums.EventName.LoadCompleted, Enums.EventName.SaveCompleted, Enums.EventName.ReloadCompleted,
                   Enums.EventName.BackupCompleted
 
                 ' Events from other threads are marshalled to the UI thread; without a window

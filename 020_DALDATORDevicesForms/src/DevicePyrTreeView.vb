@@ -356,7 +356,7 @@ Namespace DALDATOR.Devices.Forms
 
             Me.Enabled = True
             Select Case e.EventName
-                Case Enums.EventName.PyrSaveLoadEventArgs
+                Case Enums.EventName.PyrSaveLoad
                     With CType(e.e, PyrSaveLoadEventArgs)
                         .HresultHandled = True ' to secure the else part of test in API (setting hresult from API)
                         Presentation.UseWaitCursor = .epyr.brunning

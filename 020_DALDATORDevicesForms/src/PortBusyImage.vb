@@ -181,10 +181,10 @@ Public Class PortBusyImage
     ''' </summary>
     Protected Overridable Sub _presentation_SourceObjectRaisingEvent(e As RaiseEventArgs) Handles _presentation.SourceObjectRaisingEvent
         Select Case CType(e.EventName, Enums.EventName)
-            Case EventName.PortBusyRaisingEvent
+            Case EventName.PortBlocked
                 _e = e.e
                 _bl = True
-            Case EventName.PortFreeRaisingEvent
+            Case EventName.PortReleased
                 _bl = False
         End Select
     End Sub

@@ -65,12 +65,12 @@ Public Class DevicePyrForm
     ' gone, are dropped.
     If Not IsHandleCreated Then Exit Sub
     Select Case e.EventName
-      Case Enums.EventName.EventError
+      Case Enums.EventName.Exception
         ' The event may come from a worker thread. Invoke runs the handler on the UI thread and
         ' waits for it to finish.
         Invoke(New WaitCallback(AddressOf errorhandler), e.e)
         Exit Sub
-      Case Enums.EventName.PyrSaveOrLoad
+      Case Enums.EventName.PyrSaveLoad
         Dim saveLoadArgs As PyrSaveLoadEventArgs = DirectCast(e.e, PyrSaveLoadEventArgs)
         With saveLoadArgs
           If IsHandleCreated Then
@@ -116,6 +116,11 @@ Public Class DevicePyrForm
   End Sub
   Private Sub setFormText(ByVal s As String)
     Text = s
+  End Sub
+  Private Sub setFormIcon(ByVal e As PyrSaveLoadEventArgs)
+    With e.epyr
+      Icon = If(.bsave, Resources22.save, If(.bload, Resources22.load, If(.bdelete, Resources22.del, Resources22.pyr)))
+    End With
   End Sub
   Private Overloads Sub errorhandler(ByVal e As ExceptionEventArgs)
     If Visible Then

@@ -32,6 +32,10 @@ Namespace API.Pyr
       Public paramcurvalue As String
     End Class
 
+    Public Class PyrFile
+      Public bsenfile As Boolean
+    End Class
+
     <DebuggerDisplay("{mainfile}")>
     Public Class PyrSaveLoadEventArgs
       Public bsave, bload, bdelete, bprint As Boolean
@@ -45,6 +49,7 @@ Namespace API.Pyr
       Public bcancel As Boolean
       Public bContinue As Boolean = True
       Public mainfile As String
+      Public efile As New PyrFile
       Public devno, senno, sencnt As Integer
     End Class
 
@@ -264,7 +269,8 @@ Namespace API.Pyr
 
     Private Function NewArgs(task As Task, file As String, t As Target) As PyrSaveLoadEventArgs
       Return New PyrSaveLoadEventArgs With {.bsave = task = Pyr.Task.Save, .bload = task = Pyr.Task.Load, .bdelete = task = Pyr.Task.Delete, .bprint = task = Pyr.Task.Print,
-                                            .mainfile = file, .devno = t.DevNo, .senno = t.SenNo, .sencnt = t.SenCnt}
+                                            .mainfile = file, .efile = New PyrFile With {.bsenfile = String.Equals(IO.Path.GetExtension(file), ".sen", StringComparison.OrdinalIgnoreCase)},
+                                            .devno = t.DevNo, .senno = t.SenNo, .sencnt = t.SenCnt}
     End Function
 
     ''' <summary>
