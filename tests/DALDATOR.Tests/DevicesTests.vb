@@ -169,4 +169,26 @@ Public Class DevicesTests
         End Try
     End Sub
 
+    <Test>
+    Public Sub DeviceListComboBox_ListsTheDevicesAndSensorsTheCollectionFinds()
+        Dim done As New Threading.ManualResetEvent(False)
+        AddHandler _devs.DiscoverCompleted, Sub(sender, e) done.Set()
+        Using form As New Windows.Forms.Form()
+            Dim cb As New DALDATOR.Devices.Forms.DeviceListComboBox()
+            form.Controls.Add(cb)
+            form.Show()
+            cb.PresentedObject = _devs
+            _devs.DiscoverAsync()
+            Dim until As DateTime = DateTime.Now.AddSeconds(10)
+            Do Until done.WaitOne(10) OrElse DateTime.Now > until
+                Windows.Forms.Application.DoEvents()
+            Loop
+            Windows.Forms.Application.DoEvents()
+            Assert.IsTrue(done.WaitOne(0), String.Join(vbLf, _errors))
+            Dim dev As Device = OnComPorts(_devs.ToArray())(1)
+            Assert.IsTrue(cb.Items.Contains(dev))
+            Assert.IsTrue(cb.Items.Contains(dev.Sensors(1)))
+        End Using
+    End Sub
+
 End Class
