@@ -74,12 +74,12 @@ Public Class DeviceParameterListTreeView
     End Sub
 
     Private Sub _presentation_SourceObjectRaisingEvent(ByVal e As DALDATOR.Devices.RaiseEventArgs) Handles _presentation.SourceObjectRaisingEvent
-        ' Skips the rebuild when there is nothing to show. Only Init and PropertyChanged from the
+        ' Skips the rebuild when there is nothing to show. Only LoadCompleted and PropertyChanged from the
         ' source object rebuild the list.
         If Me.IsVisible = False Then Return
 
         Select Case e.EventName
-            Case Framework.Core.Enums.EventName.Init, Framework.Core.Enums.EventName.PropertyChanged
+            Case Enums.EventName.LoadCompleted, Enums.EventName.PropertyChanged
                 Me.UpdatePresentation()
         End Select
     End Sub
@@ -98,7 +98,7 @@ Public Class DeviceParameterListTreeView
         Nodes.Clear()
 
         Dim params As ParameterHeader() = Nothing
-        Select Case _presentation.ToolSettings.To(Of DeviceParameterListSettings).ToDeviceParameterListSettings.ShowOption
+        Select Case _presentation.ToolSettings.To.ToDeviceParameterListSettings.ShowOption
             Case DeviceParameterListToolShowOption.AvailableParameters
                 params = DALDATOR.MySettings.DllDeviceSettings.AvailableParameterHeaders
             Case DeviceParameterListToolShowOption.SupportedParameters
@@ -127,7 +127,7 @@ Public Class DeviceParameterListTreeView
     ReadOnly Property IsVisible() As Boolean
         Get
             If Presentation IsNot Nothing Then
-                Select Case Presentation.ToolSettings.To(Of DeviceParameterListSettings).ToDeviceParameterListSettings.ShowOption
+                Select Case Presentation.ToolSettings.To.ToDeviceParameterListSettings.ShowOption
                     Case DeviceParameterListToolShowOption.AvailableParameters
                         Return True
                     Case DeviceParameterListToolShowOption.SupportedParameters
@@ -152,8 +152,8 @@ Public Class DeviceParameterListTreeView
     ReadOnly Property DesignMode() As Boolean _
     Implements IDeviceDesignModeProperty.DesignMode
         Get
-            ' Requires a Presentation. The base DesignMode is passed through Presentation.Value.
-            Return Presentation.Value(MyBase.DesignMode)
+            ' Requires a Presentation. The base DesignMode is passed through Presentation's default property.
+            Return Presentation(MyBase.DesignMode)
         End Get
     End Property
 

@@ -9,6 +9,7 @@ Partial Class DeviceParameterParametrizingComboBoxV1
 
     End Sub
 
+    Private components As System.ComponentModel.IContainer
     Friend WithEvents DeviceParameterComboBox1 As DALDATOR.Devices.Forms.DeviceParameterComboBox
     Friend WithEvents ToolTip1 As System.Windows.Forms.ToolTip
     Friend WithEvents LabelParameterName As System.Windows.Forms.Label

@@ -36,10 +36,10 @@ Public Class DeviceParameterParametrizingComboBoxV1
     Private Sub DeviceParameterParametrizingComboBoxV1_PresentationSourceObjectRaiseEvent(ByVal sender As Object, _
                                                                                         ByVal e As DALDATOR.Devices.RaiseEventArgs) Handles Me.PresentationSourceObjectRaiseEvent
         Select Case e.EventName
-            Case DALDATOR.Devices.Forms.Enums.EventName.ParameterHeaderCollectionChanged
+            Case Enums.EventName.ParameterHeader
                 ' Only header changes that match this parameter, property and mask refresh the
                 ' label.
-                If Helper_eValidForMyPresentedParameter(e, Me.PresentedParameter, Me.PresentedParameterProperty, Me.Settings.Masked) Then
+                If Presentation.Helper_eValidForMyPresentedParameter(e, Me.PresentedParameter, Me.PresentedParameterProperty, Me.Settings.Masked) Then
                     Me.UpdatePresentationPart2(e.e)
                 End If
         End Select
@@ -73,13 +73,13 @@ Public Class DeviceParameterParametrizingComboBoxV1
         ' Without a header the name is cleared but the tooltip keeps its previous text.
         If Me.PresentedParameterHeader Is Nothing Then Me.LabelParameterName.Text = "" : Return
         Me.LabelParameterName.Text = Me.PresentedParameterHeader.FullName
-        Dim sToolTip As String = Helper_GetToolTipParameterNameValueText(Me.PresentedParameterHeader)
+        Dim sToolTip As String = Presentation.Helper_GetToolTipParameterNameValueText(Me.PresentedParameterHeader)
 
         ' e is Nothing when called from UpdatePresentation, so the min/max line only appears after
         ' a header change event.
         If e IsNot Nothing Then
 
-            Dim sToolTip2 As String = Helper_GetToolTipParameterMinMaxText(e)
+            Dim sToolTip2 As String = Presentation.Helper_GetToolTipParameterMinMaxText(e)
             If sToolTip2 <> "" Then
                 sToolTip &= vbCrLf & sToolTip2
             End If

@@ -170,11 +170,11 @@ Public Class DevicesTests
     End Sub
 
     <Test>
-    Public Sub DeviceListComboBox_ListsTheDevicesAndSensorsTheCollectionFinds()
+    Public Sub ToolBoxDeviceListCombobox_ListsTheDevicesAndSensorsTheCollectionFinds()
         Dim done As New Threading.ManualResetEvent(False)
         AddHandler _devs.DiscoverCompleted, Sub(sender, e) done.Set()
         Using form As New Windows.Forms.Form()
-            Dim cb As New DALDATOR.Devices.Forms.DeviceListComboBox()
+            Dim cb As New DALDATOR.Devices.Forms.ToolBox.DeviceListCombobox()
             form.Controls.Add(cb)
             form.Show()
             cb.PresentedObject = _devs
@@ -188,6 +188,19 @@ Public Class DevicesTests
             Dim dev As Device = OnComPorts(_devs.ToArray())(1)
             Assert.IsTrue(cb.Items.Contains(dev))
             Assert.IsTrue(cb.Items.Contains(dev.Sensors(1)))
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub DeviceParameterListTreeView_ListsTheSupportedParametersOfItsDevice()
+        _devs.Discover()
+        Dim dev As Device = _devs(0)
+        Using tv As New DALDATOR.Devices.Forms.DeviceParameterListTreeView()
+            tv.PresentedObject = dev
+            tv.UpdatePresentation()
+            Dim names = dev.SupportedParameterHeaders.Select(Function(h) h.FullName).ToArray()
+            Assert.IsTrue(names.Length > 0)
+            CollectionAssert.AreEqual(names, tv.Nodes.Cast(Of Windows.Forms.TreeNode)().Select(Function(n) n.Text).ToArray())
         End Using
     End Sub
 

@@ -318,6 +318,11 @@ Namespace DALDATOR.Devices.Forms.Settings
         Return DirectCast(_settings, DeviceParameterThresholdSettings)
       End Get
     End Property
+    Public ReadOnly Property ToDeviceParameterListSettings As DeviceParameterListSettings
+      Get
+        Return DirectCast(_settings, DeviceParameterListSettings)
+      End Get
+    End Property
   End Class
 
 End Namespace
