@@ -164,5 +164,11 @@ Partial Public Module Enums
         VcopmdChangeMode
         collectionCleared
         collectionInitializing
+        LoadFromStreamCompleted
+        SaveToStreamCompleted
+        UserTrackbarToolLeft
+        UserTrackbarToolRight
+        ReadParameterProperty
+        ReadParameterPropertyMasked
     End Enum
 End Module

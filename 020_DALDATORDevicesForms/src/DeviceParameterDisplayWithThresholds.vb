@@ -6,6 +6,16 @@ Partial Public Class DeviceParameterDisplayWithThresholds
 
     Private _a As Integer = 0
     Private _lastusedcolor As Color = Color.Empty
+    Private _padt_busy As Boolean
+    Private _masked As Boolean
+    Private _form_resizing As Boolean
+    Private _displayrect As Rectangle
+    Private _labels As Label()
+    Friend _label_LT, _label_LB, _label_RT, _label_RB, _label_L_, _label_R_, _label_vl As Label
+    Friend _eP As PresentingDataEventArgs
+    Private _eR As ReadParameterCompletedEventArgs
+    Private _thresholdinitialized As Boolean
+    Private _tooltip As ToolTip
 
 #Region "constructors"
     Public Sub New()
@@ -88,7 +98,7 @@ Partial Public Class DeviceParameterDisplayWithThresholds
 
             ' Both stream events write the selectors' state, and the handler returns without
             ' requesting a new read.
-            Case Enums.EventName.SaveToStream, Enums.EventName.LoadFromStreamCompleted
+            Case Enums.EventName.FileStreamSaving, Enums.EventName.LoadFromStreamCompleted
 
                 DoubleTrackbar1.DeviceParameterFunctionSelectorHot.SaveToStream(e.e)
                 DoubleTrackbar1.DeviceParameterFunctionSelectorCld.SaveToStream(e.e)
@@ -111,7 +121,7 @@ Partial Public Class DeviceParameterDisplayWithThresholds
 
                         Select Case CType(upea.e, Settings.DevicePresentationSettingChangedEventArgs).SettingName
 
-                            Case Forms.Settings.SettingName.FontHighPercent, Forms.Settings.SettingName.FontLowPercent, Forms.Settings.SettingName.Masked
+                            Case Forms.Settings.SettingName.FontHighPercent, Forms.Settings.SettingName.FontLowPercent, Forms.Settings.SettingName.ParamMasked
                             Case Else
                                 Return
                         End Select
@@ -149,7 +159,7 @@ Partial Public Class DeviceParameterDisplayWithThresholds
 
     Private Sub DeviceParameterDisplayWithThresholds_PresentationSourceObjectRaiseEvent(ByVal sender As Object, ByVal e As RaiseEventArgs) Handles Me.PresentationSourceObjectRaiseEvent
 
-        If e.EventName = Enums.EventName.SaveToStream OrElse e.EventName = Enums.EventName.LoadFromStreamCompleted Then
+        If e.EventName = Enums.EventName.FileStreamSaving OrElse e.EventName = Enums.EventName.LoadFromStreamCompleted Then
             DoubleTrackbar1.DeviceParameterFunctionSelectorHot.SaveToStream(e.e)
             DoubleTrackbar1.DeviceParameterFunctionSelectorCld.SaveToStream(e.e)
         End If
@@ -157,12 +167,12 @@ Partial Public Class DeviceParameterDisplayWithThresholds
         If Presentation.Helper_eValidForMyPresentedSourceObject(e) AndAlso _
             Presentation.Helper_eValidForMyPresentedParameter(e, PresentedParameter, PresentedParameterProperty, Settings.To().ToDeviceParameterSettings.Masked) Then
             Select Case e.EventName
-                Case Enums.EventName.LoadFromStream, Enums.EventName.SaveToStream, Enums.EventName.LoadFromStreamCompleted, Enums.EventName.SaveToStreamCompleted, Enums.EventName.FileLoad, Enums.EventName.FileLoadCompleted, Enums.EventName.FileSave
+                Case Enums.EventName.FileStreamLoading, Enums.EventName.FileStreamSaving, Enums.EventName.LoadFromStreamCompleted, Enums.EventName.SaveToStreamCompleted, Enums.EventName.FileLoadBegin, Enums.EventName.FileLoadCompleted, Enums.EventName.FileSaveBegin
 
                 Case Enums.EventName.FileSaveCompleted
 
                     Select Case CType(e.e, FileSaveCompletedEventArgs).Reason
-                        Case FileSaveReason.ClearAndDispose
+                        Case FileSaveReason.CloseProject
                             PresentedObject = Nothing
 
 
@@ -810,6 +820,13 @@ Partial Public Class DeviceParameterDisplayWithThresholds
         Private _backcolor As Color = Color.Empty
         Private _framecolor As Color = Color.Empty
         Private _stringformat As System.Drawing.StringFormat = New System.Drawing.StringFormat
+        Private AutoTextSize As Boolean
+        Private SelectedNumber As String
+        Private _rect As Rectangle
+        Private _text, _textmaximum, _txtmax, _font_name As String
+        Private _font As Font
+        Private _rect_size As Size
+        Private _textalign As ContentAlignment
 
         Private Sub _tool_Disposed(sender As Object, e As System.EventArgs) Handles _tool.Disposed
             Dispose()

@@ -171,7 +171,7 @@ Partial Friend Class DeviceParameterDisplayWithThresholdsTrackBarDoubleControl
             End Using
         End If
 
-        Me._carsys.DrawRangeYticks(barForecolor, DALDATOR.Framework.Core.Enums.ScalingTickOption.TickTwoSides)
+        Me._carsys.DrawRangeYticks(barForecolor, DALDATOR.Core.Enums.ScalingTickOption.TickTwoSides)
         Me._carsys.DrawRangeYscaling(barForecolor, System.Drawing.ContentAlignment.MiddleCenter)
     End Sub
 

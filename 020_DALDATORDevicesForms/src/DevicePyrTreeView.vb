@@ -187,6 +187,21 @@ Namespace DALDATOR.Devices.Forms
         ''' <summary>
         ''' Always reports visible, as the string "True".
         ''' </summary>
+        ''' <summary>
+        ''' The node images in the order of img, and the expand/collapse context menu.
+        ''' </summary>
+        Private Sub ctr()
+            ImageList = New ImageList()
+            For Each bmp In {API.Resources22.ok16, API.Resources22.err16, API.Resources22.Wait16x16, API.Resources22.del16, API.Resources22.print16}
+                ImageList.Images.Add(If(bmp, New Bitmap(16, 16)))
+            Next
+            _menu = New ContextMenuStrip()
+            _menu_expand = New ToolStripMenuItem("Expand", Nothing, AddressOf _menu_Click)
+            _menu_collapse = New ToolStripMenuItem("Collapse", Nothing, AddressOf _menu_Click)
+            _menu.Items.AddRange({_menu_expand, _menu_collapse})
+            ContextMenuStrip = _menu
+        End Sub
+
         Private Sub _presentation_SetVisible(ByRef value As String, ByVal e As EventArgs) Handles _presentation.SetVisible
             value = CStr(True)
         End Sub
@@ -368,21 +383,21 @@ Namespace DALDATOR.Devices.Forms
                             ' Continue is the default. Only No or Cancel clears it, and a message
                             ' that is neither a question nor information shows nothing and
                             ' continues.
-                            .bContinue = True
+                            .epyr.bContinue = True
                             Dim ret As DialogResult
                             If .epyr.emsgbox.bquestion Then
                                 ret = CheckMessageBox.Show(smsgbox, Me.Settings.bDontShowMsgBoxAgain, "Continue?", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button1)
                                 If ret = DialogResult.Yes Then
                                     Return 'Continue
                                 Else
-                                    .bContinue = False
+                                    .epyr.bContinue = False
                                 End If
                             ElseIf .epyr.emsgbox.binformation Then
                                 ret = CheckMessageBox.Show(smsgbox, Me.Settings.bDontShowMsgBoxAgain, "Information", MessageBoxButtons.OKCancel, MessageBoxIcon.Information, MessageBoxDefaultButton.Button1)
                                 If ret <> DialogResult.Cancel Then
                                     Return 'Continue
                                 Else
-                                    .bContinue = False
+                                    .epyr.bContinue = False
                                     ' Only the Information box sets Cancel. Answering No to a
                                     ' question clears bContinue alone.
                                     .Cancel = True

@@ -49,5 +49,7 @@ Public Enum SettingName
     bForceDiscoverForNullLoadedDeviceCount
     ParentActiveProperty
     CfgFile
+    FontHighPercent
+    FontLowPercent
 End Enum
 End Namespace

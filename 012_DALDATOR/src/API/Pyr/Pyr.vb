@@ -50,6 +50,7 @@ Namespace API.Pyr
       Public bContinue As Boolean = True
       Public mainfile As String
       Public efile As New PyrFile
+      Public ErrorMessage As String = ""
       Public devno, senno, sencnt As Integer
     End Class
 
@@ -233,7 +234,7 @@ Namespace API.Pyr
         e.bprogressed = True
         e.hresult = CType(CInt(errno), Err.Err.ERR)
         e.eprogressed = New PyrProgressed With {.bstreamed = e.hresult = Err.Err.ERR.ERR_SUCCESS, .paramnumber = number, .paramname = name, .paramoldvalue = old, .paramnewvalue = value, .paramcurvalue = cur}
-        If e.hresult <> Err.Err.ERR.ERR_SUCCESS Then lasterror = String.Format("{0}: {1}", name, Err.Err.ReadErrorMessage(errno))
+        If e.hresult <> Err.Err.ERR.ERR_SUCCESS Then e.ErrorMessage = Err.Err.ReadErrorMessage(errno) : lasterror = String.Format("{0}: {1}", name, e.ErrorMessage)
         If Raise(onpyr, e) Then Return Canceled()
       Next
       Return lasterror
