@@ -262,6 +262,10 @@ Namespace DALDATOR.Devices.Forms
 
 #Region "dim _add_childern_count As Integer rw "
         Dim _add_childern_count As Integer
+        Private __keeplive As Boolean = True
+        Friend __childs As New List(Of Control)
+        Private _filesavereason As FileSaveReason
+        Private _menu As Control
 #End Region
 
 #Region "private sub ctr_grid()"
@@ -489,9 +493,9 @@ Exitpoint:
                 Return
             End If
             Select Case e.EventName
-                Case Enums.EventName.OBJECT_DISPOSE_BEGIN
+                Case Enums.EventName.Disposing
                     DisposeChildren()
-                Case Enums.EventName.FILE_SAVE_BEGIN
+                Case Enums.EventName.FileSaveBegin
 
                     Dim saveArgs = CType(e.e, FileSaveBeginEventArgs)
 
@@ -499,7 +503,7 @@ Exitpoint:
                     ' children are disposed after they have saved.
                     _filesavereason = saveArgs.Reason
 
-                Case Enums.EventName.FILE_STREAM_SAVE_BEGIN
+                Case Enums.EventName.FileStreamSaveBegin
 
 
 
@@ -512,7 +516,7 @@ Exitpoint:
                     Next
 
 
-                    If _filesavereason = FileSaveReason.CONTENT_SAVE_REASON Then
+                    If _filesavereason = FileSaveReason.CloseProject Then
                         DisposeChildren()
                     End If
 
@@ -566,7 +570,7 @@ Exitpoint:
         ''' </summary>
         Private Sub _presentation_ToolSettingChanged_2(sender As Object, e As DevicePresentationSettingChangedEventArgs) Handles _presentation.ToolSettingChanged
             Select Case e.SettingName
-                Case SettingName.DeviceParameterContainerToolShowOption, SettingName.AutoGainControl, SettingName.DeviceParameterContainerShowOptionHide
+                Case SettingName.ParamContainerShowOption, SettingName.AutoGainControl, SettingName.DeviceParameterContainerShowOptionHide
                     DisposeChildren()
                     UpdateChildren()
             End Select
@@ -698,7 +702,7 @@ Exitpoint:
                 ' Returns the first control that matches none of the parameters, or Nothing when
                 ' all match.
                 If FindPahdByControl(c, parameters) = False Then
-                    If Not TypeOf c Is MenuStrip Then
+                    If Not TypeOf c Is System.Windows.Forms.MenuStrip Then
                         Return c
                     End If
                 End If

@@ -25,6 +25,13 @@ Public Class DevicePyrControl
         Me.New(Nothing, Nothing)
     End Sub
 
+    Sub New(ByVal py As Py, ByVal settings As DevicePyrSettings)
+        InitializeComponent()
+        AddHandler PresentedObjectChanged, AddressOf DevicePyrControl_PresentedObjectChanged
+        AddHandler DevicePyrTreeView1.PresentationSettingChanged, AddressOf DevicePyrTreeView1_PresentationSettingChanged
+        Presentation = New DevicePresentation(Me, py, settings)
+    End Sub
+
     ''' <summary>
     ''' One handler serves both menu items. Finally re-reads the setting, so the check marks show
     ''' the value actually stored even when the assignment throws.

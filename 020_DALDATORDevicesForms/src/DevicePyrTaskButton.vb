@@ -32,6 +32,14 @@ Public Class DevicePyrTaskButton
     ''' One event, created unsignaled, is handed to every task call and to the dialog.
     ''' </summary>
     Private _autoresetevent As New System.Threading.AutoResetEvent(False)
+    ''' <summary>
+    ''' The button's image tells the kind of task: delete, print, load/restore or save/backup.
+    ''' </summary>
+    Private Sub SetButtonImage()
+        Dim task As String = Settings.PyrTask.ToString
+        Image = If(task.StartsWith("Delete"), API.Resources22.del16, If(task.StartsWith("Print"), API.Resources22.print16,
+                If(task.StartsWith("Load") OrElse task.StartsWith("Restore"), API.Resources22.open16, If(task = "None", Nothing, API.Resources22.save16))))
+    End Sub
     Private Sub DevicePyrTaskButton_PresentationSettingChanged(ByVal sender As Object, ByVal e As Settings.DevicePresentationSettingChangedEventArgs) Handles Me.PresentationSettingChanged
         If e.SettingName = Forms.Settings.SettingName.PyrTask Then
             SetButtonImage()

@@ -13,5 +13,6 @@ Public Enum UpdatePresentationReason
 	SettingChanged
 	SettingsChanged
 	ConnectionNotification
+	Generic
 End Enum
 End Namespace

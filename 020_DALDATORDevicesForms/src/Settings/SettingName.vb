@@ -51,5 +51,7 @@ Public Enum SettingName
     CfgFile
     FontHighPercent
     FontLowPercent
+    AutoGainControl
+    DeviceParameterContainerShowOptionHide
 End Enum
 End Namespace
