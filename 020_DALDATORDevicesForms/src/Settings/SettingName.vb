@@ -49,5 +49,9 @@ Public Enum SettingName
     bForceDiscoverForNullLoadedDeviceCount
     ParentActiveProperty
     CfgFile
+    FontHighPercent
+    FontLowPercent
+    AutoGainControl
+    DeviceParameterContainerShowOptionHide
 End Enum
 End Namespace
