@@ -95,6 +95,8 @@ Partial Public Class DeviceListTreeView
     ''' </summary>
     Public Sub New(py As Py)
         MyBase.New()
+        ' The nodes add their images to this list, one per image key (TreeNodeEx.UpdateImageKey).
+        ImageList = New ImageList()
         Presentation = New DeviceListPresentation(Me, py, CreateSettings())
         AddHandler Me.AfterSelect, AddressOf _presentation._parent_SelectedItemChanged
         UpdateMySettings()

@@ -204,4 +204,36 @@ Public Class DevicesTests
         End Using
     End Sub
 
+    <Test>
+    Public Sub ToolBoxDeviceListTreeView_ShowsTheDevicesAndSensorsTheCollectionFinds()
+        Using form As New Windows.Forms.Form()
+            Dim tv As New DALDATOR.Devices.Forms.ToolBox.DeviceListTreeView()
+            form.Controls.Add(tv)
+            form.Show()
+            Dim done As New Threading.ManualResetEvent(False)
+            AddHandler _devs.DiscoverCompleted, Sub(sender, e) done.Set()
+            tv.PresentedObject = _devs
+            _devs.DiscoverAsync()
+            Dim shown As New List(Of Py)
+            Dim walk As Action(Of Windows.Forms.TreeNodeCollection) =
+                Sub(nodes)
+                    For Each n As Windows.Forms.TreeNode In nodes
+                        If TypeOf n Is DALDATOR.Devices.Forms.DeviceListTreeView.TreeNodeEx Then shown.Add(CType(n, DALDATOR.Devices.Forms.DeviceListTreeView.TreeNodeEx).SourceObject)
+                        walk(n.Nodes)
+                    Next
+                End Sub
+            ' The tree is rebuilt on the UI thread when the discovery's completion reaches it.
+            Dim until As DateTime = DateTime.Now.AddSeconds(10)
+            Dim sensor As Py = Nothing
+            Do
+                Windows.Forms.Application.DoEvents()
+                If done.WaitOne(0) AndAlso sensor Is Nothing Then sensor = OnComPorts(_devs.ToArray())(1).Sensors(1)
+                shown.Clear()
+                walk(tv.Nodes)
+            Loop Until (sensor IsNot Nothing AndAlso shown.Contains(sensor)) OrElse DateTime.Now > until
+            Assert.IsTrue(done.WaitOne(0), String.Join(vbLf, _errors))
+            CollectionAssert.IsSubsetOf({sensor.ToSensor.Device, sensor}, shown, String.Join(vbLf, _errors))
+        End Using
+    End Sub
+
 End Class
