@@ -6,13 +6,16 @@ Imports NUnit.Framework
 
 ''' <summary>
 ''' The USB device manager (018) on this machine: Mono's registry holds the USB keys a test writes,
-''' devcon and DPInst are absent, the Windows folder is a temporary one named by %windir%.
+''' devcon and DPInst are absent or their stand-ins (stubs/), the Windows folder is a temporary one
+''' named by %windir%.
 ''' No test reaches DeviceManager.Reboot (only a "reboot required" answer leads there).
 ''' </summary>
 <TestFixture>
 Public Class DeviceManagerTests
 
     Private Const UsbKey As String = "SYSTEM\CurrentControlSet\Enum\USB\VID_0403&PID_6001"
+    Private Const FtdiPortKey As String = "SYSTEM\CurrentControlSet\Enum\FTDIBUS\VID_0403+PID_6001+FT123456A"
+    Private Const PortsClassKey As String = "SYSTEM\CurrentControlSet\Control\Class\{4D36E978-E325-11CE-BFC1-08002BE10318}"
     Private folder As String
     Private previousDir As String
     Private previousWindir As String
@@ -27,7 +30,9 @@ Public Class DeviceManagerTests
 
     <SetUp>
     Public Sub SetUp()
-        folder = IO.Path.Combine(IO.Path.GetTempPath(), "devmgr-tests-" & Guid.NewGuid.ToString("N"))
+        ' The current folder one level down: 018 names its tools CurDir & "\usb drivers\...", on
+        ' Linux a file beside the current folder, so that file stays inside the test's folder too.
+        folder = IO.Path.Combine(IO.Path.GetTempPath(), "devmgr-tests-" & Guid.NewGuid.ToString("N"), "run")
         IO.Directory.CreateDirectory(IO.Path.Combine(folder, "win\INF"))
         previousWindir = Environment.GetEnvironmentVariable("windir")
         Environment.SetEnvironmentVariable("windir", IO.Path.Combine(folder, "win"))
@@ -42,6 +47,7 @@ Public Class DeviceManagerTests
     ''' </summary>
     Private Function startManager() As DeviceManagerTabControl
         window = New DeviceManagerTabControl
+        window.CreateControl()
         window.DeviceManager.Monitored = False
         Return window
     End Function
@@ -50,13 +56,20 @@ Public Class DeviceManagerTests
     Public Sub TearDown()
         If window IsNot Nothing Then window.Dispose()
         window = Nothing
+        ' 018 logs through My.Application.Log, one per thread: Mono's file listener fails while an
+        ' earlier thread's listener still holds the log file (.NET shares or renames it); collecting
+        ' lets the listeners of finished threads release it.
+        GC.Collect()
+        GC.WaitForPendingFinalizers()
         IO.Directory.SetCurrentDirectory(previousDir)
         Environment.SetEnvironmentVariable("windir", previousWindir)
-        Registry.LocalMachine.DeleteSubKeyTree(UsbKey, False)
-        IO.Directory.Delete(folder, True)
+        For Each key In {UsbKey, FtdiPortKey, PortsClassKey, "SOFTWARE\DALDATOR stand-in"}
+            Registry.LocalMachine.DeleteSubKeyTree(key, False)
+        Next
+        IO.Directory.Delete(IO.Path.GetDirectoryName(folder), True)
     End Sub
 
-    Private Function writeInf(ByVal path As String, ByVal provider As String, ByVal pid As String) As String
+    Private Function writeInf(ByVal path As String, ByVal provider As String, ByVal pid As String, Optional ByVal enumerator As String = "USB\") As String
         IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(path))
         IO.File.WriteAllLines(path, {
             "[Version]",
@@ -67,7 +80,7 @@ Public Class DeviceManagerTests
             "[Strings]",
             provider & "=""" & provider & """",
             "[FtdiHw]",
-            "%USB\VID_0403&PID_" & pid & ".DeviceDesc%=FtdiPort, USB\VID_0403&PID_" & pid})
+            "%VID_0403&PID_" & pid & ".DeviceDesc%=FtdiPort, " & enumerator & "VID_0403&PID_" & pid})
         Return path
     End Function
 
@@ -75,6 +88,36 @@ Public Class DeviceManagerTests
         Using key = Registry.LocalMachine.CreateSubKey(UsbKey & "\" & serialNo)
             key.SetValue("DeviceDesc", deviceDesc)
         End Using
+    End Sub
+
+    ''' <summary>The FTDI setup package: bus and port .inf files named in its list.</summary>
+    Private Sub writeFtdiPackage()
+        Dim package = IO.Path.Combine(folder, "usb drivers", "FTDI")
+        Dim bus = writeInf(IO.Path.Combine(package, "ftdibus.inf"), "FTDI", "6001")
+        Dim port = writeInf(IO.Path.Combine(package, "ftdiport.inf"), "FTDI", "6001", "FTDIBUS\COMPORT&")
+        IO.File.WriteAllLines(IO.Path.Combine(package, "driverPackage.txt"), {"x86=" & bus, "x86=" & port, "x64=" & bus, "x64=" & port})
+    End Sub
+
+    ''' <summary>An FTDI adapter plugged in: its USB key and the port key its bus enumerates.</summary>
+    Private Sub plugInFtdiAdapter()
+        writeUsbKey("FT123456", "USB Serial Converter")
+        Using key = Registry.LocalMachine.CreateSubKey(FtdiPortKey & "\0000")
+            key.SetValue("HardwareID", {"FTDIBUS\COMPORT&VID_0403&PID_6001"})
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The devcon and DPInst stand-ins where the manager's wrappers look for them: the
+    ''' backslash-named file they check exists, and the path Mono starts (backslashes turned to /).
+    ''' </summary>
+    Private Sub installStandIns()
+        For Each tool In {Tuple.Create("devcon.exe", CType(window.DeviceManager.Devcon, Process)), Tuple.Create("DPInst.exe", CType(window.DeviceManager.DPInst, Process))}
+            Dim exe = IO.Path.Combine(TestContext.CurrentContext.TestDirectory, tool.Item1)
+            Dim path = tool.Item2.StartInfo.FileName
+            IO.File.Copy(exe, path)
+            IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(path.Replace("\", "/")))
+            IO.File.Copy(exe, path.Replace("\", "/"))
+        Next
     End Sub
 
     <Test>
@@ -116,7 +159,7 @@ Public Class DeviceManagerTests
         Using usb As New FtdiUsb(startManager().DeviceManager, "FTDI", "HKEY_LOCAL_MACHINE\" & UsbKey & "\FT123456")
             Assert.AreEqual("0403", usb.VID)
             Assert.AreEqual("6001", usb.PID)
-            Assert.AreEqual("FT123456", usb.SNo)
+            StringAssert.AreEqualIgnoringCase("FT123456", usb.SNo) ' Mono's registry lists key names in lower case
             Assert.IsTrue(usb.Exists)
             Assert.AreEqual("USB Serial Converter", CType(usb, USB).Registries.RegUSB.DeviceDesc)
             Assert.IsFalse(usb.Installed)
@@ -171,6 +214,50 @@ Public Class DeviceManagerTests
 
         Assert.IsFalse(window.DeviceManager.DPInst.CanLaunch)
         Assert.AreEqual(0, window.DeviceManager.DriverPackages__installed.Count)
+    End Sub
+
+    <Test>
+    Public Sub UsbList_ShowsTheAdaptersFromTheRegistry_WithTheirDriverState()
+        writeFtdiPackage()
+        plugInFtdiAdapter()
+        Dim manager = startManager().DeviceManager
+        installStandIns()
+        manager.DriverPackages__setup.Refresh()
+
+        manager.USBs.Refresh()
+
+        Assert.AreEqual(1, manager.USBs.Count)
+        Dim usb = CType(manager.USBs, IList(Of IUSB))(0)
+        StringAssert.AreEqualIgnoringCase("FT123456", usb.SNo) ' Mono's registry lists key names in lower case
+        Assert.IsTrue(usb.Presented)
+        Assert.IsFalse(usb.Installed)
+
+        Assert.IsTrue(usb.DevconUpdateByBestDriverPackage.IsSuccess)
+        usb.Refresh()
+        Assert.IsTrue(usb.Installed)
+        Assert.IsTrue(usb.Activated)
+
+        usb.DevconDisable()
+        usb.Refresh()
+        Assert.IsFalse(usb.Activated)
+    End Sub
+
+    <Test>
+    Public Sub InstalledDriverPackages_AreListedOnceDPInstInstalledASetupPackage()
+        writeFtdiPackage()
+        Dim manager = startManager().DeviceManager
+        installStandIns()
+        manager.DriverPackages__setup.Refresh()
+        Dim setup = CType(manager.DriverPackages__setup, IList(Of IDriverPackage))(0)
+
+        Assert.IsTrue(setup.DPInstInstallDriverPackage.IsSuccess)
+        manager.DriverPackages__installed.Refresh()
+
+        Assert.AreEqual(1, manager.DriverPackages__installed.Count)
+        Dim installed = CType(manager.DriverPackages__installed, IList(Of IDriverPackage))(0)
+        Assert.AreEqual("FTDI", installed.Provider)
+        Assert.AreEqual(2, installed.DriverFiles.Count)
+        Assert.IsTrue(setup.Installed)
     End Sub
 
     <Test>
