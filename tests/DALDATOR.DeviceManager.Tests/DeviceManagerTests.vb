@@ -56,11 +56,6 @@ Public Class DeviceManagerTests
     Public Sub TearDown()
         If window IsNot Nothing Then window.Dispose()
         window = Nothing
-        ' 018 logs through My.Application.Log, one per thread: Mono's file listener fails while an
-        ' earlier thread's listener still holds the log file (.NET shares or renames it); collecting
-        ' lets the listeners of finished threads release it.
-        GC.Collect()
-        GC.WaitForPendingFinalizers()
         IO.Directory.SetCurrentDirectory(previousDir)
         Environment.SetEnvironmentVariable("windir", previousWindir)
         For Each key In {UsbKey, FtdiPortKey, PortsClassKey, "SOFTWARE\DALDATOR stand-in"}

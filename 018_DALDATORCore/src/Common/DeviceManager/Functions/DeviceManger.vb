@@ -476,8 +476,15 @@ Namespace Common.DeviceManager.Functions
                 s = "uithread, " + s
             End If
 
-            My.Application.Log.WriteEntry("####### " + s)
+            _log.WriteEntry("####### " + s)
         End Sub
+
+        ''' <summary>
+        ''' The application log, taken once for every thread: My.Application is made per thread, and
+        ''' on Mono each one's file listener opens the log file alone, so a second thread's write
+        ''' failed (sharing violation) where .NET's listeners share the one file.
+        ''' </summary>
+        Private ReadOnly _log As Logging.Log = My.Application.Log
 
 #End Region
 
