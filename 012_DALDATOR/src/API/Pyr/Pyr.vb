@@ -32,6 +32,10 @@ Namespace API.Pyr
       Public paramcurvalue As String
     End Class
 
+    Public Class PyrFile
+      Public bsenfile As Boolean
+    End Class
+
     <DebuggerDisplay("{mainfile}")>
     Public Class PyrSaveLoadEventArgs
       Public bsave, bload, bdelete, bprint As Boolean
@@ -45,6 +49,8 @@ Namespace API.Pyr
       Public bcancel As Boolean
       Public bContinue As Boolean = True
       Public mainfile As String
+      Public efile As New PyrFile
+      Public ErrorMessage As String = ""
       Public devno, senno, sencnt As Integer
     End Class
 
@@ -228,7 +234,7 @@ Namespace API.Pyr
         e.bprogressed = True
         e.hresult = CType(CInt(errno), Err.Err.ERR)
         e.eprogressed = New PyrProgressed With {.bstreamed = e.hresult = Err.Err.ERR.ERR_SUCCESS, .paramnumber = number, .paramname = name, .paramoldvalue = old, .paramnewvalue = value, .paramcurvalue = cur}
-        If e.hresult <> Err.Err.ERR.ERR_SUCCESS Then lasterror = String.Format("{0}: {1}", name, Err.Err.ReadErrorMessage(errno))
+        If e.hresult <> Err.Err.ERR.ERR_SUCCESS Then e.ErrorMessage = Err.Err.ReadErrorMessage(errno) : lasterror = String.Format("{0}: {1}", name, e.ErrorMessage)
         If Raise(onpyr, e) Then Return Canceled()
       Next
       Return lasterror
@@ -264,7 +270,8 @@ Namespace API.Pyr
 
     Private Function NewArgs(task As Task, file As String, t As Target) As PyrSaveLoadEventArgs
       Return New PyrSaveLoadEventArgs With {.bsave = task = Pyr.Task.Save, .bload = task = Pyr.Task.Load, .bdelete = task = Pyr.Task.Delete, .bprint = task = Pyr.Task.Print,
-                                            .mainfile = file, .devno = t.DevNo, .senno = t.SenNo, .sencnt = t.SenCnt}
+                                            .mainfile = file, .efile = New PyrFile With {.bsenfile = String.Equals(IO.Path.GetExtension(file), ".sen", StringComparison.OrdinalIgnoreCase)},
+                                            .devno = t.DevNo, .senno = t.SenNo, .sencnt = t.SenCnt}
     End Function
 
     ''' <summary>
