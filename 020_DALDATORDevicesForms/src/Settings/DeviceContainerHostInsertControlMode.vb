@@ -6,5 +6,7 @@ Public Enum DeviceContainerHostInsertControlMode
     DockVertical
     DockHorizontal
     Grid
+    ''' <summary>New displays go in at the active control (014 Form3 sets it).</summary>
+    AtActiveControl
 End Enum
 End Namespace
