@@ -50,5 +50,7 @@ Namespace INTERFACEs
 
         'MODUL SATE
         Sub SetState()
+        ''' <summary>Raised when the user changes the palette's colour bytes (023 User3ColorPalette).</summary>
+        Event _EColorByteArrayChanged(ByVal sender As Object, ByVal e As System.EventArgs)
     End Interface
 End Namespace
