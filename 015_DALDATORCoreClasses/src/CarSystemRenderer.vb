@@ -56,18 +56,122 @@ Partial Public Class CarSystemRenderer
     Private Const msProMT As Long = 2419200000
     Private Const msProYY As Long = 31536000000
 
-    Public _gridArray_date__ms As Grid()
-    Public _gridArray_date__ss As Grid()
-    Public _gridArray_date__mm As Grid()
-    Public _gridArray_date__hh As Grid()
-    Public _gridArray_date__dd As Grid()
-    Public _gridArray_date__wk As Grid()
-    Public _gridArray_date__mt As Grid()
-    Public _gridArray_date__yy As Grid()
+    Public _gridArray_date__ms As Grid() = {New Grid(msProMS, 1, 0.1),
+                                              New Grid(msProMS, 2, 0.2),
+                                              New Grid(msProMS, 5, 0.5),
+                                              New Grid(msProMS, 10),
+                                              New Grid(msProMS, 25, 2.5),
+                                              New Grid(msProMS, 50),
+                                              New Grid(msProMS, 150, 15),
+                                              New Grid(msProMS, 200, 20),
+                                              New Grid(msProMS, 250, 25),
+                                              New Grid(msProMS, 500, 50),
+                                              New Grid(msProMS, 750, 75),
+                                              New Grid(msProMS, 1000)}
+    Public _gridArray_date__ss As Grid() = {New Grid(msProSS, 1, 0.1),
+                                              New Grid(msProSS, 2, 0.2),
+                                              New Grid(msProSS, 3, 0.3),
+                                              New Grid(msProSS, 4, 0.4),
+                                              New Grid(msProSS, 5, 0.5),
+                                              New Grid(msProSS, 10),
+                                              New Grid(msProSS, 15, 1.5),
+                                              New Grid(msProSS, 20),
+                                              New Grid(msProSS, 30),
+                                              New Grid(msProSS, 60, 6)}
+    Public _gridArray_date__mm As Grid() = {New Grid(msProMM, 1, 0.1),
+                                              New Grid(msProMM, 2, 0.2),
+                                              New Grid(msProMM, 3, 0.3),
+                                              New Grid(msProMM, 4, 0.4),
+                                              New Grid(msProMM, 5, 0.5),
+                                              New Grid(msProMM, 10),
+                                              New Grid(msProMM, 15, 1.5),
+                                              New Grid(msProMM, 20),
+                                              New Grid(msProMM, 30),
+                                              New Grid(msProMM, 60, 6)}
+    Public _gridArray_date__hh As Grid() = {New Grid(msProHH, 1, 0.1),
+                                              New Grid(msProHH, 2, 0.2),
+                                              New Grid(msProHH, 3, 0.3),
+                                              New Grid(msProHH, 4, 0.4),
+                                              New Grid(msProHH, 6, 0.6),
+                                              New Grid(msProHH, 8, 0.8),
+                                              New Grid(msProHH, 12, 1.2),
+                                              New Grid(msProHH, 24, 2.4)}
+    Public _gridArray_date__dd As Grid() = {New Grid(msProDD, 1, 0.09999999999999999),
+                                              New Grid(msProDD, 2),
+                                              New Grid(msProDD, 3),
+                                              New Grid(msProDD, 4),
+                                              New Grid(msProDD, 5),
+                                              New Grid(msProDD, 10),
+                                              New Grid(msProDD, 15),
+                                              New Grid(msProDD, 20),
+                                              New Grid(msProDD, 25, 2)}
+    Public _gridArray_date__wk As Grid() = {New Grid(msProWK, 1),
+                                              New Grid(msProWK, 2),
+                                              New Grid(msProWK, 3),
+                                              New Grid(msProWK, 4)}
+    Public _gridArray_date__mt As Grid() = {New Grid(msProMT, 1),
+                                              New Grid(msProMT, 2),
+                                              New Grid(msProMT, 3),
+                                              New Grid(msProMT, 4),
+                                              New Grid(msProMT, 5),
+                                              New Grid(msProMT, 6),
+                                              New Grid(msProMT, 7),
+                                              New Grid(msProMT, 8),
+                                              New Grid(msProMT, 9),
+                                              New Grid(msProMT, 10),
+                                              New Grid(msProMT, 11),
+                                              New Grid(msProMT, 12)}
+    Public _gridArray_date__yy As Grid() = {New Grid(msProYY, 1),
+                                              New Grid(msProYY, 2),
+                                              New Grid(msProYY, 5),
+                                              New Grid(msProYY, 10),
+                                              New Grid(msProYY, 25),
+                                              New Grid(msProYY, 50),
+                                              New Grid(msProYY, 150),
+                                              New Grid(msProYY, 200),
+                                              New Grid(msProYY, 250),
+                                              New Grid(msProYY, 500),
+                                              New Grid(msProYY, 750),
+                                              New Grid(msProYY, 1000)}
+
+    'gitterweiten für scale
     ''' <summary>
     ''' GetGrid scans _gridArray_scale for number axes and _gridArray_date for date axes, in order.
     ''' </summary>
-    Public _gridArray_scale As Grid()
+    Public _gridArray_scale As Grid() = {New Grid(1, 1),
+                                              New Grid(1, 5),
+                                              New Grid(10, 1),
+                                              New Grid(1, 25),
+                                              New Grid(10, 5),
+                                              New Grid(100, 1),
+                                              New Grid(10, 25),
+                                              New Grid(100, 5),
+                                              New Grid(10, 75),
+                                              New Grid(1000, 1),
+                                              New Grid(100, 25),
+                                              New Grid(1000, 5),
+                                              New Grid(100, 75),
+                                              New Grid(10000, 1),
+                                              New Grid(1000, 25),
+                                              New Grid(10000, 5),
+                                              New Grid(1000, 75),
+                                              New Grid(100000, 1),
+                                              New Grid(10000, 25),
+                                              New Grid(100000, 5),
+                                              New Grid(10000, 75),
+                                              New Grid(1000000, 1),
+                                              New Grid(100000, 25),
+                                              New Grid(1000000, 5),
+                                              New Grid(100000, 75),
+                                              New Grid(10000000, 1),
+                                              New Grid(1000000, 25),
+                                              New Grid(10000000, 5),
+                                              New Grid(1000000, 75),
+                                              New Grid(100000000, 1),
+                                              New Grid(10000000, 25),
+                                              New Grid(100000000, 5),
+                                              New Grid(10000000, 75),
+                                              New Grid(1000000000, 1)}
     Public _gridArray_date As Grid()
 
     ''' <summary>
@@ -2421,6 +2525,10 @@ Partial Public Class CarSystemRenderer
     End Function
 
 #Region "ctrGridArrayDate"
+
+    Public Sub New()
+        ctrGridArrayDate()
+    End Sub
 
     ''' <summary>
     ''' Fasst die Datums-Grid-Arrays zu _gridArray_date zusammen.

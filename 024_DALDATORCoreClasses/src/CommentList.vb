@@ -16,6 +16,9 @@ Imports DALDATOR.Core.INTERFACEs
 
     Public Event _DrawObjectTextChanged(ByVal sender As Object, ByVal e As DrawObjectEventArgs) Implements IPointStreamCommentList._DrawObjectTextChanged
 
+    Public Sub New()
+    End Sub
+
     Protected Sub New(ByVal info As System.Runtime.Serialization.SerializationInfo, ByVal context As System.Runtime.Serialization.StreamingContext)
         MyBase.New(info, context)
     End Sub

@@ -71,7 +71,13 @@ Public Class DALDATORDrawAreaCommentFile
     End Sub
 
     Sub New()
-
+        ' Drawn objects are comments, as OnDrawObjectCreated and CommentList.Draw take them.
+        DrawListTemplate = New CommentList
+        DrawPointTemplate = New CommentPoint
+        DrawLabelTemplate = New CommentLabel
+        DrawRectangleTemplate = New CommentRectangle
+        DrawLineTemplate = New CommentLine
+        DrawEllipseTemplate = New CommentEllipse
     End Sub
 
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)

@@ -36,6 +36,13 @@ Public Class DaldatorPointStreamTrendViewerComment
 #End Region
 #End Region
 
+  ''' <summary>The comment overlay is this viewer's draw area.</summary>
+  Public Sub New()
+    _DrawArea = New DALDATORDrawAreaCommentFile
+    Controls.Add(_DrawArea)
+    SetDrawArea(_DrawArea)
+  End Sub
+
 #Region "Methodes Open"
   Public Overrides Sub Open(ByVal offlineData As OsiOfflineData)
     MyBase.Open(offlineData)
