@@ -154,7 +154,7 @@ Public Class DeviceManagerTests
         Using usb As New FtdiUsb(startManager().DeviceManager, "FTDI", "HKEY_LOCAL_MACHINE\" & UsbKey & "\FT123456")
             Assert.AreEqual("0403", usb.VID)
             Assert.AreEqual("6001", usb.PID)
-            StringAssert.AreEqualIgnoringCase("FT123456", usb.SNo) ' Mono's registry lists key names in lower case
+            Assert.AreEqual("FT123456", usb.SNo)
             Assert.IsTrue(usb.Exists)
             Assert.AreEqual("USB Serial Converter", CType(usb, USB).Registries.RegUSB.DeviceDesc)
             Assert.IsFalse(usb.Installed)
