@@ -72,8 +72,8 @@ Public Class DaldatorCarSystemControl
     End Property
 
     ''' <summary>
-    ''' Base disposal runs first, and the draw area, engine, tab page and error image are
-    ''' released afterwards. After the engine is disposed, _carSystem is Nothing: forwarding
+    ''' Base disposal runs first, and the draw area, engine, tab page and (on Dispose, not in the
+    ''' finalizer, where the bitmap may be finalized already) error image are released afterwards. After the engine is disposed, _carSystem is Nothing: forwarding
     ''' members throw ExNullParamException and getters return defaults. An engine that does not
     ''' implement IDisposable stays referenced.
     ''' </summary>
@@ -93,7 +93,7 @@ Public Class DaldatorCarSystemControl
         ' Clearing the WithEvents field detaches the tab page's _TextChanged handler, so the
         ' document name is no longer rebuilt.
         disposeCopyClipDocumentName()
-        BitmapEx.Delete(_PaintErrorImg)
+        If disposing Then BitmapEx.Delete(_PaintErrorImg)
     End Sub
 
     Public Overrides Function ToString() As String

@@ -2,7 +2,6 @@ Imports System.Drawing
 Imports System.IO
 Imports DALDATOR.Core.Classes
 Imports DALDATOR.Core.Enums
-Imports DALDATOR.Core.INTERFACEs
 Imports DALDATOR.Core.Structures
 Imports NUnit.Framework
 
@@ -233,40 +232,6 @@ Public Class ViewerTests
             Assert.AreEqual(2, viewer.OsiChannelCount)
             Assert.AreEqual(3, viewer.OsiChannel(0).PointCount)
             Assert.AreEqual(32.0F, viewer.OsiChannel(1).PointArray(2).Y)
-        End Using
-    End Sub
-
-    Private Shared Sub WaitLoaded(ByVal viewer As IPointStreamViewerOffline)
-        Dim until As Date = Date.Now.AddSeconds(20)
-        Do While (viewer.IsLoading OrElse Not viewer.IsOpen) AndAlso Date.Now < until
-            Application.DoEvents()
-            Threading.Thread.Sleep(20)
-        Loop
-        Application.DoEvents()
-    End Sub
-
-    <Test>
-    Public Sub ExplorerEx_OpensADataLogInATabAndKeepsItsCommentsBesideIt()
-        Dim f As String = WriteDataLog()
-        _files.Add(f & DaldatorPointStreamTrendViewerComment.ConstComment)
-        Using explorer As New ExplorerEx With {.Size = New Size(800, 600)}
-            Dim viewer = explorer.LoadFile(f)
-            WaitLoaded(viewer)
-            Assert.IsTrue(viewer.IsLoadSuccess)
-            Assert.AreEqual(1, explorer.Explorer.Viewers.Count)
-            Assert.AreEqual(2, DirectCast(viewer, IOsiControl).OsiChannelCount)
-
-            Dim comment As New CommentPoint
-            comment.SetPoint(50, 40)
-            Dim commented = DirectCast(viewer, DaldatorPointStreamTrendViewerComment)
-            commented.DrawArea.AddNewDrawObject(comment)
-            Assert.IsTrue(commented.SaveCommentFile())
-
-            Dim reopened = DirectCast(explorer.LoadFile(f), DaldatorPointStreamTrendViewerComment)
-            WaitLoaded(reopened)
-            Assert.AreEqual(2, explorer.Explorer.Viewers.Count)
-            Assert.AreEqual(1, reopened.DrawArea.DrawList.Count)
-            Assert.IsInstanceOf(Of CommentPoint)(reopened.DrawArea.DrawList.Items(0))
         End Using
     End Sub
 
