@@ -30,14 +30,14 @@ Partial Public Class DaldatorOsiControl
     ''' When logging is supported, channel creation creates and opens the logger, then sets up
     ''' per-sample and auto-save handling.
     ''' </summary>
-    Private Sub DaldatorOsiControl__ChannelsCreated(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub DaldatorOsiControl__ChannelsCreated(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me._ChannelsCreated
         If Not DataLoggingSupported Then Return
         onOpened_DataLogger_create()
         onOpened_DataLogger_eachSample()
         onOpened_DataLogger_autoSave()
     End Sub
 
-    Private Sub Me__Closed(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Me__Closed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me._Closed
         ' Without a logger there is nothing to release.
         If _dataLogger Is Nothing Then Return
         onClosed_DataLogger_release()
@@ -45,7 +45,7 @@ Partial Public Class DaldatorOsiControl
         onClosed_DataLogger_autoSave()
     End Sub
 
-    Private Sub Me__Sampled(ByVal sender As Object, ByVal e As OsiChannelSampleEventArgs)
+    Private Sub Me__Sampled(ByVal sender As Object, ByVal e As OsiChannelSampleEventArgs) Handles Me._Sampled
         ' RangeX synchronisation runs for every sample before any logger check, so it does not
         ' depend on logging.
         OnSampled_RangeXsynchronized(e)

@@ -670,7 +670,7 @@ Partial Public Class DaldatorOsiControl
     ''' <summary>
     ''' Occurs after a control is added to a <see cref=" DaldatorZoomControl"/>. 
     ''' </summary>
-    Private Sub DaldatorOsiControl_ControlAdded(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ControlEventArgs)
+    Private Sub DaldatorOsiControl_ControlAdded(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ControlEventArgs) Handles Me.ControlAdded
         Me.setState_channels_RangeZoom_XY(e)
         If TypeOf e.Control Is INTERFACEs.IOsiChannel Then
             AddChannelHandlers(e.Control)
@@ -685,7 +685,7 @@ Partial Public Class DaldatorOsiControl
     ''' <summary>
     ''' Occurs after a control is removed from a <see cref=" DaldatorZoomControl"/>. 
     ''' </summary>
-    Private Sub DaldatorOsiControl_ControlRemoved(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ControlEventArgs)
+    Private Sub DaldatorOsiControl_ControlRemoved(ByVal sender As System.Object, ByVal e As System.Windows.Forms.ControlEventArgs) Handles Me.ControlRemoved
         If TypeOf e.Control Is INTERFACEs.IOsiChannel Then
             RemoveChannelHandlers(e.Control)
             removeChannelHandlers_sampled_shift(e.Control)

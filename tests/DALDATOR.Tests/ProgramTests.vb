@@ -227,6 +227,42 @@ Public Class ProgramTests
     End Sub
 
     <Test>
+    Public Sub MeasurementControl_RunsIntoItsOnlineViewer_AndSavesADataLog()
+        Dim manager As New DeviceManager()
+        Dim dev As New DaldatorDevice(New DaldatorTcpPort("127.0.0.1", _tcpPort), "00", 19200)
+        OpenPort(dev.PORT) : dev.LoadDeviceHeader(2000) : dev.PORT.Close()
+        manager.SelectedParams.Add(New ParamSelect(0, dev.Temperature))
+        Dim dir = IO.Path.Combine(IO.Path.GetTempPath(), "mc" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(dir)
+        Using control As New MeasurementControl With {.OnlineDir = dir, .OfflineDir = dir, .DeviceManager = manager}
+            Dim started As New Threading.ManualResetEvent(False)
+            AddHandler control._MeasurementStarted, Sub(s, e) started.Set()
+            manager.Measurement.MeasuringStart()
+            Assert.IsTrue(started.WaitOne(5000))
+            Threading.Thread.Sleep(800)
+            control.DeviceManager = Nothing ' its stop handler asks for a file name: saved below instead
+            manager.Measurement.MeasuringStop()
+            control._online.Close()
+            Dim saved = IO.Path.Combine(dir, "run.dl.txt")
+            control.SaveOnlineFileAs(saved)
+            Using dl As New DataLogger
+                dl.OpenStreamReader(Nothing, saved)
+                Dim channelCount, samplesCount As Integer, start, [end] As Date
+                Dim ranges() As RangeF = Nothing, units() As String = Nothing, names() As String = Nothing
+                Dim pens() As Pen = Nothing, uniques() As UniqueState = Nothing, flags()() As OsiFlagData = Nothing, attached() As Object = Nothing
+                dl.ReadStreamHeader(Nothing, channelCount, samplesCount, start, [end], ranges, units, names, pens, uniques, flags, attached)
+                Assert.AreEqual(1, channelCount)
+                Assert.Greater(samplesCount, 0)
+                Dim sampleDate As Date, value As Single
+                dl.ReadStreamSample(Nothing, 1, 1, sampleDate, value, attached)
+                Assert.AreEqual(800.0, value, 5.0)
+            End Using
+            IO.File.Delete(control.OnlineFilename)
+        End Using
+        IO.Directory.Delete(dir, True)
+    End Sub
+
+    <Test>
     Public Sub Measurement_WithNothingSelected_DoesNotStart()
         Dim manager As New DeviceManager()
         manager.Measurement.MeasuringStart()
