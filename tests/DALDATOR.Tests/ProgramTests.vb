@@ -227,7 +227,7 @@ Public Class ProgramTests
     End Sub
 
     <Test>
-    Public Sub MeasurementControl_RunsIntoItsOnlineViewer_AndSavesADataLog()
+    Public Sub MeasurementControl_RunsIntoItsOnlineViewer_SavesADataLog_AndShowsItsHistory()
         Dim manager As New DeviceManager()
         Dim dev As New DaldatorDevice(New DaldatorTcpPort("127.0.0.1", _tcpPort), "00", 19200)
         OpenPort(dev.PORT) : dev.LoadDeviceHeader(2000) : dev.PORT.Close()
@@ -257,6 +257,12 @@ Public Class ProgramTests
                 dl.ReadStreamSample(Nothing, 1, 1, sampleDate, value, attached)
                 Assert.AreEqual(800.0, value, 5.0)
             End Using
+            Dim loaded As New Threading.ManualResetEvent(False)
+            AddHandler control.ExplorerEx1.Explorer._ViewerLoadEnd, Sub(s, e) loaded.Set()
+            control.ShowHisory() ' the history view: the recording copied to VIEW.dl.txt and opened offline
+            Assert.IsTrue(loaded.WaitOne(10000))
+            Assert.AreEqual(1, control._ofline.OsiChannelCount)
+            Assert.Greater(control._ofline.OsiChannel(0).PointCount, 0)
             IO.File.Delete(control.OnlineFilename)
         End Using
         IO.Directory.Delete(dir, True)
