@@ -235,11 +235,17 @@ Public Class ProgramTests
         Dim dir = IO.Path.Combine(IO.Path.GetTempPath(), "mc" & Guid.NewGuid().ToString("N"))
         IO.Directory.CreateDirectory(dir)
         Using control As New MeasurementControl With {.OnlineDir = dir, .OfflineDir = dir, .DeviceManager = manager}
-            Dim started As New Threading.ManualResetEvent(False)
-            AddHandler control._MeasurementStarted, Sub(s, e) started.Set()
+            Dim started As New Threading.ManualResetEvent(False), startCount As Integer
+            AddHandler control._MeasurementStarted, Sub(s, e)
+                                                        startCount += 1 : started.Set()
+                                                    End Sub
             manager.Measurement.MeasuringStart()
             Assert.IsTrue(started.WaitOne(5000))
-            Threading.Thread.Sleep(800)
+            Threading.Thread.Sleep(500)
+            manager.Measurement.MeasuringPause()
+            manager.Measurement.MeasuringStart() ' goes on after the pause, in the same recording
+            Threading.Thread.Sleep(300)
+            Assert.AreEqual(1, startCount)
             control.DeviceManager = Nothing ' its stop handler asks for a file name: saved below instead
             manager.Measurement.MeasuringStop()
             control._online.Close()

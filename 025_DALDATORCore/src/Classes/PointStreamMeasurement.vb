@@ -45,11 +45,12 @@ Public Class PointStreamMeasurement
     End Property
 
     ''' <summary>
-    ''' Starts a run over the selected parameters, or goes on after a pause.
+    ''' Starts a run over the selected parameters, or goes on after a pause (raising MeasurementPaused,
+    ''' the pause state's change: MeasurementStarted begins a new recording in MeasurementControl).
     ''' </summary>
     Public Sub MeasuringStart() Implements IPointStreamMeasurement.MeasuringStart
         If _running Then
-            If _paused Then _paused = False : RaiseEvent MeasurementStarted(Me, System.EventArgs.Empty)
+            If _paused Then _paused = False : RaiseEvent MeasurementPaused(Me, System.EventArgs.Empty)
             Return
         End If
         If _deviceManager.SelectedParams.Count = 0 Then Return
@@ -68,7 +69,7 @@ Public Class PointStreamMeasurement
     Public Sub MeasuringPause() Implements IPointStreamMeasurement.MeasuringPause
         If Not _running Then Return
         _paused = Not _paused
-        If _paused Then RaiseEvent MeasurementPaused(Me, System.EventArgs.Empty) Else RaiseEvent MeasurementStarted(Me, System.EventArgs.Empty)
+        RaiseEvent MeasurementPaused(Me, System.EventArgs.Empty) ' paused or going on: Started would open a new recording
     End Sub
 
     Private Sub run()
