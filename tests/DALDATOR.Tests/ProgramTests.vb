@@ -248,9 +248,9 @@ Public Class ProgramTests
             Assert.AreEqual(1, startCount)
             control.DeviceManager = Nothing ' its stop handler asks for a file name: saved below instead
             manager.Measurement.MeasuringStop()
-            control._online.Close()
             Dim saved = IO.Path.Combine(dir, "run.dl.txt")
-            control.SaveOnlineFileAs(saved)
+            control.SaveOnlineFileAs(saved) ' as its stop handler does once a name is chosen, before it closes the online viewer
+            control._online.Close()
             Using dl As New DataLogger
                 dl.OpenStreamReader(Nothing, saved)
                 Dim channelCount, samplesCount As Integer, start, [end] As Date
