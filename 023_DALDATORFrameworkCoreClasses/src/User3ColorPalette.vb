@@ -64,7 +64,6 @@ Public Class User3ColorPalette
 		Me.SetThresholdRange(New Range(Me.NumericUpDown_SwitchContactBottom.Value, Me.NumericUpDown_SwitchContactTop.Value))
 	End Sub
     Private Sub User3ColorPalette_Disposed(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Disposed
-		If Me.IsDisposed Then Exit Sub
 		RemoveHandler Application.Idle, AddressOf Application_Idle
 	End Sub
 #End Region
@@ -76,7 +75,7 @@ Public Class User3ColorPalette
     End Sub
 	Public Sub SetPyrometerRange(ByVal value As Range) Implements IUser3ColorPalette.SetPyrometerRange
 		If _vUser3ColorPaletteData.PyrometerRange = value Then Exit Sub
-		Me.SetUser3ColorPaletteData(New User3ColorPaletteData(Me._vUser3ColorPaletteData, value, User3ColorPaletteDataInputRangeName.ThermalReference))
+		Me.SetUser3ColorPaletteData(New User3ColorPaletteData(Me._vUser3ColorPaletteData, value, User3ColorPaletteDataInputRangeName.Pyrometer))
 	End Sub
 	Public Sub SetTMB(ByVal value As Range) Implements IUser3ColorPalette.SetTMB
 		If _vUser3ColorPaletteData.TMB = value Then Exit Sub
@@ -86,7 +85,7 @@ Public Class User3ColorPalette
 		If _vUser3ColorPaletteData.ThresholdRange = value Then Exit Sub
 		If value.Diff <= 0 Then Throw New ExNullParamException("@User3ColorPalette.SetThresholdRange(ByVal value As Range)")
 		value.Intersect(_vUser3ColorPaletteData.PyrometerRange)
-		Me.SetUser3ColorPaletteData(New User3ColorPaletteData(Me._vUser3ColorPaletteData, value, User3ColorPaletteDataInputRangeName.ThresholdRange))
+		Me.SetUser3ColorPaletteData(New User3ColorPaletteData(Me._vUser3ColorPaletteData, value, User3ColorPaletteDataInputRangeName.Threshold))
 	End Sub
 	Public Sub LoadFromSettings(ByVal vSettings As IBaseSettings) Implements IUser3ColorPalette.LoadFromSettings
 		Dim vUser3ColorPaletteData As User3ColorPaletteData = _vUser3ColorPaletteData

@@ -87,4 +87,73 @@ Public Class FrameworkTests
         End Using
     End Sub
 
+    <Test>
+    Public Sub Palettes_SelectByNameRaisesAndNextWrapsToTheFirst()
+        Using p As New DALDATOR.Framework.Core.Classes.DALDATORPalettesClass()
+            Dim seen As New List(Of String)
+            AddHandler p._ESelectedPaletteChanged, Sub(s, e) seen.Add(p.SelectedPalette.Name)
+            Assert.AreEqual("BRIGHTNESS", p.SelectedPalette.Name)
+            p.SelectPaletteByName(DALDATOR.Core.Enums.Palettes.FIRE)
+            p.SelectPaletteByName(DALDATOR.Core.Enums.Palettes.FIRE)
+            p.SelectNextPalette()
+            p.SelectPaletteByName(DALDATOR.Core.Enums.Palettes.USER)
+            p.SelectNextPalette()
+            CollectionAssert.AreEqual(New String() {"FIRE", "GRAYSCALE", "USER", "BRIGHTNESS"}, seen)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub Palette_InvertedReversesTheColourRows()
+        Dim table(,) As Byte = {{1, 2, 3}, {4, 5, 6}, {7, 8, 9}}
+        Using p As New DALDATOR.Framework.Core.Classes.DALDATORPaletteClass(DALDATOR.Core.Enums.Palettes.FIRE, table)
+            p.SetInverted(True)
+            CollectionAssert.AreEqual(New Byte() {7, 4, 1}, p.RedArray)
+            Assert.AreEqual(Drawing.Color.FromArgb(1, 2, 3).ToArgb(), p.Color(2).ToArgb())
+            Assert.AreEqual(Drawing.Color.FromArgb(7, 8, 9).ToArgb(), p.Image.GetPixel(0, 2).ToArgb())
+            p.SetInverted(False)
+            CollectionAssert.AreEqual(New Byte() {3, 6, 9}, p.BlueArray)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub User3ColorPalette_ThresholdChangeRecoloursTheUserPalette()
+        Using p As New DALDATOR.Framework.Core.Classes.DALDATORPalettesClass()
+            Dim user As DALDATOR.Core.INTERFACEs.IPalette = p.Palette(p.Palettes.Length - 1)
+            Assert.AreEqual(Drawing.Color.FromArgb(0, 0, 255).ToArgb(), user.Color(30).ToArgb())
+            p.User3ColorPalette.SetThresholdRange(New DALDATOR.Core.Structures.Range(1, 9))
+            Assert.AreEqual(Drawing.Color.FromArgb(0, 255, 0).ToArgb(), user.Color(30).ToArgb())
+            Assert.AreEqual(Drawing.Color.Black.ToArgb(), user.Color(0).ToArgb())
+            Assert.AreEqual(Drawing.Color.White.ToArgb(), user.Color(255).ToArgb())
+            Assert.Throws(Of DALDATOR.Core.Classes.ExNullParamException)(Sub() p.User3ColorPalette.SetThresholdRange(New DALDATOR.Core.Structures.Range(5, 5)))
+        End Using
+    End Sub
+
+    ''' <summary>Shows the palettes' dialog, sets a threshold in it and presses the named button.</summary>
+    Private Shared Function ShowDialogAndPress(p As DALDATOR.Framework.Core.Classes.DALDATORPalettesClass, button As String) As Windows.Forms.DialogResult
+        Using t As New Windows.Forms.Timer With {.Interval = 50}
+            AddHandler t.Tick, Sub()
+                                   Dim d = Windows.Forms.Application.OpenForms.OfType(Of DALDATOR.Framework.Core.Classes.User3ColorPaletteDialog)().FirstOrDefault()
+                                   If d Is Nothing OrElse Not d.Visible Then Exit Sub
+                                   t.Stop()
+                                   d.User3ColorPalette.SetThresholdRange(New DALDATOR.Core.Structures.Range(2, 8))
+                                   CType(d.Controls.Find(button, True)(0), Windows.Forms.Button).PerformClick()
+                               End Sub
+            t.Start()
+            Return p.ShowUser3ColorPaletteDialog()
+        End Using
+    End Function
+
+    <Test>
+    Public Sub User3ColorPaletteDialog_CancelRestoresAndOkKeepsTheThreshold()
+        Using p As New DALDATOR.Framework.Core.Classes.DALDATORPalettesClass()
+            Dim user As DALDATOR.Core.INTERFACEs.IPalette = p.Palette(p.Palettes.Length - 1)
+            Assert.AreEqual(Windows.Forms.DialogResult.Cancel, ShowDialogAndPress(p, "Button_Cancel"))
+            Assert.AreEqual(New DALDATOR.Core.Structures.Range(4, 6), p.User3ColorPalette.User3ColorPaletteData.ThresholdRange)
+            Assert.AreEqual(Drawing.Color.FromArgb(0, 0, 255).ToArgb(), user.Color(60).ToArgb())
+            Assert.AreEqual(Windows.Forms.DialogResult.OK, ShowDialogAndPress(p, "Button_Ok"))
+            Assert.AreEqual(New DALDATOR.Core.Structures.Range(2, 8), p.User3ColorPalette.User3ColorPaletteData.ThresholdRange)
+            Assert.AreEqual(Drawing.Color.FromArgb(0, 255, 0).ToArgb(), user.Color(60).ToArgb())
+        End Using
+    End Sub
+
 End Class
