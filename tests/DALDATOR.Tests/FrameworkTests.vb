@@ -156,4 +156,19 @@ Public Class FrameworkTests
         End Using
     End Sub
 
+    <Test>
+    Public Sub ImpacosiControl_OpensAOneChannelOnlineDataSetAndRaisesChannelsCreatedAndSampled()
+        Using c As New DALDATOR.Framework.Core.Classes.ImpacosiControl()
+            Dim raised As New List(Of String)
+            AddHandler c._ChannelsCreated, Sub(s, e) raised.Add("created")
+            AddHandler c._Sampled, Sub(s, e) raised.Add("sampled")
+            Using data As New DALDATOR.Core.Classes.OsiOnlineData(1, 1000, {New DALDATOR.Core.Structures.RangeF(0, 100)})
+                c.Open(data)
+                Assert.AreEqual(1, c.OsiChannelCount)
+                c.OsiChannels.Item(0).SetSample(42)
+                CollectionAssert.AreEqual(New String() {"created", "sampled"}, raised)
+            End Using
+        End Using
+    End Sub
+
 End Class
