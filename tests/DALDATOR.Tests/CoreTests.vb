@@ -196,6 +196,26 @@ Public Class CoreTests
         Assert.Throws(Of ArgumentException)(Sub() Call New OsiOnlineData(2, 100, ranges, pointHistoryInterval:=50).Dispose())
     End Sub
 
+    <Test>
+    Public Sub OsiDemoData_TakesTheRecordingsChannelsAndKeepsItsPlayback()
+        ' Built as 024's demo viewer builds it, then filled by SetOnlineData as 008's PointStreamDemo.Open does.
+        Dim ranges As RangeF() = {New RangeF(0, 1000), New RangeF(-10, 50)}
+        Using online As New OsiOnlineData(2, 5000, ranges, saveFullFilename:="run.dl.txt", pointMarked:=True),
+              demo As New OsiDemoData("demo.dl.txt", 10, SleepMode.ParameterDisabled, 10000, 100, 0, OsiSamplingMode.SpreadSamples, Nothing, 0, True, False, Nothing, Nothing, OsiHistoryStandardSource.Permanent, 3, Integer.MaxValue, "{time}/{date}/{sw}", 1000)
+            Assert.AreEqual(0, demo.ChannelCount)
+            demo.SetOnlineData(online)
+            Assert.AreEqual(2, demo.ChannelCount)
+            Assert.AreEqual(5000.0, demo.RangeXinterval)
+            Assert.AreEqual(ranges, demo.RangeYarray)
+            Assert.AreEqual("run.dl.txt", demo.SaveFullFilename)
+            Assert.AreEqual(OsiHistoryStandardSource.Permanent, demo.HistoryStandardSource)
+            Assert.AreEqual("demo.dl.txt", demo.DemoFullFilename)
+            Assert.AreEqual(10, demo.SamplingInterval)
+            Assert.AreEqual(100, demo.RefreshInterval)
+            Assert.AreEqual(OsiSamplingMode.SpreadSamples, demo.SamplingMode)
+        End Using
+    End Sub
+
 #End Region
 
 #Region "Bitmaps"
@@ -402,6 +422,21 @@ Public Class CoreTests
             Assert.IsFalse(box.Accept())
             Assert.AreEqual(42.0F, box.Value)
             Assert.AreEqual(42.0F, box.TempValue)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub TextBoxNum_FormatsTheValueAndColoursItByTheRange()
+        Using box As New TextBoxNum()
+            box.SetRange(New RangeF(0, 10))
+            Assert.IsTrue(box.Setvalue(3.14159))
+            Assert.AreEqual(3.1, box.value)
+            Assert.AreEqual(box.BackColorGood, box.BackColor)
+            box.Setvalue(20)
+            Assert.AreEqual(box.BackColorBad, box.BackColor)
+            box.SetInputType(TextBoxInputType.Int)
+            box.Setvalue(3.6)
+            Assert.AreEqual(4.0, box.value)
         End Using
     End Sub
 
