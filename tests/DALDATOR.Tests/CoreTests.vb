@@ -437,6 +437,14 @@ Public Class CoreTests
             box.SetInputType(TextBoxInputType.Int)
             box.Setvalue(3.6)
             Assert.AreEqual(4.0, box.value)
+            ' Typed keys: a letter is refused, a digit passes.
+            Dim press = Function(key As Char)
+                            Dim e As New KeyPressEventArgs(key)
+                            GetType(TextBoxNum).GetMethod("OnKeyPress", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(box, {e})
+                            Return e.Handled
+                        End Function
+            Assert.IsTrue(press("a"c))
+            Assert.IsFalse(press("7"c))
         End Using
     End Sub
 
