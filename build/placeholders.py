@@ -2,7 +2,7 @@
 """Placeholder resources (DESIGN.md §7): no image or .resx came with the first commit.
 For every Resources.Designer.vb and every designer ComponentResourceManager, writes a .resx beside it
 with a blank entry of the kind the code reads (Bitmap sized as its name says, 16x16 Icon, empty
-Byte()), and lists it in the owning project with the manifest name the code asks for.
+Byte() unless a real one ships beside it), and lists it in the owning project with the manifest name the code asks for.
 Run from the repository root after adding a resource name: python3 build/placeholders.py"""
 import base64, glob, os, re, struct, zlib
 
@@ -93,12 +93,17 @@ def main():
 def inside(path, proj):
     return os.path.realpath(path).startswith(os.path.realpath(os.path.dirname(proj)) + os.sep)
 
+def shipped(resx, name):
+    """A data file a job needs ships beside the .resx as <name>.<ext> (e.g. 019's empty.cfg): it replaces the blank."""
+    f = [os.path.basename(p) for p in glob.glob(os.path.join(os.path.dirname(resx), name + '.*'))]
+    return f[0] if f else None
+
 def write(f, names, logical, found, projects, here):
     proj = owner(f, projects)
     if proj not in projects: return
     resx = re.sub(r'\.[Dd]esigner\.(vb|cs)$', '.resx', f)
     rel = os.path.relpath(here, os.path.dirname(resx))
-    body = ''.join(entry(n, k).replace('>cursor.cur;', f'>{rel}/cursor.cur;').replace('>empty.bin;', f'>{rel}/empty.bin;') for n, k in dict(names).items())
+    body = ''.join(entry(n, k).replace('>cursor.cur;', f'>{rel}/cursor.cur;').replace('>empty.bin;', f'>{shipped(resx, n) or rel + "/empty.bin"};') for n, k in dict(names).items())
     open(resx, 'w').write(HEAD + body + '</root>\n')
     found.setdefault(proj, []).append((resx, logical))
 

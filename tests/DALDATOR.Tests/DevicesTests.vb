@@ -23,9 +23,10 @@ Public Class DevicesTests
         e.Handled = True
     End Sub
 
-    ''' <summary>The stand-in's pyrometers; RedLab boards join when the MccDaq gate is set.</summary>
+    ''' <summary>The stand-in's pyrometers; RedLab boards join when the MccDaq gate is set.
+    ''' A device still being discovered has no port yet.</summary>
     Private Shared Function OnComPorts(devs As Device()) As Device()
-        Return devs.Where(Function(d) d.Settings.PortName.StartsWith("COM")).ToArray()
+        Return devs.Where(Function(d) If(d?.Settings?.PortName, "").StartsWith("COM")).ToArray()
     End Function
 
     <TearDown>
@@ -234,6 +235,26 @@ Public Class DevicesTests
             Assert.IsTrue(done.WaitOne(0), String.Join(vbLf, _errors))
             CollectionAssert.IsSubsetOf({sensor.ToSensor.Device, sensor}, shown, String.Join(vbLf, _errors))
         End Using
+    End Sub
+
+    <Test, Timeout(60000)>
+    Public Sub Form3_OpensAndItsEngineHandsTheDevicesTheDriverFindsToTheDeviceList()
+        Using form As New DALDATOR.Form3()
+            form.Show()
+            Dim list = CType(form.Controls("DeviceList1"), DALDATOR.Devices.Forms.Interfaces.IDevicePresentationTool)
+            Dim engine = CType(form.Controls("Engine1"), DALDATOR.Devices.Forms.DeviceControl)
+            ' The engine loads the empty configuration, finds no device in it and discovers on the driver.
+            Dim devs As Device() = {}
+            Dim until As DateTime = DateTime.Now.AddSeconds(20)
+            Do
+                Windows.Forms.Application.DoEvents()
+                If TypeOf list.PresentedObject Is DeviceCollection Then devs = OnComPorts(CType(list.PresentedObject, DeviceCollection).ToArray())
+            Loop Until devs.Length = 3 OrElse DateTime.Now > until
+            Assert.AreEqual(3, devs.Length, String.Join(vbLf, _errors))
+            Assert.AreSame(engine.PresentedObject, list.PresentedObject)
+            Assert.AreEqual(0, _errors.Count, String.Join(vbLf, _errors))
+        End Using
+        IO.File.Delete("STANDARD.CFG")
     End Sub
 
 End Class
