@@ -47,6 +47,12 @@ Namespace DALDATOR.Devices.Forms
         End Sub
 
 
+        ''' <summary>The display's own designer part adds its labels before the host marks them as its children.</summary>
+        Protected Overrides Sub ctr()
+            Me.InitializeComponent()
+            MyBase.ctr()
+        End Sub
+
         Protected Overrides Function CreateContextMenuStrip() As System.Windows.Forms.ContextMenuStrip
             ' The context menu is built for this display instance.
             Return New MenuStrip.DeviceParameterMenuStripContextDisplay(Me)

@@ -336,7 +336,7 @@ Namespace DALDATOR.Devices.Forms
                 If TypeOf c Is IDevicePresentationTool Then
                     With CType(c, IDevicePresentationTool)
                         c.Presentation.ParentParentTool = Me
-                        Presentation.IsContainerTool = False
+                        .Presentation.IsContainerTool = False
                         ' Each child tool is left with no menu and no caption of its own.
                         CType(c, Control).ContextMenuStrip = Nothing
                         CType(c, Control).Text = String.Empty

@@ -257,4 +257,28 @@ Public Class DevicesTests
         IO.File.Delete("STANDARD.CFG")
     End Sub
 
+    <Test, Timeout(60000)>
+    Public Sub DeviceParameterDisplay_KeepsShowingTheLiveValueOfItsParameter()
+        _devs.Discover()
+        Using form As New Windows.Forms.Form()
+            Dim disp As New DALDATOR.Devices.Forms.DeviceParameterDisplay()
+            form.Controls.Add(disp)
+            form.Show()
+            disp.Settings.DAQ = True
+            disp.PresentedObject = _devs(0)
+            disp.PresentedParameter = "temp"
+            Dim val As Windows.Forms.Control = disp.Controls("lbl_presentedparameter_val")
+            ' The stand-in's temperature drifts, so a live display shows more than one value.
+            Dim seen As New HashSet(Of Single)
+            Dim v As Single
+            Dim until As DateTime = DateTime.Now.AddSeconds(10)
+            Do
+                Windows.Forms.Application.DoEvents()
+                If Single.TryParse(val.Text.Split(" "c)(0).Replace(",", "."), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, v) Then seen.Add(v)
+            Loop Until seen.Count >= 2 OrElse DateTime.Now > until
+            Assert.AreEqual(2, seen.Count, val.Text & vbLf & String.Join(vbLf, _errors))
+            Assert.IsTrue(seen.All(Function(x) x > 700), String.Join(" ", seen))
+        End Using
+    End Sub
+
 End Class
