@@ -269,7 +269,7 @@ Public Class ProgramTests
             Assert.IsTrue(loaded.WaitOne(10000))
             Assert.AreEqual(1, control._ofline.OsiChannelCount)
             Assert.Greater(control._ofline.OsiChannel(0).PointCount, 0)
-            IO.File.Delete(control.OnlineFilename)
+            IO.File.Delete(control.OnlineFilename) : IO.File.Delete(control.OfflineStandardFilename) ' (Mono keeps the "\" of these names: they lie beside dir)
         End Using
         IO.Directory.Delete(dir, True)
     End Sub
