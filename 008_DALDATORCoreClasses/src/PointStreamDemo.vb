@@ -469,7 +469,7 @@ Public Class PointStreamDemo
         Dim channelPenArray() As Pen = Nothing
         Dim mode() As UniqueState = Nothing
         Dim flagArray()() As OsiFlagData = Nothing
-        Dim storedFormatArray() As String = Nothing
+        Dim storedFormatArray() As Object = Nothing
 
         ' The reader must already be opened, because the header outputs fill the offline data.
         Me._reader.ReadStreamHeader(Me._sender, pointMax, channelCount, xFirst, xLast, rangeYarray, addInfoA, channelType, channelPenArray, mode, flagArray, storedFormatArray)

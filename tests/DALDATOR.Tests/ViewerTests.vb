@@ -45,6 +45,23 @@ Public Class ViewerTests
         Return f
     End Function
 
+    ''' <summary>A 2-device, 3-sample i12 file: sample nr of device dev has the temperature nr*100+dev.</summary>
+    Private Function WriteI12() As String
+        Dim f As String = TempFile(".i12")
+        Dim header As New i12HeaderData(2, 3, {"Pyro A", "Pyro B"}, {"12345", "67890"}, {1000.0F, 2000.0F}, {0.0F, 100.0F},
+                                        StartDate, StartDate.AddSeconds(2), {"1", "2"}, {"C", "C"}, {"0.01", "0.01"}, {"off", "off"},
+                                        i12Channel2Flag.None, FileFormat.i12New)
+        Using w As New i12Writer(f)
+            w.WriteHeader(header)
+            For nr As Integer = 1 To 3
+                For dev As Integer = 1 To 2
+                    w.WriteSample(2, dev, nr, New i12SampleData(nr * 100 + dev, 0, 36000000 + nr * 1000, 950))
+                Next
+            Next
+        End Using
+        Return f
+    End Function
+
     Private Shared Sub ReadHeader(ByVal dl As DataLogger, ByRef channelCount As Integer, ByRef samplesCount As Integer, ByRef startDate As Date, ByRef endDate As Date, ByRef ranges() As RangeF, ByRef units() As String, ByRef names() As String, ByRef pens() As Pen, ByRef uniques() As UniqueState)
         Dim flags()() As OsiFlagData = Nothing
         Dim attached() As Object = Nothing
@@ -128,18 +145,7 @@ Public Class ViewerTests
 
     <Test>
     Public Sub I12_WrittenFileReadsBackHeaderAndSamples()
-        Dim f As String = TempFile(".i12")
-        Dim header As New i12HeaderData(2, 3, {"Pyro A", "Pyro B"}, {"12345", "67890"}, {1000.0F, 2000.0F}, {0.0F, 100.0F},
-                                        StartDate, StartDate.AddSeconds(2), {"1", "2"}, {"C", "C"}, {"0.01", "0.01"}, {"off", "off"},
-                                        i12Channel2Flag.None, FileFormat.i12New)
-        Using w As New i12Writer(f)
-            w.WriteHeader(header)
-            For nr As Integer = 1 To 3
-                For dev As Integer = 1 To 2
-                    w.WriteSample(2, dev, nr, New i12SampleData(nr * 100 + dev, 0, 36000000 + nr * 1000, 950))
-                Next
-            Next
-        End Using
+        Dim f As String = WriteI12()
         Using r As New i12Reader(f)
             Dim h As i12HeaderData = r.ReadHeader()
             Assert.AreEqual(2, h.DevicesNrs)
@@ -147,6 +153,19 @@ Public Class ViewerTests
             Assert.AreEqual(StartDate, h.StartDate)
             Assert.AreEqual(2000.0F, r.ReadMaximum(2))
             Assert.AreEqual(302.0F, r.ReadSample(2, 2, 3).Temperature)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub I12_RangeExportKeepsTheSelectedSamplesRenumbered()
+        Dim target As String = TempFile(".i12")
+        Dim writer As DALDATOR.Core.INTERFACEs.IPointStreamWriter = New i12Reader
+        writer.SaveStreamAsFile(WriteI12(), target, 2, 3, New ProgressData)
+        Using r As New i12Reader(target)
+            Dim h As i12HeaderData = r.ReadHeader()
+            Assert.AreEqual(2, h.Count)
+            Assert.AreEqual(201.0F, r.ReadSample(2, 1, 1).Temperature)
+            Assert.AreEqual(302.0F, r.ReadSample(2, 2, 2).Temperature)
         End Using
     End Sub
 
@@ -232,6 +251,28 @@ Public Class ViewerTests
             Assert.AreEqual(2, viewer.OsiChannelCount)
             Assert.AreEqual(3, viewer.OsiChannel(0).PointCount)
             Assert.AreEqual(32.0F, viewer.OsiChannel(1).PointArray(2).Y)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub I12Demo_ReplaysAnI12FileAsLiveSamples()
+        Dim f As String = WriteI12()
+        Dim values As New Concurrent.ConcurrentQueue(Of Single)
+        Dim ended As Boolean
+        Using demo As New i12Demo
+            Dim channels As Integer
+            AddHandler demo._Begin, Sub(sender, e) channels = e.ChannelCount
+            AddHandler demo._Progress, Sub(sender, e) values.Enqueue(e.Sample.Temperature)
+            AddHandler demo._End, Sub(sender, e) ended = True
+            demo.Open(f)
+            Assert.AreEqual(2, channels)
+            Dim until As Date = Date.Now.AddSeconds(10)
+            Do While values.Count < 6 AndAlso Date.Now < until
+                Threading.Thread.Sleep(20)
+            Loop
+            demo.Close()
+            Assert.AreEqual({101.0F, 102.0F, 201.0F, 202.0F, 301.0F, 302.0F}, values.Take(6).ToArray())
+            Assert.IsTrue(ended)
         End Using
     End Sub
 
