@@ -255,6 +255,25 @@ Public Class ViewerTests
     End Sub
 
     <Test>
+    Public Sub I14_TestReaderGivesTenChannelsCyclingThroughItsTestValues()
+        Dim reader As DALDATOR.Core.INTERFACEs.IPointStreamReader = New i14Reader
+        reader.OpenStreamReader(Nothing, Nothing)
+        Dim channelCount, samplesCount As Integer, start, [end] As Date
+        Dim ranges() As RangeF = Nothing, units() As String = Nothing, names() As String = Nothing
+        Dim pens() As Pen = Nothing, uniques() As UniqueState = Nothing, flags()() As OsiFlagData = Nothing, attached() As Object = Nothing
+        reader.ReadStreamHeader(Nothing, channelCount, samplesCount, start, [end], ranges, units, names, pens, uniques, flags, attached)
+        Assert.AreEqual(10, channelCount)
+        Assert.AreEqual(10, ranges.Length)
+        Dim sampleDate As Date, value As Single
+        ' The 11th value written (channel 1 of sample 2) is the 5th of the six test values.
+        reader.ReadStreamSample(Nothing, 1, 2, sampleDate, value, attached)
+        Assert.AreEqual(100.0F, value)
+        reader.ReadStreamSample(Nothing, 10, 10, sampleDate, value, attached)
+        Assert.AreEqual([end], sampleDate)
+        reader.CloseStreamReader()
+    End Sub
+
+    <Test>
     Public Sub I12Demo_ReplaysAnI12FileAsLiveSamples()
         Dim f As String = WriteI12()
         Dim values As New Concurrent.ConcurrentQueue(Of Single)
