@@ -255,6 +255,24 @@ Public Class ViewerTests
     End Sub
 
     <Test>
+    Public Sub T85_TestReaderGivesTwoChannelsOverANineSecondWindow()
+        Using reader As New T85Reader
+            Dim channelCount, samplesCount As Integer, start, [end] As Date
+            Dim ranges() As RangeF = Nothing, units() As String = Nothing, names() As String = Nothing
+            Dim pens() As Pen = Nothing, uniques() As UniqueState = Nothing, flags()() As OsiFlagData = Nothing, attached() As Object = Nothing
+            reader.OpenStreamReader(Nothing, Nothing)
+            reader.ReadStreamHeader(Nothing, channelCount, samplesCount, start, [end], ranges, units, names, pens, uniques, flags, attached)
+            Assert.AreEqual(2, channelCount)
+            Assert.AreEqual(13, samplesCount)
+            Assert.AreEqual(9000.0, ([end] - start).TotalMilliseconds, 100)
+            Dim sampleDate As Date, value As Single
+            reader.ReadStreamSample(Nothing, 2, 1, sampleDate, value, attached)
+            Assert.AreEqual(160.0F, value)
+            reader.CloseStreamReader()
+        End Using
+    End Sub
+
+    <Test>
     Public Sub I14_TestReaderGivesTenChannelsCyclingThroughItsTestValues()
         Dim reader As DALDATOR.Core.INTERFACEs.IPointStreamReader = New i14Reader
         reader.OpenStreamReader(Nothing, Nothing)
