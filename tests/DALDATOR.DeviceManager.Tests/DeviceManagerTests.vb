@@ -255,6 +255,30 @@ Public Class DeviceManagerTests
         Assert.IsTrue(setup.Installed)
     End Sub
 
+    ''' <summary>
+    ''' An adapter plugged in after its package was installed: listed without its driver, so
+    ''' without an installed package of its own, and its info screen built (its labels read the
+    ''' adapter's notifies by owner).
+    ''' </summary>
+    <Test>
+    Public Sub UsbAdapterWithoutItsDriver_HasNoInstalledDriverPackage_AndShowsItsInfoScreen()
+        writeFtdiPackage()
+        Dim manager = startManager().DeviceManager
+        installStandIns()
+        manager.DriverPackages__setup.Refresh()
+        Assert.IsTrue(CType(manager.DriverPackages__setup, IList(Of IDriverPackage))(0).DPInstInstallDriverPackage.IsSuccess)
+        manager.DriverPackages__installed.Refresh()
+        plugInFtdiAdapter()
+
+        manager.USBs.Refresh()
+
+        Dim usb = CType(manager.USBs, IList(Of IUSB))(0)
+        Assert.AreEqual(1, manager.DriverPackages__installed.Count)
+        Assert.IsFalse(usb.Installed)
+        Assert.IsNull(usb.InstalledDriverPackage)
+        Assert.IsInstanceOf(Of FtdiInfoScreen)(usb.InfoScreen)
+    End Sub
+
     <Test>
     Public Sub DevconStatus_IsReadFromDevconsOutput()
         Dim running As New ExeDevconStatusCommand("USB\VID_0403&PID_6001\FT123456" & vbCrLf & "    Driver is running.")

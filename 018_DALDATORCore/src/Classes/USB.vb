@@ -663,7 +663,7 @@ Namespace Classes
 #End Region
 
 #Region "Devcon members"
-        Default Public Overridable ReadOnly Property Argument(ByVal devconCommand As ExeDevconCommand, ByVal ParamArray commandParam() As String) As String Implements IUSB.Argument
+        Default Public Overridable ReadOnly Property Argument(ByVal devconCommand As ExeDevconCommand, ByVal ParamArray commandParam() As String) As String Implements IUSB.Item
             Get
                 ' A template matches by wildcard hardware ID, e.g. VID "04D8" and PID "000A" give
                 ' "<command> *VID_04D8&PID_000A*". Without a PID it matches by vendor only, and

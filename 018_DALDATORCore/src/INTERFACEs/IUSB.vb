@@ -83,9 +83,10 @@ Namespace INTERFACEs
         ReadOnly Property PartPath(ByVal devconCommand As ExeDevconCommand, ByVal part As String) As String
 
         ''' <summary>
-        ''' The devcon argument line for this device; the wrapper reads it as usb(command, params).
+        ''' The devcon argument line for this device; the wrapper reads it as usb(command, params). It
+        ''' overloads IT's default Item, so usb(owner) still reads the infos for that owner.
         ''' </summary>
-        Default ReadOnly Property Argument(ByVal devconCommand As ExeDevconCommand, ByVal ParamArray commandParam() As String) As String
+        Default Overloads ReadOnly Property Item(ByVal devconCommand As ExeDevconCommand, ByVal ParamArray commandParam() As String) As String
 
     End Interface
 End Namespace

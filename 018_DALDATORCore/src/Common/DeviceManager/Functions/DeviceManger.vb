@@ -796,6 +796,9 @@ nextDriverPackage:
                 For Each drvPackg As Core.INTERFACEs.IDriverPackage In usb.DeviceManager.DriverPackages__installed
                     For Each drvfile As Core.INTERFACEs.IDriverFile In drvPackg.DriverFiles
                         For Each installedDriverFile As Core.INTERFACEs.IDriverFile In usb.InstalledDriverFileArray
+                            ' A part without an installed driver has no file (Nothing), as the other
+                            ' readers of InstalledDriverFileArray skip it.
+                            If installedDriverFile Is Nothing Then Continue For
                             With installedDriverFile
                                 ' All four fields must match; the first matching installed package
                                 ' wins.
