@@ -279,6 +279,17 @@ Public Class DeviceManagerTests
         Assert.IsInstanceOf(Of FtdiInfoScreen)(usb.InfoScreen)
     End Sub
 
+    ''' <summary>
+    ''' devcon's update line, as the wrapper reads it from each kind of adapter (usb(command, inf,
+    ''' hwid)): the .inf, then the hardware id, for FTDI, Prolific and TIS alike.
+    ''' </summary>
+    <Test>
+    Public Sub DevconUpdateArgument_NamesTheInfThenTheHardwareId_ForEveryAdapterKind()
+        For Each usb As IUSB In {New FtdiUsb(), New ProlificUsb(), New TisUsb()}
+            Assert.AreEqual("Update ""C:\d\port.inf"" ""USB\VID_067B&PID_2303""", usb(DALDATOR.Core.Enums.ExeDevconCommand.Update, "C:\d\port.inf", "USB\VID_067B&PID_2303"), usb.GetType.Name)
+        Next
+    End Sub
+
     <Test>
     Public Sub DevconStatus_IsReadFromDevconsOutput()
         Dim running As New ExeDevconStatusCommand("USB\VID_0403&PID_6001\FT123456" & vbCrLf & "    Driver is running.")
