@@ -30,7 +30,8 @@ Public Class HauptForm
             Dim minMax = My.Settings.sensorRanges(i).Split("#"c)
             DeviceControl1.MeasurementControl1.SensorRangeArrayF(i) = New Core.Structures.RangeF(CSng(Val(minMax(0)) / 10), CSng(Val(minMax(1)) / 10))
         Next
-        If My.Settings.fileSaveOpenDir <> "" Then DeviceControl1.MeasurementControl1.FileOpenSaveDir = My.Settings.fileSaveOpenDir
+        ' The setting's default is the text "" (two quotes), no folder: the dialogs then keep theirs.
+        If IO.Directory.Exists(My.Settings.fileSaveOpenDir) Then DeviceControl1.MeasurementControl1.FileOpenSaveDir = My.Settings.fileSaveOpenDir
         DeviceControl1.MeasurementControl1.ExplorerEx1.DataGridView.Visible = My.Settings.ShowGridView
         Me.DeviceControl1.Discover()
     End Sub

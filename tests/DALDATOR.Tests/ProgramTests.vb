@@ -92,6 +92,27 @@ Public Class ProgramTests
     End Sub
 
     <Test>
+    Public Sub DeviceAddDialog_AddsTheChosenDeviceTypeOnAFoundPort()
+        ' A Series 600 sensor: DaldatorDevice's port constructor asks address and baud rate
+        ' through InputBox, a modal box no test may reach.
+        Dim manager As New DeviceManager()
+        Dim port As New DaldatorTcpPort("127.0.0.1", _tcpPort)
+        manager.FoundPorts.Add(port)
+        Dim added As Series600SensorDevice = Nothing
+        AddHandler manager.DiscoverAsyncProgress.DeviceAdded, Sub(s, e) added = TryCast(e.Device, Series600SensorDevice)
+        Using dialog As New DeviceAddDialog With {.DeviceManager = manager}
+            dialog.Show()
+            CType(dialog.Controls.Find("ComboBox_device", True)(0), ComboBox).SelectedIndex = manager.DevicesTemplates.IndexOf(manager.DevicesTemplates.OfType(Of Series600SensorDevice).First)
+            CType(dialog.Controls.Find("Button_add", True)(0), Button).PerformClick()
+            Assert.AreEqual(DialogResult.OK, dialog.DialogResult)
+        End Using
+        Assert.IsNotNull(added)
+        Assert.AreSame(port, added.PORT)
+        CollectionAssert.Contains(manager.FoundDevices, added)
+        Assert.IsFalse(port.IsOpen) ' opened for the new device and closed again
+    End Sub
+
+    <Test>
     Public Sub LoadDeviceHeader_ReadsIdSerialNameAndFirmware()
         Dim dev = OpenDevice()
         Try
@@ -272,6 +293,50 @@ Public Class ProgramTests
             IO.File.Delete(control.OnlineFilename) : IO.File.Delete(control.OfflineStandardFilename) ' (Mono keeps the "\" of these names: they lie beside dir)
         End Using
         IO.Directory.Delete(dir, True)
+    End Sub
+
+    ''' <summary>
+    ''' Shows the program's main form with no device templates, so the discovery its load starts
+    ''' searches no port (nothing leaves the machine), and waits until that discovery is over.
+    ''' </summary>
+    Private Shared Function ShowHauptForm() As DALDATOR.HauptForm
+        Dim form As New DALDATOR.HauptForm()
+        Dim control = CType(form.Controls.Find("DeviceControl1", True)(0), DeviceControl)
+        control.DeviceManager.DevicesTemplates.Clear()
+        form.Show()
+        Dim until = Date.Now.AddSeconds(10)
+        Do
+            Application.DoEvents()
+        Loop While control.DiscoverRunning AndAlso Date.Now < until
+        Return form
+    End Function
+
+    Private Shared Function UserRanges(ByVal form As DALDATOR.HauptForm) As RangeF()
+        Return CType(form.Controls.Find("MeasurementControl1", True)(0), MeasurementControl).UserRangeArrayF
+    End Function
+
+    <Test>
+    Public Sub HauptForm_SavesWindowAndUserRangesOnClose_AndRestoresThemOnStart()
+        Dim settings = CType(GetType(DALDATOR.HauptForm).Assembly.GetType("DALDATOR.My.MySettings").GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)
+        Try
+            Using form = ShowHauptForm()
+                form.WindowState = FormWindowState.Normal
+                form.Bounds = New Rectangle(40, 30, 700, 500)
+                UserRanges(form)(1) = New RangeF(250, 1200.5)
+                Assert.IsTrue(IO.Directory.Exists(CType(form.Controls.Find("MeasurementControl1", True)(0), MeasurementControl).FileOpenSaveDir))
+                form.Close()
+            End Using
+            settings.Reload() ' what the next start reads: the saved store, not this run's values
+            Using form = ShowHauptForm()
+                Assert.AreEqual(FormWindowState.Normal, form.WindowState)
+                Assert.AreEqual(New Size(700, 500), form.Size)
+                Assert.AreEqual(New RangeF(250, 1200.5), UserRanges(form)(1))
+                Assert.AreEqual(New RangeF(0, 0), UserRanges(form)(0)) ' an unused slot stays empty
+                form.Close()
+            End Using
+        Finally
+            settings.Reset() ' the next run starts from the defaults again
+        End Try
     End Sub
 
     <Test>
