@@ -339,6 +339,68 @@ Public Class ProgramTests
         End Try
     End Sub
 
+    ''' <summary>Runs the test thread's messages until done is set or the time is up.</summary>
+    Private Shared Function PumpUntil(ByVal done As Threading.WaitHandle, ByVal milliseconds As Integer) As Boolean
+        Dim until = Date.Now.AddMilliseconds(milliseconds)
+        Do
+            Application.DoEvents()
+            If done.WaitOne(20) Then Return True
+        Loop While Date.Now < until
+        Return False
+    End Function
+
+    <Test>
+    Public Sub MeasurementControl_Stop_AsksForAFileNameAndSavesTheRecordingThere()
+        Dim manager As New DeviceManager()
+        Dim dev As New DaldatorDevice(New DaldatorTcpPort("127.0.0.1", _tcpPort), "00", 19200)
+        OpenPort(dev.PORT) : dev.LoadDeviceHeader(2000) : dev.PORT.Close()
+        manager.SelectedParams.Add(New ParamSelect(0, dev.Temperature))
+        Dim dir = IO.Path.Combine(IO.Path.GetTempPath(), "mc" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(dir)
+        Dim saved = IO.Path.Combine(dir, "run.dl.txt")
+        ' A shown form, as in the program, brings the measurement events to this thread, where
+        ' a timer answers the stop handler's save dialog. (The control itself stays off the form:
+        ' disposing a shown explorer fails in 024's total clip, requests.md.)
+        Using host As New Form, control As New MeasurementControl With {.OnlineDir = dir, .OfflineDir = dir, .FileOpenSaveDir = dir}
+            host.Show()
+            control.DeviceManager = manager
+            Dim started As New Threading.ManualResetEvent(False), stopped As New Threading.ManualResetEvent(False)
+            AddHandler control._MeasurementStarted, Sub(s, e) started.Set()
+            AddHandler control._MeasurementStopped, Sub(s, e) stopped.Set()
+            manager.Measurement.MeasuringStart()
+            Assert.IsTrue(PumpUntil(started, 5000))
+            PumpUntil(stopped, 500)
+            Dim asked As String = Nothing
+            Using answer As New Timer With {.Interval = 100}
+                AddHandler answer.Tick, Sub()
+                                            Dim dialog = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f IsNot host AndAlso f.Visible)
+                                            If dialog Is Nothing Then Exit Sub
+                                            answer.Stop()
+                                            asked = dialog.Text
+                                            Dim all = New List(Of Control)
+                                            Dim walk As Action(Of Control) = Nothing
+                                            walk = Sub(c)
+                                                       all.Add(c)
+                                                       For Each child As Control In c.Controls : walk(child) : Next
+                                                   End Sub
+                                            walk(dialog)
+                                            ' the file name box: the one editable combo box (folder and type boxes are lists)
+                                            all.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown AndAlso c.GetType Is GetType(ComboBox)).Text = saved
+                                            all.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Save").PerformClick()
+                                        End Sub
+                answer.Start()
+                manager.Measurement.MeasuringStop()
+                Assert.IsTrue(PumpUntil(stopped, 10000))
+            End Using
+            Assert.IsNotNull(asked)
+            Assert.IsTrue(IO.File.Exists(saved))
+            Assert.Greater(New IO.FileInfo(saved).Length, 0L)
+            Assert.AreEqual(dir, control.FileOpenSaveDir)
+            IO.File.Delete(control.OnlineFilename) ' (Mono keeps the "\" of this name: it lies beside dir)
+        End Using
+        IO.Directory.Delete(dir, True)
+    End Sub
+
     <Test>
     Public Sub Measurement_WithNothingSelected_DoesNotStart()
         Dim manager As New DeviceManager()
