@@ -76,6 +76,99 @@ Public Class ProgramTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Mono's SerialPort opens a pty only with stubs/upp/ptyshim.c preloaded (it asks the modem
+    ''' lines, which a pty lacks): the serial tests run when the test run has LD_PRELOAD=ptyshim.so.
+    ''' </summary>
+    Private Shared Function StartPtyStub(ByVal args As String, ByRef link As String) As Process
+        If Not If(Environment.GetEnvironmentVariable("LD_PRELOAD"), "").Contains("ptyshim") Then
+            Assert.Ignore("serial pty test: needs LD_PRELOAD=bin/ptyshim.so (gcc -shared -fPIC -o bin/ptyshim.so stubs/upp/ptyshim.c -ldl)")
+        End If
+        link = IO.Path.Combine(IO.Path.GetTempPath(), "ttyUPP" & Guid.NewGuid().ToString("N"))
+        Dim tcpPort As Integer
+        Dim p = StartStub(String.Format("--pty ""{0}"" {1}", link, args), tcpPort)
+        Dim until = Date.Now.AddSeconds(5)
+        While Not IO.File.Exists(link) AndAlso Date.Now < until
+            Threading.Thread.Sleep(20)
+        End While
+        Return p
+    End Function
+
+    Private Shared Sub StopPtyStub(ByVal stub As Process, ByVal link As String)
+        stub.Kill()
+        IO.File.Delete(link)
+    End Sub
+
+    <Test>
+    Public Sub Discover_OnAComPort_FindsTheDeviceAtTheBroadcastAddress()
+        Dim link As String = Nothing
+        Dim stub = StartPtyStub("", link)
+        Try
+            Dim template As New DaldatorDevice()
+            Dim progress As New DiscoverAsyncProgress()
+            Dim port As New ComPort(link)
+            For Each subPort As PORT In template.GetDiscoverSubPorts(progress, port, New DeviceCollection From {template})
+                subPort.Open()
+                Try
+                    template.doDiscover(progress, subPort)
+                Finally
+                    subPort.Close()
+                End Try
+            Next
+            Assert.AreEqual(1, progress.FoundDevices.Count)
+            Dim found = CType(progress.FoundDevices(0), DaldatorDevice)
+            Assert.AreSame(port, found.PORT)
+            Assert.AreEqual(19200, CInt(port.Baudrate)) ' the first rate tried, from the top of the list
+            Assert.AreEqual(25, found.ID) ' its header, loaded when it was found
+        Finally
+            StopPtyStub(stub, link)
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub Pi6000_Connect_ReadsItsPyrometer_AndManualOperatingHeatsTowardsTheSetpoint()
+        Dim link As String = Nothing
+        Dim stub = StartPtyStub("--pi6000", link)
+        Dim pi As New pi6000()
+        Try
+            pi.Connect(link)
+            Assert.AreEqual("01", pi.PyroAddress)
+            Assert.AreEqual(New Range(300, 3000), pi.PyroTotalRange)
+            Assert.IsFalse(pi.Running)
+            pi.TemperatureWanted = 700 : pi.Ymax = 80 : pi.Kp = 2.5 : pi.Ti = 1000
+            pi.StartManualOperating()
+            Assert.IsTrue(pi.Running)
+            Assert.AreEqual(700, pi.TemperatureWanted) ' as the controller took it
+            Assert.AreEqual(80.0, pi.Ymax, 0.01)
+            Assert.AreEqual(2.5, pi.Kp, 0.01)
+            pi.ReadCurStates()
+            Dim first = pi.TemperatureActual
+            Threading.Thread.Sleep(300)
+            pi.ReadCurStates()
+            Assert.Greater(pi.TemperatureActual, first)
+            Assert.Greater(pi.Ycur, 0.0)
+            pi.StopManualOperating()
+            Assert.IsFalse(pi.Running)
+            Assert.AreEqual(700, pi.TemperatureWanted) ' stopping keeps the setpoint
+        Finally
+            pi.Disconnect()
+            StopPtyStub(stub, link)
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub Pi6000_Connect_ToAPyrometerWithoutTheController_IsRefused()
+        Dim link As String = Nothing
+        Dim stub = StartPtyStub("", link) ' a UPP pyrometer answers "ve" with its own ID, not 81…
+        Dim pi As New pi6000()
+        Try
+            Assert.Throws(Of pi6000NotFoundException)(Sub() pi.Connect(link))
+            Assert.IsFalse(pi.Connected)
+        Finally
+            StopPtyStub(stub, link)
+        End Try
+    End Sub
+
     <Test>
     Public Sub DeviceFound_Cancelled_IsNotAdded()
         Dim template As New DaldatorDevice()
