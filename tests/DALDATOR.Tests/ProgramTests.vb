@@ -477,9 +477,13 @@ Public Class ProgramTests
                                                        For Each child As Control In c.Controls : walk(child) : Next
                                                    End Sub
                                             walk(dialog)
-                                            ' the file name box: the one editable combo box (folder and type boxes are lists)
-                                            all.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown AndAlso c.GetType Is GetType(ComboBox)).Text = saved
-                                            all.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Save").PerformClick()
+                                            Try
+                                                ' the file name box: the one editable combo box (folder and type boxes are lists)
+                                                all.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown AndAlso c.GetType Is GetType(ComboBox)).Text = saved
+                                                all.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Save").PerformClick()
+                                            Catch ex As InvalidOperationException
+                                                dialog.Close() ' not the expected dialog: cancelled, the asserts below tell
+                                            End Try
                                         End Sub
                 answer.Start()
                 manager.Measurement.MeasuringStop()
