@@ -5,7 +5,7 @@ cd "$(dirname "$0")/.."
 dotnet build DALDATOR.sln -nologo -v q -clp:NoSummary
 root="$(dotnet msbuild tests/DALDATOR.Tests/DALDATOR.Tests.vbproj -nologo -getProperty:NuGetPackageRoot)"
 console="${root%/}/nunit.consolerunner/3.16.3/tools/nunit3-console.exe"
-run=(mono "$console" bin/DALDATOR.Tests.dll bin/DALDATOR.DeviceManager.Tests.dll --work=bin --noheader)
+run=(env LD_PRELOAD="$PWD/bin/ptyshim.so" mono "$console" bin/DALDATOR.Tests.dll bin/DALDATOR.DeviceManager.Tests.dll --work=bin --noheader)
 if [ -z "${DISPLAY:-}" ]; then run=(xvfb-run -a "${run[@]}"); fi
 status=0
 "${run[@]}" || status=$?
