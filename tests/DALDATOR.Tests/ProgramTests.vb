@@ -152,6 +152,76 @@ Public Class ProgramTests
             Assert.AreEqual(700, pi.TemperatureWanted) ' stopping keeps the setpoint
         Finally
             pi.Disconnect()
+            ReleaseThisThreadsLogFile()
+            StopPtyStub(stub, link)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' pi6000 logs its traffic through DALDATOR.Core's My.Application.Log: one log per thread (and
+    ''' per test, as NUnit gives each test its own call context), all writing one file. Mono's
+    ''' FileLogTraceListener keeps that file open and, unlike .NET's, takes no other name when it
+    ''' is in use: while one log holds it, another's pi6000 cannot log and its Connect fails. So
+    ''' each PI6000 test closes the log it wrote (it opens again on its next entry).
+    ''' </summary>
+    Private Shared Sub ReleaseThisThreadsLogFile()
+        Dim app = GetType(pi6000).Assembly.GetType("DALDATOR.Core.My.MyProject").GetProperty("Application", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+        CType(app.GetType().GetProperty("Log").GetValue(app), Microsoft.VisualBasic.Logging.Log).DefaultFileLogWriter.Close()
+    End Sub
+
+    <Test>
+    Public Sub Pi6000Control_Connects_TakesTheSetpointFromItsTrackBar_StartsAndStops()
+        ' Nothing in the program creates pi6000Control or 025's other PI6000 panels: it is hosted
+        ' here with the wanted-temperature track bar joined to it, as their own code joins them.
+        Dim link As String = Nothing
+        Dim stub = StartPtyStub("--pi6000", link)
+        Dim messages As New List(Of String)
+        Dim connected As New Threading.ManualResetEvent(False), started As New Threading.ManualResetEvent(False)
+        Dim stopped As New Threading.ManualResetEvent(False), closed As New Threading.ManualResetEvent(False)
+        Try
+            Using host As New Form, control As New pi6000Control, trackBar As New pi6000WantedTempTrackBar With {.pi6000Control = control}, guard As New Timer With {.Interval = 100}
+                ' a message box of its worker (an error) is noted (Mono's box keeps its text in
+                ' msgbox_text) and closed: the test fails, not hangs
+                AddHandler guard.Tick, Sub()
+                                           For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x IsNot host AndAlso x.Visible).ToList()
+                                               messages.Add(CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f)))
+                                               f.Close()
+                                           Next
+                                       End Sub
+                AddHandler control._Connected, Sub(s, e) connected.Set()
+                AddHandler control._ManualOperatingStarted, Sub(s, e) started.Set()
+                AddHandler control._ManualOperatingStopped, Sub(s, e) stopped.Set()
+                AddHandler control._Closed, Sub(s, e) closed.Set()
+                AddHandler control._Disconnected, Sub(s, e) ReleaseThisThreadsLogFile() ' (raised on its worker)
+                guard.Start()
+                host.Controls.Add(control)
+                host.Controls.Add(trackBar)
+                host.Show() ' its Load starts the worker that does the controller's I/O
+                Try
+                    control.pi6000Parameters.Portname = link ' as its port and address boxes set them
+                    control.pi6000Parameters.Address = "99"
+                    Click(control._button_connection)
+                    Assert.IsTrue(PumpUntil(connected, 10000), String.Join("; ", messages))
+                    Assert.AreEqual(New Range(300, 3000), New Range(trackBar.Minimum, trackBar.Maximum)) ' its pyrometer's sub range
+                    trackBar.Value = 700
+                    Click(control._button_startStop)
+                    Assert.IsTrue(PumpUntil(started, 10000), String.Join("; ", messages))
+                    ' once started, the control sends the track bar's value as the controller's set point
+                    Assert.IsTrue(PumpUntil(Function() control.pi6000.TemperatureWanted = 700, 5000), String.Join("; ", messages))
+                    Assert.IsTrue(control.pi6000Running)
+                    Dim first = control.pi6000.TemperatureActual
+                    Assert.IsTrue(PumpUntil(Function() control.pi6000.TemperatureActual > first, 5000)) ' its worker reads the heating controller
+                    Click(control._button_startStop)
+                    Assert.IsTrue(PumpUntil(stopped, 10000), String.Join("; ", messages))
+                    Assert.IsFalse(control.pi6000.Running)
+                Finally
+                    control.ClosePi6000Control()
+                    Assert.IsTrue(PumpUntil(closed, 10000))
+                End Try
+                CollectionAssert.IsEmpty(messages)
+                Assert.IsFalse(control.pi6000.Connected)
+            End Using
+        Finally
             StopPtyStub(stub, link)
         End Try
     End Sub
@@ -165,6 +235,7 @@ Public Class ProgramTests
             Assert.Throws(Of pi6000NotFoundException)(Sub() pi.Connect(link))
             Assert.IsFalse(pi.Connected)
         Finally
+            ReleaseThisThreadsLogFile()
             StopPtyStub(stub, link)
         End Try
     End Sub
@@ -185,22 +256,40 @@ Public Class ProgramTests
     End Sub
 
     <Test>
-    Public Sub DeviceAddDialog_AddsTheChosenDeviceTypeOnAFoundPort()
-        ' A Series 600 sensor: DaldatorDevice's port constructor asks address and baud rate
-        ' through InputBox, a modal box no test may reach.
+    Public Sub DeviceAddDialog_AddsAnUppDeviceByHand_AndLoadsItsHeader()
         Dim manager As New DeviceManager()
         Dim port As New DaldatorTcpPort("127.0.0.1", _tcpPort)
         manager.FoundPorts.Add(port)
-        Dim added As Series600SensorDevice = Nothing
-        AddHandler manager.DiscoverAsyncProgress.DeviceAdded, Sub(s, e) added = TryCast(e.Device, Series600SensorDevice)
-        Using dialog As New DeviceAddDialog With {.DeviceManager = manager}
+        Dim added As DaldatorDevice = Nothing
+        AddHandler manager.DiscoverAsyncProgress.DeviceAdded, Sub(s, e) added = TryCast(e.Device, DaldatorDevice)
+        ' DaldatorDevice's port constructor asks address and baud rate through two InputBoxes
+        ' (modal forms): a timer answers each one as a user would.
+        Dim answers As New Dictionary(Of String, String) From {{"Address", "00"}, {"Baudrate", "9600"}}
+        Dim asked As New List(Of String)
+        Using dialog As New DeviceAddDialog With {.DeviceManager = manager}, answer As New Timer With {.Interval = 100}
+            AddHandler answer.Tick, Sub()
+                                        For Each box In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.Text = "New Daldator Device").ToList()
+                                            Dim prompt = box.Controls.OfType(Of Label).First().Text
+                                            If asked.Contains(prompt) Then Continue For ' answered, closing
+                                            asked.Add(prompt)
+                                            Dim text As String = Nothing
+                                            If Not answers.TryGetValue(prompt, text) Then box.Close() : Continue For
+                                            box.Controls.OfType(Of TextBox).First().Text = text
+                                            box.Controls.OfType(Of Button).First(Function(b) b.DialogResult = DialogResult.OK).PerformClick()
+                                        Next
+                                    End Sub
+            answer.Start()
             dialog.Show()
-            CType(dialog.Controls.Find("ComboBox_device", True)(0), ComboBox).SelectedIndex = manager.DevicesTemplates.IndexOf(manager.DevicesTemplates.OfType(Of Series600SensorDevice).First)
+            CType(dialog.Controls.Find("ComboBox_device", True)(0), ComboBox).SelectedIndex = manager.DevicesTemplates.FindIndex(Function(d) d.GetType Is GetType(DaldatorDevice))
             CType(dialog.Controls.Find("Button_add", True)(0), Button).PerformClick()
             Assert.AreEqual(DialogResult.OK, dialog.DialogResult)
         End Using
+        CollectionAssert.AreEqual({"Address", "Baudrate"}, asked)
         Assert.IsNotNull(added)
         Assert.AreSame(port, added.PORT)
+        Assert.AreEqual(9600, CInt(added.DeviceBaudrate))
+        Assert.IsTrue(added.DeviceHeaderLoaded) ' loaded while the dialog held the port open
+        Assert.AreEqual(25, added.ID)
         CollectionAssert.Contains(manager.FoundDevices, added)
         Assert.IsFalse(port.IsOpen) ' opened for the new device and closed again
     End Sub
@@ -434,10 +523,21 @@ Public Class ProgramTests
 
     ''' <summary>Runs the test thread's messages until done is set or the time is up.</summary>
     Private Shared Function PumpUntil(ByVal done As Threading.WaitHandle, ByVal milliseconds As Integer) As Boolean
+        Return PumpUntil(Function() done.WaitOne(20), milliseconds)
+    End Function
+
+    ''' <summary>Clicks the button once it is enabled (its panel follows the control's state).</summary>
+    Private Shared Sub Click(ByVal button As Button)
+        Assert.IsTrue(PumpUntil(Function() button.Enabled, 5000), button.Name & " stays disabled")
+        button.PerformClick()
+    End Sub
+
+    Private Shared Function PumpUntil(ByVal done As Func(Of Boolean), ByVal milliseconds As Integer) As Boolean
         Dim until = Date.Now.AddMilliseconds(milliseconds)
         Do
             Application.DoEvents()
-            If done.WaitOne(20) Then Return True
+            If done() Then Return True
+            Threading.Thread.Sleep(5)
         Loop While Date.Now < until
         Return False
     End Function

@@ -62,19 +62,23 @@ Public Class DiscoverAsyncProgress
     End Sub
 
     ''' <summary>
-    ''' A found device is taken unless a DeviceFound handler cancels it: its header is loaded
-    ''' while the port is open, then it is added. Returns whether the device was taken.
+    ''' A found device is taken unless a DeviceFound handler cancels it, then it is added.
+    ''' Returns whether the device was taken.
     ''' </summary>
     Public Function RaisDeviceFound(ByVal e As DiscoverDeviceCancelEventArgs) As Boolean
         RaiseEvent DeviceFound(Me, e)
         If e.Cancel Then Return False
-        e.Device.LoadDeviceHeader(2000)
         FoundDevices.Add(e.Device)
         RaisDeviceAdded(e)
         Return True
     End Function
 
+    ''' <summary>
+    ''' A device is added while its port is open (found by discovery, or chosen by hand in
+    ''' DeviceAddDialog): its header is loaded before the handlers list it.
+    ''' </summary>
     Public Sub RaisDeviceAdded(ByVal e As DiscoverDeviceEventArgs)
+        e.Device.LoadDeviceHeader(2000)
         RaiseEvent DeviceAdded(Me, e)
     End Sub
 
