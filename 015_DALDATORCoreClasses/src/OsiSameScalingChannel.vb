@@ -131,7 +131,6 @@ Friend Class OsiSameScalingChannel : Inherits OsiChannel : Implements IOsiSameSc
     If Me._IsBusy_sameScalingUpdate Then Exit Sub
     Try
       Me._IsBusy_sameScalingUpdate = True
-      Dim ctrl As DaldatorOsiControl = DirectCast(OsiControl, DaldatorOsiControl)
       Call Me.syncChannels(Unique)
     Finally
       Me._IsBusy_sameScalingUpdate = False
@@ -220,7 +219,7 @@ Friend Class OsiSameScalingChannel : Inherits OsiChannel : Implements IOsiSameSc
       sameScalingChannel = Nothing
       ' The control is notified only if at least one channel actually changed.
       If syncChannelRangeY = False Then Return False
-      DirectCast(OsiControl, DaldatorOsiControl).OnRangeYoverridedChanged(New AxisEventArgs(OsiControl, Axis.Y))
+      DirectCast(OsiControl, DaldatorZoomControl).OnRangeYoverridedChanged(New AxisEventArgs(OsiControl, Axis.Y))
     Finally
       resultChannels.Clear()
       resultChannels = Nothing

@@ -171,4 +171,33 @@ Public Class FrameworkTests
         End Using
     End Sub
 
+    <Test>
+    Public Sub ImpacosiControl_OpensTwoChannelOnlineAndOfflineDataOnTheLeftSharedScaleAndDraws()
+        Dim ranges As DALDATOR.Core.Structures.RangeF() = {New DALDATOR.Core.Structures.RangeF(0, 100), New DALDATOR.Core.Structures.RangeF(0, 500)}
+        Using c As New DALDATOR.Framework.Core.Classes.ImpacosiControl() With {.Size = New Drawing.Size(300, 200)}
+            Using data As New DALDATOR.Core.Classes.OsiOnlineData(2, 1000, ranges)
+                c.Open(data)
+                Dim leftScale As DALDATOR.Core.INTERFACEs.IOsiChannel = c.SameScalingChannel(DALDATOR.Core.Enums.UniqueState.Left)
+                Assert.AreSame(leftScale, c.SelectedChannel)
+                Assert.AreEqual(2, c.OsiChannelCount(DALDATOR.Core.Enums.UniqueState.Left))
+                Assert.AreEqual(New DALDATOR.Core.Structures.RangeF(0, 500), c.OsiChannels.Item(0).RangeY)
+                c.OsiChannels.Item(0).SetSample(42)
+                c.OsiChannels.Item(1).SetSample(420)
+                Using image As Drawing.Bitmap = c.CopyChannelsTotalViewClip(300, 200)
+                    Assert.IsNotNull(image)
+                End Using
+            End Using
+        End Using
+        Using c As New DALDATOR.Framework.Core.Classes.ImpacosiControl() With {.Size = New Drawing.Size(300, 200)}
+            Dim start As Date = Date.Now
+            Using data As New DALDATOR.Core.Classes.OsiOfflineData("", 2, 0, start, start.AddSeconds(5), ranges)
+                c.Open(data)
+                Assert.AreSame(c.SameScalingChannel(DALDATOR.Core.Enums.UniqueState.Left), c.SelectedChannel)
+                Using image As Drawing.Bitmap = c.CopyClip(300, 200, Drawing.Color.White, Nothing)
+                    Assert.IsNotNull(image)
+                End Using
+            End Using
+        End Using
+    End Sub
+
 End Class

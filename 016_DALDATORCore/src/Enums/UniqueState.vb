@@ -2,6 +2,8 @@ Namespace Enums
 ''' <summary>
 ''' Which channels a scaling, selection or view applies to: the unique (own-scaled, right-hand) channels, the others, or all.
 ''' The readers mark a unique channel with -1 (CInt(True), CType(-1, UniqueState)) and any other with 0.
+''' The channel sides are the group names the Osi controls open with: Left (= Stand, Nothing) holds the
+''' default channels, Right (= NotGiven) the other side; Channel_A/Channel_B and LeftOnly/RightOnly are the same two sides.
 ''' </summary>
 Public Enum UniqueState
     None = 0
@@ -10,27 +12,27 @@ Public Enum UniqueState
     [True] = Unique
     UniqueYBox = 1
     All
-    Left
-    Right
+    Left = None
+    Right = 4
     Both
     DontCare
     NonUnique
-    Stand
-    Dynamisch
+    Stand = Left
+    Dynamisch = 9
     NotUnique
     Zero
     One
     Two
-    Channel_A
-    Channel_B
-    actualData
+    Channel_A = Left
+    Channel_B = Right
+    actualData = 16
     Enabled
     always
-    NotGiven
-    Selected
-    LeftOnly
-    RightOnly
-    MainChannel
+    NotGiven = Right
+    Selected = 20
+    LeftOnly = Left
+    RightOnly = Right
+    MainChannel = 23
     Active
     Unknown
     Cancel
