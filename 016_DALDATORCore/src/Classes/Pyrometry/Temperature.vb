@@ -89,6 +89,18 @@ Public Class Temperature
     End Select
   End Function
 
+  ''' <summary>
+  ''' A reading in °C taken at 100 % emissivity, recomputed for the user's emissivity (%) at the
+  ''' detector's effective wavelength (µm) by Wien's law: 1/T = 1/Tm + λ/c2 · ln(ε/100), T in K.
+  ''' Codes (flags) and an unset wavelength or emissivity (0) leave the value as it is.
+  ''' </summary>
+  Public Shared Function CorrectEmissivity(temperature As Single, detectorEffectiveWaveLength As Single, userEmissivity As Single) As Single
+    If detectorEffectiveWaveLength <= 0 OrElse userEmissivity <= 0 OrElse IsFlag(temperature) Then Return temperature
+    Const c2 As Double = 14388 ' second radiation constant, µm·K
+    Dim kelvin As Double = temperature + 273.15
+    Return CSng(1 / (1 / kelvin + detectorEffectiveWaveLength / c2 * Math.Log(userEmissivity / 100)) - 273.15)
+  End Function
+
   Public Shared Function GetTemperatureToString(value As String, range As Structures.Range, Optional returnFormat As String = "",
                                               Optional msgPILOT As String = "PILT",
                                               Optional msgEmpty As String = "-",
