@@ -103,6 +103,23 @@ Public Class FrameworkTests
     End Sub
 
     <Test>
+    Public Sub Palettes_NamedPalettesCarryTheirColourTablesThroughSelectInvertAndNext()
+        Using p As New DALDATOR.Framework.Core.Classes.DALDATORPalettesClass()
+            For Each palette As DALDATOR.Core.INTERFACEs.IPalette In p.Palettes
+                Assert.AreEqual(256, palette.ColorByteArray.GetLength(0), palette.Name)
+            Next
+            p.SelectPaletteByName(DALDATOR.Core.Enums.Palettes.FIRE)
+            Assert.AreEqual(Drawing.Color.Black.ToArgb(), p.SelectedPalette.Color(0).ToArgb())
+            Assert.AreEqual(Drawing.Color.Yellow.ToArgb(), p.SelectedPalette.Color(255).ToArgb())
+            p.SelectedPalette.SetInverted(True)
+            Assert.AreEqual(Drawing.Color.Yellow.ToArgb(), p.SelectedPalette.Color(0).ToArgb())
+            p.SelectNextPalette()
+            Assert.AreEqual("GRAYSCALE", p.SelectedPalette.Name)
+            Assert.AreEqual(Drawing.Color.FromArgb(128, 128, 128).ToArgb(), p.SelectedPalette.Color(128).ToArgb())
+        End Using
+    End Sub
+
+    <Test>
     Public Sub Palette_InvertedReversesTheColourRows()
         Dim table(,) As Byte = {{1, 2, 3}, {4, 5, 6}, {7, 8, 9}}
         Using p As New DALDATOR.Framework.Core.Classes.DALDATORPaletteClass(DALDATOR.Core.Enums.Palettes.FIRE, table)

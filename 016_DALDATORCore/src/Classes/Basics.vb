@@ -17,24 +17,39 @@ Partial Public Class Basics : Inherits DALDATOR.Core.Classes.Pyrometry.Basics
 
 #Region " COLORMAPS "
 
-    Public Shared GRAYSCALE(,) As Byte
-    Public Shared MIKROSCAN(,) As Byte
-    Public Shared SHINE(,) As Byte
-    Public Shared RAIN7200(,) As Byte
-    Public Shared RAIN(,) As Byte
-    Public Shared PRISM2(,) As Byte
-    Public Shared SATURN(,) As Byte
-    Public Shared BRIGHTNESS(,) As Byte
-    Public Shared FINE(,) As Byte
-    Public Shared HOTMETAL(,) As Byte
-    Public Shared HOTIRON(,) As Byte
-    Public Shared HOTIRON2(,) As Byte
-    Public Shared FIRE(,) As Byte
-    Public Shared RAINBOW(,) As Byte
-    Public Shared GREYRAI2(,) As Byte
-    Public Shared GREYRAI3(,) As Byte
-    Public Shared GREYRAI4(,) As Byte
-    Public Shared MEDICAL1(,) As Byte
+    ' The colour tables of the palettes (256 rows of red, green, blue): each runs evenly through
+    ' the colours its name and the Palettes enum describe, from the lowest to the highest value.
+    Public Shared GRAYSCALE(,) As Byte = colorRamp(Color.Black, Color.White)
+    Public Shared MIKROSCAN(,) As Byte = colorRamp(Color.Black, Color.Blue, Color.Magenta, Color.Red, Color.Yellow, Color.White)
+    Public Shared SHINE(,) As Byte = colorRamp(Color.Blue, Color.MediumBlue, Color.LightBlue, Color.Yellow, Color.Red)
+    Public Shared RAIN7200(,) As Byte = colorRamp(Color.MediumBlue, Color.LightBlue, Color.Yellow)
+    Public Shared RAIN(,) As Byte = colorRamp(Color.MediumBlue, Color.LightBlue, Color.Yellow)
+    Public Shared PRISM2(,) As Byte = colorRamp(Color.Blue, Color.Magenta, Color.Red)
+    Public Shared SATURN(,) As Byte = colorRamp(Color.LightBlue, Color.MediumBlue, Color.LightBlue, Color.Yellow, Color.LightCoral)
+    Public Shared BRIGHTNESS(,) As Byte = colorRamp(Color.Black, Color.White)
+    Public Shared FINE(,) As Byte = colorRamp(Color.Black, Color.Blue, Color.Gold, Color.White)
+    Public Shared HOTMETAL(,) As Byte = colorRamp(Color.Black, Color.Red, Color.Yellow, Color.White)
+    Public Shared HOTIRON(,) As Byte = colorRamp(Color.Black, Color.DarkRed, Color.Red, Color.Orange, Color.Yellow, Color.White)
+    Public Shared HOTIRON2(,) As Byte = colorRamp(Color.Black, Color.Purple, Color.Red, Color.Yellow, Color.White)
+    Public Shared FIRE(,) As Byte = colorRamp(Color.Black, Color.Red, Color.Yellow)
+    Public Shared RAINBOW(,) As Byte = colorRamp(Color.Blue, Color.Cyan, Color.Lime, Color.Yellow, Color.Red)
+    Public Shared GREYRAI2(,) As Byte = colorRamp(Color.Black, Color.Gray, Color.Blue, Color.Lime, Color.Yellow, Color.Red)
+    Public Shared GREYRAI3(,) As Byte = colorRamp(Color.Black, Color.DimGray, Color.Gray, Color.Blue, Color.Lime, Color.Yellow, Color.Red)
+    Public Shared GREYRAI4(,) As Byte = colorRamp(Color.Black, Color.DimGray, Color.Gray, Color.Silver, Color.Blue, Color.Lime, Color.Yellow, Color.Red)
+    Public Shared MEDICAL1(,) As Byte = colorRamp(Color.Black, Color.Blue, Color.Lime, Color.Yellow, Color.Red, Color.White)
+
+    Private Shared Function colorRamp(ParamArray colors As Color()) As Byte(,)
+        Dim table(255, 2) As Byte
+        For i As Integer = 0 To 255
+            Dim position As Double = i * (colors.Length - 1) / 255
+            Dim low As Integer = Math.Min(CInt(Math.Floor(position)), colors.Length - 2)
+            Dim part As Double = position - low
+            table(i, 0) = CByte(colors(low).R + (CInt(colors(low + 1).R) - colors(low).R) * part)
+            table(i, 1) = CByte(colors(low).G + (CInt(colors(low + 1).G) - colors(low).G) * part)
+            table(i, 2) = CByte(colors(low).B + (CInt(colors(low + 1).B) - colors(low).B) * part)
+        Next
+        Return table
+    End Function
 
 #End Region
 
