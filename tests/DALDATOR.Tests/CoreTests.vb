@@ -216,6 +216,26 @@ Public Class CoreTests
         End Using
     End Sub
 
+    <Test>
+    Public Sub OsiHistoryData_CopiesAnOnlineViewersRamIntoAHistoryViewer()
+        Dim ranges As RangeF() = {New RangeF(0, 100), New RangeF(0, 500)}
+        Using online As New DaldatorOsiControl(), data As New OsiOnlineData(2, 1000, ranges)
+            online.Open(data)
+            Dim start As Date = Date.Now
+            For k As Integer = 0 To 4
+                online.OsiChannel(0).SetSample(start.AddMilliseconds(k * 100), 10 + k)
+                online.OsiChannel(1).SetSample(start.AddMilliseconds(k * 100), 100 + k)
+            Next
+            Using history As DaldatorOsiControl = CType(online.CopyHistory(), DaldatorOsiControl)
+                Assert.AreEqual(OsiHistorySource.RAM, history.HistoryData.HistorySource)
+                Assert.AreSame(online, history.HistoryData.SourceOnlineControl)
+                Assert.AreEqual(5, history.OsiChannel(1).Points.Count)
+                Assert.AreEqual(0.0, history.OsiChannel(1).Points(0, False, 0.0).X)
+                Assert.AreEqual(104.0F, history.OsiChannel(1).Points(4, False, 0.0).Y)
+            End Using
+        End Using
+    End Sub
+
 #End Region
 
 #Region "Bitmaps"

@@ -70,6 +70,23 @@ Public Class OsiHistoryData
         _deleteHistoryFileOnClosing = deleteHistoryFileOnClosing
         Me.OsiControl = targetOfflineControl
     End Sub
+    ''' <summary>
+    ''' A RAM history: a snapshot of the open online control's points, start, end and sample count.
+    ''' </summary>
+    Sub New(ByVal sourceOnlineControl As IOsiControl)
+        _historySource = OsiHistorySource.RAM
+        If sourceOnlineControl Is Nothing Then Throw New ExNullParamException(NameOf(sourceOnlineControl))
+        If Not sourceOnlineControl.IsOpen Then Throw New ExOsiClosedException
+        sourceOnlineControl.CheckHistorySupport()
+        Me.OsiControl = sourceOnlineControl
+        _sourceOnlineControl = sourceOnlineControl
+        _ramAndPointArrayData = New OsiRamAndPointArraysData(sourceOnlineControl)
+        _StartDate = _ramAndPointArrayData.RamStartDate
+        _EndDate = _ramAndPointArrayData.RamEndDate
+        _sampleCount = _ramAndPointArrayData.RamSampleCount
+        If sourceOnlineControl.OnlineData.HistoryTabpageSettings IsNot Nothing Then Me.TabpageSettings = sourceOnlineControl.OnlineData.HistoryTabpageSettings.Copy
+        _flagArray = sourceOnlineControl.OnlineData.FlagArray
+    End Sub
 #End Region
 
 #Region "Methods"

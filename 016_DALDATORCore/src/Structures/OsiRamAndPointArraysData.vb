@@ -13,6 +13,29 @@ Namespace Structures
         Private _ramData As OsiRamData
 #End Region
 
+#Region "Constructor"
+        ''' <summary>
+        ''' Copies every channel's points of the (blocked) source control, each X shifted so the first
+        ''' sample sits at 0.
+        ''' </summary>
+        Public Sub New(ByVal sourceControl As INTERFACEs.IOsiControl)
+            _ramData = New OsiRamData(sourceControl, Enums.OsiRamPointsRange.AllPoints, True)
+            _ramPointArrays = New List(Of Classes.OsiChannelPointCollection)
+            For i As Integer = 0 To sourceControl.OsiChannelCount - 1
+                Dim points As Classes.OsiChannelPointCollection = sourceControl.OsiChannel(i).Points
+                _ramPointArrays.Add(New Classes.OsiChannelPointCollection(points.ToArray(0, points.Count - 1, False, False, 0.0)))
+            Next
+            Dim first As OsiPointF = RamFirstSample
+            For Each points As Classes.OsiChannelPointCollection In _ramPointArrays
+                For i As Integer = 0 To points.Count - 1
+                    Dim point As OsiPointF = points(i, False, 0.0)
+                    point.X -= first.X
+                    points(i, False, 0.0) = point
+                Next
+            Next
+        End Sub
+#End Region
+
 #Region "Properties"
         Public ReadOnly Property RamPointArrays() As List(Of Classes.OsiChannelPointCollection)
             Get
