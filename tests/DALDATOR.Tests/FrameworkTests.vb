@@ -217,4 +217,25 @@ Public Class FrameworkTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' The history the temperature-correction menu item reloads (the explorer's reload copies an online viewer's
+    ''' history through CopyHistory; the explorer itself is left out: its teardown now and then crashes the test agent).
+    ''' </summary>
+    <Test>
+    Public Sub TemperatureCorrection_TheHistoryOfAnOnlineViewerShowsItsValuesCorrectedForWavelengthAndEmissivity()
+        Using online As New DALDATOR.Core.Classes.DaldatorPointStreamTrendViewerOnline(),
+              data As New DALDATOR.Core.Classes.OsiOnlineData(1, 1000, {New DALDATOR.Core.Structures.RangeF(0, 2000)})
+            online.Open(data)
+            Dim start As Date = Date.Now
+            online.OsiChannel(0).SetSample(start, 1000)
+            online.OsiChannel(0).SetSample(start.AddMilliseconds(100), 8888) ' OVER stays a flag
+            online.SetTemperatureCorrectionData(2.3525562F, 50)
+            Using history As DALDATOR.Core.Classes.DaldatorPointStreamTrendViewerHistory = CType(online.CopyHistory(), DALDATOR.Core.Classes.DaldatorPointStreamTrendViewerHistory)
+                Assert.AreEqual(1214.68F, history.OsiChannel(0).Points(0, False, 0.0).Y, 0.01F)
+                Assert.AreEqual(8888.0F, history.OsiChannel(0).Points(1, False, 0.0).Y)
+            End Using
+            Assert.AreEqual(1000.0F, online.OsiChannel(0).Points(0, False, 0.0).Y)
+        End Using
+    End Sub
+
 End Class

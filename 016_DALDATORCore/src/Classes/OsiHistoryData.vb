@@ -81,6 +81,17 @@ Public Class OsiHistoryData
         Me.OsiControl = sourceOnlineControl
         _sourceOnlineControl = sourceOnlineControl
         _ramAndPointArrayData = New OsiRamAndPointArraysData(sourceOnlineControl)
+        ' A viewer given a temperature correction (wavelength, emissivity) shows its history corrected.
+        Dim viewer As IPointStreamViewerOffline = TryCast(sourceOnlineControl, IPointStreamViewerOffline)
+        If viewer IsNot Nothing AndAlso viewer.TemperatureCorrectionUserEmissivity > 0 Then
+            For Each points As OsiChannelPointCollection In _ramAndPointArrayData.RamPointArrays
+                For i As Integer = 0 To points.Count - 1
+                    Dim point As OsiPointF = points(i, False, 0.0)
+                    point.Y = Pyrometry.Temperature.CorrectEmissivity(point.Y, viewer.TemperatureCorrectionDetectorEffectiveWaveLength, viewer.TemperatureCorrectionUserEmissivity)
+                    points(i, False, 0.0) = point
+                Next
+            Next
+        End If
         _StartDate = _ramAndPointArrayData.RamStartDate
         _EndDate = _ramAndPointArrayData.RamEndDate
         _sampleCount = _ramAndPointArrayData.RamSampleCount

@@ -12,8 +12,9 @@ Public Enum OsiHistorySource
     RAM
     Permanent
     Temporary
-    RamTable
-    History
+    ''' <summary>The online control's RAM table: the same source as RAM (015 copies a RAM history under this name).</summary>
+    RamTable = RAM
+    History = 5
     Online
 End Enum
 End Namespace

@@ -2,6 +2,9 @@ Namespace Enums
 ''' <summary>
 ''' Indicates how the user want to read data
 ''' </summary>
+''' <remarks>The explorer's history reload names the modes an Osi control opens with as FileOffline
+''' (= Offline, a file: it is read again), StreamOfflineHistoryOnline (= History, a history view:
+''' refreshed) and StreamOnlineHistoryOnline (= Online, a stream: its history is copied).</remarks>
 ''' <remarks></remarks>
 Public Enum OsiOpenMode
     ''' <summary>
@@ -14,14 +17,14 @@ Public Enum OsiOpenMode
     History
     [Default]
     DemoFileOpened
-    FileOffline
-    HistoryCopied
+    FileOffline = Offline
+    HistoryCopied = 8
     Metric
     StreamOfflineHistoryOffline
-    StreamOfflineHistoryOnline
-    StreamOnlineHistoryOffline
-    StreamOnlineHistoryOnline
-    Undefined
+    StreamOfflineHistoryOnline = History
+    StreamOnlineHistoryOffline = 12
+    StreamOnlineHistoryOnline = Online
+    Undefined = 14
     OpenPositioning
     OpenOnline
     OpenOnlinePositioning
