@@ -520,6 +520,15 @@ Public Class CoreTests
         End Try
     End Sub
 
+    ''' <summary>Runs posted callbacks in order on the thread that takes them, as a UI thread's message loop does.</summary>
+    Private Class OrderedContext
+        Inherits Threading.SynchronizationContext
+        Public ReadOnly Posted As New Concurrent.BlockingCollection(Of Action)
+        Public Overrides Sub Post(d As Threading.SendOrPostCallback, state As Object)
+            Posted.Add(Sub() d(state))
+        End Sub
+    End Class
+
     <Test>
     Public Sub WebClientEx_DownloadsAFileFromTheLocalServer()
         Dim port As Integer = New Random().Next(20000, 40000)
@@ -534,18 +543,27 @@ Public Class CoreTests
                                                       ctx.Response.Close()
                                                   End Sub)
             Dim target As String = IO.Path.GetTempFileName()
+            ' As in the program, the client's events run in order on the thread that started it (its UI thread there).
+            Dim previous As Threading.SynchronizationContext = Threading.SynchronizationContext.Current
+            Dim context As New OrderedContext()
+            Threading.SynchronizationContext.SetSynchronizationContext(context)
             Try
-                Dim done As New Threading.ManualResetEvent(False)
+                Dim done As Boolean = False
                 Using client As New WebClientEx()
-                    AddHandler client.DownloadFileCompleted, Sub(sender, e) done.Set()
+                    AddHandler client.DownloadFileCompleted, Sub(sender, e) done = True
                     client.DownloadFileAsync(New Uri("http://127.0.0.1:" & port & "/firmware.bin"), target)
-                    Assert.IsTrue(done.WaitOne(20000))
+                    Dim posted As Action = Nothing
+                    While Not done AndAlso context.Posted.TryTake(posted, 20000)
+                        posted()
+                    End While
+                    Assert.IsTrue(done)
                     Assert.IsTrue(client.DownloadFileSucceed)
                     Assert.AreEqual(content.Length, client.BytesReceived)
                     Assert.AreEqual("/firmware.bin", client.Uri.AbsolutePath)
                 End Using
                 Assert.AreEqual(content.Length, New IO.FileInfo(target).Length)
             Finally
+                Threading.SynchronizationContext.SetSynchronizationContext(previous)
                 IO.File.Delete(target)
             End Try
             server.Wait(5000)
