@@ -76,6 +76,99 @@ Public Class ProgramTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Mono's SerialPort opens a pty only with stubs/upp/ptyshim.c preloaded (it asks the modem
+    ''' lines, which a pty lacks): the serial tests run when the test run has LD_PRELOAD=ptyshim.so.
+    ''' </summary>
+    Private Shared Function StartPtyStub(ByVal args As String, ByRef link As String) As Process
+        If Not If(Environment.GetEnvironmentVariable("LD_PRELOAD"), "").Contains("ptyshim") Then
+            Assert.Ignore("serial pty test: needs LD_PRELOAD=bin/ptyshim.so (gcc -shared -fPIC -o bin/ptyshim.so stubs/upp/ptyshim.c -ldl)")
+        End If
+        link = IO.Path.Combine(IO.Path.GetTempPath(), "ttyUPP" & Guid.NewGuid().ToString("N"))
+        Dim tcpPort As Integer
+        Dim p = StartStub(String.Format("--pty ""{0}"" {1}", link, args), tcpPort)
+        Dim until = Date.Now.AddSeconds(5)
+        While Not IO.File.Exists(link) AndAlso Date.Now < until
+            Threading.Thread.Sleep(20)
+        End While
+        Return p
+    End Function
+
+    Private Shared Sub StopPtyStub(ByVal stub As Process, ByVal link As String)
+        stub.Kill()
+        IO.File.Delete(link)
+    End Sub
+
+    <Test>
+    Public Sub Discover_OnAComPort_FindsTheDeviceAtTheBroadcastAddress()
+        Dim link As String = Nothing
+        Dim stub = StartPtyStub("", link)
+        Try
+            Dim template As New DaldatorDevice()
+            Dim progress As New DiscoverAsyncProgress()
+            Dim port As New ComPort(link)
+            For Each subPort As PORT In template.GetDiscoverSubPorts(progress, port, New DeviceCollection From {template})
+                subPort.Open()
+                Try
+                    template.doDiscover(progress, subPort)
+                Finally
+                    subPort.Close()
+                End Try
+            Next
+            Assert.AreEqual(1, progress.FoundDevices.Count)
+            Dim found = CType(progress.FoundDevices(0), DaldatorDevice)
+            Assert.AreSame(port, found.PORT)
+            Assert.AreEqual(19200, CInt(port.Baudrate)) ' the first rate tried, from the top of the list
+            Assert.AreEqual(25, found.ID) ' its header, loaded when it was found
+        Finally
+            StopPtyStub(stub, link)
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub Pi6000_Connect_ReadsItsPyrometer_AndManualOperatingHeatsTowardsTheSetpoint()
+        Dim link As String = Nothing
+        Dim stub = StartPtyStub("--pi6000", link)
+        Dim pi As New pi6000()
+        Try
+            pi.Connect(link)
+            Assert.AreEqual("01", pi.PyroAddress)
+            Assert.AreEqual(New Range(300, 3000), pi.PyroTotalRange)
+            Assert.IsFalse(pi.Running)
+            pi.TemperatureWanted = 700 : pi.Ymax = 80 : pi.Kp = 2.5 : pi.Ti = 1000
+            pi.StartManualOperating()
+            Assert.IsTrue(pi.Running)
+            Assert.AreEqual(700, pi.TemperatureWanted) ' as the controller took it
+            Assert.AreEqual(80.0, pi.Ymax, 0.01)
+            Assert.AreEqual(2.5, pi.Kp, 0.01)
+            pi.ReadCurStates()
+            Dim first = pi.TemperatureActual
+            Threading.Thread.Sleep(300)
+            pi.ReadCurStates()
+            Assert.Greater(pi.TemperatureActual, first)
+            Assert.Greater(pi.Ycur, 0.0)
+            pi.StopManualOperating()
+            Assert.IsFalse(pi.Running)
+            Assert.AreEqual(700, pi.TemperatureWanted) ' stopping keeps the setpoint
+        Finally
+            pi.Disconnect()
+            StopPtyStub(stub, link)
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub Pi6000_Connect_ToAPyrometerWithoutTheController_IsRefused()
+        Dim link As String = Nothing
+        Dim stub = StartPtyStub("", link) ' a UPP pyrometer answers "ve" with its own ID, not 81…
+        Dim pi As New pi6000()
+        Try
+            Assert.Throws(Of pi6000NotFoundException)(Sub() pi.Connect(link))
+            Assert.IsFalse(pi.Connected)
+        Finally
+            StopPtyStub(stub, link)
+        End Try
+    End Sub
+
     <Test>
     Public Sub DeviceFound_Cancelled_IsNotAdded()
         Dim template As New DaldatorDevice()
@@ -89,6 +182,27 @@ Public Class ProgramTests
             port.Close()
         End Try
         Assert.AreEqual(0, progress.FoundDevices.Count)
+    End Sub
+
+    <Test>
+    Public Sub DeviceAddDialog_AddsTheChosenDeviceTypeOnAFoundPort()
+        ' A Series 600 sensor: DaldatorDevice's port constructor asks address and baud rate
+        ' through InputBox, a modal box no test may reach.
+        Dim manager As New DeviceManager()
+        Dim port As New DaldatorTcpPort("127.0.0.1", _tcpPort)
+        manager.FoundPorts.Add(port)
+        Dim added As Series600SensorDevice = Nothing
+        AddHandler manager.DiscoverAsyncProgress.DeviceAdded, Sub(s, e) added = TryCast(e.Device, Series600SensorDevice)
+        Using dialog As New DeviceAddDialog With {.DeviceManager = manager}
+            dialog.Show()
+            CType(dialog.Controls.Find("ComboBox_device", True)(0), ComboBox).SelectedIndex = manager.DevicesTemplates.IndexOf(manager.DevicesTemplates.OfType(Of Series600SensorDevice).First)
+            CType(dialog.Controls.Find("Button_add", True)(0), Button).PerformClick()
+            Assert.AreEqual(DialogResult.OK, dialog.DialogResult)
+        End Using
+        Assert.IsNotNull(added)
+        Assert.AreSame(port, added.PORT)
+        CollectionAssert.Contains(manager.FoundDevices, added)
+        Assert.IsFalse(port.IsOpen) ' opened for the new device and closed again
     End Sub
 
     <Test>
@@ -270,6 +384,116 @@ Public Class ProgramTests
             Assert.AreEqual(1, control._ofline.OsiChannelCount)
             Assert.Greater(control._ofline.OsiChannel(0).PointCount, 0)
             IO.File.Delete(control.OnlineFilename) : IO.File.Delete(control.OfflineStandardFilename) ' (Mono keeps the "\" of these names: they lie beside dir)
+        End Using
+        IO.Directory.Delete(dir, True)
+    End Sub
+
+    ''' <summary>
+    ''' Shows the program's main form with no device templates, so the discovery its load starts
+    ''' searches no port (nothing leaves the machine), and waits until that discovery is over.
+    ''' </summary>
+    Private Shared Function ShowHauptForm() As DALDATOR.HauptForm
+        Dim form As New DALDATOR.HauptForm()
+        Dim control = CType(form.Controls.Find("DeviceControl1", True)(0), DeviceControl)
+        control.DeviceManager.DevicesTemplates.Clear()
+        form.Show()
+        Dim until = Date.Now.AddSeconds(10)
+        Do
+            Application.DoEvents()
+        Loop While control.DiscoverRunning AndAlso Date.Now < until
+        Return form
+    End Function
+
+    Private Shared Function UserRanges(ByVal form As DALDATOR.HauptForm) As RangeF()
+        Return CType(form.Controls.Find("MeasurementControl1", True)(0), MeasurementControl).UserRangeArrayF
+    End Function
+
+    <Test>
+    Public Sub HauptForm_SavesWindowAndUserRangesOnClose_AndRestoresThemOnStart()
+        Dim settings = CType(GetType(DALDATOR.HauptForm).Assembly.GetType("DALDATOR.My.MySettings").GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)
+        Try
+            Using form = ShowHauptForm()
+                form.WindowState = FormWindowState.Normal
+                form.Bounds = New Rectangle(40, 30, 700, 500)
+                UserRanges(form)(1) = New RangeF(250, 1200.5)
+                Assert.IsTrue(IO.Directory.Exists(CType(form.Controls.Find("MeasurementControl1", True)(0), MeasurementControl).FileOpenSaveDir))
+                form.Close()
+            End Using
+            settings.Reload() ' what the next start reads: the saved store, not this run's values
+            Using form = ShowHauptForm()
+                Assert.AreEqual(FormWindowState.Normal, form.WindowState)
+                Assert.AreEqual(New Size(700, 500), form.Size)
+                Assert.AreEqual(New RangeF(250, 1200.5), UserRanges(form)(1))
+                Assert.AreEqual(New RangeF(0, 0), UserRanges(form)(0)) ' an unused slot stays empty
+                form.Close()
+            End Using
+        Finally
+            settings.Reset() ' the next run starts from the defaults again
+        End Try
+    End Sub
+
+    ''' <summary>Runs the test thread's messages until done is set or the time is up.</summary>
+    Private Shared Function PumpUntil(ByVal done As Threading.WaitHandle, ByVal milliseconds As Integer) As Boolean
+        Dim until = Date.Now.AddMilliseconds(milliseconds)
+        Do
+            Application.DoEvents()
+            If done.WaitOne(20) Then Return True
+        Loop While Date.Now < until
+        Return False
+    End Function
+
+    <Test>
+    Public Sub MeasurementControl_Stop_AsksForAFileNameAndSavesTheRecordingThere()
+        Dim manager As New DeviceManager()
+        Dim dev As New DaldatorDevice(New DaldatorTcpPort("127.0.0.1", _tcpPort), "00", 19200)
+        OpenPort(dev.PORT) : dev.LoadDeviceHeader(2000) : dev.PORT.Close()
+        manager.SelectedParams.Add(New ParamSelect(0, dev.Temperature))
+        Dim dir = IO.Path.Combine(IO.Path.GetTempPath(), "mc" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(dir)
+        Dim saved = IO.Path.Combine(dir, "run.dl.txt")
+        ' A shown form, as in the program, brings the measurement events to this thread, where
+        ' a timer answers the stop handler's save dialog. (The control itself stays off the form:
+        ' disposing a shown explorer fails in 024's total clip, requests.md.)
+        Using host As New Form, control As New MeasurementControl With {.OnlineDir = dir, .OfflineDir = dir, .FileOpenSaveDir = dir}
+            host.Show()
+            control.DeviceManager = manager
+            Dim started As New Threading.ManualResetEvent(False), stopped As New Threading.ManualResetEvent(False)
+            AddHandler control._MeasurementStarted, Sub(s, e) started.Set()
+            AddHandler control._MeasurementStopped, Sub(s, e) stopped.Set()
+            manager.Measurement.MeasuringStart()
+            Assert.IsTrue(PumpUntil(started, 5000))
+            PumpUntil(stopped, 500)
+            Dim asked As String = Nothing
+            Using answer As New Timer With {.Interval = 100}
+                AddHandler answer.Tick, Sub()
+                                            Dim dialog = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f IsNot host AndAlso f.Visible)
+                                            If dialog Is Nothing Then Exit Sub
+                                            answer.Stop()
+                                            asked = dialog.Text
+                                            Dim all = New List(Of Control)
+                                            Dim walk As Action(Of Control) = Nothing
+                                            walk = Sub(c)
+                                                       all.Add(c)
+                                                       For Each child As Control In c.Controls : walk(child) : Next
+                                                   End Sub
+                                            walk(dialog)
+                                            Try
+                                                ' the file name box: the one editable combo box (folder and type boxes are lists)
+                                                all.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown AndAlso c.GetType Is GetType(ComboBox)).Text = saved
+                                                all.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Save").PerformClick()
+                                            Catch ex As InvalidOperationException
+                                                dialog.Close() ' not the expected dialog: cancelled, the asserts below tell
+                                            End Try
+                                        End Sub
+                answer.Start()
+                manager.Measurement.MeasuringStop()
+                Assert.IsTrue(PumpUntil(stopped, 10000))
+            End Using
+            Assert.IsNotNull(asked)
+            Assert.IsTrue(IO.File.Exists(saved))
+            Assert.Greater(New IO.FileInfo(saved).Length, 0L)
+            Assert.AreEqual(dir, control.FileOpenSaveDir)
+            IO.File.Delete(control.OnlineFilename) ' (Mono keeps the "\" of this name: it lies beside dir)
         End Using
         IO.Directory.Delete(dir, True)
     End Sub
