@@ -103,6 +103,23 @@ Public Class FrameworkTests
     End Sub
 
     <Test>
+    Public Sub Palettes_NamedPalettesCarryTheirColourTablesThroughSelectInvertAndNext()
+        Using p As New DALDATOR.Framework.Core.Classes.DALDATORPalettesClass()
+            For Each palette As DALDATOR.Core.INTERFACEs.IPalette In p.Palettes
+                Assert.AreEqual(256, palette.ColorByteArray.GetLength(0), palette.Name)
+            Next
+            p.SelectPaletteByName(DALDATOR.Core.Enums.Palettes.FIRE)
+            Assert.AreEqual(Drawing.Color.Black.ToArgb(), p.SelectedPalette.Color(0).ToArgb())
+            Assert.AreEqual(Drawing.Color.Yellow.ToArgb(), p.SelectedPalette.Color(255).ToArgb())
+            p.SelectedPalette.SetInverted(True)
+            Assert.AreEqual(Drawing.Color.Yellow.ToArgb(), p.SelectedPalette.Color(0).ToArgb())
+            p.SelectNextPalette()
+            Assert.AreEqual("GRAYSCALE", p.SelectedPalette.Name)
+            Assert.AreEqual(Drawing.Color.FromArgb(128, 128, 128).ToArgb(), p.SelectedPalette.Color(128).ToArgb())
+        End Using
+    End Sub
+
+    <Test>
     Public Sub Palette_InvertedReversesTheColourRows()
         Dim table(,) As Byte = {{1, 2, 3}, {4, 5, 6}, {7, 8, 9}}
         Using p As New DALDATOR.Framework.Core.Classes.DALDATORPaletteClass(DALDATOR.Core.Enums.Palettes.FIRE, table)
@@ -168,6 +185,56 @@ Public Class FrameworkTests
                 c.OsiChannels.Item(0).SetSample(42)
                 CollectionAssert.AreEqual(New String() {"created", "sampled"}, raised)
             End Using
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub ImpacosiControl_OpensTwoChannelOnlineAndOfflineDataOnTheLeftSharedScaleAndDraws()
+        Dim ranges As DALDATOR.Core.Structures.RangeF() = {New DALDATOR.Core.Structures.RangeF(0, 100), New DALDATOR.Core.Structures.RangeF(0, 500)}
+        Using c As New DALDATOR.Framework.Core.Classes.ImpacosiControl() With {.Size = New Drawing.Size(300, 200)}
+            Using data As New DALDATOR.Core.Classes.OsiOnlineData(2, 1000, ranges)
+                c.Open(data)
+                Dim leftScale As DALDATOR.Core.INTERFACEs.IOsiChannel = c.SameScalingChannel(DALDATOR.Core.Enums.UniqueState.Left)
+                Assert.AreSame(leftScale, c.SelectedChannel)
+                Assert.AreEqual(2, c.OsiChannelCount(DALDATOR.Core.Enums.UniqueState.Left))
+                Assert.AreEqual(New DALDATOR.Core.Structures.RangeF(0, 500), c.OsiChannels.Item(0).RangeY)
+                c.OsiChannels.Item(0).SetSample(42)
+                c.OsiChannels.Item(1).SetSample(420)
+                Using image As Drawing.Bitmap = c.CopyChannelsTotalViewClip(300, 200)
+                    Assert.IsNotNull(image)
+                End Using
+            End Using
+        End Using
+        Using c As New DALDATOR.Framework.Core.Classes.ImpacosiControl() With {.Size = New Drawing.Size(300, 200)}
+            Dim start As Date = Date.Now
+            Using data As New DALDATOR.Core.Classes.OsiOfflineData("", 2, 0, start, start.AddSeconds(5), ranges)
+                c.Open(data)
+                Assert.AreSame(c.SameScalingChannel(DALDATOR.Core.Enums.UniqueState.Left), c.SelectedChannel)
+                Using image As Drawing.Bitmap = c.CopyClip(300, 200, Drawing.Color.White, Nothing)
+                    Assert.IsNotNull(image)
+                End Using
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' The history the temperature-correction menu item reloads (the explorer's reload copies an online viewer's
+    ''' history through CopyHistory; the explorer itself is left out: its teardown now and then crashes the test agent).
+    ''' </summary>
+    <Test>
+    Public Sub TemperatureCorrection_TheHistoryOfAnOnlineViewerShowsItsValuesCorrectedForWavelengthAndEmissivity()
+        Using online As New DALDATOR.Core.Classes.DaldatorPointStreamTrendViewerOnline(),
+              data As New DALDATOR.Core.Classes.OsiOnlineData(1, 1000, {New DALDATOR.Core.Structures.RangeF(0, 2000)})
+            online.Open(data)
+            Dim start As Date = Date.Now
+            online.OsiChannel(0).SetSample(start, 1000)
+            online.OsiChannel(0).SetSample(start.AddMilliseconds(100), 8888) ' OVER stays a flag
+            online.SetTemperatureCorrectionData(2.3525562F, 50)
+            Using history As DALDATOR.Core.Classes.DaldatorPointStreamTrendViewerHistory = CType(online.CopyHistory(), DALDATOR.Core.Classes.DaldatorPointStreamTrendViewerHistory)
+                Assert.AreEqual(1214.68F, history.OsiChannel(0).Points(0, False, 0.0).Y, 0.01F)
+                Assert.AreEqual(8888.0F, history.OsiChannel(0).Points(1, False, 0.0).Y)
+            End Using
+            Assert.AreEqual(1000.0F, online.OsiChannel(0).Points(0, False, 0.0).Y)
         End Using
     End Sub
 
