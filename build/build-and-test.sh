@@ -5,13 +5,19 @@ cd "$(dirname "$0")/.."
 dotnet build DALDATOR.sln -nologo -v q -clp:NoSummary
 root="$(dotnet msbuild tests/DALDATOR.Tests/DALDATOR.Tests.vbproj -nologo -getProperty:NuGetPackageRoot)"
 console="${root%/}/nunit.consolerunner/3.16.3/tools/nunit3-console.exe"
-run=(env LD_PRELOAD="$PWD/bin/ptyshim.so" mono "$console" bin/DALDATOR.Tests.dll bin/DALDATOR.DeviceManager.Tests.dll --work=bin --noheader)
-if [ -z "${DISPLAY:-}" ]; then run=(xvfb-run -a "${run[@]}"); fi
+# The USB manager's tests run in-process: its wizard's AsyncProgress aborts its own pool thread,
+# which Mono's test agent does not always survive when it unloads.
 status=0
-"${run[@]}" || status=$?
+for suite in "DALDATOR.Tests.dll" "DALDATOR.DeviceManager.Tests.dll --inprocess"; do
+  set -- $suite
+  run=(env LD_PRELOAD="$PWD/bin/ptyshim.so" mono "$console" "bin/$1" ${2:-} --work=bin --result="${1%.dll}.xml" --noheader)
+  if [ -z "${DISPLAY:-}" ]; then run=(xvfb-run -a "${run[@]}"); fi
+  "${run[@]}" || status=$?
+done
 python3 - <<'PY'
 import xml.etree.ElementTree as ET
-r = ET.parse('bin/TestResult.xml').getroot()
-print(f"{r.get('passed')} passed, {r.get('failed')} failed, {r.get('skipped')} skipped")
+rs = [ET.parse(f'bin/{n}.xml').getroot() for n in ('DALDATOR.Tests', 'DALDATOR.DeviceManager.Tests')]
+n = lambda k: sum(int(r.get(k)) for r in rs)
+print(f"{n('passed')} passed, {n('failed')} failed, {n('skipped')} skipped")
 PY
 exit $status

@@ -305,4 +305,60 @@ Public Class DeviceManagerTests
         Assert.IsFalse(absent.Presented)
     End Sub
 
+    ''' <summary>
+    ''' DrvInstaller's wizard, started as DrvInstaller's main form starts it (OpMode drvInstaller on
+    ''' the USB manager's tab control): it asks past the admin check, rescans (devcon stand-in), asks
+    ''' to connect the adapters, finds none and offers to retry; Close asks the program to exit. The
+    ''' test answers the control's own message panel with its buttons. (The wizard's AsyncProgress
+    ''' aborts its own pool thread when its window disposes it, which Mono's NUnit agent does not
+    ''' survive at unload now and then: build-and-test.sh runs this assembly in-process. With an
+    ''' adapter plugged in, devcon's installs rewrite Mono's registry files from another process while
+    ''' the control's trees read them: not steady here; the USB list test covers the install.)
+    ''' </summary>
+    <Test>
+    Public Sub DrvInstallerWizard_RescansAndOffersToRetry_WhenNoAdapterIsConnected()
+        IO.Directory.CreateDirectory(folder & "\usb drivers") ' the wizard checks CurDir & "\usb drivers"
+        startManager()
+        installStandIns()
+        ' Mono makes a control's window on the thread that first shows it and asks InvokeRequired
+        ' of that window only (.NET asks the parent's), so the panels the wizard shows from its
+        ' own thread get their windows here, on the control's thread.
+        Dim panels = allControls(window).Where(Function(c) c.GetType.Name.StartsWith("DeviceManagerNotifyWindow__")).ToList
+        panels.SelectMany(Function(p) allControls(p)).ToList.ForEach(Sub(c) c.Handle.ToInt32())
+        Dim box = panels.First(Function(p) p.GetType.Name = "DeviceManagerNotifyWindow__MessageBox")
+        Dim exitRequired As Boolean
+        AddHandler window.DeviceManager._ExitRequired, Sub() exitRequired = True
+
+        window.DeviceManager.OpMode = DALDATOR.Core.Enums.DeviceManagerOpMode.drvInstaller
+
+        Dim messages As New List(Of String)
+        Dim deadline = Date.Now.AddSeconds(60)
+        Do Until exitRequired OrElse Date.Now > deadline
+            Application.DoEvents()
+            If box.Visible Then
+                Dim shown = box.Controls.Cast(Of Control).Where(Function(c) c.Visible).ToList
+                messages.Add(String.Concat(shown.Where(Function(c) TypeOf c Is Label OrElse TypeOf c Is RichTextBox).Select(Function(c) c.Text)))
+                ' Continue, Install, then Close; a button that is not there is answered No.
+                Dim answer = shown.FirstOrDefault(Function(c) c.Name = If(messages.Count < 3, "_button_yes", "_button_no"))
+                If answer Is Nothing Then answer = shown.OfType(Of Button).Last
+                CType(answer, Button).PerformClick()
+                Do While box.Visible AndAlso Date.Now < deadline
+                    Application.DoEvents()
+                Loop
+            End If
+            Threading.Thread.Sleep(10)
+        Loop
+
+        Assert.IsTrue(exitRequired, "the wizard ends the program; messages: " & String.Join(vbLf, messages))
+        Assert.AreEqual(3, messages.Count, String.Join(vbLf, messages))
+        Assert.AreEqual("Administrative rights required", messages(0))
+        StringAssert.StartsWith("Before proceeding with the installation", messages(1))
+        StringAssert.StartsWith("The installer has not found any connected USB device", messages(2))
+        StringAssert.EndsWith("Retry?", messages(2))
+    End Sub
+
+    Private Function allControls(ByVal parent As Control) As IEnumerable(Of Control)
+        Return {parent}.Concat(parent.Controls.Cast(Of Control).SelectMany(Function(c) allControls(c)))
+    End Function
+
 End Class
