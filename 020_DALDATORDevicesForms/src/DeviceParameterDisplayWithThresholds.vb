@@ -32,6 +32,8 @@ Partial Public Class DeviceParameterDisplayWithThresholds
 #Region "ctr"
     Protected Overrides Sub ctr()
         MyBase.ctr()
+        ' The display reads and draws its parameter itself; it holds no child tool to contain.
+        Presentation.IsContainerTool = False
         ' A new display starts unmasked.
         Settings.To().ToDeviceParameterSettings.Masked = False
 

@@ -281,4 +281,31 @@ Public Class DevicesTests
         End Using
     End Sub
 
+    <Test, Timeout(60000)>
+    Public Sub DeviceParameterDisplayWithThresholdsDAQ_ShowsLiveValuesAndTurnsHotAboveItsThreshold()
+        _devs.Discover()
+        Using form As New Windows.Forms.Form()
+            Dim temp = _devs(0).SupportedParameterHeaders.First(Function(h) h.ShortName = "temp")
+            Dim disp As New DALDATOR.Devices.Forms.DeviceParameterDisplayWithThresholdsDAQ(temp.ToParameterData)
+            form.Controls.Add(disp)
+            form.Show()
+            ' Reading starts with the display's own first request; each completed read queues the next.
+            Dim seen As New HashSet(Of Single)
+            Dim until As DateTime = DateTime.Now.AddSeconds(20)
+            Do
+                Windows.Forms.Application.DoEvents()
+                If disp.ThresholdReadValue <> 0 Then seen.Add(disp.ThresholdReadValue)
+            Loop Until (seen.Count >= 2 AndAlso disp.ThresholdColor <> Color.Empty) OrElse DateTime.Now > until
+            Assert.GreaterOrEqual(seen.Count, 2, String.Join(vbLf, _errors))
+            Assert.IsTrue(seen.All(Function(x) x > 700), String.Join(" ", seen))
+            ' The stand-in reads 700..900: a hot threshold below that turns the display hot, one above cold.
+            disp.ThresholdUserCldValue = 100
+            disp.ThresholdUserHotValue = 500
+            Assert.IsTrue(disp.ThresholdUserHotState)
+            disp.ThresholdUserHotValue = 1000
+            disp.ThresholdUserCldValue = 950
+            Assert.IsTrue(disp.ThresholdUserCldState)
+        End Using
+    End Sub
+
 End Class
