@@ -18,7 +18,7 @@ Partial Public Class DeviceListTreeView
     '''Liste aller "ausgewählten Parameter" (aktivierte Parameter Kotrollkästchen)
     ''' </summary>
     ''' <remarks></remarks>
-    Private _selectednodes As SelectedNodeCollection
+    Private _selectednodes As New SelectedNodeCollection
 
     Private Sub TreeView1_MouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
         Dim treeNode As System.Windows.Forms.TreeNode = Me.GetNodeAt(e.X, e.Y)

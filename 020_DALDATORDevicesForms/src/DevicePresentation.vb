@@ -1807,7 +1807,8 @@ Public Class DevicePresentation
     ''' WithEvents moves those handlers to the new form.
     ''' </summary>
     Private Sub _parent_ParentChanged(sender As Object, e As EventArgs) Handles _parent.ParentChanged
-        _form = Parent.TopLevelControl
+        ' A tool hosted in a menu's overflow drop-down has that drop-down, no form, at its top.
+        _form = TryCast(Parent.TopLevelControl, Form)
     End Sub
     Private Sub _form_Load(sender As Object, e As EventArgs) Handles _form.Load
         SetParentVisibleByIsVisibleEvent(e)

@@ -41,15 +41,15 @@ Public Class DeviceProgressBarFileLoad
     End Sub
 
     ''' <summary>
-    ''' May be raised off the UI thread. The tooltip is set through Invoke, which needs the
-    ''' control's handle to exist.
+    ''' May be raised off the UI thread. The tooltip is set through Invoke when the control has a
+    ''' handle on another thread, else directly (a bar on a page never shown has no handle).
     ''' </summary>
     Friend Sub Devices_FileLoadBegin(ByVal sender As Object, ByVal e As DALDATOR.Devices.FileLoadBeginEventArgs)
         _e = Nothing
         _running = True
         _file = e.FullFileName
 
-        Invoke(New Threading.ThreadStart(AddressOf SetToolTip))
+        If InvokeRequired Then Invoke(New Threading.ThreadStart(AddressOf SetToolTip)) Else SetToolTip()
 
         UpdatePresentation()
     End Sub

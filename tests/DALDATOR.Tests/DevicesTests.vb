@@ -248,10 +248,21 @@ Public Class DevicesTests
             Dim until As DateTime = DateTime.Now.AddSeconds(20)
             Do
                 Windows.Forms.Application.DoEvents()
-                If TypeOf list.PresentedObject Is DeviceCollection Then devs = OnComPorts(CType(list.PresentedObject, DeviceCollection).ToArray())
+                ' Read the devices only between discoveries: the discovery adds them on its own thread.
+                Dim coll = TryCast(list.PresentedObject, DeviceCollection)
+                If coll IsNot Nothing AndAlso Not coll.DiscoverRunning Then devs = OnComPorts(coll.ToArray())
             Loop Until devs.Length = 3 OrElse DateTime.Now > until
             Assert.AreEqual(3, devs.Length, String.Join(vbLf, _errors))
             Assert.AreSame(engine.PresentedObject, list.PresentedObject)
+            ' The list's pages are its three views of the collection; checking a parameter on the
+            ' selection page selects it for the displays.
+            Dim pages = CType(list, Windows.Forms.TabControl).TabPages.Cast(Of Windows.Forms.TabPage)().ToArray()
+            CollectionAssert.AreEqual({"Devices", "Parameters", "Selection"}, pages.Select(Function(p) p.Text).ToArray())
+            Dim views = pages.Select(Function(p) p.Controls.OfType(Of DALDATOR.Devices.Forms.DeviceListTreeView)().Single()).ToArray()
+            Assert.IsTrue(views.All(Function(v) v.PresentedObject Is list.PresentedObject))
+            Dim temp = CType(views(2).Nodes(0), Windows.Forms.TreeNode).Nodes.Cast(Of DALDATOR.Devices.Forms.DeviceListTreeView.TreeNodeEx)().First(Function(n) n.ParameterHeader?.ShortName = "temp")
+            temp.Checked = True
+            Assert.AreEqual(1, temp.ParameterHeader.SelectedNumber)
             Assert.AreEqual(0, _errors.Count, String.Join(vbLf, _errors))
         End Using
         IO.File.Delete("STANDARD.CFG")
