@@ -130,6 +130,27 @@ Public Class DevicesTests
         Assert.IsFalse(IO.File.Exists(file))
     End Sub
 
+    ''' <summary>Printing goes through a PrintDocument; Mono prints nothing without an installed
+    ''' printer, with any PrintController, so only the refused job's report is tested here.</summary>
+    <Test>
+    Public Sub PrintPyr_WithoutAPrinterEndsWithTheErrorOfThePrintJob()
+        Assume.That(Drawing.Printing.PrinterSettings.InstalledPrinters.Count = 0, "a printer would really print")
+        _devs.Discover()
+        Dim dev As Device = _devs(0)
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "devicestests_print.pyr")
+        dev.SavePyr(file, False, False)
+        Dim done As API.Pyr.Pyr.PyrSaveLoadEventArgs = Nothing
+        AddHandler dev.PyrSaveLoad, Sub(sender, e)
+                                        If e.epyr.bprint AndAlso e.epyr.bcompleted Then done = e.epyr
+                                    End Sub
+        ' Run synchronously, the print task hands the job's error to its caller.
+        Assert.Throws(Of Exception)(Sub() dev.PrintPyr(file, False, False))
+        Assert.AreEqual(API.Err.Err.ERROR_GENERAL, CInt(done.hresult))
+        Assert.IsTrue(IO.File.Exists(file))
+        Assert.AreEqual(0, _errors.Count, String.Join(vbLf, _errors))
+        IO.File.Delete(file)
+    End Sub
+
     <Test>
     Public Sub BackupPyrsAndRestorePyrs_RestoreTheParametersOfAllDevices()
         Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "devicestests_pyrs")
