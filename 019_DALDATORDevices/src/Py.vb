@@ -2686,8 +2686,8 @@ Partial Public MustInherit Class Py
     RestoreForAllDevices = 44
     DeleteForAllDevices = 45
     PrintForAllDevices = 46
-    DeleteBackup = 47
-    PrintBackup = 48
+    DeleteBackup = DeleteBackupAuto
+    PrintBackup = PrintBackupAuto
     Undefined = None
   End Enum
 #End Region

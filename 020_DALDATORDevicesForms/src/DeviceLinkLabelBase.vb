@@ -23,8 +23,9 @@ Public MustInherit Class DeviceLinkLabelBase
     <DebuggerNonUserCode()>
     Private ReadOnly Property _DesignMode As Boolean Implements Interfaces.IDeviceDesignModeProperty.DesignMode
         Get
-            ' Requires Presentation to be set, because there is no null check here.
-            Return Presentation.DesignMode
+            ' Requires Presentation to be set, because there is no null check here. The
+            ' parameterless DesignMode asks the presentation's parent, this label, again.
+            Return Presentation(MyBase.DesignMode)
         End Get
     End Property
 

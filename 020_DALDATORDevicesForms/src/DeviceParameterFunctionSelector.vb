@@ -22,7 +22,7 @@ Namespace DALDATOR.Devices.Forms
             Get
                 ' FalseString converts to False, so design mode is off without a presentation.
                 If (Presentation Is Nothing) Then Return Boolean.FalseString
-                Return Presentation.DesignMode
+                Return Presentation(MyBase.DesignMode)
             End Get
         End Property
 

@@ -226,13 +226,13 @@ Public Class DevicePyrTaskButton
                     u = "{0}" & vbCrLf & "{1}"
                     p = Nothing
                     Select Case PyrTask
-                        Case Py.PyrTask.Backup, Py.PyrTask.BackupAs, Py.PyrTask.SavePyrFile, Py.PyrTask.BackupCollection
+                        Case Py.PyrTask.Backup, Py.PyrTask.BackupAs, Py.PyrTask.SavePyrFile, Py.PyrTask.BackupCollection, Py.PyrTask.BackupAuto
                             s = "Backup"
-                        Case Py.PyrTask.Restore, Py.PyrTask.RestoreAs, Py.PyrTask.LoadPyrFile, Py.PyrTask.RestoreCollection
+                        Case Py.PyrTask.Restore, Py.PyrTask.RestoreAs, Py.PyrTask.LoadPyrFile, Py.PyrTask.RestoreCollection, Py.PyrTask.RestoreAuto
                             s = "Restore"
-                        Case Py.PyrTask.Print, Py.PyrTask.PrintAs, Py.PyrTask.PrintPyrFile, Py.PyrTask.PrintCollection, Py.PyrTask.PrintScan
+                        Case Py.PyrTask.Print, Py.PyrTask.PrintAs, Py.PyrTask.PrintPyrFile, Py.PyrTask.PrintCollection, Py.PyrTask.PrintScan, Py.PyrTask.PrintBackupAuto
                             s = "Print"
-                        Case Py.PyrTask.Delete, Py.PyrTask.DeleteAs, Py.PyrTask.DeletePyrFile, Py.PyrTask.DeleteCollection, Py.PyrTask.DeleteScan
+                        Case Py.PyrTask.Delete, Py.PyrTask.DeleteAs, Py.PyrTask.DeletePyrFile, Py.PyrTask.DeleteCollection, Py.PyrTask.DeleteScan, Py.PyrTask.DeleteBackupAuto
                             s = "Delete"
                         Case Py.PyrTask.Undefined
                             s = "??"

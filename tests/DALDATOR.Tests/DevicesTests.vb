@@ -290,6 +290,25 @@ Public Class DevicesTests
     End Sub
 
     <Test, Timeout(60000)>
+    Public Sub InfraPyr_OpensWithItsDevicePyrAppListingTheDevicesAndLabellingItsBackupTasks()
+        Using form As New DALDATOR.Devices.Tools.InfraPyr()
+            form.Show()
+            Dim app = form.Controls("DevicePyrApp1")
+            Dim list = CType(app.Controls.Find("DeviceListComboBox1", True).Single(), Windows.Forms.ComboBox)
+            ' The form's engine discovers on the driver and hands its collection to the app's tools.
+            Dim until As DateTime = DateTime.Now.AddSeconds(20)
+            Do
+                Windows.Forms.Application.DoEvents()
+            Loop Until list.Items.OfType(Of Device)().Count() >= 3 OrElse DateTime.Now > until
+            Assert.AreEqual(3, list.Items.OfType(Of Device)().Count(), String.Join(vbLf, _errors))
+            Dim labels = app.Controls.Find("TableLayoutPanel1", True).Single().Controls.Cast(Of Windows.Forms.Control)().Select(Function(b) b.Text.Split(ChrW(13))(0)).ToArray()
+            CollectionAssert.AreEquivalent({"Backup", "Restore", "Print", "Delete"}, labels)
+            Assert.AreEqual(0, _errors.Count, String.Join(vbLf, _errors))
+        End Using
+        IO.File.Delete("STANDARD.CFG")
+    End Sub
+
+    <Test, Timeout(60000)>
     Public Sub DeviceParameterDisplay_KeepsShowingTheLiveValueOfItsParameter()
         _devs.Discover()
         Using form As New Windows.Forms.Form()
