@@ -936,7 +936,7 @@ Namespace DALDATOR.Devices.Forms
         ' Nothing here makes AddDevNode put the device at the tree root.
         If Not ToolDeviceListSettings.SortByPort Then Return Nothing
         Dim port As ITreeNodeEx
-        port = FindNodeByObject(dev.Settings.PortName)
+        port = FindNodeByObject(dev.Settings)
         If port Is Nothing Then
             Raise_Required_NewPortNodeRequired(New SourceObjectEventArgs(dev))
             ' The handler is expected to set _newnode. It is reset at once so a later request

@@ -281,6 +281,8 @@ Public Class DevicesTests
             CollectionAssert.AreEqual({"Devices", "Parameters", "Selection"}, pages.Select(Function(p) p.Text).ToArray())
             Dim views = pages.Select(Function(p) p.Controls.OfType(Of DALDATOR.Devices.Forms.DeviceListTreeView)().Single()).ToArray()
             Assert.IsTrue(views.All(Function(v) v.PresentedObject Is list.PresentedObject))
+            ' The devices page sorts by port: COM1's two devices share one port node.
+            CollectionAssert.AreEqual({"COM1", "COM2"}, CType(views(0), Windows.Forms.TreeView).Nodes.Cast(Of Windows.Forms.TreeNode)().Select(Function(n) n.Text).ToArray())
             Dim temp = CType(views(2).Nodes(0), Windows.Forms.TreeNode).Nodes.Cast(Of DALDATOR.Devices.Forms.DeviceListTreeView.TreeNodeEx)().First(Function(n) n.ParameterHeader?.ShortName = "temp")
             temp.Checked = True
             Assert.AreEqual(1, temp.ParameterHeader.SelectedNumber)
