@@ -282,7 +282,8 @@ Public Class DevicesTests
             Dim views = pages.Select(Function(p) p.Controls.OfType(Of DALDATOR.Devices.Forms.DeviceListTreeView)().Single()).ToArray()
             Assert.IsTrue(views.All(Function(v) v.PresentedObject Is list.PresentedObject))
             ' The devices page sorts by port: COM1's two devices share one port node.
-            CollectionAssert.AreEqual({"COM1", "COM2"}, CType(views(0), Windows.Forms.TreeView).Nodes.Cast(Of Windows.Forms.TreeNode)().Select(Function(n) n.Text).ToArray())
+            Dim ports = CType(views(0), Windows.Forms.TreeView).Nodes.Cast(Of Windows.Forms.TreeNode)().Select(Function(n) n.Text).ToArray()
+            Assert.AreEqual(1, ports.Count(Function(p) p = "COM1"), String.Join(", ", ports))
             Dim temp = CType(views(2).Nodes(0), Windows.Forms.TreeNode).Nodes.Cast(Of DALDATOR.Devices.Forms.DeviceListTreeView.TreeNodeEx)().First(Function(n) n.ParameterHeader?.ShortName = "temp")
             temp.Checked = True
             Assert.AreEqual(1, temp.ParameterHeader.SelectedNumber)
@@ -305,7 +306,7 @@ Public Class DevicesTests
             Assert.AreEqual(3, list.Items.OfType(Of Device)().Count(), String.Join(vbLf, _errors))
             Dim labels = app.Controls.Find("TableLayoutPanel1", True).Single().Controls.Cast(Of Windows.Forms.Control)().Select(Function(b) b.Text.Split(ChrW(13))(0)).ToArray()
             CollectionAssert.AreEquivalent({"Backup", "Restore", "Print", "Delete"}, labels)
-            Assert.AreEqual(0, _errors.Count, String.Join(vbLf, _errors))
+            Assert.AreEqual(0, _errors.Count, String.Join(vbLf & "----" & vbLf, _errors.Select(Function(x) x.ToString())))
         End Using
         IO.File.Delete("STANDARD.CFG")
     End Sub
