@@ -306,7 +306,7 @@ Public Class DevicesTests
             Assert.AreEqual(3, list.Items.OfType(Of Device)().Count(), String.Join(vbLf, _errors))
             Dim labels = app.Controls.Find("TableLayoutPanel1", True).Single().Controls.Cast(Of Windows.Forms.Control)().Select(Function(b) b.Text.Split(ChrW(13))(0)).ToArray()
             CollectionAssert.AreEquivalent({"Backup", "Restore", "Print", "Delete"}, labels)
-            Assert.AreEqual(0, _errors.Count, String.Join(vbLf & "----" & vbLf, _errors.Select(Function(x) x.ToString())))
+            Assert.AreEqual(0, _errors.Count, String.Join(vbLf, _errors))
         End Using
         IO.File.Delete("STANDARD.CFG")
     End Sub
