@@ -34,8 +34,15 @@ Namespace DALDATOR.Devices.Forms
             PresentedSourceObject.QueueWriteParameter(PresentedParameter, value)
         End Sub
 
+        ''' <summary>
+        ''' A new presented object, parameter or setting asks the source for the parameter's data
+        ''' (value list and text); the events of the source's own work ask for nothing.
+        ''' </summary>
         Private Sub Me_QueueParameterTaskRequired(e As RaiseEventArgs) Handles Me.QueueParameterTaskRequired
+            If e.EventName <> Enums.EventName.UpdatePresentation Then Exit Sub
             RaiseEvent PresentingParameterDataPreparing(EventArgs.Empty)
+            If PresentedSourceObject Is Nothing OrElse String.IsNullOrEmpty(PresentedParameter) Then Exit Sub
+            PresentedSourceObject.QueuePresentParameter(PresentedParameter)
         End Sub
         Private Sub Me_PresentingData(e As RaiseEventArgs) Handles Me.PresentingData
             RaiseEvent PresentingDataComboBox(DirectCast(e.e, PresentingDataEventArgs))

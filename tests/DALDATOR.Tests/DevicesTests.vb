@@ -312,6 +312,31 @@ Public Class DevicesTests
     End Sub
 
     <Test, Timeout(60000)>
+    Public Sub ToolBoxParameterizeElement_ListsTheValuesOfItsParameterAndWritesTheChosenOne()
+        _devs.Discover()
+        Dim dev As Device = _devs(0)
+        Using form As New Windows.Forms.Form()
+            Dim cb As New DALDATOR.Devices.Forms.ToolBox.ParameterizeElement()
+            form.Controls.Add(cb)
+            form.Show()
+            cb.PresentedObject = dev
+            cb.PresentedParameter = "emi"
+            Dim until As DateTime = DateTime.Now.AddSeconds(20)
+            Do
+                Windows.Forms.Application.DoEvents()
+            Loop Until cb.Items.Count > 0 OrElse DateTime.Now > until
+            Assert.IsTrue(cb.Items.Count > 1, cb.Text & vbLf & String.Join(vbLf, _errors))
+            cb.SelectedIndex = cb.Items.IndexOf("0.850")
+            until = DateTime.Now.AddSeconds(10)
+            Do
+                Windows.Forms.Application.DoEvents()
+            Loop Until dev.ReadParameterPropertyUnmasked("emi") = "0.850" OrElse DateTime.Now > until
+            Assert.AreEqual("0.850", dev.ReadParameterPropertyUnmasked("emi"), cb.Text & vbLf & String.Join(vbLf, _errors))
+            Assert.AreEqual(0, _errors.Count, String.Join(vbLf, _errors))
+        End Using
+    End Sub
+
+    <Test, Timeout(60000)>
     Public Sub DeviceParameterDisplay_KeepsShowingTheLiveValueOfItsParameter()
         _devs.Discover()
         Using form As New Windows.Forms.Form()
