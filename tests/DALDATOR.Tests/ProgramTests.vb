@@ -76,6 +76,170 @@ Public Class ProgramTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Mono's SerialPort opens a pty only with stubs/upp/ptyshim.c preloaded (it asks the modem
+    ''' lines, which a pty lacks): the serial tests run when the test run has LD_PRELOAD=ptyshim.so.
+    ''' </summary>
+    Private Shared Function StartPtyStub(ByVal args As String, ByRef link As String) As Process
+        If Not If(Environment.GetEnvironmentVariable("LD_PRELOAD"), "").Contains("ptyshim") Then
+            Assert.Ignore("serial pty test: needs LD_PRELOAD=bin/ptyshim.so (gcc -shared -fPIC -o bin/ptyshim.so stubs/upp/ptyshim.c -ldl)")
+        End If
+        link = IO.Path.Combine(IO.Path.GetTempPath(), "ttyUPP" & Guid.NewGuid().ToString("N"))
+        Dim tcpPort As Integer
+        Dim p = StartStub(String.Format("--pty ""{0}"" {1}", link, args), tcpPort)
+        Dim until = Date.Now.AddSeconds(5)
+        While Not IO.File.Exists(link) AndAlso Date.Now < until
+            Threading.Thread.Sleep(20)
+        End While
+        Return p
+    End Function
+
+    Private Shared Sub StopPtyStub(ByVal stub As Process, ByVal link As String)
+        stub.Kill()
+        IO.File.Delete(link)
+    End Sub
+
+    <Test>
+    Public Sub Discover_OnAComPort_FindsTheDeviceAtTheBroadcastAddress()
+        Dim link As String = Nothing
+        Dim stub = StartPtyStub("", link)
+        Try
+            Dim template As New DaldatorDevice()
+            Dim progress As New DiscoverAsyncProgress()
+            Dim port As New ComPort(link)
+            For Each subPort As PORT In template.GetDiscoverSubPorts(progress, port, New DeviceCollection From {template})
+                subPort.Open()
+                Try
+                    template.doDiscover(progress, subPort)
+                Finally
+                    subPort.Close()
+                End Try
+            Next
+            Assert.AreEqual(1, progress.FoundDevices.Count)
+            Dim found = CType(progress.FoundDevices(0), DaldatorDevice)
+            Assert.AreSame(port, found.PORT)
+            Assert.AreEqual(19200, CInt(port.Baudrate)) ' the first rate tried, from the top of the list
+            Assert.AreEqual(25, found.ID) ' its header, loaded when it was found
+        Finally
+            StopPtyStub(stub, link)
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub Pi6000_Connect_ReadsItsPyrometer_AndManualOperatingHeatsTowardsTheSetpoint()
+        Dim link As String = Nothing
+        Dim stub = StartPtyStub("--pi6000", link)
+        Dim pi As New pi6000()
+        Try
+            pi.Connect(link)
+            Assert.AreEqual("01", pi.PyroAddress)
+            Assert.AreEqual(New Range(300, 3000), pi.PyroTotalRange)
+            Assert.IsFalse(pi.Running)
+            pi.TemperatureWanted = 700 : pi.Ymax = 80 : pi.Kp = 2.5 : pi.Ti = 1000
+            pi.StartManualOperating()
+            Assert.IsTrue(pi.Running)
+            Assert.AreEqual(700, pi.TemperatureWanted) ' as the controller took it
+            Assert.AreEqual(80.0, pi.Ymax, 0.01)
+            Assert.AreEqual(2.5, pi.Kp, 0.01)
+            pi.ReadCurStates()
+            Dim first = pi.TemperatureActual
+            Threading.Thread.Sleep(300)
+            pi.ReadCurStates()
+            Assert.Greater(pi.TemperatureActual, first)
+            Assert.Greater(pi.Ycur, 0.0)
+            pi.StopManualOperating()
+            Assert.IsFalse(pi.Running)
+            Assert.AreEqual(700, pi.TemperatureWanted) ' stopping keeps the setpoint
+        Finally
+            pi.Disconnect()
+            ReleaseThisThreadsLogFile()
+            StopPtyStub(stub, link)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' pi6000 logs its traffic through DALDATOR.Core's My.Application.Log: one log per thread (and
+    ''' per test, as NUnit gives each test its own call context), all writing one file. Mono's
+    ''' FileLogTraceListener keeps that file open and, unlike .NET's, takes no other name when it
+    ''' is in use: while one log holds it, another's pi6000 cannot log and its Connect fails. So
+    ''' each PI6000 test closes the log it wrote (it opens again on its next entry).
+    ''' </summary>
+    Private Shared Sub ReleaseThisThreadsLogFile()
+        Dim app = GetType(pi6000).Assembly.GetType("DALDATOR.Core.My.MyProject").GetProperty("Application", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+        CType(app.GetType().GetProperty("Log").GetValue(app), Microsoft.VisualBasic.Logging.Log).DefaultFileLogWriter.Close()
+    End Sub
+
+    <Test>
+    Public Sub Pi6000Control_Connects_TakesTheSetpointFromItsTrackBar_StartsAndStops()
+        ' Nothing in the program creates pi6000Control or 025's other PI6000 panels: it is hosted
+        ' here with the wanted-temperature track bar joined to it, as their own code joins them.
+        Dim link As String = Nothing
+        Dim stub = StartPtyStub("--pi6000", link)
+        Dim messages As New List(Of String)
+        Dim connected As New Threading.ManualResetEvent(False), started As New Threading.ManualResetEvent(False)
+        Dim stopped As New Threading.ManualResetEvent(False), closed As New Threading.ManualResetEvent(False)
+        Try
+            Using host As New Form, control As New pi6000Control, trackBar As New pi6000WantedTempTrackBar With {.pi6000Control = control}, guard As New Timer With {.Interval = 100}
+                ' a message box of its worker (an error) is noted (Mono's box keeps its text in
+                ' msgbox_text) and closed: the test fails, not hangs
+                AddHandler guard.Tick, Sub()
+                                           For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x IsNot host AndAlso x.Visible).ToList()
+                                               messages.Add(CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f)))
+                                               f.Close()
+                                           Next
+                                       End Sub
+                AddHandler control._Connected, Sub(s, e) connected.Set()
+                AddHandler control._ManualOperatingStarted, Sub(s, e) started.Set()
+                AddHandler control._ManualOperatingStopped, Sub(s, e) stopped.Set()
+                AddHandler control._Closed, Sub(s, e) closed.Set()
+                AddHandler control._Disconnected, Sub(s, e) ReleaseThisThreadsLogFile() ' (raised on its worker)
+                guard.Start()
+                host.Controls.Add(control)
+                host.Controls.Add(trackBar)
+                host.Show() ' its Load starts the worker that does the controller's I/O
+                Try
+                    control.pi6000Parameters.Portname = link ' as its port and address boxes set them
+                    control.pi6000Parameters.Address = "99"
+                    Click(control._button_connection)
+                    Assert.IsTrue(PumpUntil(connected, 10000), String.Join("; ", messages))
+                    Assert.AreEqual(New Range(300, 3000), New Range(trackBar.Minimum, trackBar.Maximum)) ' its pyrometer's sub range
+                    trackBar.Value = 700
+                    Click(control._button_startStop)
+                    Assert.IsTrue(PumpUntil(started, 10000), String.Join("; ", messages))
+                    ' once started, the control sends the track bar's value as the controller's set point
+                    Assert.IsTrue(PumpUntil(Function() control.pi6000.TemperatureWanted = 700, 5000), String.Join("; ", messages))
+                    Assert.IsTrue(control.pi6000Running)
+                    Dim first = control.pi6000.TemperatureActual
+                    Assert.IsTrue(PumpUntil(Function() control.pi6000.TemperatureActual > first, 5000)) ' its worker reads the heating controller
+                    Click(control._button_startStop)
+                    Assert.IsTrue(PumpUntil(stopped, 10000), String.Join("; ", messages))
+                    Assert.IsFalse(control.pi6000.Running)
+                Finally
+                    control.ClosePi6000Control()
+                    Assert.IsTrue(PumpUntil(closed, 10000))
+                End Try
+                CollectionAssert.IsEmpty(messages)
+                Assert.IsFalse(control.pi6000.Connected)
+            End Using
+        Finally
+            StopPtyStub(stub, link)
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub Pi6000_Connect_ToAPyrometerWithoutTheController_IsRefused()
+        Dim link As String = Nothing
+        Dim stub = StartPtyStub("", link) ' a UPP pyrometer answers "ve" with its own ID, not 81…
+        Dim pi As New pi6000()
+        Try
+            Assert.Throws(Of pi6000NotFoundException)(Sub() pi.Connect(link))
+            Assert.IsFalse(pi.Connected)
+        Finally
+            ReleaseThisThreadsLogFile()
+            StopPtyStub(stub, link)
+        End Try
+    End Sub
+
     <Test>
     Public Sub DeviceFound_Cancelled_IsNotAdded()
         Dim template As New DaldatorDevice()
@@ -89,6 +253,45 @@ Public Class ProgramTests
             port.Close()
         End Try
         Assert.AreEqual(0, progress.FoundDevices.Count)
+    End Sub
+
+    <Test>
+    Public Sub DeviceAddDialog_AddsAnUppDeviceByHand_AndLoadsItsHeader()
+        Dim manager As New DeviceManager()
+        Dim port As New DaldatorTcpPort("127.0.0.1", _tcpPort)
+        manager.FoundPorts.Add(port)
+        Dim added As DaldatorDevice = Nothing
+        AddHandler manager.DiscoverAsyncProgress.DeviceAdded, Sub(s, e) added = TryCast(e.Device, DaldatorDevice)
+        ' DaldatorDevice's port constructor asks address and baud rate through two InputBoxes
+        ' (modal forms): a timer answers each one as a user would.
+        Dim answers As New Dictionary(Of String, String) From {{"Address", "00"}, {"Baudrate", "9600"}}
+        Dim asked As New List(Of String)
+        Using dialog As New DeviceAddDialog With {.DeviceManager = manager}, answer As New Timer With {.Interval = 100}
+            AddHandler answer.Tick, Sub()
+                                        For Each box In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.Text = "New Daldator Device").ToList()
+                                            Dim prompt = box.Controls.OfType(Of Label).First().Text
+                                            If asked.Contains(prompt) Then Continue For ' answered, closing
+                                            asked.Add(prompt)
+                                            Dim text As String = Nothing
+                                            If Not answers.TryGetValue(prompt, text) Then box.Close() : Continue For
+                                            box.Controls.OfType(Of TextBox).First().Text = text
+                                            box.Controls.OfType(Of Button).First(Function(b) b.DialogResult = DialogResult.OK).PerformClick()
+                                        Next
+                                    End Sub
+            answer.Start()
+            dialog.Show()
+            CType(dialog.Controls.Find("ComboBox_device", True)(0), ComboBox).SelectedIndex = manager.DevicesTemplates.FindIndex(Function(d) d.GetType Is GetType(DaldatorDevice))
+            CType(dialog.Controls.Find("Button_add", True)(0), Button).PerformClick()
+            Assert.AreEqual(DialogResult.OK, dialog.DialogResult)
+        End Using
+        CollectionAssert.AreEqual({"Address", "Baudrate"}, asked)
+        Assert.IsNotNull(added)
+        Assert.AreSame(port, added.PORT)
+        Assert.AreEqual(9600, CInt(added.DeviceBaudrate))
+        Assert.IsTrue(added.DeviceHeaderLoaded) ' loaded while the dialog held the port open
+        Assert.AreEqual(25, added.ID)
+        CollectionAssert.Contains(manager.FoundDevices, added)
+        Assert.IsFalse(port.IsOpen) ' opened for the new device and closed again
     End Sub
 
     <Test>
@@ -270,6 +473,127 @@ Public Class ProgramTests
             Assert.AreEqual(1, control._ofline.OsiChannelCount)
             Assert.Greater(control._ofline.OsiChannel(0).PointCount, 0)
             IO.File.Delete(control.OnlineFilename) : IO.File.Delete(control.OfflineStandardFilename) ' (Mono keeps the "\" of these names: they lie beside dir)
+        End Using
+        IO.Directory.Delete(dir, True)
+    End Sub
+
+    ''' <summary>
+    ''' Shows the program's main form with no device templates, so the discovery its load starts
+    ''' searches no port (nothing leaves the machine), and waits until that discovery is over.
+    ''' </summary>
+    Private Shared Function ShowHauptForm() As DALDATOR.HauptForm
+        Dim form As New DALDATOR.HauptForm()
+        Dim control = CType(form.Controls.Find("DeviceControl1", True)(0), DeviceControl)
+        control.DeviceManager.DevicesTemplates.Clear()
+        form.Show()
+        Dim until = Date.Now.AddSeconds(10)
+        Do
+            Application.DoEvents()
+        Loop While control.DiscoverRunning AndAlso Date.Now < until
+        Return form
+    End Function
+
+    Private Shared Function UserRanges(ByVal form As DALDATOR.HauptForm) As RangeF()
+        Return CType(form.Controls.Find("MeasurementControl1", True)(0), MeasurementControl).UserRangeArrayF
+    End Function
+
+    <Test>
+    Public Sub HauptForm_SavesWindowAndUserRangesOnClose_AndRestoresThemOnStart()
+        Dim settings = CType(GetType(DALDATOR.HauptForm).Assembly.GetType("DALDATOR.My.MySettings").GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)
+        Try
+            Using form = ShowHauptForm()
+                form.WindowState = FormWindowState.Normal
+                form.Bounds = New Rectangle(40, 30, 700, 500)
+                UserRanges(form)(1) = New RangeF(250, 1200.5)
+                Assert.IsTrue(IO.Directory.Exists(CType(form.Controls.Find("MeasurementControl1", True)(0), MeasurementControl).FileOpenSaveDir))
+                form.Close()
+            End Using
+            settings.Reload() ' what the next start reads: the saved store, not this run's values
+            Using form = ShowHauptForm()
+                Assert.AreEqual(FormWindowState.Normal, form.WindowState)
+                Assert.AreEqual(New Size(700, 500), form.Size)
+                Assert.AreEqual(New RangeF(250, 1200.5), UserRanges(form)(1))
+                Assert.AreEqual(New RangeF(0, 0), UserRanges(form)(0)) ' an unused slot stays empty
+                form.Close()
+            End Using
+        Finally
+            settings.Reset() ' the next run starts from the defaults again
+        End Try
+    End Sub
+
+    ''' <summary>Runs the test thread's messages until done is set or the time is up.</summary>
+    Private Shared Function PumpUntil(ByVal done As Threading.WaitHandle, ByVal milliseconds As Integer) As Boolean
+        Return PumpUntil(Function() done.WaitOne(20), milliseconds)
+    End Function
+
+    ''' <summary>Clicks the button once it is enabled (its panel follows the control's state).</summary>
+    Private Shared Sub Click(ByVal button As Button)
+        Assert.IsTrue(PumpUntil(Function() button.Enabled, 5000), button.Name & " stays disabled")
+        button.PerformClick()
+    End Sub
+
+    Private Shared Function PumpUntil(ByVal done As Func(Of Boolean), ByVal milliseconds As Integer) As Boolean
+        Dim until = Date.Now.AddMilliseconds(milliseconds)
+        Do
+            Application.DoEvents()
+            If done() Then Return True
+            Threading.Thread.Sleep(5)
+        Loop While Date.Now < until
+        Return False
+    End Function
+
+    <Test>
+    Public Sub MeasurementControl_Stop_AsksForAFileNameAndSavesTheRecordingThere()
+        Dim manager As New DeviceManager()
+        Dim dev As New DaldatorDevice(New DaldatorTcpPort("127.0.0.1", _tcpPort), "00", 19200)
+        OpenPort(dev.PORT) : dev.LoadDeviceHeader(2000) : dev.PORT.Close()
+        manager.SelectedParams.Add(New ParamSelect(0, dev.Temperature))
+        Dim dir = IO.Path.Combine(IO.Path.GetTempPath(), "mc" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(dir)
+        Dim saved = IO.Path.Combine(dir, "run.dl.txt")
+        ' A shown form, as in the program, brings the measurement events to this thread, where
+        ' a timer answers the stop handler's save dialog. (The control itself stays off the form:
+        ' disposing a shown explorer fails in 024's total clip, requests.md.)
+        Using host As New Form, control As New MeasurementControl With {.OnlineDir = dir, .OfflineDir = dir, .FileOpenSaveDir = dir}
+            host.Show()
+            control.DeviceManager = manager
+            Dim started As New Threading.ManualResetEvent(False), stopped As New Threading.ManualResetEvent(False)
+            AddHandler control._MeasurementStarted, Sub(s, e) started.Set()
+            AddHandler control._MeasurementStopped, Sub(s, e) stopped.Set()
+            manager.Measurement.MeasuringStart()
+            Assert.IsTrue(PumpUntil(started, 5000))
+            PumpUntil(stopped, 500)
+            Dim asked As String = Nothing
+            Using answer As New Timer With {.Interval = 100}
+                AddHandler answer.Tick, Sub()
+                                            Dim dialog = Application.OpenForms.Cast(Of Form).FirstOrDefault(Function(f) f IsNot host AndAlso f.Visible)
+                                            If dialog Is Nothing Then Exit Sub
+                                            answer.Stop()
+                                            asked = dialog.Text
+                                            Dim all = New List(Of Control)
+                                            Dim walk As Action(Of Control) = Nothing
+                                            walk = Sub(c)
+                                                       all.Add(c)
+                                                       For Each child As Control In c.Controls : walk(child) : Next
+                                                   End Sub
+                                            walk(dialog)
+                                            Try
+                                                ' the file name box: the one editable combo box (folder and type boxes are lists)
+                                                all.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown AndAlso c.GetType Is GetType(ComboBox)).Text = saved
+                                                all.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = "Save").PerformClick()
+                                            Catch ex As InvalidOperationException
+                                                dialog.Close() ' not the expected dialog: cancelled, the asserts below tell
+                                            End Try
+                                        End Sub
+                answer.Start()
+                manager.Measurement.MeasuringStop()
+                Assert.IsTrue(PumpUntil(stopped, 10000))
+            End Using
+            Assert.IsNotNull(asked)
+            Assert.IsTrue(IO.File.Exists(saved))
+            Assert.Greater(New IO.FileInfo(saved).Length, 0L)
+            Assert.AreEqual(dir, control.FileOpenSaveDir)
+            IO.File.Delete(control.OnlineFilename) ' (Mono keeps the "\" of this name: it lies beside dir)
         End Using
         IO.Directory.Delete(dir, True)
     End Sub
