@@ -18,11 +18,11 @@ Public Class DevicePyrControl
 
 
     ''' <summary>
-    ''' The parameterless constructor passes Nothing for both arguments of the two-argument
-    ''' constructor.
+    ''' The parameterless constructor presents nothing yet, with default pyr settings (the pyr
+    ''' form writes its dialog settings through them).
     ''' </summary>
     Sub New()
-        Me.New(Nothing, Nothing)
+        Me.New(Nothing, New DevicePyrSettings)
     End Sub
 
     Sub New(ByVal py As Py, ByVal settings As DevicePyrSettings)

@@ -140,7 +140,8 @@ Public Class DevicePyrTaskButton
                     Select Case PyrTask
                         ' Tasks not listed here, such as PrintAs or DeleteAs, leave
                         ' DialogResult.None, so RunFunction opens no dialog.
-                        Case Py.PyrTask.Backup, Py.PyrTask.BackupAs, Py.PyrTask.Restore, Py.PyrTask.RestoreAs, Py.PyrTask.Print, Py.PyrTask.Delete
+                        Case Py.PyrTask.Backup, Py.PyrTask.BackupAs, Py.PyrTask.Restore, Py.PyrTask.RestoreAs, Py.PyrTask.Print, Py.PyrTask.Delete,
+                             Py.PyrTask.BackupAuto, Py.PyrTask.RestoreAuto, Py.PyrTask.DeleteBackupAuto, Py.PyrTask.PrintBackupAuto
                             dlgresult = sourcePy.RunPyrTask(PyrTask, sourcePy.LastUsedPyrFile, Settings.bShowdialog, True, _autoresetevent)
                         Case Py.PyrTask.LoadPyrFile
                             dlgresult = sourcePy.LoadPyrAuto(sourcePy.LastUsedPyrFile, Settings.bShowdialog, True, _autoresetevent)

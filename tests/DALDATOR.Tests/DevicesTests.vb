@@ -298,14 +298,41 @@ Public Class DevicesTests
             form.Show()
             Dim app = form.Controls("DevicePyrApp1")
             Dim list = CType(app.Controls.Find("DeviceListComboBox1", True).Single(), Windows.Forms.ComboBox)
+            Dim backup = CType(app.Controls.Find("DevicePyrBackupAutoButton1", True).Single(), Windows.Forms.Button)
             ' The form's engine discovers on the driver and hands its collection to the app's tools.
             Dim until As DateTime = DateTime.Now.AddSeconds(20)
             Do
                 Windows.Forms.Application.DoEvents()
             Loop Until list.Items.OfType(Of Device)().Count() >= 3 OrElse DateTime.Now > until
             Assert.AreEqual(3, list.Items.OfType(Of Device)().Count(), String.Join(vbLf, _errors))
+            ' Choosing a device in the list selects it in the collection and enables the backup buttons.
+            list.SelectedItem = list.Items.OfType(Of Device)().First()
+            Do
+                Windows.Forms.Application.DoEvents()
+            Loop Until backup.Enabled OrElse DateTime.Now > until
+            Assert.IsTrue(backup.Enabled, String.Join(vbLf, _errors))
             Dim labels = app.Controls.Find("TableLayoutPanel1", True).Single().Controls.Cast(Of Windows.Forms.Control)().Select(Function(b) b.Text.Split(ChrW(13))(0)).ToArray()
             CollectionAssert.AreEquivalent({"Backup", "Restore", "Print", "Delete"}, labels)
+            ' Backup saves the selected device's parameters and reports in a dialog, closed here
+            ' once the file is written.
+            Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "devicestests_infrapyr")
+            If IO.Directory.Exists(folder) Then IO.Directory.Delete(folder, True)
+            Dim before As String = DALDATOR.MySettings.DllApiSettings.FolderPyr
+            DALDATOR.MySettings.DllApiSettings.FolderPyr = folder
+            Dim closer As EventHandler = Sub(sender, e)
+                                             Dim dlg = Windows.Forms.Application.OpenForms.OfType(Of DALDATOR.Devices.Forms.DevicePyrForm)().FirstOrDefault()
+                                             If dlg IsNot Nothing AndAlso (IO.Directory.Exists(folder) AndAlso IO.Directory.GetFiles(folder).Length > 0 OrElse DateTime.Now > until) Then dlg.Close()
+                                         End Sub
+            Try
+                until = DateTime.Now.AddSeconds(20)
+                AddHandler Windows.Forms.Application.Idle, closer
+                backup.PerformClick()
+                Assert.AreEqual({"PYRO 10_10234.pyr"}, IO.Directory.GetFiles(folder).Select(Function(f) IO.Path.GetFileName(f)).ToArray(), String.Join(vbLf, _errors))
+            Finally
+                RemoveHandler Windows.Forms.Application.Idle, closer
+                DALDATOR.MySettings.DllApiSettings.FolderPyr = before
+                If IO.Directory.Exists(folder) Then IO.Directory.Delete(folder, True)
+            End Try
             Assert.AreEqual(0, _errors.Count, String.Join(vbLf, _errors))
         End Using
         IO.File.Delete("STANDARD.CFG")

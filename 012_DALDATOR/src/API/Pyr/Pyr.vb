@@ -101,7 +101,14 @@ Namespace API.Pyr
       Dim t As New Target With {.Port = port, .DevAdr = devadr, .Baud = devbaud, .SenAdr = senadr,
                                 .DevNo = If(dev.HasValue, dev.Value.Key.Number, 0), .SenNo = SensorNumber(dev, senadr), .SenCnt = If(dev.HasValue, dev.Value.Value.Length, 0)}
       Dim sensors = If(pyr AndAlso dev.HasValue AndAlso String.IsNullOrEmpty(senadr), dev.Value.Value.Select(Function(s) s.Address).ToArray, New String() {})
+      ' No file given (the Auto tasks): the unit's own backup, named as the backups of all devices.
+      If String.IsNullOrEmpty(file) AndAlso dev.HasValue Then file = AutoFile(dev.Value.Key, pyr, senadr)
       Return RunFile(task, file, t, sensors, onpyr)
+    End Function
+
+    Private Function AutoFile(d As devset, pyr As Boolean, senadr As String) As String
+      Dim basename = IO.Path.Combine(MySettings.DllApiSettings.FolderPyr, String.Format("{0}_{1}", d.Header.Name, d.Header.Serialnumber))
+      Return If(pyr, basename & ".pyr", basename & If(senadr = "", "", "_" & senadr) & ".sen")
     End Function
 #End Region
 
@@ -141,13 +148,12 @@ Namespace API.Pyr
       For Each dev In Found.ToArray
         If devno <> -1 AndAlso dev.Key.Number <> devno Then Continue For
         Dim d = dev.Key
-        Dim basename = IO.Path.Combine(MySettings.DllApiSettings.FolderPyr, String.Format("{0}_{1}", d.Header.Name, d.Header.Serialnumber))
         Dim units As New List(Of Target) From {New Target With {.Port = d.PortName, .DevAdr = d.Address, .Baud = d.Baudrate, .SenAdr = "", .DevNo = d.Number, .SenCnt = dev.Value.Length}}
         If Not pyr Then
           units.AddRange(dev.Value.Select(Function(s) New Target With {.Port = d.PortName, .DevAdr = d.Address, .Baud = d.Baudrate, .SenAdr = s.Address, .DevNo = d.Number, .SenNo = s.Number, .SenCnt = dev.Value.Length}))
         End If
         For Each t In units
-          Dim file = If(pyr, basename & ".pyr", basename & If(t.SenAdr = "", "", "_" & t.SenAdr) & ".sen")
+          Dim file = AutoFile(d, pyr, t.SenAdr)
           Dim errtext = RunFile(task, file, t, If(pyr, dev.Value.Select(Function(s) s.Address).ToArray, New String() {}), onpyr)
           If errtext = Canceled() Then Return errtext
           If Not String.IsNullOrEmpty(errtext) Then lasterror = errtext
