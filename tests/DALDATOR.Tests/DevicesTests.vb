@@ -130,6 +130,27 @@ Public Class DevicesTests
         Assert.IsFalse(IO.File.Exists(file))
     End Sub
 
+    ''' <summary>Printing goes through a PrintDocument; Mono prints nothing without an installed
+    ''' printer, with any PrintController, so only the refused job's report is tested here.</summary>
+    <Test>
+    Public Sub PrintPyr_WithoutAPrinterEndsWithTheErrorOfThePrintJob()
+        Assume.That(Drawing.Printing.PrinterSettings.InstalledPrinters.Count = 0, "a printer would really print")
+        _devs.Discover()
+        Dim dev As Device = _devs(0)
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "devicestests_print.pyr")
+        dev.SavePyr(file, False, False)
+        Dim done As API.Pyr.Pyr.PyrSaveLoadEventArgs = Nothing
+        AddHandler dev.PyrSaveLoad, Sub(sender, e)
+                                        If e.epyr.bprint AndAlso e.epyr.bcompleted Then done = e.epyr
+                                    End Sub
+        ' Run synchronously, the print task hands the job's error to its caller.
+        Assert.Throws(Of Exception)(Sub() dev.PrintPyr(file, False, False))
+        Assert.AreEqual(API.Err.Err.ERROR_GENERAL, CInt(done.hresult))
+        Assert.IsTrue(IO.File.Exists(file))
+        Assert.AreEqual(0, _errors.Count, String.Join(vbLf, _errors))
+        IO.File.Delete(file)
+    End Sub
+
     <Test>
     Public Sub BackupPyrsAndRestorePyrs_RestoreTheParametersOfAllDevices()
         Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "devicestests_pyrs")
@@ -248,13 +269,98 @@ Public Class DevicesTests
             Dim until As DateTime = DateTime.Now.AddSeconds(20)
             Do
                 Windows.Forms.Application.DoEvents()
-                If TypeOf list.PresentedObject Is DeviceCollection Then devs = OnComPorts(CType(list.PresentedObject, DeviceCollection).ToArray())
+                ' Read the devices only between discoveries: the discovery adds them on its own thread.
+                Dim coll = TryCast(list.PresentedObject, DeviceCollection)
+                If coll IsNot Nothing AndAlso Not coll.DiscoverRunning Then devs = OnComPorts(coll.ToArray())
             Loop Until devs.Length = 3 OrElse DateTime.Now > until
             Assert.AreEqual(3, devs.Length, String.Join(vbLf, _errors))
             Assert.AreSame(engine.PresentedObject, list.PresentedObject)
+            ' The list's pages are its three views of the collection; checking a parameter on the
+            ' selection page selects it for the displays.
+            Dim pages = CType(list, Windows.Forms.TabControl).TabPages.Cast(Of Windows.Forms.TabPage)().ToArray()
+            CollectionAssert.AreEqual({"Devices", "Parameters", "Selection"}, pages.Select(Function(p) p.Text).ToArray())
+            Dim views = pages.Select(Function(p) p.Controls.OfType(Of DALDATOR.Devices.Forms.DeviceListTreeView)().Single()).ToArray()
+            Assert.IsTrue(views.All(Function(v) v.PresentedObject Is list.PresentedObject))
+            ' The devices page sorts by port: COM1's two devices share one port node.
+            Dim ports = CType(views(0), Windows.Forms.TreeView).Nodes.Cast(Of Windows.Forms.TreeNode)().Select(Function(n) n.Text).ToArray()
+            Assert.AreEqual(1, ports.Count(Function(p) p = "COM1"), String.Join(", ", ports))
+            Dim temp = CType(views(2).Nodes(0), Windows.Forms.TreeNode).Nodes.Cast(Of DALDATOR.Devices.Forms.DeviceListTreeView.TreeNodeEx)().First(Function(n) n.ParameterHeader?.ShortName = "temp")
+            temp.Checked = True
+            Assert.AreEqual(1, temp.ParameterHeader.SelectedNumber)
             Assert.AreEqual(0, _errors.Count, String.Join(vbLf, _errors))
         End Using
         IO.File.Delete("STANDARD.CFG")
+    End Sub
+
+    <Test, Timeout(60000)>
+    Public Sub InfraPyr_OpensWithItsDevicePyrAppListingTheDevicesAndLabellingItsBackupTasks()
+        Using form As New DALDATOR.Devices.Tools.InfraPyr()
+            form.Show()
+            Dim app = form.Controls("DevicePyrApp1")
+            Dim list = CType(app.Controls.Find("DeviceListComboBox1", True).Single(), Windows.Forms.ComboBox)
+            Dim backup = CType(app.Controls.Find("DevicePyrBackupAutoButton1", True).Single(), Windows.Forms.Button)
+            ' The form's engine discovers on the driver and hands its collection to the app's tools.
+            Dim until As DateTime = DateTime.Now.AddSeconds(20)
+            Do
+                Windows.Forms.Application.DoEvents()
+            Loop Until list.Items.OfType(Of Device)().Count() >= 3 OrElse DateTime.Now > until
+            Assert.AreEqual(3, list.Items.OfType(Of Device)().Count(), String.Join(vbLf, _errors))
+            ' Choosing a device in the list selects it in the collection and enables the backup buttons.
+            list.SelectedItem = list.Items.OfType(Of Device)().First()
+            Do
+                Windows.Forms.Application.DoEvents()
+            Loop Until backup.Enabled OrElse DateTime.Now > until
+            Assert.IsTrue(backup.Enabled, String.Join(vbLf, _errors))
+            Dim labels = app.Controls.Find("TableLayoutPanel1", True).Single().Controls.Cast(Of Windows.Forms.Control)().Select(Function(b) b.Text.Split(ChrW(13))(0)).ToArray()
+            CollectionAssert.AreEquivalent({"Backup", "Restore", "Print", "Delete"}, labels)
+            ' Backup saves the selected device's parameters and reports in a dialog, closed here
+            ' once the file is written.
+            Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "devicestests_infrapyr")
+            If IO.Directory.Exists(folder) Then IO.Directory.Delete(folder, True)
+            Dim before As String = DALDATOR.MySettings.DllApiSettings.FolderPyr
+            DALDATOR.MySettings.DllApiSettings.FolderPyr = folder
+            Dim closer As EventHandler = Sub(sender, e)
+                                             Dim dlg = Windows.Forms.Application.OpenForms.OfType(Of DALDATOR.Devices.Forms.DevicePyrForm)().FirstOrDefault()
+                                             If dlg IsNot Nothing AndAlso (IO.Directory.Exists(folder) AndAlso IO.Directory.GetFiles(folder).Length > 0 OrElse DateTime.Now > until) Then dlg.Close()
+                                         End Sub
+            Try
+                until = DateTime.Now.AddSeconds(20)
+                AddHandler Windows.Forms.Application.Idle, closer
+                backup.PerformClick()
+                Assert.AreEqual({"PYRO 10_10234.pyr"}, IO.Directory.GetFiles(folder).Select(Function(f) IO.Path.GetFileName(f)).ToArray(), String.Join(vbLf, _errors))
+            Finally
+                RemoveHandler Windows.Forms.Application.Idle, closer
+                DALDATOR.MySettings.DllApiSettings.FolderPyr = before
+                If IO.Directory.Exists(folder) Then IO.Directory.Delete(folder, True)
+            End Try
+            Assert.AreEqual(0, _errors.Count, String.Join(vbLf, _errors))
+        End Using
+        IO.File.Delete("STANDARD.CFG")
+    End Sub
+
+    <Test, Timeout(60000)>
+    Public Sub ToolBoxParameterizeElement_ListsTheValuesOfItsParameterAndWritesTheChosenOne()
+        _devs.Discover()
+        Dim dev As Device = _devs(0)
+        Using form As New Windows.Forms.Form()
+            Dim cb As New DALDATOR.Devices.Forms.ToolBox.ParameterizeElement()
+            form.Controls.Add(cb)
+            form.Show()
+            cb.PresentedObject = dev
+            cb.PresentedParameter = "emi"
+            Dim until As DateTime = DateTime.Now.AddSeconds(20)
+            Do
+                Windows.Forms.Application.DoEvents()
+            Loop Until cb.Items.Count > 0 OrElse DateTime.Now > until
+            Assert.IsTrue(cb.Items.Count > 1, cb.Text & vbLf & String.Join(vbLf, _errors))
+            cb.SelectedIndex = cb.Items.IndexOf("0.850")
+            until = DateTime.Now.AddSeconds(10)
+            Do
+                Windows.Forms.Application.DoEvents()
+            Loop Until dev.ReadParameterPropertyUnmasked("emi") = "0.850" OrElse DateTime.Now > until
+            Assert.AreEqual("0.850", dev.ReadParameterPropertyUnmasked("emi"), cb.Text & vbLf & String.Join(vbLf, _errors))
+            Assert.AreEqual(0, _errors.Count, String.Join(vbLf, _errors))
+        End Using
     End Sub
 
     <Test, Timeout(60000)>
@@ -278,6 +384,33 @@ Public Class DevicesTests
             Loop Until seen.Count >= 2 OrElse DateTime.Now > until
             Assert.AreEqual(2, seen.Count, val.Text & vbLf & String.Join(vbLf, _errors))
             Assert.IsTrue(seen.All(Function(x) x > 700), String.Join(" ", seen))
+        End Using
+    End Sub
+
+    <Test, Timeout(60000)>
+    Public Sub DeviceParameterDisplayWithThresholdsDAQ_ShowsLiveValuesAndTurnsHotAboveItsThreshold()
+        _devs.Discover()
+        Using form As New Windows.Forms.Form()
+            Dim temp = _devs(0).SupportedParameterHeaders.First(Function(h) h.ShortName = "temp")
+            Dim disp As New DALDATOR.Devices.Forms.DeviceParameterDisplayWithThresholdsDAQ(temp.ToParameterData)
+            form.Controls.Add(disp)
+            form.Show()
+            ' Reading starts with the display's own first request; each completed read queues the next.
+            Dim seen As New HashSet(Of Single)
+            Dim until As DateTime = DateTime.Now.AddSeconds(20)
+            Do
+                Windows.Forms.Application.DoEvents()
+                If disp.ThresholdReadValue <> 0 Then seen.Add(disp.ThresholdReadValue)
+            Loop Until (seen.Count >= 2 AndAlso disp.ThresholdColor <> Color.Empty) OrElse DateTime.Now > until
+            Assert.GreaterOrEqual(seen.Count, 2, String.Join(vbLf, _errors))
+            Assert.IsTrue(seen.All(Function(x) x > 700), String.Join(" ", seen))
+            ' The stand-in reads 700..900: a hot threshold below that turns the display hot, one above cold.
+            disp.ThresholdUserCldValue = 100
+            disp.ThresholdUserHotValue = 500
+            Assert.IsTrue(disp.ThresholdUserHotState)
+            disp.ThresholdUserHotValue = 1000
+            disp.ThresholdUserCldValue = 950
+            Assert.IsTrue(disp.ThresholdUserCldState)
         End Using
     End Sub
 
