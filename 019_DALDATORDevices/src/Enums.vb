@@ -170,7 +170,6 @@ Partial Public Module Enums
         UserTrackbarToolRight
         ReadParameterProperty
         ReadParameterPropertyMasked
-        PRESENTEDOBJECT_CHANGED
         PREPARE_TO_DISCONNECT
         SENSOR_RESET_BEGIN
         STOP_SENSOR_OBSERVERS

@@ -523,9 +523,11 @@ Exitpoint:
 
 
 
-                Case Enums.EventName.PRESENTEDOBJECT_CHANGED
-                    ' Without an object there is nothing to show. Any other object rebuilds all
-                    ' children from scratch.
+                Case Enums.EventName.UpdatePresentation
+                    ' A change of the presented object comes as UpdatePresentation; before the
+                    ' handle exists the presentation keeps only the latest of these, whatever its
+                    ' reason, so each one rebuilds the children for the object presented now.
+                    ' Without an object there is nothing to show.
                     If PresentedObject Is Nothing Then
                         RemoveChildren()
                     Else

@@ -86,7 +86,7 @@ Public Class DeviceParameterTabControl
                     DisposeTabPages()
                 Case Enums.EventName.UNLOADPENDING
                     DisposeTabPages()
-                Case Enums.EventName.VALIDFORCHANGEDSETTINGS
+                Case Enums.EventName.SelectedSourceObjectChanged
                     UpdateTabPages()
                 Case Enums.EventName.REMOVED
                     ' Only a Generic removal rebuilds the pages; other reasons are ignored. e.e

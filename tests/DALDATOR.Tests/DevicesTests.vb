@@ -414,4 +414,28 @@ Public Class DevicesTests
         End Using
     End Sub
 
+    <Test, Timeout(60000)>
+    Public Sub ToolBoxParameterizing_GetsAPageWithTheParametersOfTheSelectedDevice()
+        _devs.Discover()
+        Using form As New Windows.Forms.Form()
+            Dim tabs As New DALDATOR.Devices.Forms.ToolBox.Parameterizing()
+            form.Controls.Add(tabs)
+            tabs.PresentedObject = _devs
+            form.Show()
+            ' Selecting a device in the collection gives the tab control a page for it, whose
+            ' container holds one parameter element per supported parameter.
+            _devs.SelectedSourceObject = _devs(0)
+            Dim until As DateTime = DateTime.Now.AddSeconds(20)
+            Dim elements As Windows.Forms.Control() = {}
+            Do
+                Windows.Forms.Application.DoEvents()
+                If tabs.TabPages.Count > 0 Then elements = CType(tabs.TabPages(0), DALDATOR.Devices.Forms.DeviceParameterTabControl.TabPageEx).ParameterContainer.ControlsEx.Cast(Of Windows.Forms.Control)().ToArray()
+            Loop Until elements.Length > 0 OrElse DateTime.Now > until
+            Assert.AreEqual(1, tabs.TabPages.Count, String.Join(vbLf, _errors))
+            Assert.AreSame(_devs(0), CType(tabs.TabPages(0), DALDATOR.Devices.Forms.DeviceParameterTabControl.TabPageEx).SourceObject)
+            Assert.AreEqual(_devs(0).SupportedParameters.Length, elements.Length, String.Join(vbLf, _errors))
+            Assert.AreEqual(0, _errors.Count, String.Join(vbLf, _errors))
+        End Using
+    End Sub
+
 End Class
