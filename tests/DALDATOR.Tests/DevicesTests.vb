@@ -415,25 +415,37 @@ Public Class DevicesTests
     End Sub
 
     <Test, Timeout(60000)>
-    Public Sub ToolBoxParameterizing_GetsAPageWithTheParametersOfTheSelectedDevice()
-        _devs.Discover()
+    Public Sub ToolBoxParameterizing_GetsAPageWithTheParametersOfTheDeviceChosenInTheList()
+        Dim done As New Threading.ManualResetEvent(False)
+        AddHandler _devs.DiscoverCompleted, Sub(sender, e) done.Set()
         Using form As New Windows.Forms.Form()
-            Dim tabs As New DALDATOR.Devices.Forms.ToolBox.Parameterizing()
-            form.Controls.Add(tabs)
-            tabs.PresentedObject = _devs
+            Dim list As New DALDATOR.Devices.Forms.ToolBox.DeviceListCombobox()
+            Dim tabs As New DALDATOR.Devices.Forms.ToolBox.Parameterizing() With {.Top = 30}
+            form.Controls.AddRange({list, tabs})
             form.Show()
-            ' Selecting a device in the collection gives the tab control a page for it, whose
-            ' container holds one parameter element per supported parameter.
-            _devs.SelectedSourceObject = _devs(0)
+            list.PresentedObject = _devs
+            tabs.PresentedObject = _devs
+            _devs.DiscoverAsync()
             Dim until As DateTime = DateTime.Now.AddSeconds(20)
-            Dim elements As Windows.Forms.Control() = {}
+            Do Until done.WaitOne(10) OrElse DateTime.Now > until
+                Windows.Forms.Application.DoEvents()
+            Loop
+            Windows.Forms.Application.DoEvents()
+            Dim dev As Device = OnComPorts(_devs.ToArray())(1)
+            Do Until list.Items.Contains(dev) OrElse DateTime.Now > until
+                Windows.Forms.Application.DoEvents()
+            Loop
+            ' Choosing a device in the list selects it in the collection; the tab control gives it
+            ' a page whose container holds one element per parameter of the device.
+            list.SelectedItem = dev
+            Dim shown As ParameterHeader() = {}
             Do
                 Windows.Forms.Application.DoEvents()
-                If tabs.TabPages.Count > 0 Then elements = CType(tabs.TabPages(0), DALDATOR.Devices.Forms.DeviceParameterTabControl.TabPageEx).ParameterContainer.ControlsEx.Cast(Of Windows.Forms.Control)().ToArray()
-            Loop Until elements.Length > 0 OrElse DateTime.Now > until
+                If tabs.TabPages.Count > 0 Then shown = CType(tabs.TabPages(0), DALDATOR.Devices.Forms.DeviceParameterTabControl.TabPageEx).ParameterContainer.ControlsEx.OfType(Of DALDATOR.Devices.Forms.Interfaces.IDevicePresentationTool)().Select(Function(c) CType(c.Presentation, DALDATOR.Devices.Forms.DeviceParameterPresentation).PresentedParameterHeader).ToArray()
+            Loop Until shown.Length > 0 OrElse DateTime.Now > until
             Assert.AreEqual(1, tabs.TabPages.Count, String.Join(vbLf, _errors))
-            Assert.AreSame(_devs(0), CType(tabs.TabPages(0), DALDATOR.Devices.Forms.DeviceParameterTabControl.TabPageEx).SourceObject)
-            Assert.AreEqual(_devs(0).SupportedParameters.Length, elements.Length, String.Join(vbLf, _errors))
+            Assert.AreSame(dev, CType(tabs.TabPages(0), DALDATOR.Devices.Forms.DeviceParameterTabControl.TabPageEx).SourceObject)
+            CollectionAssert.AreEquivalent(dev.SupportedParameters, shown, String.Join(vbLf, _errors))
             Assert.AreEqual(0, _errors.Count, String.Join(vbLf, _errors))
         End Using
     End Sub
