@@ -1209,6 +1209,13 @@ Public Class DaldatorCarSystemControl
         End Get
     End Property
     Public Overridable Sub SetAutoSize(ByVal value As Boolean) Implements ICarSystem.SetAutoSize
+        ' A clip copy (CopyClip, CopyChannelTotalViewClip) switches AutoSize off and back while it
+        ' draws into a bitmap: only the engine takes it then. Resizing or invalidating the control
+        ' on screen would repaint it, and the overview strip copies again on every viewer paint.
+        If CopyingClip AndAlso Not IsCritical() Then
+            _carSystem.SetAutoSize(value)
+            Exit Sub
+        End If
 
         ' Base AutoSize is updated even without an engine. The engine call and the SizeMode
         ' toggle below run only when an engine is present.

@@ -255,8 +255,8 @@ Public Class DaldatorTrendControl : Inherits DaldatorOsiControl : Implements ITr
 
         Me._isBusy_handleControlEvents = True
 
-        ' The redraw runs on a pool thread; Refresh then marshals the drawing back to the UI
-        ' thread.
+        ' The work item runs on a pool thread and marshals the invalidation and the drawing back
+        ' to the UI thread.
         ThreadPool.QueueUserWorkItem(AddressOf invalidateTrendsAndRefresh, doInvalidate)
 
     End Sub
@@ -268,9 +268,18 @@ Public Class DaldatorTrendControl : Inherits DaldatorOsiControl : Implements ITr
                 Exit Sub
             End If
 
-            InvalidateTrends()
+            ' InvalidateTrends deletes the channel images that a paint composes: it runs on the UI
+            ' thread too, as Refresh does.
+            If Me.InvokeRequired Then
+                Me.Invoke(New ThreadStart(AddressOf InvalidateTrends))
+            Else
+                InvalidateTrends()
+            End If
             Me.Refresh()
 
+        Catch ex As Exception
+            ' A control disposed while the work item waited is ignored, as in Refresh.
+            If Not TypeOf ex Is ObjectDisposedException Then Basics.HandleException(Me, ex)
         Finally
             Me._isBusy_handleControlEvents = False
         End Try

@@ -2,6 +2,7 @@ Imports System.Drawing
 Imports System.IO
 Imports DALDATOR.Core.Classes
 Imports DALDATOR.Core.Enums
+Imports DALDATOR.Core.INTERFACEs
 Imports DALDATOR.Core.Structures
 Imports NUnit.Framework
 
@@ -310,6 +311,58 @@ Public Class ViewerTests
             demo.Close()
             Assert.AreEqual({101.0F, 102.0F, 201.0F, 202.0F, 301.0F, 302.0F}, values.Take(6).ToArray())
             Assert.IsTrue(ended)
+        End Using
+    End Sub
+
+    ''' <summary>Shows a control in a form placed off the screen (away from Xvfb's pointer), so that its
+    ''' handles exist and the viewers marshal their drawing to this thread, as in the program.</summary>
+    Private Shared Function ShowOffScreen(ByVal control As Control) As Form
+        Dim form As New Form With {.Size = New Size(900, 700), .StartPosition = FormStartPosition.Manual, .Location = New Point(-2000, -2000)}
+        control.Dock = DockStyle.Fill
+        form.Controls.Add(control)
+        form.Show()
+        Return form
+    End Function
+
+    ''' <summary>Pumps messages until the condition holds (at most 20 s), then a little longer, so that
+    ''' what the loading thread still hands to this thread has run.</summary>
+    Private Shared Sub PumpUntil(ByVal condition As Func(Of Boolean))
+        Dim until As Date = Date.Now.AddSeconds(20)
+        Do While Not condition() AndAlso Date.Now < until
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Loop
+        For i As Integer = 1 To 20
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Next
+    End Sub
+
+    <Test>
+    Public Sub ExplorerEx_OpensADataLogInATabAndKeepsItsCommentsBesideIt()
+        Dim f As String = WriteDataLog()
+        _files.Add(f & DaldatorPointStreamTrendViewerComment.ConstComment)
+        Dim explorer As New ExplorerEx
+        Using form As Form = ShowOffScreen(explorer)
+            Dim loads As Integer
+            AddHandler explorer.Explorer._ViewerLoadEnd, Sub(s, e) loads += 1
+            Dim viewer = explorer.LoadFile(f)
+            PumpUntil(Function() loads = 1)
+            Assert.IsTrue(viewer.IsLoadSuccess)
+            Assert.AreEqual(1, explorer.Explorer.Viewers.Count)
+            Assert.AreEqual(2, DirectCast(viewer, IOsiControl).OsiChannelCount)
+
+            Dim comment As New CommentPoint
+            comment.SetPoint(50, 40)
+            Dim commented = DirectCast(viewer, DaldatorPointStreamTrendViewerComment)
+            commented.DrawArea.AddNewDrawObject(comment)
+            Assert.IsTrue(commented.SaveCommentFile())
+
+            Dim reopened = DirectCast(explorer.LoadFile(f), DaldatorPointStreamTrendViewerComment)
+            PumpUntil(Function() loads = 2)
+            Assert.AreEqual(2, explorer.Explorer.Viewers.Count)
+            Assert.AreEqual(1, reopened.DrawArea.DrawList.Count)
+            Assert.IsInstanceOf(Of CommentPoint)(reopened.DrawArea.DrawList.Items(0))
         End Using
     End Sub
 
