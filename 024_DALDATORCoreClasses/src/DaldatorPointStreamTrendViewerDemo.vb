@@ -129,12 +129,14 @@ Public Class DaldatorPointStreamTrendViewerDemo
 
         Finally
 
-            ' Invoke runs Refresh on the control's UI thread with the demo's RefreshInterval.
+            ' BeginInvoke posts Refresh to the control's UI thread with the demo's RefreshInterval;
+            ' the playback thread does not wait for it, so a Close on the UI thread, deferred while
+            ' this handler runs, is not left waiting on a thread that waits for the UI thread.
             ' Exceptions are swallowed so the progress handler never throws.
             Try
                 If Me.Visible AndAlso IsOpen Then
                     If _demoGenerator IsNot Nothing Then
-                        Invoke(New System.Threading.WaitCallback(AddressOf Refresh), New Object() {_demoGenerator.DemoData.RefreshInterval})
+                        BeginInvoke(New System.Threading.WaitCallback(AddressOf Refresh), New Object() {_demoGenerator.DemoData.RefreshInterval})
                     End If
                 End If
             Catch ex As Exception

@@ -366,4 +366,28 @@ Public Class ViewerTests
         End Using
     End Sub
 
+    <Test>
+    Public Sub DemoViewer_ReplaysADataLogAsLiveSamplesUntilClosed()
+        Dim f As String = WriteDataLog()
+        Dim viewer As New DaldatorPointStreamTrendViewerDemo
+        Using form As Form = ShowOffScreen(viewer)
+            Dim ended As Boolean
+            viewer.LoadDemoFileAsync(f)
+            Dim demo = viewer.DemoGenerator
+            AddHandler demo._End, Sub(s, e) ended = True
+            Assert.AreEqual(2, viewer.OsiChannelCount)
+            PumpUntil(Function() viewer.OsiChannel(1).PointCount >= 3)
+            Dim values As New List(Of Single)
+            For i As Integer = 0 To viewer.OsiChannel(1).PointCount - 1
+                values.Add(viewer.OsiChannel(1).PointArray(i).Y)
+            Next
+            ' The recording's values of channel 2 (12, 22, 32), replayed in a loop.
+            Assert.AreEqual({12.0F, 22.0F, 32.0F}, values.Take(3).ToArray())
+            ' Closed while a sample is handed on, the playback ends after that sample.
+            Assert.IsTrue(viewer.Close())
+            PumpUntil(Function() ended)
+            Assert.IsFalse(demo.IsBusy)
+        End Using
+    End Sub
+
 End Class
