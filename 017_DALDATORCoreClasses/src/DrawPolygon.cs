@@ -18,9 +18,11 @@ namespace DALDATOR.Core.Classes
         private const string _ConstPointWord = @"Point";
 
         /// <summary>
-        /// The corner points (Point), in drawing order; handle n is entry n - 1.
+        /// The corner points (Point), in drawing order; handle n is entry n - 1. Filled by the
+        /// initializer already, because the DrawObject constructor reads Location (handle 1)
+        /// before this class's constructor body runs.
         /// </summary>
-        internal ArrayList _vPointArray;
+        internal ArrayList _vPointArray = new ArrayList { new Point(0, 0), new Point(1, 1) };
 
         public DrawPolygon()
         {

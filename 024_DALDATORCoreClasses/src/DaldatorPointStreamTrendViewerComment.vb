@@ -36,9 +36,10 @@ Public Class DaldatorPointStreamTrendViewerComment
 #End Region
 #End Region
 
-  ''' <summary>The comment overlay is this viewer's draw area.</summary>
+  ''' <summary>The comment overlay is this viewer's draw area: transparent, so the trend shows
+  ''' through it.</summary>
   Public Sub New()
-    _DrawArea = New DALDATORDrawAreaCommentFile
+    _DrawArea = New DALDATORDrawAreaCommentFile With {.BackColor = Color.Transparent}
     Controls.Add(_DrawArea)
     SetDrawArea(_DrawArea)
   End Sub

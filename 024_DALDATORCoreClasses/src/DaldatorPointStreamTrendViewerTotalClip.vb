@@ -26,9 +26,10 @@ Partial Public Class DaldatorPointStreamTrendViewerTotalClip
     End Sub
 
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
-        ' Repeated Dispose calls stop here. The background image is only dropped, not deleted,
-        ' because it is the partner's own TotalClipImage.
-        If Me.IsDisposed Then
+        ' Repeated Dispose calls stop here, and so does the finalizer, whose thread must not raise
+        ' the image events nor refresh the partner. The background image is only dropped, not
+        ' deleted, because it is the partner's own TotalClipImage.
+        If Me.IsDisposed OrElse Not disposing Then
             Exit Sub
         End If
 
@@ -197,8 +198,9 @@ Partial Public Class DaldatorPointStreamTrendViewerTotalClip
         End If
 
         ' The old bitmap is deleted only after listeners have been notified. A partner using it as
-        ' background has then already switched to the new image.
-        BitmapEx.Delete(obsolete)
+        ' background has then already switched to the new image. The empty image is kept: it is
+        ' reused by the next createTotalClipImage and deleted by Dispose.
+        If obsolete IsNot Me._emptyTotalClipImage Then BitmapEx.Delete(obsolete)
         Return True
     End Function
 

@@ -352,9 +352,11 @@ Public Class ViewerTests
             Assert.AreEqual(1, explorer.Explorer.Viewers.Count)
             Assert.AreEqual(2, DirectCast(viewer, IOsiControl).OsiChannelCount)
 
+            Dim commented = DirectCast(viewer, DaldatorPointStreamTrendViewerComment)
+            ' The comment layer lies over the trend and lets it show through.
+            Assert.AreEqual(Color.Transparent, DirectCast(commented.DrawArea, Control).BackColor)
             Dim comment As New CommentPoint
             comment.SetPoint(50, 40)
-            Dim commented = DirectCast(viewer, DaldatorPointStreamTrendViewerComment)
             commented.DrawArea.AddNewDrawObject(comment)
             Assert.IsTrue(commented.SaveCommentFile())
 
@@ -387,6 +389,30 @@ Public Class ViewerTests
             Assert.IsTrue(viewer.Close())
             PumpUntil(Function() ended)
             Assert.IsFalse(demo.IsBusy)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub OnlineViewer_SetSampleFeedsItsChannelsAndTheirMovingAverageBars()
+        Dim viewer As New DaldatorPointStreamTrendViewerOnline
+        Using form As Form = ShowOffScreen(viewer)
+            viewer.Open(New OpenOnlineData(2, 10000, {New RangeF(0, 100), New RangeF(0, 10)}, {"C", "V"}))
+            ' The bar value is the channel's moving average (005's AvgBuilder in Moving mode).
+            Dim expected As New AvgBuilder(AvgMode.Moving, 210)
+            Dim average As Double
+            For Each value As Single In {10.0F, 20.0F, 60.0F}
+                viewer.SetSample(0, Date.Now, value)
+                viewer.SetSample(1, Date.Now, 5.0F)
+                average = expected.GetAvg(value)
+            Next
+            Assert.AreEqual(3, viewer.OsiChannel(0).PointCount)
+            Assert.AreEqual(average, DirectCast(viewer.OsiChannel(0), IOnlineChannel).yCurAvg, 0.0001)
+            ' Painted, the bars take their room at the right of every channel's plot.
+            viewer.Refresh()
+            Assert.Greater(DirectCast(viewer.OsiChannel(0), ICarSystem).CarSysPadding.Right, 0)
+            viewer.SetShowBars(False)
+            viewer.Refresh()
+            Assert.AreEqual(0, DirectCast(viewer.OsiChannel(0), ICarSystem).CarSysPadding.Right)
         End Using
     End Sub
 
