@@ -5,12 +5,12 @@ cd "$(dirname "$0")/.."
 dotnet build DALDATOR.sln -nologo -v q -clp:NoSummary
 root="$(dotnet msbuild tests/DALDATOR.Tests/DALDATOR.Tests.vbproj -nologo -getProperty:NuGetPackageRoot)"
 console="${root%/}/nunit.consolerunner/3.16.3/tools/nunit3-console.exe"
-# The USB manager's tests run in-process: its wizard's AsyncProgress aborts its own pool thread,
-# which Mono's test agent does not always survive when it unloads.
+# In-process: the USB manager wizard's AsyncProgress aborts its own pool thread, and the viewers
+# leave GDI+ work behind, which Mono's test agent does not always survive when it unloads.
 status=0
-for suite in "DALDATOR.Tests.dll" "DALDATOR.DeviceManager.Tests.dll --inprocess"; do
+for suite in DALDATOR.Tests.dll DALDATOR.DeviceManager.Tests.dll; do
   set -- $suite
-  run=(env LD_PRELOAD="$PWD/bin/ptyshim.so" mono "$console" "bin/$1" ${2:-} --work=bin --result="${1%.dll}.xml" --noheader)
+  run=(env LD_PRELOAD="$PWD/bin/ptyshim.so" mono "$console" "bin/$1" --inprocess --work=bin --result="${1%.dll}.xml" --noheader)
   if [ -z "${DISPLAY:-}" ]; then run=(xvfb-run -a "${run[@]}"); fi
   "${run[@]}" || status=$?
 done

@@ -2,6 +2,7 @@ Imports System.Drawing
 Imports System.IO
 Imports DALDATOR.Core.Classes
 Imports DALDATOR.Core.Enums
+Imports DALDATOR.Core.INTERFACEs
 Imports DALDATOR.Core.Structures
 Imports NUnit.Framework
 
@@ -310,6 +311,108 @@ Public Class ViewerTests
             demo.Close()
             Assert.AreEqual({101.0F, 102.0F, 201.0F, 202.0F, 301.0F, 302.0F}, values.Take(6).ToArray())
             Assert.IsTrue(ended)
+        End Using
+    End Sub
+
+    ''' <summary>Shows a control in a form placed off the screen (away from Xvfb's pointer), so that its
+    ''' handles exist and the viewers marshal their drawing to this thread, as in the program.</summary>
+    Private Shared Function ShowOffScreen(ByVal control As Control) As Form
+        Dim form As New Form With {.Size = New Size(900, 700), .StartPosition = FormStartPosition.Manual, .Location = New Point(-2000, -2000)}
+        control.Dock = DockStyle.Fill
+        form.Controls.Add(control)
+        form.Show()
+        Return form
+    End Function
+
+    ''' <summary>Pumps messages until the condition holds (at most 20 s), then a little longer, so that
+    ''' what the loading thread still hands to this thread has run.</summary>
+    Private Shared Sub PumpUntil(ByVal condition As Func(Of Boolean))
+        Dim until As Date = Date.Now.AddSeconds(20)
+        Do While Not condition() AndAlso Date.Now < until
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Loop
+        For i As Integer = 1 To 20
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Next
+    End Sub
+
+    <Test>
+    Public Sub ExplorerEx_OpensADataLogInATabAndKeepsItsCommentsBesideIt()
+        Dim f As String = WriteDataLog()
+        _files.Add(f & DaldatorPointStreamTrendViewerComment.ConstComment)
+        Dim explorer As New ExplorerEx
+        Using form As Form = ShowOffScreen(explorer)
+            Dim loads As Integer
+            AddHandler explorer.Explorer._ViewerLoadEnd, Sub(s, e) loads += 1
+            Dim viewer = explorer.LoadFile(f)
+            PumpUntil(Function() loads = 1)
+            Assert.IsTrue(viewer.IsLoadSuccess)
+            Assert.AreEqual(1, explorer.Explorer.Viewers.Count)
+            Assert.AreEqual(2, DirectCast(viewer, IOsiControl).OsiChannelCount)
+
+            Dim commented = DirectCast(viewer, DaldatorPointStreamTrendViewerComment)
+            ' The comment layer lies over the trend and lets it show through.
+            Assert.AreEqual(Color.Transparent, DirectCast(commented.DrawArea, Control).BackColor)
+            Dim comment As New CommentPoint
+            comment.SetPoint(50, 40)
+            commented.DrawArea.AddNewDrawObject(comment)
+            Assert.IsTrue(commented.SaveCommentFile())
+
+            Dim reopened = DirectCast(explorer.LoadFile(f), DaldatorPointStreamTrendViewerComment)
+            PumpUntil(Function() loads = 2)
+            Assert.AreEqual(2, explorer.Explorer.Viewers.Count)
+            Assert.AreEqual(1, reopened.DrawArea.DrawList.Count)
+            Assert.IsInstanceOf(Of CommentPoint)(reopened.DrawArea.DrawList.Items(0))
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub DemoViewer_ReplaysADataLogAsLiveSamplesUntilClosed()
+        Dim f As String = WriteDataLog()
+        Dim viewer As New DaldatorPointStreamTrendViewerDemo
+        Using form As Form = ShowOffScreen(viewer)
+            Dim ended As Boolean
+            viewer.LoadDemoFileAsync(f)
+            Dim demo = viewer.DemoGenerator
+            AddHandler demo._End, Sub(s, e) ended = True
+            Assert.AreEqual(2, viewer.OsiChannelCount)
+            PumpUntil(Function() viewer.OsiChannel(1).PointCount >= 3)
+            Dim values As New List(Of Single)
+            For i As Integer = 0 To viewer.OsiChannel(1).PointCount - 1
+                values.Add(viewer.OsiChannel(1).PointArray(i).Y)
+            Next
+            ' The recording's values of channel 2 (12, 22, 32), replayed in a loop.
+            Assert.AreEqual({12.0F, 22.0F, 32.0F}, values.Take(3).ToArray())
+            ' Closed while a sample is handed on, the playback ends after that sample.
+            Assert.IsTrue(viewer.Close())
+            PumpUntil(Function() ended)
+            Assert.IsFalse(demo.IsBusy)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub OnlineViewer_SetSampleFeedsItsChannelsAndTheirMovingAverageBars()
+        Dim viewer As New DaldatorPointStreamTrendViewerOnline
+        Using form As Form = ShowOffScreen(viewer)
+            viewer.Open(New OpenOnlineData(2, 10000, {New RangeF(0, 100), New RangeF(0, 10)}, {"C", "V"}))
+            ' The bar value is the channel's moving average (005's AvgBuilder in Moving mode).
+            Dim expected As New AvgBuilder(AvgMode.Moving, 210)
+            Dim average As Double
+            For Each value As Single In {10.0F, 20.0F, 60.0F}
+                viewer.SetSample(0, Date.Now, value)
+                viewer.SetSample(1, Date.Now, 5.0F)
+                average = expected.GetAvg(value)
+            Next
+            Assert.AreEqual(3, viewer.OsiChannel(0).PointCount)
+            Assert.AreEqual(average, DirectCast(viewer.OsiChannel(0), IOnlineChannel).yCurAvg, 0.0001)
+            ' Painted, the bars take their room at the right of every channel's plot.
+            viewer.Refresh()
+            Assert.Greater(DirectCast(viewer.OsiChannel(0), ICarSystem).CarSysPadding.Right, 0)
+            viewer.SetShowBars(False)
+            viewer.Refresh()
+            Assert.AreEqual(0, DirectCast(viewer.OsiChannel(0), ICarSystem).CarSysPadding.Right)
         End Using
     End Sub
 
