@@ -11,9 +11,6 @@
 #   HKLM\SYSTEM\CurrentControlSet\Enum\USB\VID_0403&PID_6001\<serial>  (DeviceDesc)
 #   HKLM\SYSTEM\CurrentControlSet\Enum\FTDIBUS\VID_0403+PID_6001+<serial>A\0000
 #     (HardwareID = FTDIBUS\COMPORT&VID_0403&PID_6001)
-# Under Mono the wizard's message panels stay blank and take no clicks: the wizard shows them from
-# its own thread, Mono's InvokeRequired is False for a control without a window (.NET asks its
-# parent), so their windows are made on that thread, which waits for the answer (Mono only).
 # Usage: stubs/devcon/run-drvinstaller.sh   (after bash build/build-and-test.sh or dotnet build)
 set -euo pipefail
 root="$(cd "$(dirname "$0")/../.." && pwd)"

@@ -320,12 +320,7 @@ Public Class DeviceManagerTests
         IO.Directory.CreateDirectory(folder & "\usb drivers") ' the wizard checks CurDir & "\usb drivers"
         startManager()
         installStandIns()
-        ' Mono makes a control's window on the thread that first shows it and asks InvokeRequired
-        ' of that window only (.NET asks the parent's), so the panels the wizard shows from its
-        ' own thread get their windows here, on the control's thread.
-        Dim panels = allControls(window).Where(Function(c) c.GetType.Name.StartsWith("DeviceManagerNotifyWindow__")).ToList
-        panels.SelectMany(Function(p) allControls(p)).ToList.ForEach(Sub(c) c.Handle.ToInt32())
-        Dim box = panels.First(Function(p) p.GetType.Name = "DeviceManagerNotifyWindow__MessageBox")
+        Dim box = allControls(window).First(Function(c) c.GetType.Name = "DeviceManagerNotifyWindow__MessageBox")
         Dim exitRequired As Boolean
         AddHandler window.DeviceManager._ExitRequired, Sub() exitRequired = True
 

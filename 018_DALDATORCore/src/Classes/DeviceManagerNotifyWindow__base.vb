@@ -30,12 +30,24 @@ Partial Friend Class DeviceManagerNotifyWindow__base
     ''' </summary>
     Protected Function invokable() As Boolean
         Try
-            If Not InvokeRequired Then Return True
-            Invoke(New ThreadStart(AddressOf testInvoke))
+            If Not invoker.InvokeRequired Then Return True
+            invoker.Invoke(New ThreadStart(AddressOf testInvoke))
             Return True
         Catch ex As Exception
             If TypeOf ex Is InvalidOperationException Then Return False Else Throw ex
         End Try
+    End Function
+    ''' <summary>
+    ''' The control whose thread InvokeRequired and Invoke use, as .NET picks it: this control, or
+    ''' while it has no window the nearest parent that has one. Mono asks only the control's own
+    ''' window, so a panel first shown from a worker thread got its windows on that thread, which
+    ''' runs no message loop: they never painted (Mono only; on .NET this changes nothing).
+    ''' </summary>
+    Private Function invoker() As Control
+        invoker = Me
+        Do Until invoker.IsHandleCreated OrElse invoker.Parent Is Nothing
+            invoker = invoker.Parent
+        Loop
     End Function
     Private Sub testInvoke()
     End Sub
@@ -44,10 +56,10 @@ Partial Friend Class DeviceManagerNotifyWindow__base
 
         ' Invoke is synchronous, so a background caller returns only after the UI thread has
         ' applied the state.
-        If InvokeRequired Then
+        If invoker.InvokeRequired Then
             Try
                 If Parent Is Nothing Then Exit Sub
-                Invoke(New ThreadStart(AddressOf setState))
+                invoker.Invoke(New ThreadStart(AddressOf setState))
             Catch ex As Exception
                 Basics.HandleException(Me, ex)
             End Try
@@ -60,6 +72,11 @@ Partial Friend Class DeviceManagerNotifyWindow__base
             If _isShown = CheckState.Unchecked Then Exit Sub
             _isShown = CheckState.Unchecked
             Dock = DockStyle.None
+            ' Mono gives back the undocked size without resizing the window or laying out the
+            ' children, so anchored buttons kept the docked places and the next showing moved them
+            ' out of the panel. UpdateBounds takes the size the window really has (Mono: still the
+            ' docked one, which the children fit; .NET: the undocked one it has already).
+            If IsHandleCreated Then UpdateBounds()
             ' When hidden, the control is undocked and moved far off screen as well as made
             ' invisible.
             Location = New Point(-100000, -100000)
