@@ -594,6 +594,10 @@ Public Class DaldatorPointStreamTrendViewerOffline
         RaiseEvent _LoadProgress(Me, e)
     End Sub
 
+    Private Sub _progressData__ProgressChanged(ByVal sender As Object, ByVal e As System.ComponentModel.ProgressChangedEventArgs) Handles _progressData._ProgressChanged
+        OnLoadProgress(sender, New EventArgs.ProgressChangedEventArgs(e.ProgressPercentage, e.UserState))
+    End Sub
+
     Protected Overridable Sub OnLoadEnd(ByVal e As EventArgs.PointStreamViewerOfflineEventArgs)
         RaiseEvent _LoadEnd(Me, e)
     End Sub

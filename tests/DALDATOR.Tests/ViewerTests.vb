@@ -416,4 +416,18 @@ Public Class ViewerTests
         End Using
     End Sub
 
+    <Test>
+    Public Sub OfflineViewer_ReportsLoadProgressUpTo100Percent()
+        Dim f As String = WriteDataLog()
+        Using viewer As New DaldatorPointStreamTrendViewerOffline
+            Dim percentages As New Concurrent.ConcurrentQueue(Of Integer)
+            AddHandler viewer._LoadProgress, Sub(s, e) percentages.Enqueue(e.ProgressPercentage)
+            viewer.LoadFileAsync(f)
+            PumpUntil(Function() viewer.IsOpen AndAlso Not viewer.IsLoading)
+            Assert.IsTrue(viewer.IsLoadSuccess)
+            ' From the start, one report per sample of the 3-sample file.
+            Assert.AreEqual({0, 33, 67, 100}, percentages.Distinct().ToArray())
+        End Using
+    End Sub
+
 End Class
