@@ -338,8 +338,7 @@ Public Class ProgramTests
 
     <Test>
     Public Sub ParamPanel_LoadParameters_LoadsTheSupportedParamsIntoTheirMasks()
-        Dim dev As New DaldatorDevice(New DaldatorTcpPort("127.0.0.1", _tcpPort), "00", 19200)
-        OpenPort(dev.PORT) : dev.LoadDeviceHeader(2000) : dev.PORT.Close()
+        Dim dev = OpenDevice() : dev.LoadDeviceHeader(2000) : dev.PORT.Close()
         Try
             Dim panel = CType(dev.ParamPanel, ParamPanel)
             Dim completed As Boolean
@@ -401,8 +400,7 @@ Public Class ProgramTests
     <Test>
     Public Sub Measurement_OfSelectedParams_DeliversValuesPausesAndStops()
         Dim manager As New DeviceManager()
-        Dim dev As New DaldatorDevice(New DaldatorTcpPort("127.0.0.1", _tcpPort), "00", 19200)
-        OpenPort(dev.PORT) : dev.LoadDeviceHeader(2000) : dev.PORT.Close()
+        Dim dev = OpenDevice() : dev.LoadDeviceHeader(2000) : dev.PORT.Close()
         manager.SelectedParams.Add(New ParamSelect(0, dev.Temperature))
         Dim values As New List(Of Single)
         Dim stopped As New Threading.ManualResetEvent(False)
@@ -432,8 +430,7 @@ Public Class ProgramTests
     <Test>
     Public Sub MeasurementControl_RunsIntoItsOnlineViewer_SavesADataLog_AndShowsItsHistory()
         Dim manager As New DeviceManager()
-        Dim dev As New DaldatorDevice(New DaldatorTcpPort("127.0.0.1", _tcpPort), "00", 19200)
-        OpenPort(dev.PORT) : dev.LoadDeviceHeader(2000) : dev.PORT.Close()
+        Dim dev = OpenDevice() : dev.LoadDeviceHeader(2000) : dev.PORT.Close()
         manager.SelectedParams.Add(New ParamSelect(0, dev.Temperature))
         Dim dir = IO.Path.Combine(IO.Path.GetTempPath(), "mc" & Guid.NewGuid().ToString("N"))
         IO.Directory.CreateDirectory(dir)
@@ -545,8 +542,7 @@ Public Class ProgramTests
     <Test>
     Public Sub MeasurementControl_Stop_AsksForAFileNameAndSavesTheRecordingThere()
         Dim manager As New DeviceManager()
-        Dim dev As New DaldatorDevice(New DaldatorTcpPort("127.0.0.1", _tcpPort), "00", 19200)
-        OpenPort(dev.PORT) : dev.LoadDeviceHeader(2000) : dev.PORT.Close()
+        Dim dev = OpenDevice() : dev.LoadDeviceHeader(2000) : dev.PORT.Close()
         manager.SelectedParams.Add(New ParamSelect(0, dev.Temperature))
         Dim dir = IO.Path.Combine(IO.Path.GetTempPath(), "mc" & Guid.NewGuid().ToString("N"))
         IO.Directory.CreateDirectory(dir)
