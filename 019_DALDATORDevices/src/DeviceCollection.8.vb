@@ -94,7 +94,7 @@ Partial Public Class DeviceCollection
 	End Function
 
 	Sub SaveToFile(ByVal file As String,
-								 ByVal reason As FileSaveReason)
+								 Optional ByVal reason As FileSaveReason = FileSaveReason.SaveToFile)
 		Try
 			If LoadEmptyFileRunning AndAlso Path.GetFileName(file).ToLower = StandardCfgFile.ToLower Then Exit Sub
 			If CancelLoadFileStream() AndAlso file = LoadFileName Then Exit Sub

@@ -374,7 +374,7 @@ Namespace DALDATOR.Devices.Forms
 
         Private Sub _presentation_SourceObjectRaisingEvent(e As RaiseEventArgs) Handles _presentation.SourceObjectRaisingEvent
             Select Case e.EventName
-                Case Enums.EventName.FileSaveCompleted
+                Case Enums.EventName.FileSaveBeforeLoadingRequired
                     SaveSettingsToFile()
                 Case Enums.EventName.DeviceCollectionCreated
                     _presentation_DeviceCollectionCreated(e.e)

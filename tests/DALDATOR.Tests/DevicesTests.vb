@@ -264,16 +264,7 @@ Public Class DevicesTests
             form.Show()
             Dim list = CType(form.Controls("DeviceList1"), DALDATOR.Devices.Forms.Interfaces.IDevicePresentationTool)
             Dim engine = CType(form.Controls("Engine1"), DALDATOR.Devices.Forms.DeviceControl)
-            ' The engine loads the empty configuration, finds no device in it and discovers on the driver.
-            Dim devs As Device() = {}
-            Dim until As DateTime = DateTime.Now.AddSeconds(20)
-            Do
-                Windows.Forms.Application.DoEvents()
-                ' Read the devices only between discoveries: the discovery adds them on its own thread.
-                Dim coll = TryCast(list.PresentedObject, DeviceCollection)
-                If coll IsNot Nothing AndAlso Not coll.DiscoverRunning Then devs = OnComPorts(coll.ToArray())
-            Loop Until devs.Length = 3 OrElse DateTime.Now > until
-            Assert.AreEqual(3, devs.Length, String.Join(vbLf, _errors))
+            WaitForTheDevicesOfForm3(list)
             Assert.AreSame(engine.PresentedObject, list.PresentedObject)
             ' The list's pages are its three views of the collection; checking a parameter on the
             ' selection page selects it for the displays.
@@ -288,6 +279,55 @@ Public Class DevicesTests
             temp.Checked = True
             Assert.AreEqual(1, temp.ParameterHeader.SelectedNumber)
             Assert.AreEqual(0, _errors.Count, String.Join(vbLf, _errors))
+            CloseForm3(form)
+        End Using
+        IO.File.Delete("STANDARD.CFG")
+    End Sub
+
+    ''' <summary>Form3's engine loads the empty configuration, finds no device in it and discovers
+    ''' on the driver; returns once the list shows the stand-in's three devices.</summary>
+    Private Sub WaitForTheDevicesOfForm3(list As DALDATOR.Devices.Forms.Interfaces.IDevicePresentationTool)
+        Dim devs As Device() = {}
+        Dim until As DateTime = DateTime.Now.AddSeconds(20)
+        Do
+            Windows.Forms.Application.DoEvents()
+            ' Read the devices only between discoveries: the discovery adds them on its own thread.
+            Dim coll = TryCast(list.PresentedObject, DeviceCollection)
+            If coll IsNot Nothing AndAlso Not coll.DiscoverRunning Then devs = OnComPorts(coll.ToArray())
+        Loop Until devs.Length = 3 OrElse DateTime.Now > until
+        Assert.AreEqual(3, devs.Length, String.Join(vbLf, _errors))
+    End Sub
+
+    ''' <summary>Closes Form3 as its user does: the engine saves its configuration and disposes the
+    ''' collection (which stops its reads) before the form goes.</summary>
+    Private Shared Sub CloseForm3(form As Windows.Forms.Form)
+        form.Close()
+        Dim until As DateTime = DateTime.Now.AddSeconds(20)
+        Do Until form.IsDisposed OrElse DateTime.Now > until
+            Windows.Forms.Application.DoEvents()
+        Loop
+    End Sub
+
+    <Test, Timeout(60000)>
+    Public Sub Form3_CheckingAParameterPutsALiveDisplayOfItIntoItsDisplays()
+        Using form As New DALDATOR.Form3()
+            form.Show()
+            Dim list = CType(form.Controls("DeviceList1"), Windows.Forms.TabControl)
+            WaitForTheDevicesOfForm3(CType(list, DALDATOR.Devices.Forms.Interfaces.IDevicePresentationTool))
+            Dim selection = list.TabPages(2).Controls.OfType(Of DALDATOR.Devices.Forms.DeviceListTreeView)().Single()
+            Dim temp = CType(selection.Nodes(0), Windows.Forms.TreeNode).Nodes.Cast(Of DALDATOR.Devices.Forms.DeviceListTreeView.TreeNodeEx)().First(Function(n) n.ParameterHeader?.ShortName = "temp")
+            temp.Checked = True
+            ' The displays read the checked parameter over and over: the stand-in's temperature drifts.
+            Dim seen As New HashSet(Of Single)
+            Dim until As DateTime = DateTime.Now.AddSeconds(20)
+            Do
+                Windows.Forms.Application.DoEvents()
+                Dim disp = form.Controls("Displays1").Controls.Find("Displays1__DeviceParameterDisplayWithThresholds01", True).OfType(Of DALDATOR.Devices.Forms.DeviceParameterDisplayWithThresholds)().SingleOrDefault()
+                If disp IsNot Nothing AndAlso disp.ThresholdReadValue <> 0 Then seen.Add(disp.ThresholdReadValue)
+            Loop Until seen.Count >= 2 OrElse DateTime.Now > until
+            Assert.GreaterOrEqual(seen.Count, 2, String.Join(vbLf, _errors))
+            Assert.IsTrue(seen.All(Function(x) x > 700), String.Join(" ", seen))
+            CloseForm3(form)
         End Using
         IO.File.Delete("STANDARD.CFG")
     End Sub

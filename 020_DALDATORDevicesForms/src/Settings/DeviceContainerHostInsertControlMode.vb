@@ -6,7 +6,6 @@ Public Enum DeviceContainerHostInsertControlMode
     DockVertical
     DockHorizontal
     Grid
-    ''' <summary>New displays go in at the active control (014 Form3 sets it).</summary>
-    AtActiveControl
+    AtActiveControl = DockVertical
 End Enum
 End Namespace
