@@ -64,7 +64,7 @@ Namespace DALDATOR.Devices.Forms
                          Enums.EventName.DeviceAdded,
                          Enums.EventName.DeviceRemoved,
                          Enums.EventName.RefreshDevice,
-                         Enums.EventName.RefreshDeviceCollection,
+                         Enums.EventName.UpdatePresentation,
                          Enums.EventName.PropertyChanged,
                          Enums.EventName.ClearSelected,
                          Enums.EventName.ClearSourceLink,
@@ -86,7 +86,7 @@ Namespace DALDATOR.Devices.Forms
                             Enums.EventName.DevicesClear, Enums.EventName.DeviceClear, Enums.EventName.SensorRemoved,
                             Enums.EventName.DeviceUnlinked, Enums.EventName.ActiveChanged,
                             Enums.EventName.RemoveAllCompleted, Enums.EventName.DeviceAdded, Enums.EventName.DeviceRemoved,
-                            Enums.EventName.RefreshDevice, Enums.EventName.RefreshDeviceCollection, Enums.EventName.PropertyChanged,
+                            Enums.EventName.RefreshDevice, Enums.EventName.UpdatePresentation, Enums.EventName.PropertyChanged,
                             Enums.EventName.ClearSelected
 
                         ' A full rebuild. Devices and sensors that are disposing or disposed are

@@ -214,6 +214,19 @@ Public Class DevicesTests
     End Sub
 
     <Test>
+    Public Sub ToolBoxDeviceListCombobox_BoundAfterTheDiscoveryListsTheDevicesFound()
+        Dim devs As Device() = OnComPorts(_devs.Discover())
+        Using form As New Windows.Forms.Form()
+            Dim cb As New DALDATOR.Devices.Forms.ToolBox.DeviceListCombobox()
+            form.Controls.Add(cb)
+            form.Show()
+            cb.PresentedObject = _devs
+            Windows.Forms.Application.DoEvents()
+            CollectionAssert.IsSubsetOf({devs(0), devs(1), devs(1).Sensors(1), devs(2)}, cb.Items, String.Join(vbLf, _errors))
+        End Using
+    End Sub
+
+    <Test>
     Public Sub DeviceParameterListTreeView_ListsTheSupportedParametersOfItsDevice()
         _devs.Discover()
         Dim dev As Device = _devs(0)
