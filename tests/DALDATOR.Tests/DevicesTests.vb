@@ -6,8 +6,22 @@ Imports NUnit.Framework
 <TestFixture>
 Public Class DevicesTests
 
+    Private Const RedLabKey As String = "SOFTWARE\Classes\Installer\Assemblies\Global"
+    Private Const RedLabValue As String = "MccDaq,Version=""2.9.0.0"",PublicKeyToken=""A37EEFCF5C6CA10A"",Culture=""neutral"",FileVersion=""2.9.0.0"",ProcessorArchitecture=""MSIL"""
     Private _devs As DeviceCollection
     Private _errors As List(Of Exception)
+
+    ''' <summary>The RedLab plug-in's registry gate (the installer entry of the MccDaq assembly) is
+    ''' set for the whole fixture: the plug-in reads it once per process.</summary>
+    <OneTimeSetUp>
+    Public Sub SetRedLabGate()
+        Microsoft.Win32.Registry.LocalMachine.CreateSubKey(RedLabKey).SetValue(RedLabValue, New String() {"MccDaq"}, Microsoft.Win32.RegistryValueKind.MultiString)
+    End Sub
+
+    <OneTimeTearDown>
+    Public Sub ClearRedLabGate()
+        Microsoft.Win32.Registry.LocalMachine.CreateSubKey(RedLabKey).DeleteValue(RedLabValue, False)
+    End Sub
 
     <SetUp>
     Public Sub Open()
@@ -43,6 +57,17 @@ Public Class DevicesTests
         Assert.IsTrue(_devs.AllConnected)
         Assert.IsTrue(found(1).Sensors(0).IsConnected)
         Assert.AreEqual(0, _errors.Count)
+    End Sub
+
+    <Test>
+    Public Sub Discover_AddsTheRedLabBoardsAsDevicesWithTheirInputsAndLinesAsSensors()
+        Dim port As String = DALDATOR.AP3.RedLab.MySettings.LNG_REDLAB_PORT_NAME
+        Dim boards As Device() = _devs.Discover().Where(Function(d) d.Settings.PortName = port).ToArray()
+        ' The MccDaq stand-in holds two boards with 8 analog inputs and 8 digital lines each.
+        Assert.AreEqual(2, boards.Length, String.Join(vbLf, _errors))
+        Assert.AreEqual(16, boards(0).Sensors.Count)
+        Assert.AreEqual("A_CH3", boards(0).Sensors(3).Settings.SensorAddress)
+        Assert.AreEqual(0, _errors.Count, String.Join(vbLf, _errors))
     End Sub
 
     <Test>
@@ -343,6 +368,25 @@ Public Class DevicesTests
             CloseForm3(form)
         End Using
         IO.File.Delete("STANDARD.CFG")
+    End Sub
+
+    <Test, Timeout(60000)>
+    Public Sub Form3_SavesItsDevicesInItsConfigurationFileOnClosing()
+        Using form As New DALDATOR.Form3()
+            form.Show()
+            WaitForTheDevicesOfForm3(CType(form.Controls("DeviceList1"), DALDATOR.Devices.Forms.Interfaces.IDevicePresentationTool))
+            Assert.AreEqual(0, _errors.Count, String.Join(vbLf, _errors))
+            CloseForm3(form)
+        End Using
+        Dim loaded As DeviceCollection = DeviceCollection.LoadFromFile("STANDARD.CFG")
+        Try
+            Dim devs As Device() = OnComPorts(loaded.ToArray())
+            Assert.AreEqual(3, devs.Length, String.Join(vbLf, _errors))
+            Assert.AreEqual(2, devs(1).Sensors.Count)
+        Finally
+            loaded.Dispose()
+            IO.File.Delete("STANDARD.CFG")
+        End Try
     End Sub
 
     <Test, Timeout(60000)>
