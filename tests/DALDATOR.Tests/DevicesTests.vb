@@ -337,10 +337,17 @@ Public Class DevicesTests
     End Sub
 
     ''' <summary>Closes Form3 as its user does: the engine saves its configuration and disposes the
-    ''' collection (which stops its reads) before the form goes.</summary>
+    ''' collection (which stops its reads), then closes the form again. Mono ignores that second
+    ''' Close of the form the engine disabled meanwhile, so the wait ends with the collection.</summary>
     Private Shared Sub CloseForm3(form As Windows.Forms.Form)
+        Dim devs = CType(CType(form.Controls("Engine1"), DALDATOR.Devices.Forms.DeviceControl).PresentedObject, DALDATOR.Devices.Interfaces.IDisposable)
         form.Close()
         Dim until As DateTime = DateTime.Now.AddSeconds(20)
+        Do Until form.IsDisposed OrElse devs.IsDisposed OrElse DateTime.Now > until
+            Windows.Forms.Application.DoEvents()
+        Loop
+        ' The engine hands its Close to the UI thread once the collection is gone.
+        until = DateTime.Now.AddMilliseconds(300)
         Do Until form.IsDisposed OrElse DateTime.Now > until
             Windows.Forms.Application.DoEvents()
         Loop
@@ -385,6 +392,31 @@ Public Class DevicesTests
             Assert.AreEqual(2, devs(1).Sensors.Count)
         Finally
             loaded.Dispose()
+            IO.File.Delete("STANDARD.CFG")
+        End Try
+    End Sub
+
+    ''' <summary>Loading on its own thread while the form opens, the file's events reach progress
+    ''' bars whose handles Mono has not created yet: their Invoke fails (errors collected here; .NET
+    ''' runs them on the loading thread instead), so only the loaded devices are checked.</summary>
+    <Test, Timeout(60000)>
+    Public Sub Form3_LoadsTheDevicesOfItsConfigurationFileAtItsStart()
+        _devs.Discover()
+        _devs.SaveToFile(IO.Path.GetFullPath("STANDARD.CFG"), FileSaveReason.SaveToFile)
+        Dim created As New List(Of Integer)
+        Dim onCreated As DeviceCollection.DeviceCollectionCreatedEventHandler = Sub(s, e) created.Add(OnComPorts(e.DeviceCollection.ToArray()).Length)
+        AddHandler DeviceCollection.DeviceCollectionCreated, onCreated
+        Try
+            Using form As New DALDATOR.Form3()
+                form.Show()
+                Dim list = CType(form.Controls("DeviceList1"), DALDATOR.Devices.Forms.Interfaces.IDevicePresentationTool)
+                WaitForTheDevicesOfForm3(list)
+                ' The engine's collection is the file's: it held the three devices when it was created.
+                CollectionAssert.AreEqual({3}, created)
+                CloseForm3(form)
+            End Using
+        Finally
+            RemoveHandler DeviceCollection.DeviceCollectionCreated, onCreated
             IO.File.Delete("STANDARD.CFG")
         End Try
     End Sub
