@@ -238,4 +238,131 @@ Public Class FrameworkTests
         End Using
     End Sub
 
+    ''' <summary>Answers an interface's calls with a function of the member's name and arguments.</summary>
+    Private Class Answering
+        Inherits Runtime.Remoting.Proxies.RealProxy
+        Private ReadOnly _answer As Func(Of String, Object(), Object)
+        Public Sub New(type As Type, answer As Func(Of String, Object(), Object))
+            MyBase.New(type)
+            _answer = answer
+        End Sub
+        Public Overrides Function Invoke(msg As Runtime.Remoting.Messaging.IMessage) As Runtime.Remoting.Messaging.IMessage
+            Dim c As Runtime.Remoting.Messaging.IMethodCallMessage = CType(msg, Runtime.Remoting.Messaging.IMethodCallMessage)
+            Return New Runtime.Remoting.Messaging.ReturnMessage(_answer(c.MethodName, c.Args), Nothing, 0, c.LogicalCallContext, c)
+        End Function
+    End Class
+
+    ''' <summary>A pyrometer at address 01 (the old device interface) whose terminal answers every command with reply and notes what it was sent.</summary>
+    Private Shared Function Pyrometer(reply As String, sent As List(Of String)) As DALDATOR.Core.Obsolete.INTERFACEs.IDevice
+        Dim terminal As Object = New Answering(GetType(DALDATOR.Core.Obsolete.INTERFACEs.ITerminal),
+            Function(name, args)
+                sent.Add(CStr(args(0)))
+                Dim protocol As New DALDATOR.Core.Obsolete.Classes.DALDATORProtocolClass(CStr(args(0)))
+                protocol.SetRecievedData(reply)
+                Return protocol
+            End Function).GetTransparentProxy()
+        Return CType(New Answering(GetType(DALDATOR.Core.Obsolete.INTERFACEs.IDevice),
+            Function(name, args) If(name = "get_Terminal", terminal, If(name = "get_Address", CObj("01"), Nothing))).GetTransparentProxy(), DALDATOR.Core.Obsolete.INTERFACEs.IDevice)
+    End Function
+
+    <Test>
+    Public Sub PyrometerID_TakesTheDeviceFromTheVeReplyAndMinusOneFromARefusal()
+        Dim sent As New List(Of String)
+        Using id As New DALDATOR.Framework.Core.Classes.Pyrom.ID(Pyrometer("811205", sent))
+            Assert.AreEqual("81", id.Value)
+            Assert.AreEqual(DALDATOR.Core.Enums.DEVICE.PI6000, id.Device)
+        End Using
+        Using id As New DALDATOR.Framework.Core.Classes.Pyrom.ID(Pyrometer("no", sent))
+            Assert.AreEqual("-1", id.Value)
+        End Using
+        CollectionAssert.AreEqual(New String() {"01ve", "01ve", "01ve"}, sent)
+    End Sub
+
+    <Test>
+    Public Sub PyrometerPaStSu_StandOnADeviceAndAnswerNothingWithoutAskingIt()
+        Dim sent As New List(Of String)
+        Dim device As DALDATOR.Core.Obsolete.INTERFACEs.IDevice = Pyrometer("811205", sent)
+        Using p As New DALDATOR.Framework.Core.Classes.Pyrom.pa(device),
+              t As New DALDATOR.Framework.Core.Classes.Pyrom.st(device),
+              u As New DALDATOR.Framework.Core.Classes.Pyrom.su(device)
+            Assert.IsNull(p.T90)
+            Assert.IsNull(t.Value)
+            Assert.IsFalse(u.xAvailable)
+            Assert.IsTrue(u.Available)
+        End Using
+        Assert.AreEqual(0, sent.Count)
+    End Sub
+
+    ''' <summary>Types key into a numeric text box; True when the box refused it.</summary>
+    Private Shared Function Refused(box As DALDATOR.Core.Classes.TextBoxNum, key As Char) As Boolean
+        Dim e As New Windows.Forms.KeyPressEventArgs(key)
+        GetType(DALDATOR.Core.Classes.TextBoxNum).GetMethod("OnKeyPress", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(box, New Object() {e})
+        Return e.Handled
+    End Function
+
+    <Test>
+    Public Sub TextBoxInt_TakesDigitsOnlyAndMarksAValueOutsideItsRange()
+        Using b As New DALDATOR.Framework.Core.Classes.TextBoxInt()
+            Assert.IsFalse(Refused(b, "5"c))
+            Assert.IsTrue(Refused(b, "a"c))
+            Assert.IsTrue(Refused(b, "."c))
+            b.Setvalue(7)
+            Assert.AreEqual(Drawing.Color.LightGreen, b.BackColor)
+            b.Setvalue(12)
+            Assert.AreEqual(Drawing.Color.LightPink, b.BackColor)
+            Assert.AreEqual(12.0, b.value)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub TextBoxF_ShowsOneDecimalAndRefusesASecondSeparator()
+        Using f As New DALDATOR.Framework.Core.Classes.TextBoxF()
+            f.Setvalue(3.14159)
+            Assert.AreEqual(3.1, f.value, 0.000001)
+            Assert.AreEqual(Drawing.Color.LightGreen, f.BackColor)
+            f.Select(f.Text.Length, 0)
+            Assert.IsTrue(Refused(f, "."c))
+            Assert.IsTrue(Refused(f, "x"c))
+            f.Setvalue(0)
+            Assert.IsFalse(Refused(f, "."c))
+            f.Setvalue(-0.1)
+            Assert.AreEqual(Drawing.Color.LightPink, f.BackColor)
+        End Using
+    End Sub
+
+    ''' <summary>_ChannelsCreated opens the data logger on the online data's save file, _Sampled writes each sample, _Closed releases it.</summary>
+    <Test>
+    Public Sub ImpacosiControl_LogsEachSampleOfAnOnlineDataSetToItsSaveFileUntilClosed()
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString() & ".txt")
+        Using c As New DALDATOR.Framework.Core.Classes.ImpacosiControl()
+            Using data As New DALDATOR.Core.Classes.OsiOnlineData(1, 1000, {New DALDATOR.Core.Structures.RangeF(0, 100)}, saveFullFilename:=file)
+                c.Open(data)
+                Assert.IsTrue(c.DataLoggingRunning)
+                Dim start As Date = Date.Now
+                c.OsiChannels.Item(0).SetSample(start, 42)
+                c.OsiChannels.Item(0).SetSample(start.AddMilliseconds(100), 43)
+                c.Close()
+                Assert.IsFalse(c.DataLoggingRunning)
+            End Using
+        End Using
+        Dim samples As String()() = IO.File.ReadAllLines(file).Where(Function(l) l.Contains(";")).Select(Function(l) l.Split(";"c)).ToArray()
+        IO.File.Delete(file)
+        CollectionAssert.AreEqual(New String() {"1;1;42", "2;1;43"}, samples.Select(Function(f) f(0) & ";" & f(1) & ";" & f(3)))
+        Assert.AreEqual(100, CInt(samples(1)(2)) - CInt(samples(0)(2)))
+    End Sub
+
+    <Test>
+    Public Sub ImpacosiControl_HandsItsLanguageOnToEveryChannelAndSharedScale()
+        Dim ranges As DALDATOR.Core.Structures.RangeF() = {New DALDATOR.Core.Structures.RangeF(0, 100), New DALDATOR.Core.Structures.RangeF(0, 500)}
+        Using c As New DALDATOR.Framework.Core.Classes.ImpacosiControl()
+            Using data As New DALDATOR.Core.Classes.OsiOnlineData(2, 1000, ranges)
+                c.Open(data)
+                Dim language As New DALDATOR.Core.Classes.Language()
+                c.SetLanguage(language)
+                Assert.AreSame(language, CType(c.OsiChannel(1), DALDATOR.Core.INTERFACEs.ILanguageProperty).Language)
+                Assert.AreSame(language, CType(c.SameScalingChannel(DALDATOR.Core.Enums.UniqueState.All), DALDATOR.Core.INTERFACEs.ILanguageProperty).Language)
+            End Using
+        End Using
+    End Sub
+
 End Class

@@ -353,6 +353,8 @@ Namespace Classes
 #End Region
 #Region " Variables "
         Dim _vIsDisposed As Boolean
+        Private Shared _vIDCounter As Integer
+        Private _vID As Integer
 #End Region
 #Region " .ToString "
         ''' <summary>

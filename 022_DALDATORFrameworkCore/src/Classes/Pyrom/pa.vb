@@ -10,7 +10,7 @@ Namespace Classes.Pyrom
         Inherits Param
         Implements Ipa
 
-        Sub New(vDeviceImpl As IDevice)
+        Sub New(vDeviceImpl As DALDATOR.Core.Obsolete.INTERFACEs.IDevice)
             MyBase.New(vDeviceImpl, DALDATOR.Core.Obsolete.Enums.ParamName.pa, DALDATOR.Core.Obsolete.Enums.ParamGroup.Properties)
             SetClassType(GetType(pa))
         End Sub

@@ -11,7 +11,7 @@ Namespace Classes.Pyrom
         Inherits Param
         Implements Ist
 
-        Sub New(vDeviceImpl As IDevice)
+        Sub New(vDeviceImpl As DALDATOR.Core.Obsolete.INTERFACEs.IDevice)
             MyBase.New(vDeviceImpl, DALDATOR.Core.Obsolete.Enums.ParamName.st, DALDATOR.Core.Obsolete.Enums.ParamGroup.Properties)
             SetClassType(GetType(st))
         End Sub
