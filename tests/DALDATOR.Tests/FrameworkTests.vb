@@ -365,4 +365,23 @@ Public Class FrameworkTests
         End Using
     End Sub
 
+    ''' <summary>The channels lie on top of each other: a mouse message that one of them or the control gets (_EWindowsMessageCreated) is handed to the rest.</summary>
+    <Test>
+    Public Sub ImpacosiControl_HandsAMouseMessageOfTheControlOrAChannelToTheOthers()
+        Dim ranges As DALDATOR.Core.Structures.RangeF() = {New DALDATOR.Core.Structures.RangeF(0, 100), New DALDATOR.Core.Structures.RangeF(0, 500)}
+        Dim wndProc As Reflection.MethodInfo = GetType(Windows.Forms.Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Using c As New DALDATOR.Framework.Core.Classes.ImpacosiControl() With {.Size = New Drawing.Size(300, 200)}
+            Using data As New DALDATOR.Core.Classes.OsiOnlineData(2, 1000, ranges)
+                c.Open(data)
+                Dim moved As New List(Of String)
+                AddHandler c.MouseMove, Sub(s, e) moved.Add("control " & e.X)
+                AddHandler CType(c.OsiChannel(0), Windows.Forms.Control).MouseMove, Sub(s, e) moved.Add("channel0 " & e.X)
+                AddHandler CType(c.OsiChannel(1), Windows.Forms.Control).MouseMove, Sub(s, e) moved.Add("channel1 " & e.X)
+                wndProc.Invoke(c, New Object() {Windows.Forms.Message.Create(IntPtr.Zero, &H200, IntPtr.Zero, New IntPtr(10))})
+                wndProc.Invoke(c.OsiChannel(0), New Object() {Windows.Forms.Message.Create(IntPtr.Zero, &H200, IntPtr.Zero, New IntPtr(20))})
+                CollectionAssert.AreEqual(New String() {"channel0 10", "channel1 10", "control 10", "control 20", "channel1 20", "channel0 20"}, moved)
+            End Using
+        End Using
+    End Sub
+
 End Class
