@@ -6,8 +6,22 @@ Imports NUnit.Framework
 <TestFixture>
 Public Class DevicesTests
 
+    Private Const RedLabKey As String = "SOFTWARE\Classes\Installer\Assemblies\Global"
+    Private Const RedLabValue As String = "MccDaq,Version=""2.9.0.0"",PublicKeyToken=""A37EEFCF5C6CA10A"",Culture=""neutral"",FileVersion=""2.9.0.0"",ProcessorArchitecture=""MSIL"""
     Private _devs As DeviceCollection
     Private _errors As List(Of Exception)
+
+    ''' <summary>The RedLab plug-in's registry gate (the installer entry of the MccDaq assembly) is
+    ''' set for the whole fixture: the plug-in reads it once per process.</summary>
+    <OneTimeSetUp>
+    Public Sub SetRedLabGate()
+        Microsoft.Win32.Registry.LocalMachine.CreateSubKey(RedLabKey).SetValue(RedLabValue, New String() {"MccDaq"}, Microsoft.Win32.RegistryValueKind.MultiString)
+    End Sub
+
+    <OneTimeTearDown>
+    Public Sub ClearRedLabGate()
+        Microsoft.Win32.Registry.LocalMachine.CreateSubKey(RedLabKey).DeleteValue(RedLabValue, False)
+    End Sub
 
     <SetUp>
     Public Sub Open()
@@ -43,6 +57,17 @@ Public Class DevicesTests
         Assert.IsTrue(_devs.AllConnected)
         Assert.IsTrue(found(1).Sensors(0).IsConnected)
         Assert.AreEqual(0, _errors.Count)
+    End Sub
+
+    <Test>
+    Public Sub Discover_AddsTheRedLabBoardsAsDevicesWithTheirInputsAndLinesAsSensors()
+        Dim port As String = DALDATOR.AP3.RedLab.MySettings.LNG_REDLAB_PORT_NAME
+        Dim boards As Device() = _devs.Discover().Where(Function(d) d.Settings.PortName = port).ToArray()
+        ' The MccDaq stand-in holds two boards with 8 analog inputs and 8 digital lines each.
+        Assert.AreEqual(2, boards.Length, String.Join(vbLf, _errors))
+        Assert.AreEqual(16, boards(0).Sensors.Count)
+        Assert.AreEqual("A_CH3", boards(0).Sensors(3).Settings.SensorAddress)
+        Assert.AreEqual(0, _errors.Count, String.Join(vbLf, _errors))
     End Sub
 
     <Test>
@@ -214,6 +239,19 @@ Public Class DevicesTests
     End Sub
 
     <Test>
+    Public Sub ToolBoxDeviceListCombobox_BoundAfterTheDiscoveryListsTheDevicesFound()
+        Dim devs As Device() = OnComPorts(_devs.Discover())
+        Using form As New Windows.Forms.Form()
+            Dim cb As New DALDATOR.Devices.Forms.ToolBox.DeviceListCombobox()
+            form.Controls.Add(cb)
+            form.Show()
+            cb.PresentedObject = _devs
+            Windows.Forms.Application.DoEvents()
+            CollectionAssert.IsSubsetOf({devs(0), devs(1), devs(1).Sensors(1), devs(2)}, cb.Items, String.Join(vbLf, _errors))
+        End Using
+    End Sub
+
+    <Test>
     Public Sub DeviceParameterListTreeView_ListsTheSupportedParametersOfItsDevice()
         _devs.Discover()
         Dim dev As Device = _devs(0)
@@ -264,16 +302,7 @@ Public Class DevicesTests
             form.Show()
             Dim list = CType(form.Controls("DeviceList1"), DALDATOR.Devices.Forms.Interfaces.IDevicePresentationTool)
             Dim engine = CType(form.Controls("Engine1"), DALDATOR.Devices.Forms.DeviceControl)
-            ' The engine loads the empty configuration, finds no device in it and discovers on the driver.
-            Dim devs As Device() = {}
-            Dim until As DateTime = DateTime.Now.AddSeconds(20)
-            Do
-                Windows.Forms.Application.DoEvents()
-                ' Read the devices only between discoveries: the discovery adds them on its own thread.
-                Dim coll = TryCast(list.PresentedObject, DeviceCollection)
-                If coll IsNot Nothing AndAlso Not coll.DiscoverRunning Then devs = OnComPorts(coll.ToArray())
-            Loop Until devs.Length = 3 OrElse DateTime.Now > until
-            Assert.AreEqual(3, devs.Length, String.Join(vbLf, _errors))
+            WaitForTheDevicesOfForm3(list)
             Assert.AreSame(engine.PresentedObject, list.PresentedObject)
             ' The list's pages are its three views of the collection; checking a parameter on the
             ' selection page selects it for the displays.
@@ -288,8 +317,76 @@ Public Class DevicesTests
             temp.Checked = True
             Assert.AreEqual(1, temp.ParameterHeader.SelectedNumber)
             Assert.AreEqual(0, _errors.Count, String.Join(vbLf, _errors))
+            CloseForm3(form)
         End Using
         IO.File.Delete("STANDARD.CFG")
+    End Sub
+
+    ''' <summary>Form3's engine loads the empty configuration, finds no device in it and discovers
+    ''' on the driver; returns once the list shows the stand-in's three devices.</summary>
+    Private Sub WaitForTheDevicesOfForm3(list As DALDATOR.Devices.Forms.Interfaces.IDevicePresentationTool)
+        Dim devs As Device() = {}
+        Dim until As DateTime = DateTime.Now.AddSeconds(20)
+        Do
+            Windows.Forms.Application.DoEvents()
+            ' Read the devices only between discoveries: the discovery adds them on its own thread.
+            Dim coll = TryCast(list.PresentedObject, DeviceCollection)
+            If coll IsNot Nothing AndAlso Not coll.DiscoverRunning Then devs = OnComPorts(coll.ToArray())
+        Loop Until devs.Length = 3 OrElse DateTime.Now > until
+        Assert.AreEqual(3, devs.Length, String.Join(vbLf, _errors))
+    End Sub
+
+    ''' <summary>Closes Form3 as its user does: the engine saves its configuration and disposes the
+    ''' collection (which stops its reads) before the form goes.</summary>
+    Private Shared Sub CloseForm3(form As Windows.Forms.Form)
+        form.Close()
+        Dim until As DateTime = DateTime.Now.AddSeconds(20)
+        Do Until form.IsDisposed OrElse DateTime.Now > until
+            Windows.Forms.Application.DoEvents()
+        Loop
+    End Sub
+
+    <Test, Timeout(60000)>
+    Public Sub Form3_CheckingAParameterPutsALiveDisplayOfItIntoItsDisplays()
+        Using form As New DALDATOR.Form3()
+            form.Show()
+            Dim list = CType(form.Controls("DeviceList1"), Windows.Forms.TabControl)
+            WaitForTheDevicesOfForm3(CType(list, DALDATOR.Devices.Forms.Interfaces.IDevicePresentationTool))
+            Dim selection = list.TabPages(2).Controls.OfType(Of DALDATOR.Devices.Forms.DeviceListTreeView)().Single()
+            Dim temp = CType(selection.Nodes(0), Windows.Forms.TreeNode).Nodes.Cast(Of DALDATOR.Devices.Forms.DeviceListTreeView.TreeNodeEx)().First(Function(n) n.ParameterHeader?.ShortName = "temp")
+            temp.Checked = True
+            ' The displays read the checked parameter over and over: the stand-in's temperature drifts.
+            Dim seen As New HashSet(Of Single)
+            Dim until As DateTime = DateTime.Now.AddSeconds(20)
+            Do
+                Windows.Forms.Application.DoEvents()
+                Dim disp = form.Controls("Displays1").Controls.Find("Displays1__DeviceParameterDisplayWithThresholds01", True).OfType(Of DALDATOR.Devices.Forms.DeviceParameterDisplayWithThresholds)().SingleOrDefault()
+                If disp IsNot Nothing AndAlso disp.ThresholdReadValue <> 0 Then seen.Add(disp.ThresholdReadValue)
+            Loop Until seen.Count >= 2 OrElse DateTime.Now > until
+            Assert.GreaterOrEqual(seen.Count, 2, String.Join(vbLf, _errors))
+            Assert.IsTrue(seen.All(Function(x) x > 700), String.Join(" ", seen))
+            CloseForm3(form)
+        End Using
+        IO.File.Delete("STANDARD.CFG")
+    End Sub
+
+    <Test, Timeout(60000)>
+    Public Sub Form3_SavesItsDevicesInItsConfigurationFileOnClosing()
+        Using form As New DALDATOR.Form3()
+            form.Show()
+            WaitForTheDevicesOfForm3(CType(form.Controls("DeviceList1"), DALDATOR.Devices.Forms.Interfaces.IDevicePresentationTool))
+            Assert.AreEqual(0, _errors.Count, String.Join(vbLf, _errors))
+            CloseForm3(form)
+        End Using
+        Dim loaded As DeviceCollection = DeviceCollection.LoadFromFile("STANDARD.CFG")
+        Try
+            Dim devs As Device() = OnComPorts(loaded.ToArray())
+            Assert.AreEqual(3, devs.Length, String.Join(vbLf, _errors))
+            Assert.AreEqual(2, devs(1).Sensors.Count)
+        Finally
+            loaded.Dispose()
+            IO.File.Delete("STANDARD.CFG")
+        End Try
     End Sub
 
     <Test, Timeout(60000)>
