@@ -17,6 +17,7 @@ Public Class ToolMenuItemCarSystemTools
     Private _FileLabel As ToolStripLabelCarSystemFile
     Private _Open As ToolMenuItemCarSystemFileOpen
     Private _viewHistory As ToolMenuItemCarSystemFileViewHistory
+    Private _viewHistoryForTemperatureCorrection As ToolMenuItemCarSystemFileViewHistoryForTemperatureCorrection
     Private _RecentUsedFiles As ToolMenuItemCarSystemFileLastUsedFiles
     Private _Save As ToolMenuItemCarSystemFileSave
     Private _SaveAs As ToolMenuItemCarSystemFileSaveAs
@@ -189,6 +190,15 @@ Public Class ToolMenuItemCarSystemTools
     Public ReadOnly Property ToolMenuItemCarSystemFileViewHistory() As ToolMenuItemCarSystemFileViewHistory
         Get
             Return _viewHistory
+        End Get
+    End Property
+
+    Protected Overridable Function createToolMenuItemCarSystemFileViewHistoryForTemperatureCorrection() As ToolMenuItemCarSystemFileViewHistoryForTemperatureCorrection
+        Return New ToolMenuItemCarSystemFileViewHistoryForTemperatureCorrection()
+    End Function
+    Public ReadOnly Property ToolMenuItemCarSystemFileViewHistoryForTemperatureCorrection() As ToolMenuItemCarSystemFileViewHistoryForTemperatureCorrection
+        Get
+            Return _viewHistoryForTemperatureCorrection
         End Get
     End Property
 
@@ -600,6 +610,7 @@ Public Class ToolMenuItemCarSystemTools
         ' that.
         _Open = createToolMenuItemCarSystemFileOpen()
         _viewHistory = createToolMenuItemCarSystemFileViewHistory()
+        _viewHistoryForTemperatureCorrection = createToolMenuItemCarSystemFileViewHistoryForTemperatureCorrection()
         _RecentUsedFiles = createToolMenuItemCarSystemFileRecentUsedFiles()
         _Save = createToolMenuItemCarSystemFileSave()
         _SaveAs = createToolMenuItemCarSystemFileSaveAs()
@@ -676,6 +687,7 @@ Public Class ToolMenuItemCarSystemTools
         ' creation order.
         If Not _RecentUsedFiles Is Nothing Then DropDownItems.Add(_RecentUsedFiles) : ItemCount += 1
         If Not _viewHistory Is Nothing Then DropDownItems.Add(_viewHistory) : ItemCount += 1
+        If Not _viewHistoryForTemperatureCorrection Is Nothing Then DropDownItems.Add(_viewHistoryForTemperatureCorrection) : ItemCount += 1
         If Not _Save Is Nothing Then DropDownItems.Add(_Save) : ItemCount += 1
         If Not _SaveAs Is Nothing Then DropDownItems.Add(_SaveAs) : ItemCount += 1
         ' A separator is added only if the block above it added at least one entry. For

@@ -40,8 +40,8 @@ Public Class DaldatorPointStreamTrendViewerComment
   ''' through it.</summary>
   Public Sub New()
     _DrawArea = New DALDATORDrawAreaCommentFile With {.BackColor = Color.Transparent}
-    Controls.Add(_DrawArea)
     SetDrawArea(_DrawArea)
+    Controls.Add(_DrawArea)
   End Sub
 
 #Region "Methodes Open"

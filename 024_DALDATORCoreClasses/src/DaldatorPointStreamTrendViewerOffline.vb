@@ -1,6 +1,7 @@
 Public Class DaldatorPointStreamTrendViewerOffline
     Inherits DaldatorTrendControl
     Implements INTERFACEs.IPointStreamViewerOffline
+    Implements INTERFACEs.IIOFile
 
 #Region "Fields"
 
@@ -376,6 +377,7 @@ Public Class DaldatorPointStreamTrendViewerOffline
 
                     '!reader reads the sample!
                     Me._reader.ReadStreamSample(Me, channelNumber, sampleNr, sampleDate, sampleValue, Nothing)
+                    sampleValue = Pyrometry.Temperature.CorrectEmissivity(sampleValue, _temperatureCorrectionDetectorEffectiveWaveLength, _temperatureCorrectionUserEmissivity)
                     checkReadStreamSampleInputs(sampleNr, sampleDate, sampleValue, pointCount, lastSampleDate)
 
                     ' pointCount holds the sample number of the previous point.

@@ -430,4 +430,50 @@ Public Class ViewerTests
         End Using
     End Sub
 
+    ''' <summary>Answers the InputBoxes titled title by their prompts, as a user types; any other window that opens
+    ''' (an error box) is closed and its text kept in shown.</summary>
+    Private Shared Function AnswerDialogs(ByVal owner As Form, ByVal title As String, ByVal answers As Dictionary(Of String, String), ByVal asked As List(Of String), ByVal shown As List(Of String)) As Timer
+        Dim answer As New Timer With {.Interval = 100}
+        AddHandler answer.Tick, Sub()
+                                    For Each box In Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot owner AndAlso f.Visible).ToList()
+                                        Dim prompt = box.Controls.OfType(Of Label).Select(Function(l) l.Text).FirstOrDefault()
+                                        If box.Text <> title OrElse Not answers.ContainsKey(prompt) Then shown.Add(box.Text & ": " & prompt) : box.Close() : Continue For
+                                        If asked.Contains(prompt) Then Continue For ' answered, closing
+                                        asked.Add(prompt)
+                                        box.Controls.OfType(Of TextBox).First().Text = answers(prompt)
+                                        box.Controls.OfType(Of Button).First(Function(b) b.DialogResult = DialogResult.OK).PerformClick()
+                                    Next
+                                End Sub
+        answer.Start()
+        Return answer
+    End Function
+
+    <Test>
+    Public Sub ViewerDialog_TemperatureCorrectionFromItsContextMenuReloadsTheFileCorrected()
+        Dim f As String = WriteDataLog()
+        Using dialog As New DaldatorPointStreamTrendViewerDialog(Path.GetTempPath()) With {.StartPosition = FormStartPosition.Manual, .Location = New Point(-2000, -2000)}
+            dialog.Show()
+            Dim loads As Integer
+            AddHandler dialog.Explorer._ViewerLoadEnd, Sub(s, e) loads += 1
+            dialog.Explorer.LoadFileArrayAsync({f})
+            PumpUntil(Function() loads = 1)
+            Dim viewer = DirectCast(dialog.SelectedViewer, IOsiControl)
+            Assert.AreEqual(31.0F, viewer.OsiChannel(0).PointArray(2).Y)
+
+            Dim item = dialog.ContextMenuStrip.Items.OfType(Of ToolMenuItemCarSystemFileViewHistoryForTemperatureCorrection).Single()
+            Dim answers As New Dictionary(Of String, String) From {{"Effective wavelength (>0):", "2.35"}, {"New emissivity (1..100):", "50"}}
+            Dim asked As New List(Of String), shown As New List(Of String)
+            Using answer As Timer = AnswerDialogs(dialog, item.Text, answers, asked, shown)
+                item.PerformClick()
+                PumpUntil(Function() loads = 2)
+            End Using
+            CollectionAssert.AreEqual(answers.Keys, asked)
+            CollectionAssert.IsEmpty(shown)
+            ' The file is read again with each reading corrected from 100 % to 50 % emissivity at 2.35 µm.
+            Assert.AreSame(viewer, dialog.SelectedViewer)
+            Assert.AreEqual(3, viewer.OsiChannel(0).PointCount)
+            Assert.AreEqual(Pyrometry.Temperature.CorrectEmissivity(31.0F, 2.35F, 50.0F), viewer.OsiChannel(0).PointArray(2).Y)
+        End Using
+    End Sub
+
 End Class

@@ -1,10 +1,12 @@
-Imports DALDATOR.Framework.Core.INTERFACEs
+Imports DALDATOR.Core.INTERFACEs
 
-
-Namespace DALDATOR.Framework.Core.Classes
 Public Class ToolMenuItemCarSystemFileViewHistoryForTemperatureCorrection
     Inherits ToolMenuItemCarSystemFileViewHistory
 
+
+    Sub New()
+        MyBase.New()
+    End Sub
 
     Sub New(fileManager As IFileManager, explorer As IPointStreamViewerExplorer)
         MyBase.New(fileManager, explorer)
@@ -65,11 +67,9 @@ Public Class ToolMenuItemCarSystemFileViewHistoryForTemperatureCorrection
 
     Public Overrides ReadOnly Property ItemImage() As System.Drawing.Bitmap
         Get
-            Return Global.My.Resources.ScaleDiff_16
+            Return My.Resources.ScaleDiff_16
         End Get
     End Property
 
 
 End Class
-
-End Namespace
