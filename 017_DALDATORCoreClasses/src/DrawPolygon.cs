@@ -92,7 +92,10 @@ namespace DALDATOR.Core.Classes
         {
             if (GraphicsPath != null) return false;
             GraphicsPath = new GraphicsPath();
-            GraphicsPath.AddPolygon(Points);
+            // Lines closed into a figure: as a polygon from 3 points, and valid for the 2 points
+            // the polygon tool starts with on a press (GDI+ takes a polygon only from 3).
+            GraphicsPath.AddLines(Points);
+            GraphicsPath.CloseFigure();
             Region = new Region(GraphicsPath);
             base.CreateRegion();
             return true;

@@ -476,4 +476,23 @@ Public Class ViewerTests
         End Using
     End Sub
 
+    <Test>
+    Public Sub PolygonTool_DrawsFromThePressAndClosesATriangleOnRelease()
+        Dim area As New DALDATORDrawAreaFile
+        Using form As Form = ShowOffScreen(area)
+            area.ActiveTool = DrawToolType.Polygon
+            ' The mouse as the user works it: the area's own mouse events.
+            Dim mouse = Sub(name As String) GetType(Control).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(area, {New MouseEventArgs(MouseButtons.Left, 1, 50, 40, 0)})
+            ' A press adds a polygon of two points at the pointer, drawn while the button is held.
+            mouse("OnMouseDown")
+            Dim polygon = DirectCast(area.DrawList.Items(0), DrawPolygon)
+            Assert.AreEqual(2, polygon.HandleCount)
+            area.Refresh()
+            ' Released without a move, it is widened to a triangle below the press point.
+            mouse("OnMouseUp")
+            Assert.AreEqual(3, polygon.HandleCount)
+            Assert.IsTrue(polygon.PointInObject(50, 47))
+        End Using
+    End Sub
+
 End Class
