@@ -448,15 +448,40 @@ Public Class ViewerTests
         Return answer
     End Function
 
+    ''' <summary>Opens the stand-alone viewer dialog off the screen and loads the file through its explorer;
+    ''' loads counts the finished loads, each once the viewer's last _LoadEnd handler ran (the menus' handlers
+    ''' before it wait on this thread: a dialog closed before them would leave the loading thread waiting).</summary>
+    Private Shared Function OpenInViewerDialog(ByVal f As String, ByVal loads As Runtime.CompilerServices.StrongBox(Of Integer)) As DaldatorPointStreamTrendViewerDialog
+        Dim dialog As New DaldatorPointStreamTrendViewerDialog(Path.GetTempPath()) With {.StartPosition = FormStartPosition.Manual, .Location = New Point(-2000, -2000)}
+        dialog.Show()
+        Dim counted As New HashSet(Of Object)
+        AddHandler dialog.Explorer._ViewerLoadBegin, Sub(s, e)
+                                                         If counted.Add(e.Viewer) Then AddHandler e.Viewer._LoadEnd, Sub() loads.Value += 1
+                                                     End Sub
+        dialog.Explorer.LoadFileArrayAsync({f})
+        PumpUntil(Function() loads.Value = 1)
+        Return dialog
+    End Function
+
+    <Test>
+    Public Sub ViewerDialog_ShowsALoadedFileInItsStatusBarAndValueTable()
+        Dim f As String = WriteDataLog()
+        Using dialog As DaldatorPointStreamTrendViewerDialog = OpenInViewerDialog(f, New Runtime.CompilerServices.StrongBox(Of Integer))
+            Dim status = dialog.Controls.OfType(Of StatusStrip).Single().Items
+            Assert.AreEqual(f, status("_Label_FullFilename").Text)
+            Assert.AreEqual("2 [Devices]", status("_Label_DeviceCount").Text)
+            Assert.AreEqual("3 [Samples]", status("_Label_SampleCount").Text)
+            ' The value table lists each channel with its name and scale.
+            Dim table = DirectCast(dialog.DataGridView, DataGridView)
+            Assert.AreEqual({"Temp", "Emis"}, table.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("ChannelName").Value)).ToArray())
+            Assert.AreEqual({-10.0F, 10.0F}, {CSng(table.Rows(1).Cells("ScalingFrom").Value), CSng(table.Rows(1).Cells("ScalingTo").Value)})
+        End Using
+    End Sub
+
     <Test>
     Public Sub ViewerDialog_TemperatureCorrectionFromItsContextMenuReloadsTheFileCorrected()
-        Dim f As String = WriteDataLog()
-        Using dialog As New DaldatorPointStreamTrendViewerDialog(Path.GetTempPath()) With {.StartPosition = FormStartPosition.Manual, .Location = New Point(-2000, -2000)}
-            dialog.Show()
-            Dim loads As Integer
-            AddHandler dialog.Explorer._ViewerLoadEnd, Sub(s, e) loads += 1
-            dialog.Explorer.LoadFileArrayAsync({f})
-            PumpUntil(Function() loads = 1)
+        Dim loads As New Runtime.CompilerServices.StrongBox(Of Integer)
+        Using dialog As DaldatorPointStreamTrendViewerDialog = OpenInViewerDialog(WriteDataLog(), loads)
             Dim viewer = DirectCast(dialog.SelectedViewer, IOsiControl)
             Assert.AreEqual(31.0F, viewer.OsiChannel(0).PointArray(2).Y)
 
@@ -465,7 +490,7 @@ Public Class ViewerTests
             Dim asked As New List(Of String), shown As New List(Of String)
             Using answer As Timer = AnswerDialogs(dialog, item.Text, answers, asked, shown)
                 item.PerformClick()
-                PumpUntil(Function() loads = 2)
+                PumpUntil(Function() loads.Value = 2)
             End Using
             CollectionAssert.AreEqual(answers.Keys, asked)
             CollectionAssert.IsEmpty(shown)
