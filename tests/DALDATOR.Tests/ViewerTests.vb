@@ -338,16 +338,26 @@ Public Class ViewerTests
         Next
     End Sub
 
+    ''' <summary>Counts the explorer's finished loads in loads, each once the viewer's last _LoadEnd handler ran:
+    ''' the menus' handlers before it Invoke this thread, and a viewer closed before them would leave the
+    ''' loading thread waiting.</summary>
+    Private Shared Sub CountLoads(ByVal explorer As IPointStreamViewerExplorer, ByVal loads As Runtime.CompilerServices.StrongBox(Of Integer))
+        Dim counted As New HashSet(Of Object)
+        AddHandler explorer._ViewerLoadBegin, Sub(s, e)
+                                                  If counted.Add(e.Viewer) Then AddHandler e.Viewer._LoadEnd, Sub() loads.Value += 1
+                                              End Sub
+    End Sub
+
     <Test>
     Public Sub ExplorerEx_OpensADataLogInATabAndKeepsItsCommentsBesideIt()
         Dim f As String = WriteDataLog()
         _files.Add(f & DaldatorPointStreamTrendViewerComment.ConstComment)
         Dim explorer As New ExplorerEx
         Using form As Form = ShowOffScreen(explorer)
-            Dim loads As Integer
-            AddHandler explorer.Explorer._ViewerLoadEnd, Sub(s, e) loads += 1
+            Dim loads As New Runtime.CompilerServices.StrongBox(Of Integer)
+            CountLoads(explorer.Explorer, loads)
             Dim viewer = explorer.LoadFile(f)
-            PumpUntil(Function() loads = 1)
+            PumpUntil(Function() loads.Value = 1)
             Assert.IsTrue(viewer.IsLoadSuccess)
             Assert.AreEqual(1, explorer.Explorer.Viewers.Count)
             Assert.AreEqual(2, DirectCast(viewer, IOsiControl).OsiChannelCount)
@@ -361,7 +371,7 @@ Public Class ViewerTests
             Assert.IsTrue(commented.SaveCommentFile())
 
             Dim reopened = DirectCast(explorer.LoadFile(f), DaldatorPointStreamTrendViewerComment)
-            PumpUntil(Function() loads = 2)
+            PumpUntil(Function() loads.Value = 2)
             Assert.AreEqual(2, explorer.Explorer.Viewers.Count)
             Assert.AreEqual(1, reopened.DrawArea.DrawList.Count)
             Assert.IsInstanceOf(Of CommentPoint)(reopened.DrawArea.DrawList.Items(0))
@@ -448,16 +458,12 @@ Public Class ViewerTests
         Return answer
     End Function
 
-    ''' <summary>Opens the stand-alone viewer dialog off the screen and loads the file through its explorer;
-    ''' loads counts the finished loads, each once the viewer's last _LoadEnd handler ran (the menus' handlers
-    ''' before it wait on this thread: a dialog closed before them would leave the loading thread waiting).</summary>
+    ''' <summary>Opens the stand-alone viewer dialog off the screen and loads the file through its explorer
+    ''' (loads: see CountLoads).</summary>
     Private Shared Function OpenInViewerDialog(ByVal f As String, ByVal loads As Runtime.CompilerServices.StrongBox(Of Integer)) As DaldatorPointStreamTrendViewerDialog
         Dim dialog As New DaldatorPointStreamTrendViewerDialog(Path.GetTempPath()) With {.StartPosition = FormStartPosition.Manual, .Location = New Point(-2000, -2000)}
         dialog.Show()
-        Dim counted As New HashSet(Of Object)
-        AddHandler dialog.Explorer._ViewerLoadBegin, Sub(s, e)
-                                                         If counted.Add(e.Viewer) Then AddHandler e.Viewer._LoadEnd, Sub() loads.Value += 1
-                                                     End Sub
+        CountLoads(dialog.Explorer, loads)
         dialog.Explorer.LoadFileArrayAsync({f})
         PumpUntil(Function() loads.Value = 1)
         Return dialog
