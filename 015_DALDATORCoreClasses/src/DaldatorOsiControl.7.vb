@@ -264,7 +264,7 @@ Partial Public Class DaldatorOsiControl
 
 #End Region
 
-    Private Sub DaldatorOsiControl_Resize(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub DaldatorOsiControl_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Resize
         sync__osiControl_RangePixel()
     End Sub
     ''' <summary>

@@ -167,18 +167,22 @@ remvaAll:
     End Sub
 
     Public Sub ClearPointArray()
-        If _PointCollection IsNot Nothing Then
-            ' The block is lifted before clearing, and the collection is then disposed and
-            ' replaced, so a block never carries over to the new one. _curSample is reset in
-            ' every case.
-            _PointCollection.RemoveBlocked = False
-            _PointCollection.Clear()
-            _PointCollection.Dispose()
-            _PointCollection = Nothing
-        End If
-        _curSample = Nothing
-        If IsDisposing Then Exit Sub
-        _PointCollection = New OsiChannelPointCollection
+        ' Under the lock that ShiftPointArray and TrendChannel.RefreshImage hold, so a viewer
+        ' closed on the UI thread does not clear the points while a sampling thread trims them.
+        SyncLock Me
+            If _PointCollection IsNot Nothing Then
+                ' The block is lifted before clearing, and the collection is then disposed and
+                ' replaced, so a block never carries over to the new one. _curSample is reset in
+                ' every case.
+                _PointCollection.RemoveBlocked = False
+                _PointCollection.Clear()
+                _PointCollection.Dispose()
+                _PointCollection = Nothing
+            End If
+            _curSample = Nothing
+            If IsDisposing Then Exit Sub
+            _PointCollection = New OsiChannelPointCollection
+        End SyncLock
 
     End Sub
 

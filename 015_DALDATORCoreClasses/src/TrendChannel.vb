@@ -111,9 +111,12 @@ Public Class TrendChannel : Inherits OsiChannel : Implements ITrendChannel
         If IsDisposed Then Exit Sub
         If IsDisposing Then Exit Sub
         ' Only sets flags and drops the cached image; the redraw happens on the next RefreshImage.
+        ' The image is dropped under the lock RefreshImage holds while it draws on it.
         _invalidateCalled = True
         _refreshImageRequired = True
-        releaseImage()
+        SyncLock Me
+            releaseImage()
+        End SyncLock
     End Sub
 
     Public Function RefreshImage() As System.Drawing.Bitmap Implements INTERFACEs.ITrendChannel.RefreshImage

@@ -378,14 +378,15 @@ Public Class ViewerTests
             Dim demo = viewer.DemoGenerator
             AddHandler demo._End, Sub(s, e) ended = True
             Assert.AreEqual(2, viewer.OsiChannelCount)
-            PumpUntil(Function() viewer.OsiChannel(1).PointCount >= 3)
-            Dim values As New List(Of Single)
-            For i As Integer = 0 To viewer.OsiChannel(1).PointCount - 1
-                values.Add(viewer.OsiChannel(1).PointArray(i).Y)
-            Next
-            ' The recording's values of channel 2 (12, 22, 32), replayed in a loop.
-            Assert.AreEqual({12.0F, 22.0F, 32.0F}, values.Take(3).ToArray())
-            ' Closed while a sample is handed on, the playback ends after that sample.
+            PumpUntil(Function() viewer.OsiChannel(1).PointCount >= 4)
+            ' Paused between samples, the channel is read while the playback thread trims nothing.
+            demo.SetPaused(True)
+            PumpUntil(Function() demo.Paused)
+            Dim values() As Single = viewer.OsiChannel(1).PointArray.Select(Function(p) p.Y).ToArray()
+            ' The recording's values of channel 2 (12, 22, 32), replayed in a loop without pause: samples
+            ' older than the 10 s window have scrolled out when pumping took that long.
+            Assert.AreEqual({12.0F, 22.0F, 32.0F, 12.0F}, values.SkipWhile(Function(v) v <> 12.0F).Take(4).ToArray())
+            ' Closed while paused, the playback thread is stopped and the demo ends.
             Assert.IsTrue(viewer.Close())
             PumpUntil(Function() ended)
             Assert.IsFalse(demo.IsBusy)

@@ -1,0 +1,265 @@
+Imports System.Drawing
+Imports System.IO
+Imports DALDATOR.Core.Classes
+Imports DALDATOR.Core.Enums
+Imports DALDATOR.Core.INTERFACEs
+Imports DALDATOR.Core.Structures
+Imports NUnit.Framework
+
+''' <summary>015's chart engine and its tool menu items on an offline viewer that shows a data log
+''' written by 008's DataLogger.</summary>
+<TestFixture>
+Public Class ChartTests
+
+    Private _files As New List(Of String)
+
+    <TearDown>
+    Public Sub DeleteFiles()
+        For Each f As String In _files
+            If File.Exists(f) Then File.Delete(f)
+        Next
+        _files.Clear()
+    End Sub
+
+    Private Shared ReadOnly StartDate As New Date(2026, 12, 14, 10, 0, 0)
+
+    ''' <summary>A 2-channel, 3-sample data log, one sample a second: sample s of channel c is s*10+c.
+    ''' Channel 1 knows the flag value 999 ("over range").</summary>
+    Private Function WriteDataLog() As String
+        Dim f As String = Path.Combine(Path.GetTempPath(), "chart_" & Guid.NewGuid().ToString("N") & ".dl.txt")
+        _files.Add(f)
+        Using dl As New DataLogger
+            dl.OpenStreamWriter(Nothing, f)
+            dl.WriteStreamHeader(Nothing, 2, 3, StartDate, StartDate.AddSeconds(2),
+                                 {New RangeF(0, 100), New RangeF(-10, 10)}, {"C", "%"}, {"Temp", "Emis"},
+                                 {New Pen(Color.Red), New Pen(Color.Blue)}, {UniqueState.NonUnique, UniqueState.Unique},
+                                 {New OsiFlagData() {New OsiFlagData("Over", 999, "over range")}, New OsiFlagData() {}})
+            For s As Integer = 1 To 3
+                For c As Integer = 1 To 2
+                    dl.WriteStreamSample(Nothing, c, s, (s - 1) * 1000, CSng(s * 10 + c))
+                Next
+            Next
+            dl.CloseStreamWriter()
+        End Using
+        Return f
+    End Function
+
+    ''' <summary>Pumps messages until the condition holds (at most 20 s), then a little longer.</summary>
+    Private Shared Sub PumpUntil(ByVal condition As Func(Of Boolean))
+        Dim until As Date = Date.Now.AddSeconds(20)
+        Do While Not condition() AndAlso Date.Now < until
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Loop
+        For i As Integer = 1 To 20
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Next
+    End Sub
+
+    ''' <summary>An offline viewer on a form placed off the screen (900 x 700), with the data log loaded.</summary>
+    Private Function ShowLoadedViewer(ByRef form As Form) As DaldatorPointStreamTrendViewerOffline
+        Dim viewer As New DaldatorPointStreamTrendViewerOffline With {.Dock = DockStyle.Fill}
+        form = New Form With {.Size = New Size(900, 700), .StartPosition = FormStartPosition.Manual, .Location = New Point(-2000, -2000)}
+        form.Controls.Add(viewer)
+        form.Show()
+        viewer.LoadFileAsync(WriteDataLog())
+        PumpUntil(Function() viewer.IsOpen AndAlso Not viewer.IsLoading)
+        Assert.IsTrue(viewer.IsLoadSuccess)
+        Return viewer
+    End Function
+
+    ''' <summary>Red or blue (the channels' pens) pixels in the image.</summary>
+    Private Shared Function TrendPixels(ByVal image As Bitmap) As Integer
+        For x As Integer = 0 To image.Width - 1
+            For y As Integer = 0 To image.Height - 1
+                Dim c As Integer = image.GetPixel(x, y).ToArgb
+                If c = Color.Red.ToArgb OrElse c = Color.Blue.ToArgb Then TrendPixels += 1
+            Next
+        Next
+    End Function
+
+    <Test>
+    Public Sub ZoomInAndOut_NarrowAndWidenTheChannelsView()
+        Dim form As Form = Nothing
+        Dim viewer = ShowLoadedViewer(form)
+        Using form
+            Dim channel As IOsiChannel = viewer.OsiChannel(0)
+            Assert.AreEqual(New RangeF(0, 2000), channel.RangeXzoom)
+            Assert.AreEqual(New RangeF(0, 100), channel.RangeYzoom)
+            Dim zoomIn As New ToolMenuItemCarSystemZoomIn(DirectCast(viewer, ICarSystem))
+            Assert.IsTrue(zoomIn.FunctionEnabled)
+            zoomIn.FunctionMethod()
+            ' A tenth off each end of both axes.
+            Assert.AreEqual(New RangeF(200, 1800), channel.RangeXzoom)
+            Assert.AreEqual(10.0, channel.RangeYzoom.Min, 0.01)
+            Assert.AreEqual(90.0, channel.RangeYzoom.Max, 0.01)
+            Call New ToolMenuItemCarSystemZoomOut(DirectCast(viewer, ICarSystem)).FunctionMethod()
+            Assert.Greater(channel.RangeXzoom.Diff, 1600.0)
+            Assert.Greater(channel.RangeYzoom.Diff, 80.0)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub ZoomXandY_ZoomOnlyTheChosenAxis_ZoomOnBoth()
+        Dim form As Form = Nothing
+        Dim viewer = ShowLoadedViewer(form)
+        Using form
+            Dim view As ICarSystem = viewer
+            Dim channel As IOsiChannel = viewer.OsiChannel(0)
+            Dim zoomIn As New ToolMenuItemCarSystemZoomIn(view)
+            Dim zoomX As New ToolMenuItemCarSystemZoomX(view)
+            zoomX.FunctionMethod()
+            Assert.IsTrue(zoomX.FunctionChecked)
+            zoomIn.FunctionMethod()
+            Assert.AreEqual(New RangeF(200, 1800), channel.RangeXzoom)
+            Assert.AreEqual(New RangeF(0, 100), channel.RangeYzoom)
+            Call New ToolMenuItemCarSystemZoomY(view).FunctionMethod()
+            zoomIn.FunctionMethod()
+            Assert.AreEqual(New RangeF(200, 1800), channel.RangeXzoom)
+            Assert.AreEqual(10.0, channel.RangeYzoom.Min, 0.01)
+            Call New ToolMenuItemCarSystemZoomOn(view).FunctionMethod()
+            zoomIn.FunctionMethod()
+            Assert.AreEqual(360.0, channel.RangeXzoom.Min, 0.01)
+            Assert.AreEqual(18.0, channel.RangeYzoom.Min, 0.01)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub ZoomSteps_MoveTheZoomedViewAQuarter_TotalViewShowsAll()
+        Dim form As Form = Nothing
+        Dim viewer = ShowLoadedViewer(form)
+        Using form
+            Dim view As ICarSystem = viewer
+            Dim channel As IOsiChannel = viewer.OsiChannel(0)
+            Call New ToolMenuItemCarSystemZoomIn(view).FunctionMethod()
+            Call New ToolMenuItemCarSystemZoomIn(view).FunctionMethod()
+            ' Zoomed to 360..1640 (1280 wide) and 18..82 (64 high): a step is a quarter of that.
+            Dim forward As New ToolMenuItemCarSystemZoomStepforward(view)
+            Assert.IsTrue(forward.FunctionEnabled)
+            forward.FunctionMethod()
+            Assert.AreEqual(New RangeF(680, 1960), channel.RangeXzoom)
+            Call New ToolMenuItemCarSystemZoomStepbackward(view).FunctionMethod()
+            Assert.AreEqual(New RangeF(360, 1640), channel.RangeXzoom)
+            Call New ToolMenuItemCarSystemZoomStepup(view).FunctionMethod()
+            Assert.AreEqual(34.0, channel.RangeYzoom.Min, 0.01)
+            Assert.AreEqual(98.0, channel.RangeYzoom.Max, 0.01)
+            Call New ToolMenuItemCarSystemZoomStepdown(view).FunctionMethod()
+            Assert.AreEqual(18.0, channel.RangeYzoom.Min, 0.01)
+            Call New ToolMenuItemCarSystemShowTotalView(view).FunctionMethod()
+            Assert.AreEqual(New RangeF(0, 2000), channel.RangeXzoom)
+            Assert.AreEqual(New RangeF(0, 100), channel.RangeYzoom)
+            Assert.AreEqual(New RangeF(-10, 10), viewer.OsiChannel(1).RangeYzoom)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub SameScaling_PutsAllChannelsOnOneScale_OffAgain()
+        Dim form As Form = Nothing
+        Dim viewer = ShowLoadedViewer(form)
+        Using form
+            Dim sameOn As New ToolMenuItemCarSystemSameScalingOn(DirectCast(viewer, IOsiControl))
+            sameOn.FunctionMethod()
+            Assert.IsTrue(sameOn.FunctionChecked)
+            ' One scale over both channels' ranges (0..100 and -10..10).
+            Assert.AreEqual(New RangeF(-10, 100), viewer.SameScalingChannel(UniqueState.All).RangeY)
+            Call New ToolMenuItemCarSystemSameScalingOff(DirectCast(viewer, IOsiControl)).FunctionMethod()
+            Assert.IsFalse(viewer.SameScalingForAllChannelsEnabled)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub CountedX_NumbersThePoints_TimedXGivesTheirMillisecondsBack()
+        Dim form As Form = Nothing
+        Dim viewer = ShowLoadedViewer(form)
+        Using form
+            Dim channel As IOsiChannel = viewer.OsiChannel(0)
+            Dim counted As New ToolMenuItemCarSystemRangeXcounted(DirectCast(viewer, IOsiControl))
+            counted.FunctionMethod()
+            Assert.AreEqual({0.0, 1.0, 2.0}, channel.PointArray.Select(Function(p) p.X).ToArray())
+            Assert.AreEqual(New RangeF(0, 2), channel.RangeX)
+            counted.FunctionMethod()
+            Assert.AreEqual({0.0, 1000.0, 2000.0}, channel.PointArray.Select(Function(p) p.X).ToArray())
+            Assert.AreEqual({11.0F, 21.0F, 31.0F}, channel.PointArray.Select(Function(p) p.Y).ToArray())
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub SteppedXAndMarkPoints_AreSetOnEveryChannel()
+        Dim form As Form = Nothing
+        Dim viewer = ShowLoadedViewer(form)
+        Using form
+            Call New ToolMenuItemCarSystemRangeXstepped(DirectCast(viewer, IPointStreamViewerOffline)).FunctionMethod()
+            Call New ToolMenuItemCarSystemMarkPoints(DirectCast(viewer, IOsiControl)).FunctionMethod()
+            For Each channel As IOsiChannel In viewer.OsiChannels
+                Assert.IsTrue(channel.RangeXstepped)
+                Assert.IsTrue(channel.PointMarked)
+            Next
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub FlagInfo_ChoosesWhatTheChannelsShowOfTheirFlags()
+        Dim form As Form = Nothing
+        Dim viewer = ShowLoadedViewer(form)
+        Using form
+            Dim ov As IPointStreamViewerOffline = viewer
+            Dim text As New ToolMenuItemCarSystemFlagInfo_Text(ov)
+            ' Enabled: channel 1 knows a flag (read from the file's header).
+            Assert.IsTrue(text.FunctionEnabled)
+            Call New ToolMenuItemCarSystemFlagInfo_All(ov).FunctionMethod()
+            text.FunctionMethod()
+            Assert.IsFalse(text.FunctionChecked)
+            For Each channel As IOsiChannel In viewer.OsiChannels
+                Assert.AreEqual(OsiFlagParam.Ellipse Or OsiFlagParam.Image, channel.FlagVisible)
+            Next
+            Call New ToolMenuItemCarSystemFlagInfo_None(ov).FunctionMethod()
+            Assert.AreEqual(OsiFlagParam.None, viewer.FlagVisible)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub CopyClipMenu_HandsTheDrawnTrendToTheClipboard()
+        Dim form As Form = Nothing
+        Dim viewer = ShowLoadedViewer(form)
+        Using form
+            Dim fileManager As New PointStreamViewerFileManager(New FileManagerData("", "", "", New String() {}, True, 20), viewer)
+            ' Mono's clipboard gives no image back: the image the file manager hands to it is checked.
+            Dim clip As Bitmap = Nothing
+            AddHandler fileManager._FileCopyClip, Sub(s, e) clip = e.Image
+            Call New ToolMenuItemCarSystemFileCopyClip(fileManager, viewer).FunctionMethod()
+            Assert.IsNotNull(clip)
+            Assert.Greater(TrendPixels(clip), 10)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub HistoryScrollBar_ShowsOlderSamplesOfAnOnlineViewer_ThenTheLiveOnes()
+        Dim viewer As New DaldatorPointStreamTrendViewerOnline With {.Dock = DockStyle.Fill}
+        Dim scrollBar As New DaldatorOsiScrollBarHistory With {.Dock = DockStyle.Bottom}
+        Using form As New Form With {.Size = New Size(900, 700), .StartPosition = FormStartPosition.Manual, .Location = New Point(-2000, -2000)}
+            form.Controls.Add(viewer)
+            form.Controls.Add(scrollBar)
+            form.Show()
+            ' A 1 s window that keeps 10 s of history; 3 s of samples, one every 100 ms.
+            viewer.Open(New OpenOnlineData(1, 1000, {New RangeF(0, 100)}, {"C"}, pointHistoryInterval:=10000))
+            Dim channel As IOsiChannel = viewer.OsiChannel(0)
+            Dim start As Date = channel.RangeXstartDate
+            For i As Integer = 0 To 30
+                viewer.SetSample(0, start.AddMilliseconds(i * 100), CSng(i))
+            Next
+            Assert.AreEqual(New RangeF(2001, 3001), channel.RangeX)
+            ' Joined to the viewer as the explorer does when it selects it.
+            scrollBar.SetOsiControl(viewer)
+            Assert.IsTrue(scrollBar.HistoryEnabled)
+            scrollBar.ShowStart()
+            Assert.AreEqual(New RangeF(0, 1000), channel.RangeX)
+            scrollBar.Value = 500
+            Assert.AreEqual(New RangeF(500, 1500), channel.RangeX)
+            Assert.AreEqual(31, channel.PointCount)
+            scrollBar.ShowNow()
+            Assert.AreEqual(New RangeF(2001, 3001), channel.RangeX)
+        End Using
+    End Sub
+
+End Class
