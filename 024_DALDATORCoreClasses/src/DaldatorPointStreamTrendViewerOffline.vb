@@ -1009,7 +1009,7 @@ Public Class DaldatorPointStreamTrendViewerOffline
         RaiseEvent _ViewerRequired(Me, e)
     End Sub
 
-    Private Sub _SelectedPointStreamTrendViewerControl_Paint(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub _SelectedPointStreamTrendViewerControl_Paint(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Paint, MyBase.MouseMove
         Dim viewerOffline As INTERFACEs.IPointStreamViewerOffline = Me
         If viewerOffline Is Nothing Then Exit Sub
         If viewerOffline.IsLoading Then Exit Sub

@@ -234,6 +234,33 @@ Public Class ChartTests
     End Sub
 
     <Test>
+    Public Sub ShowCursors_DrawsTheCursorAtTheMouseIntoTheCopiedTrend()
+        Dim form As Form = Nothing
+        Dim viewer = ShowLoadedViewer(form)
+        Using form
+            ' Channel 2 chosen as in the channel selector; the mouse over the middle of the chart,
+            ' at the second sample (1000 ms of 0..2000).
+            viewer.SelectChannel(viewer.OsiChannel(1))
+            form.Location = New Point(0, 0)
+            PumpUntil(Function() True)
+            Cursor.Position = viewer.PointToScreen(New Point(viewer.Width \ 2, viewer.Height \ 2))
+            PumpUntil(Function() True)
+            ' Channel 2's values lie above its -10..10 range: blue is drawn only by its cursor.
+            Dim blueColumns = Function(b As Bitmap) Enumerable.Range(0, b.Width * b.Height) _
+                .Where(Function(i) b.GetPixel(i Mod b.Width, i \ b.Width).ToArgb = Color.Blue.ToArgb) _
+                .Select(Function(i) i Mod b.Width).ToList()
+            Assert.AreEqual(0, blueColumns(viewer.CopyClip(600, 400, Color.White, Nothing)).Count)
+            Dim showCursors As New ToolMenuItemCarSystemShowCursors(DirectCast(viewer, IPointStreamViewerOffline))
+            showCursors.FunctionMethod()
+            Assert.IsTrue(showCursors.FunctionChecked)
+            ' The dotted vertical line of the cursor, at x = 1000 of 0..2000 on the 600 pixels.
+            Dim columns = blueColumns(viewer.CopyClip(600, 400, Color.White, Nothing))
+            Assert.Greater(columns.Count, 100)
+            Assert.AreEqual(New Integer() {300}, columns.Distinct().ToArray())
+        End Using
+    End Sub
+
+    <Test>
     Public Sub HistoryScrollBar_ShowsOlderSamplesOfAnOnlineViewer_ThenTheLiveOnes()
         Dim viewer As New DaldatorPointStreamTrendViewerOnline With {.Dock = DockStyle.Fill}
         Dim scrollBar As New DaldatorOsiScrollBarHistory With {.Dock = DockStyle.Bottom}
