@@ -13,6 +13,13 @@ Public Class ChartTests
 
     Private _files As New List(Of String)
 
+    ' XTEST: presses and moves of the real (Xvfb) pointer, as a user's hand makes them.
+    Private Declare Function XOpenDisplay Lib "libX11.so.6" (ByVal name As IntPtr) As IntPtr
+    Private Declare Function XCloseDisplay Lib "libX11.so.6" (ByVal display As IntPtr) As Integer
+    Private Declare Function XFlush Lib "libX11.so.6" (ByVal display As IntPtr) As Integer
+    Private Declare Function XTestFakeMotionEvent Lib "libXtst.so.6" (ByVal display As IntPtr, ByVal screen As Integer, ByVal x As Integer, ByVal y As Integer, ByVal delay As ULong) As Integer
+    Private Declare Function XTestFakeButtonEvent Lib "libXtst.so.6" (ByVal display As IntPtr, ByVal button As UInteger, ByVal isPress As Integer, ByVal delay As ULong) As Integer
+
     <TearDown>
     Public Sub DeleteFiles()
         For Each f As String In _files
@@ -150,6 +157,43 @@ Public Class ChartTests
             Assert.AreEqual(New RangeF(0, 2000), channel.RangeXzoom)
             Assert.AreEqual(New RangeF(0, 100), channel.RangeYzoom)
             Assert.AreEqual(New RangeF(-10, 10), viewer.OsiChannel(1).RangeYzoom)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub ZoomArea_DraggingARectangleWithTheLeftButtonZoomsIntoIt()
+        Dim form As Form = Nothing
+        Dim viewer = ShowLoadedViewer(form)
+        Using form
+            form.Location = New Point(0, 0)
+            Call New ToolMenuItemCarSystemZoomOn(DirectCast(viewer, ICarSystem)).FunctionMethod()
+            PumpUntil(Function() True)
+            Dim channel As IOsiChannel = viewer.OsiChannel(0)
+            Dim display As IntPtr = XOpenDisplay(IntPtr.Zero)
+            Assert.AreNotEqual(IntPtr.Zero, display)
+            Try
+                ' A quarter in from the top left to a quarter in from the bottom right of the chart.
+                Dim p1 As Point = viewer.PointToScreen(New Point(viewer.Width \ 4, viewer.Height \ 4))
+                Dim p2 As Point = viewer.PointToScreen(New Point(viewer.Width * 3 \ 4, viewer.Height * 3 \ 4))
+                Dim steps As Action() = {
+                    Sub() XTestFakeMotionEvent(display, -1, p1.X, p1.Y, 0),
+                    Sub() XTestFakeButtonEvent(display, 1, 1, 0),
+                    Sub() XTestFakeMotionEvent(display, -1, (p1.X + p2.X) \ 2, (p1.Y + p2.Y) \ 2, 0),
+                    Sub() XTestFakeMotionEvent(display, -1, p2.X, p2.Y, 0),
+                    Sub() XTestFakeButtonEvent(display, 1, 0, 0)}
+                For Each [step] As Action In steps
+                    [step]()
+                    XFlush(display)
+                    PumpUntil(Function() True)
+                Next
+            Finally
+                XCloseDisplay(display)
+            End Try
+            ' The view now spans about the middle half of the file's 0..2000 ms and 0..100 C.
+            Assert.AreEqual(500.0, channel.RangeXzoom.Min, 50.0)
+            Assert.AreEqual(1500.0, channel.RangeXzoom.Max, 50.0)
+            Assert.AreEqual(25.0, channel.RangeYzoom.Min, 5.0)
+            Assert.AreEqual(75.0, channel.RangeYzoom.Max, 5.0)
         End Using
     End Sub
 
