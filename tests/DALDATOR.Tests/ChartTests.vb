@@ -51,19 +51,6 @@ Public Class ChartTests
         Return f
     End Function
 
-    ''' <summary>Pumps messages until the condition holds (at most 20 s), then a little longer.</summary>
-    Private Shared Sub PumpUntil(ByVal condition As Func(Of Boolean))
-        Dim until As Date = Date.Now.AddSeconds(20)
-        Do While Not condition() AndAlso Date.Now < until
-            Application.DoEvents()
-            Threading.Thread.Sleep(10)
-        Loop
-        For i As Integer = 1 To 20
-            Application.DoEvents()
-            Threading.Thread.Sleep(10)
-        Next
-    End Sub
-
     ''' <summary>An offline viewer on a form placed off the screen (900 x 700), with the data log loaded.</summary>
     Private Function ShowLoadedViewer(ByRef form As Form) As DaldatorPointStreamTrendViewerOffline
         Dim viewer As New DaldatorPointStreamTrendViewerOffline With {.Dock = DockStyle.Fill}
@@ -71,7 +58,7 @@ Public Class ChartTests
         form.Controls.Add(viewer)
         form.Show()
         viewer.LoadFileAsync(WriteDataLog())
-        PumpUntil(Function() viewer.IsOpen AndAlso Not viewer.IsLoading)
+        ViewerTests.PumpUntil(Function() viewer.IsOpen AndAlso Not viewer.IsLoading)
         Assert.IsTrue(viewer.IsLoadSuccess)
         Return viewer
     End Function
@@ -167,7 +154,7 @@ Public Class ChartTests
         Using form
             form.Location = New Point(0, 0)
             Call New ToolMenuItemCarSystemZoomOn(DirectCast(viewer, ICarSystem)).FunctionMethod()
-            PumpUntil(Function() True)
+            ViewerTests.PumpUntil(Function() True)
             Dim channel As IOsiChannel = viewer.OsiChannel(0)
             Dim display As IntPtr = XOpenDisplay(IntPtr.Zero)
             Assert.AreNotEqual(IntPtr.Zero, display)
@@ -184,7 +171,7 @@ Public Class ChartTests
                 For Each [step] As Action In steps
                     [step]()
                     XFlush(display)
-                    PumpUntil(Function() True)
+                    ViewerTests.PumpUntil(Function() True)
                 Next
             Finally
                 XCloseDisplay(display)
@@ -286,9 +273,9 @@ Public Class ChartTests
             ' at the second sample (1000 ms of 0..2000).
             viewer.SelectChannel(viewer.OsiChannel(1))
             form.Location = New Point(0, 0)
-            PumpUntil(Function() True)
+            ViewerTests.PumpUntil(Function() True)
             Cursor.Position = viewer.PointToScreen(New Point(viewer.Width \ 2, viewer.Height \ 2))
-            PumpUntil(Function() True)
+            ViewerTests.PumpUntil(Function() True)
             ' Channel 2's values lie above its -10..10 range: blue is drawn only by its cursor.
             Dim blueColumns = Function(b As Bitmap) Enumerable.Range(0, b.Width * b.Height) _
                 .Where(Function(i) b.GetPixel(i Mod b.Width, i \ b.Width).ToArgb = Color.Blue.ToArgb) _

@@ -326,7 +326,7 @@ Public Class ViewerTests
 
     ''' <summary>Pumps messages until the condition holds (at most 20 s), then a little longer, so that
     ''' what the loading thread still hands to this thread has run.</summary>
-    Private Shared Sub PumpUntil(ByVal condition As Func(Of Boolean))
+    Friend Shared Sub PumpUntil(ByVal condition As Func(Of Boolean))
         Dim until As Date = Date.Now.AddSeconds(20)
         Do While Not condition() AndAlso Date.Now < until
             Application.DoEvents()
