@@ -5,14 +5,12 @@ cd "$(dirname "$0")/.."
 dotnet build DALDATOR.sln -nologo -v q -clp:NoSummary
 root="$(dotnet msbuild tests/DALDATOR.Tests/DALDATOR.Tests.vbproj -nologo -getProperty:NuGetPackageRoot)"
 console="${root%/}/nunit.consolerunner/3.16.3/tools/nunit3-console.exe"
-# In-process and in the console's own domain (--domain=None, MONO_PATH finds the suite's assemblies):
-# the USB manager wizard's AsyncProgress aborts its own pool thread, and the viewers and demo replays
-# leave pool threads and GDI+ work behind; Mono's test agent, and then the unload of a test domain,
-# did not always survive them (the console hung after the run).
+# In-process: the USB manager wizard's AsyncProgress aborts its own pool thread, and the viewers
+# leave GDI+ work behind, which Mono's test agent does not always survive when it unloads.
 status=0
 for suite in DALDATOR.Tests.dll DALDATOR.DeviceManager.Tests.dll; do
   set -- $suite
-  run=(env LD_PRELOAD="$PWD/bin/ptyshim.so" MONO_PATH="$PWD/bin" mono "$console" "bin/$1" --inprocess --domain=None --work=bin --result="${1%.dll}.xml" --noheader)
+  run=(env LD_PRELOAD="$PWD/bin/ptyshim.so" mono "$console" "bin/$1" --inprocess --work=bin --result="${1%.dll}.xml" --noheader)
   if [ -z "${DISPLAY:-}" ]; then run=(xvfb-run -a "${run[@]}"); fi
   "${run[@]}" || status=$?
 done
