@@ -12,12 +12,24 @@ for suite in DALDATOR.Tests.dll DALDATOR.DeviceManager.Tests.dll; do
   set -- $suite
   run=(env LD_PRELOAD="$PWD/bin/ptyshim.so" mono "$console" "bin/$1" --inprocess --work=bin --result="${1%.dll}.xml" --noheader)
   if [ -z "${DISPLAY:-}" ]; then run=(xvfb-run -a "${run[@]}"); fi
-  "${run[@]}" || status=$?
+  # The console does not always end once it has saved the results (the suite leaves threads behind
+  # that Mono then waits for): a minute after the results file was written, it is stopped, and the
+  # results file tells the outcome.
+  rm -f "bin/${1%.dll}.xml"
+  setsid "${run[@]}" & pid=$!
+  while kill -0 $pid 2>/dev/null; do
+    if [ -f "bin/${1%.dll}.xml" ] && [ $(( $(date +%s) - $(stat -c %Y "bin/${1%.dll}.xml") )) -gt 60 ]; then
+      echo "nunit3-console has not ended a minute after saving its results: stopped"; kill -9 -- -$pid; break
+    fi
+    sleep 2
+  done
+  wait $pid || [ -f "bin/${1%.dll}.xml" ] || status=1
 done
-python3 - <<'PY'
+python3 - <<'PY' || status=1
 import xml.etree.ElementTree as ET
 rs = [ET.parse(f'bin/{n}.xml').getroot() for n in ('DALDATOR.Tests', 'DALDATOR.DeviceManager.Tests')]
 n = lambda k: sum(int(r.get(k)) for r in rs)
 print(f"{n('passed')} passed, {n('failed')} failed, {n('skipped')} skipped")
+raise SystemExit(1 if n('failed') else 0)
 PY
 exit $status
