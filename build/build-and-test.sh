@@ -13,17 +13,17 @@ for suite in DALDATOR.Tests.dll DALDATOR.DeviceManager.Tests.dll; do
   run=(env LD_PRELOAD="$PWD/bin/ptyshim.so" mono "$console" "bin/$1" --inprocess --work=bin --result="${1%.dll}.xml" --noheader)
   if [ -z "${DISPLAY:-}" ]; then run=(xvfb-run -a "${run[@]}"); fi
   # The console does not always end once it has saved the results (the suite leaves threads behind
-  # that Mono then waits for): a minute after the results file was written, it is stopped, and the
+  # that Mono then waits for): a minute after the final results were written, it is stopped, and the
   # results file tells the outcome.
   rm -f "bin/${1%.dll}.xml"
   setsid "${run[@]}" & pid=$!
   while kill -0 $pid 2>/dev/null; do
-    if [ -f "bin/${1%.dll}.xml" ] && [ $(( $(date +%s) - $(stat -c %Y "bin/${1%.dll}.xml") )) -gt 60 ]; then
+    if grep -qs '<test-run [^>]*passed=' "bin/${1%.dll}.xml" && [ $(( $(date +%s) - $(stat -c %Y "bin/${1%.dll}.xml") )) -gt 60 ]; then
       echo "nunit3-console has not ended a minute after saving its results: stopped"; kill -9 -- -$pid; break
     fi
     sleep 2
   done
-  wait $pid || [ -f "bin/${1%.dll}.xml" ] || status=1
+  wait $pid || grep -qs '<test-run [^>]*passed=' "bin/${1%.dll}.xml" || status=1
 done
 python3 - <<'PY' || status=1
 import xml.etree.ElementTree as ET
