@@ -265,6 +265,31 @@ Public Class ChartTests
     End Sub
 
     <Test>
+    Public Sub PrintPreviewMenu_ShowsThePrintedTrendInAPreview()
+        Assume.That(Drawing.Printing.PrinterSettings.InstalledPrinters.Count > 0, "Mono previews only for an installed printer (.ci/run adds one)")
+        Dim form As Form = Nothing
+        Dim viewer = ShowLoadedViewer(form)
+        Using form
+            Dim fileManager As New PointStreamViewerFileManager(New FileManagerData("", "", "", New String() {}, True, 20), viewer)
+            Dim pixels As Integer = -1, closed As Boolean
+            AddHandler fileManager._FilePrintBegin, Sub(s, e) If e.PrintPreviewed Then pixels = TrendPixels(e.PrintImageArray(0))
+            AddHandler fileManager._FilePreviewClosed, Sub(s, e) closed = True
+            ' The modal preview is closed once its pages are drawn.
+            Dim preview As PrintPreviewDialog = Nothing
+            Dim closer As New Timer With {.Interval = 200}
+            AddHandler closer.Tick, Sub()
+                                        preview = Application.OpenForms.OfType(Of PrintPreviewDialog)().FirstOrDefault()
+                                        If preview IsNot Nothing AndAlso pixels >= 0 Then closer.Stop() : preview.Close()
+                                    End Sub
+            closer.Start()
+            Call New ToolMenuItemCarSystemFilePreview(fileManager, viewer).FunctionMethod()
+            Assert.IsNotNull(preview)
+            Assert.Greater(pixels, 10)
+            Assert.IsTrue(closed)
+        End Using
+    End Sub
+
+    <Test>
     Public Sub ShowCursors_DrawsTheCursorAtTheMouseIntoTheCopiedTrend()
         Dim form As Form = Nothing
         Dim viewer = ShowLoadedViewer(form)

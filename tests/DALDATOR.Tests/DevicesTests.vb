@@ -155,11 +155,9 @@ Public Class DevicesTests
         Assert.IsFalse(IO.File.Exists(file))
     End Sub
 
-    ''' <summary>Printing goes through a PrintDocument; Mono prints nothing without an installed
-    ''' printer, with any PrintController, so only the refused job's report is tested here.</summary>
     <Test>
-    Public Sub PrintPyr_WithoutAPrinterEndsWithTheErrorOfThePrintJob()
-        Assume.That(Drawing.Printing.PrinterSettings.InstalledPrinters.Count = 0, "a printer would really print")
+    Public Sub PrintPyr_PrintsTheSavedParameters()
+        Assume.That(Drawing.Printing.PrinterSettings.InstalledPrinters.Count > 0, "Mono prints only to an installed printer (.ci/run adds one)")
         _devs.Discover()
         Dim dev As Device = _devs(0)
         Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "devicestests_print.pyr")
@@ -168,9 +166,8 @@ Public Class DevicesTests
         AddHandler dev.PyrSaveLoad, Sub(sender, e)
                                         If e.epyr.bprint AndAlso e.epyr.bcompleted Then done = e.epyr
                                     End Sub
-        ' Run synchronously, the print task hands the job's error to its caller.
-        Assert.Throws(Of Exception)(Sub() dev.PrintPyr(file, False, False))
-        Assert.AreEqual(API.Err.Err.ERROR_GENERAL, CInt(done.hresult))
+        dev.PrintPyr(file, False, False)
+        Assert.AreEqual(API.Err.Err.ERR.ERR_SUCCESS, done.hresult)
         Assert.IsTrue(IO.File.Exists(file))
         Assert.AreEqual(0, _errors.Count, String.Join(vbLf, _errors))
         IO.File.Delete(file)

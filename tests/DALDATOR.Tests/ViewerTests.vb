@@ -47,10 +47,10 @@ Public Class ViewerTests
     End Function
 
     ''' <summary>A 2-device, 3-sample i12 file: sample nr of device dev has the temperature nr*100+dev.</summary>
-    Private Function WriteI12() As String
-        Dim f As String = TempFile(".i12")
+    Private Function WriteI12(Optional ByVal extension As String = ".i12", Optional ByVal address2 As String = "2") As String
+        Dim f As String = TempFile(extension)
         Dim header As New i12HeaderData(2, 3, {"Pyro A", "Pyro B"}, {"12345", "67890"}, {1000.0F, 2000.0F}, {0.0F, 100.0F},
-                                        StartDate, StartDate.AddSeconds(2), {"1", "2"}, {"C", "C"}, {"0.01", "0.01"}, {"off", "off"},
+                                        StartDate, StartDate.AddSeconds(2), {"1", address2}, {"C", "C"}, {"0.01", "0.01"}, {"off", "off"},
                                         i12Channel2Flag.None, FileFormat.i12New)
         Using w As New i12Writer(f)
             w.WriteHeader(header)
@@ -63,7 +63,7 @@ Public Class ViewerTests
         Return f
     End Function
 
-    Private Shared Sub ReadHeader(ByVal dl As DataLogger, ByRef channelCount As Integer, ByRef samplesCount As Integer, ByRef startDate As Date, ByRef endDate As Date, ByRef ranges() As RangeF, ByRef units() As String, ByRef names() As String, ByRef pens() As Pen, ByRef uniques() As UniqueState)
+    Private Shared Sub ReadHeader(ByVal dl As IPointStreamReader, ByRef channelCount As Integer, ByRef samplesCount As Integer, ByRef startDate As Date, ByRef endDate As Date, ByRef ranges() As RangeF, ByRef units() As String, ByRef names() As String, ByRef pens() As Pen, ByRef uniques() As UniqueState)
         Dim flags()() As OsiFlagData = Nothing
         Dim attached() As Object = Nothing
         dl.ReadStreamHeader(Nothing, channelCount, samplesCount, startDate, endDate, ranges, units, names, pens, uniques, flags, attached)
@@ -168,6 +168,19 @@ Public Class ViewerTests
             Assert.AreEqual(201.0F, r.ReadSample(2, 1, 1).Temperature)
             Assert.AreEqual(302.0F, r.ReadSample(2, 2, 2).Temperature)
         End Using
+    End Sub
+
+    <Test>
+    Public Sub I19_ReadsAnI12AveragingRecordWithNoUniqueChannel()
+        ' Device 2's address -1 flags an averaging record (ccAVR): its channel 2 is unique for i12, never for i19.
+        Dim f As String = WriteI12(".i19", "-1")
+        Dim uniques() As UniqueState = Nothing
+        For Each reader As IPointStreamReader In {New i12Reader, New i19Reader}
+            reader.OpenStreamReader(Nothing, f)
+            ReadHeader(reader, 0, 0, Nothing, Nothing, Nothing, Nothing, Nothing, Nothing, uniques)
+            reader.CloseStreamReader()
+            Assert.AreEqual({UniqueState.None, If(TypeOf reader Is i19Reader, UniqueState.None, UniqueState.Unique)}, uniques)
+        Next
     End Sub
 
     <Test>
@@ -438,6 +451,34 @@ Public Class ViewerTests
             Assert.IsTrue(viewer.IsLoadSuccess)
             ' From the start, one report per sample of the 3-sample file.
             Assert.AreEqual({0, 33, 67, 100}, percentages.Distinct().ToArray())
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub OfflineViewer_CancelStopsARunningLoadAsCanceled()
+        ' One channel, long enough to be loading still when the cancel comes.
+        Dim f As String = TempFile(".dl.txt")
+        Using dl As New DataLogger
+            dl.OpenStreamWriter(Nothing, f)
+            dl.WriteStreamHeader(Nothing, 1, 100000, StartDate, StartDate.AddSeconds(99.999), {New RangeF(0, 100)}, {"C"}, {"Temp"}, {New Pen(Color.Red)}, {UniqueState.Unique}, Nothing)
+            For s As Integer = 1 To 100000
+                dl.WriteStreamSample(Nothing, 1, s, s - 1, 50)
+            Next
+            dl.CloseStreamWriter()
+        End Using
+        Using viewer As New DaldatorPointStreamTrendViewerOffline
+            Dim percentage As Integer, ended As Boolean
+            AddHandler viewer._LoadProgress, Sub(s, e) percentage = e.ProgressPercentage
+            AddHandler viewer._LoadEnd, Sub(s, e) ended = True
+            viewer.LoadFileAsync(f)
+            Threading.SpinWait.SpinUntil(Function() percentage > 0, 20000)
+            ' As the file manager does before it loads another file, and Close does.
+            viewer.CancelLoadingAndWaitForExit()
+            Assert.Less(percentage, 100)
+            Assert.IsFalse(viewer.IsLoading)
+            Assert.IsTrue(ended)
+            Assert.IsTrue(viewer.IsLoadCanceled)
+            Assert.IsFalse(viewer.IsLoadSuccess)
         End Using
     End Sub
 
