@@ -476,8 +476,8 @@ Public Class ViewerTests
             viewer.CancelLoadingAndWaitForExit()
             Assert.Less(percentage, 100)
             Assert.IsFalse(viewer.IsLoading)
-            Assert.IsTrue(ended)
-            Assert.IsTrue(viewer.IsLoadCanceled)
+            ' The aborted worker raises _LoadEnd, then marks the load cancelled, after IsLoading went False.
+            Assert.IsTrue(Threading.SpinWait.SpinUntil(Function() ended AndAlso viewer.IsLoadCanceled, 5000))
             Assert.IsFalse(viewer.IsLoadSuccess)
         End Using
     End Sub
