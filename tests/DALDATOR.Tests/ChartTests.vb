@@ -28,26 +28,12 @@ Public Class ChartTests
         _files.Clear()
     End Sub
 
-    Private Shared ReadOnly StartDate As New Date(2026, 12, 14, 10, 0, 0)
-
     ''' <summary>A 2-channel, 3-sample data log, one sample a second: sample s of channel c is s*10+c.
     ''' Channel 1 knows the flag value 999 ("over range").</summary>
     Private Function WriteDataLog() As String
         Dim f As String = Path.Combine(Path.GetTempPath(), "chart_" & Guid.NewGuid().ToString("N") & ".dl.txt")
         _files.Add(f)
-        Using dl As New DataLogger
-            dl.OpenStreamWriter(Nothing, f)
-            dl.WriteStreamHeader(Nothing, 2, 3, StartDate, StartDate.AddSeconds(2),
-                                 {New RangeF(0, 100), New RangeF(-10, 10)}, {"C", "%"}, {"Temp", "Emis"},
-                                 {New Pen(Color.Red), New Pen(Color.Blue)}, {UniqueState.NonUnique, UniqueState.Unique},
-                                 {New OsiFlagData() {New OsiFlagData("Over", 999, "over range")}, New OsiFlagData() {}})
-            For s As Integer = 1 To 3
-                For c As Integer = 1 To 2
-                    dl.WriteStreamSample(Nothing, c, s, (s - 1) * 1000, CSng(s * 10 + c))
-                Next
-            Next
-            dl.CloseStreamWriter()
-        End Using
+        ViewerTests.WriteDataLogFile(f, 1000, {New OsiFlagData() {New OsiFlagData("Over", 999, "over range")}, New OsiFlagData() {}})
         Return f
     End Function
 

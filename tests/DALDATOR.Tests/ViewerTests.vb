@@ -31,20 +31,26 @@ Public Class ViewerTests
     ''' <summary>A 2-channel, 3-sample data log: sample s of channel c is s*10+c, s*100 ms after the start.</summary>
     Private Function WriteDataLog() As String
         Dim f As String = TempFile(".dl.txt")
+        WriteDataLogFile(f, 100, Nothing)
+        Return f
+    End Function
+
+    ''' <summary>Writes f as a 2-channel, 3-sample data log started at StartDate, one sample every stepMs:
+    ''' sample s of channel c is s*10+c; flags: the channels' flag lists of the header (Nothing for none).</summary>
+    Friend Shared Sub WriteDataLogFile(ByVal f As String, ByVal stepMs As Integer, ByVal flags()() As OsiFlagData)
         Using dl As New DataLogger
             dl.OpenStreamWriter(Nothing, f)
-            dl.WriteStreamHeader(Nothing, 2, 3, StartDate, StartDate.AddMilliseconds(200),
+            dl.WriteStreamHeader(Nothing, 2, 3, StartDate, StartDate.AddMilliseconds(2 * stepMs),
                                  {New RangeF(0, 100), New RangeF(-10, 10)}, {"C", "%"}, {"Temp", "Emis"},
-                                 {New Pen(Color.Red), New Pen(Color.Blue)}, {UniqueState.NonUnique, UniqueState.Unique}, Nothing)
+                                 {New Pen(Color.Red), New Pen(Color.Blue)}, {UniqueState.NonUnique, UniqueState.Unique}, flags)
             For s As Integer = 1 To 3
                 For c As Integer = 1 To 2
-                    dl.WriteStreamSample(Nothing, c, s, (s - 1) * 100, CSng(s * 10 + c))
+                    dl.WriteStreamSample(Nothing, c, s, (s - 1) * stepMs, CSng(s * 10 + c))
                 Next
             Next
             dl.CloseStreamWriter()
         End Using
-        Return f
-    End Function
+    End Sub
 
     ''' <summary>A 2-device, 3-sample i12 file: sample nr of device dev has the temperature nr*100+dev.</summary>
     Private Function WriteI12(Optional ByVal extension As String = ".i12", Optional ByVal address2 As String = "2") As String
