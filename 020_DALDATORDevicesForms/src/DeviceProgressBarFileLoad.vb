@@ -13,6 +13,7 @@ Public Class DeviceProgressBarFileLoad
     Private _e As DALDATOR.Devices.FileLoadProgressedEventArgs
 
     Private _tooltip As ToolTip
+    Private ReadOnly _thread As Threading.Thread = Threading.Thread.CurrentThread
 
     ''' <summary>
     ''' The DeviceCollection events are subscribed on the type, not an instance. They must be
@@ -42,14 +43,15 @@ Public Class DeviceProgressBarFileLoad
 
     ''' <summary>
     ''' May be raised off the UI thread. The tooltip is set through Invoke when the control has a
-    ''' handle on another thread, else directly (a bar on a page never shown has no handle).
+    ''' handle on another thread (Invoke needs one), else directly (a bar in a menu overflow never
+    ''' shown has no handle).
     ''' </summary>
     Friend Sub Devices_FileLoadBegin(ByVal sender As Object, ByVal e As DALDATOR.Devices.FileLoadBeginEventArgs)
         _e = Nothing
         _running = True
         _file = e.FullFileName
 
-        If InvokeRequired Then Invoke(New Threading.ThreadStart(AddressOf SetToolTip)) Else SetToolTip()
+        If IsHandleCreated AndAlso InvokeRequired Then Invoke(New Threading.ThreadStart(AddressOf SetToolTip)) Else SetToolTip()
 
         UpdatePresentation()
     End Sub
@@ -72,6 +74,9 @@ Public Class DeviceProgressBarFileLoad
     End Sub
 
     Friend Sub UpdatePresentation()
+        ' Off its own thread a bar with no handle is left as it is: there is nothing to Invoke on,
+        ' and the thread that owns the menu holding it lays it out meanwhile.
+        If Not IsHandleCreated AndAlso Threading.Thread.CurrentThread IsNot _thread Then Return
         If InvokeRequired Then
             Invoke(New Threading.ThreadStart(AddressOf UpdatePresentation))
             Return
