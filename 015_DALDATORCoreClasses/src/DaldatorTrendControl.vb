@@ -278,8 +278,9 @@ Public Class DaldatorTrendControl : Inherits DaldatorOsiControl : Implements ITr
             Me.Refresh()
 
         Catch ex As Exception
-            ' A control disposed while the work item waited is ignored, as in Refresh.
-            If Not TypeOf ex Is ObjectDisposedException Then Basics.HandleException(Me, ex)
+            ' A control disposed while the work item waited is ignored, as in Refresh, and so is one
+            ' whose handle its closing form has already destroyed (Invoke needs the handle).
+            If Not (TypeOf ex Is ObjectDisposedException OrElse Not Me.IsHandleCreated) Then Basics.HandleException(Me, ex)
         Finally
             Me._isBusy_handleControlEvents = False
         End Try
