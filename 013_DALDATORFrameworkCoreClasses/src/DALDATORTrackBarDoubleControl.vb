@@ -965,6 +965,61 @@ Public Class DALDATORTrackBarDoubleControl
 
 #End Region
 
+#Region "Paint"
+
+    ''' <summary>
+    ''' Draws the track, the strip between the thumbs (its SetTHUMBImage image over the filled colours) and the two
+    ''' thumbs where the rectangle helpers place them. CoveredOutlined: outlined thumbs in their colours over the
+    ''' track; ThumbOnSides: the track over the thumbs, so they show at its sides; Trackbutton: button thumbs
+    ''' (TrackBarRenderer's where supported). The selected thumb takes its focus colour, the other its lost colour.
+    ''' </summary>
+    Protected Overrides Sub OnPaint(e As PaintEventArgs)
+        MyBase.OnPaint(e)
+        Dim g As Graphics = e.Graphics
+        Dim vLow As Rectangle = GetTHUMBLowRectangle(g)
+        Dim vDiff As Rectangle = GetTHUMBDiffRectangle(g)
+        Dim vTrack As Rectangle = GetTrackRectangle(CInt(If(Orientation = Orientation.Horizontal, vLow.Height, vLow.Width) / 2.0))
+        If DrawnStyle <> Enums.TrackBarDrawnStyle.ThumbOnSides Then DrawTrack(g, vTrack)
+        If _vBitmap IsNot Nothing AndAlso vDiff.Width > 0 AndAlso vDiff.Height > 0 Then
+            Using vBrush As New Drawing2D.LinearGradientBrush(vDiff, _vFilledTopColor, _vFilledBottomColor, Drawing2D.LinearGradientMode.Vertical)
+                g.FillRectangle(vBrush, vDiff)
+            End Using
+            g.DrawImage(_vBitmap, vDiff)
+        End If
+        DrawTHUMB(g, vLow, _vTHUMBLowState, If(SelectedTHUMB = Enums.THUMBs.THUMB_Low, _vTHUMB_Low_FocusColor, _vTHUMB_Low_LostColor))
+        DrawTHUMB(g, GetTHUMBHighRectangle(g), _vTHUMBHighState, If(SelectedTHUMB = Enums.THUMBs.THUMB_High, _vTHUMB_High_FocusColor, _vTHUMB_High_LostColor))
+        If DrawnStyle = Enums.TrackBarDrawnStyle.ThumbOnSides Then DrawTrack(g, vTrack)
+    End Sub
+
+    Private Sub DrawTrack(ByVal g As Graphics, ByVal vTrack As Rectangle)
+        If Not TrackBarRenderer.IsSupported Then
+            g.FillRectangle(SystemBrushes.Control, vTrack)
+            ControlPaint.DrawBorder3D(g, vTrack, Border3DStyle.Sunken)
+        ElseIf Orientation = Orientation.Horizontal Then
+            TrackBarRenderer.DrawVerticalTrack(g, vTrack)
+        Else
+            TrackBarRenderer.DrawHorizontalTrack(g, vTrack)
+        End If
+    End Sub
+
+    Private Sub DrawTHUMB(ByVal g As Graphics, ByVal vRect As Rectangle, ByVal vState As TrackBarThumbState, ByVal vColor As Color)
+        If Not Enabled Then vState = TrackBarThumbState.Disabled
+        If DrawnStyle <> Enums.TrackBarDrawnStyle.Trackbutton Then
+            Using vBrush As New SolidBrush(If(Enabled, vColor, SystemColors.ControlDark))
+                g.FillRectangle(vBrush, vRect)
+            End Using
+            If DrawnStyle = Enums.TrackBarDrawnStyle.CoveredOutlined Then ControlPaint.DrawBorder(g, vRect, SystemColors.ControlDarkDark, ButtonBorderStyle.Solid)
+        ElseIf Not TrackBarRenderer.IsSupported Then
+            ControlPaint.DrawButton(g, vRect, If(Not Enabled, ButtonState.Inactive, If(vState = TrackBarThumbState.Pressed, ButtonState.Pushed, ButtonState.Normal)))
+        ElseIf Orientation = Orientation.Horizontal Then
+            TrackBarRenderer.DrawRightPointingThumb(g, vRect, vState)
+        Else
+            TrackBarRenderer.DrawBottomPointingThumb(g, vRect, vState)
+        End If
+    End Sub
+
+#End Region
+
 #Region "Disposed"
 
     Private Sub DALDATORTrackBarDoubleControl_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed

@@ -317,7 +317,8 @@ Namespace DALDATOR.Framework.Core.Classes
 
 
     Private Sub Me_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles Me.Paint
-
+      DrawChannels()
+      DrawTitles()
     End Sub
 
     Public Overridable Sub SpreadSample(ByVal channelIndex As Integer, ByVal sampleDate As Date, ByVal sampleValue As Single) Implements IOsiControl.SpreadSample

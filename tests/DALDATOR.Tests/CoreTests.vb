@@ -502,6 +502,22 @@ Public Class CoreTests
         End Try
     End Sub
 
+    <Test>
+    Public Sub PasswordClass_AFilePresentAtTheStartAsksForTheLogIn()
+        Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "daldator-pw-" & Guid.NewGuid.ToString("N"))
+        IO.Directory.CreateDirectory(dir)
+        Try
+            IO.File.WriteAllText(IO.Path.Combine(dir, "pw.txt"), "secret" & vbCrLf)
+            Using p As New DALDATOR.DALDATORPasswordClass(IO.Path.Combine(dir, "pw.txt"))
+                Assert.IsTrue(p.Exists)
+                Assert.IsTrue(p.UserLogInRequired)
+                p.SetUserPassword("secret")
+                Assert.IsTrue(p.UserAuthorizated)
+            End Using
+        Finally
+            IO.Directory.Delete(dir, True)
+        End Try
+    End Sub
 
     <Test>
     Public Sub FileEx_ZipsAFolderAndUnzipsItAgain()

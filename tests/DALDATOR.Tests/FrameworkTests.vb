@@ -46,6 +46,20 @@ Public Class FrameworkTests
         End Using
     End Sub
 
+    <Test>
+    Public Sub DoubleTrackBar_PaintDrawsTheHighThumbAboveTheLowThumbInTheirColours()
+        Using t As New DALDATOR.Framework.Core.Classes.DALDATORTrackBarDoubleControl() With {.Orientation = Windows.Forms.Orientation.Horizontal, .Size = New Drawing.Size(25, 266)},
+              image As New Drawing.Bitmap(25, 266)
+            t.SetDefaultValues(10, 0, 8, 2)
+            t.DrawToBitmap(image, New Drawing.Rectangle(0, 0, 25, 266))
+            Dim high As Integer() = Enumerable.Range(0, 266).Where(Function(y) image.GetPixel(12, y).ToArgb() = Drawing.Color.LightPink.ToArgb()).ToArray()
+            Dim low As Integer() = Enumerable.Range(0, 266).Where(Function(y) image.GetPixel(12, y).ToArgb() = Drawing.Color.LightBlue.ToArgb()).ToArray()
+            Assert.IsNotEmpty(high)
+            Assert.IsNotEmpty(low)
+            Assert.Less(high.Max(), low.Min())
+        End Using
+    End Sub
+
     Private Class Caption
         Inherits DALDATOR.Framework.Core.Classes.LanguageProperty
     End Class
@@ -212,6 +226,37 @@ Public Class FrameworkTests
                 Assert.AreSame(c.SameScalingChannel(DALDATOR.Core.Enums.UniqueState.Left), c.SelectedChannel)
                 Using image As Drawing.Bitmap = c.CopyClip(300, 200, Drawing.Color.White, Nothing)
                     Assert.IsNotNull(image)
+                End Using
+            End Using
+        End Using
+    End Sub
+
+    ''' <summary>Counts the pixels of an image that have the given colour.</summary>
+    Private Shared Function CountPixels(image As Drawing.Bitmap, colour As Drawing.Color) As Integer
+        Dim count As Integer = 0
+        For x As Integer = 0 To image.Width - 1
+            For y As Integer = 0 To image.Height - 1
+                If image.GetPixel(x, y).ToArgb() = colour.ToArgb() Then count += 1
+            Next
+        Next
+        Return count
+    End Function
+
+    <Test>
+    Public Sub ImpacosiControl_PaintDrawsTheTrendsOfItsChannels()
+        Dim ranges As DALDATOR.Core.Structures.RangeF() = {New DALDATOR.Core.Structures.RangeF(0, 100), New DALDATOR.Core.Structures.RangeF(0, 100)}
+        Dim pens As Drawing.Pen() = {New Drawing.Pen(Drawing.Color.Red), New Drawing.Pen(Drawing.Color.Blue)}
+        Using c As New DALDATOR.Framework.Core.Classes.ImpacosiControl() With {.Size = New Drawing.Size(300, 200)}
+            Using data As New DALDATOR.Core.Classes.OsiOnlineData(2, 1000, ranges, penArray:=pens)
+                c.Open(data)
+                Dim start As Date = Date.Now
+                For i As Integer = 0 To 44
+                    c.SetSample(0, start.AddMilliseconds(100 * i), 20 + i)
+                    c.SetSample(1, start.AddMilliseconds(100 * i), 80 - i)
+                Next
+                Using image As Drawing.Bitmap = c.CopyClip(300, 200, Drawing.Color.White, Nothing)
+                    Assert.Greater(CountPixels(image, Drawing.Color.Red), 20)
+                    Assert.Greater(CountPixels(image, Drawing.Color.Blue), 20)
                 End Using
             End Using
         End Using

@@ -21,8 +21,9 @@ Public Class DALDATORPasswordClass
         ' e.g. a path ending in pw.txt watches *.txt.
         _vFiler = "*" & _extention
 
-        ' The file is not read here; the device password stays Nothing until GetPassword runs. A
+        ' A file present at the start is read at once; the watcher reads it again on changes. A
         ' watcher setup error is swallowed and leaves changes untracked.
+        GetPassword()
         Try
 
             _vFileSystemWatcher1 = New FileSystemWatcher
