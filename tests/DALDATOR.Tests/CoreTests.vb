@@ -89,6 +89,12 @@ Public Class CoreTests
     End Sub
 
     <Test>
+    Public Sub Temperature_FromTemperatureToText_FormatsTheReadingAndKeepsCodes()
+        Assert.AreEqual("523.0°C", Temperature.FromTemperatureToText("523", "°C"))
+        Assert.AreEqual(CStr(TemperatureFlag.OVER), Temperature.FromTemperatureToText("8888", "°C"))
+    End Sub
+
+    <Test>
     Public Sub Unit_ConvertsCelsiusAndFahrenheit()
         Assert.AreEqual(98.6F, Unit.GetF(37.0F), 0.001F)
         Assert.AreEqual(37.8F, Unit.GetC(100.0F), 0.001F)

@@ -85,7 +85,7 @@ Public Class Temperature
            TemperatureFlag.WAIT2
         Return CStr(mmode)
       Case Else
-        Return $"{Strings.Format(temperature, format)}{unit}"
+        Return $"{Strings.Format(CDbl(temperature), format)}{unit}"
     End Select
   End Function
 
