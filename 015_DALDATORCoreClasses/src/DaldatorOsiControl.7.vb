@@ -508,7 +508,7 @@ Partial Public Class DaldatorOsiControl
 
     ReadOnly Property SameScalingChannel_Right() As IOsiSameScaling Implements ICsharpOsiControl.SameScalingChannel_Right
         Get
-            Return DirectCast(SameScalingChannel(UniqueState.Both), IOsiSameScaling)
+            Return DirectCast(SameScalingChannel(UniqueState.Right), IOsiSameScaling)
         End Get
     End Property
 

@@ -39,7 +39,7 @@ PARAMS = {
     'gt': ['025', 3, None],
     'gs': ['000250', 6, None],
     'mb': ['012C0BB8', 8, None],          # total range 300..3000, hex min then max
-    'me': ['012C0BB8', 8, None],          # sub range, uploadable inside mb
+    'me': ['012C0BB8', 8, None],          # sub range, uploadable inside mb (as me or m1)
     'em': ['100', 3, (10, 100)],          # emissivity in percent
     'et': ['100', 3, (10, 100)],
     'ez': ['00', 2, (0, 10)],             # t90 index
@@ -143,12 +143,12 @@ class Device:
             cmd, rest = line[2:4], line[4:]
             if cmd == 'ms' and not rest:
                 return self._measure()
-            if cmd == 'ga' and rest:
+            if cmd == 'ga' and rest and rest != '?':
                 r = self._upload(self.params['ga'], rest)
                 if r == 'ok':
                     self.address = self.params['ga'][0]
                 return r
-            if cmd == 'me' and rest and rest != '?':
+            if cmd in ('me', 'm1') and rest and rest != '?':   # m1: the sub range upload (read back as me)
                 lo, hi, tlo, thi = int(rest[:4], 16), int(rest[4:8], 16), int(self.params['mb'][0][:4], 16), int(self.params['mb'][0][4:], 16)
                 if len(rest) != 8 or not tlo <= lo < hi <= thi:
                     return 'no'

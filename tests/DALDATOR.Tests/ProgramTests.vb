@@ -349,6 +349,7 @@ Public Class ProgramTests
             Assert.IsFalse(dev.TemperatureUnit.LoadRequired)
             Assert.IsNotNull(dev.TemperatureUnit.ParamMask.Parent)
             Assert.IsNull(dev.Emisivity.ParamMask.Parent) ' not supported by this device: no mask shown
+            Assert.AreEqual(New RangeF(300, 3000), dev.Temperature.ParamRangeF) ' its sub range: the scale a measurement's temperature channel opens on
         Finally
             dev.Dispose() ' the panel answers the uploads of every device until its device is gone
         End Try
@@ -365,6 +366,26 @@ Public Class ProgramTests
             Assert.Throws(Of ParamUploadFailedWithNoException)(Sub() dev.TemperatureUnit.UploadParam("5"))
             dev.TemperatureUnit.UploadParam("0")
         Finally
+            dev.PORT.Close()
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub AddressRangeQuery_AndSubRangeUpload_AreAnswered_AndChangeTheNextRead()
+        Dim dev = OpenDevice()
+        Try
+            dev.LoadDeviceHeader(2000) ' reads "ga?" (the choices of the address box) before "ga"
+            Assert.AreEqual(New RangeF(0, 97), dev.DeviceAddress_ga.ParamRangeF)
+            Assert.AreEqual(PortRequestResult.SUCCESS, dev.DeviceAddress_ga.UploadParam("05").Result)
+            dev.DeviceAddress_ga.LoadParam() ' asked at the new address
+            Assert.AreEqual("05", dev.DeviceAddress_ga.DeviceAddress)
+            dev.TemperatureSubRange.LoadParam() ' as the parameter panel does before its field is edited
+            Assert.AreEqual(PortRequestResult.SUCCESS, dev.TemperatureSubRange.UploadParam(New RangeF(500, 3000)).Result) ' sent as m1
+            dev.TemperatureSubRange.LoadParam() ' read as me
+            Assert.AreEqual(New RangeF(500, 3000), dev.TemperatureSubRange.TemperatureSubRangeF)
+        Finally
+            dev.TemperatureSubRange.UploadParam(New RangeF(300, 3000))
+            dev.DeviceAddress_ga.UploadParam("00")
             dev.PORT.Close()
         End Try
     End Sub
@@ -470,6 +491,31 @@ Public Class ProgramTests
             Assert.AreEqual(1, control._ofline.OsiChannelCount)
             Assert.Greater(control._ofline.OsiChannel(0).PointCount, 0)
             IO.File.Delete(control.OnlineFilename) : IO.File.Delete(control.OfflineStandardFilename) ' (Mono keeps the "\" of these names: they lie beside dir)
+        End Using
+        IO.Directory.Delete(dir, True)
+    End Sub
+
+    <Test>
+    Public Sub MeasurementControl_StartsTwoChannels_OnTheirSharedScale()
+        Dim manager As New DeviceManager()
+        Dim dev = OpenDevice() : dev.LoadDeviceHeader(2000) : dev.PORT.Close()
+        manager.SelectedParams.Add(New ParamSelect(0, dev.Temperature))
+        manager.SelectedParams.Add(New ParamSelect(0, dev.Tint))
+        Dim dir = IO.Path.Combine(IO.Path.GetTempPath(), "mc" & Guid.NewGuid().ToString("N"))
+        IO.Directory.CreateDirectory(dir)
+        Using control As New MeasurementControl With {.OnlineDir = dir, .OfflineDir = dir, .DeviceManager = manager}
+            Dim started As New Threading.ManualResetEvent(False)
+            AddHandler control._MeasurementStarted, Sub(s, e) started.Set()
+            manager.Measurement.MeasuringStart()
+            Dim wasStarted = started.WaitOne(5000)
+            Threading.Thread.Sleep(500)
+            control.DeviceManager = Nothing
+            manager.Measurement.MeasuringStop()
+            Assert.IsTrue(wasStarted) ' the start handler ran to its end: both channels on their shared scale
+            Assert.AreEqual(2, control._online.OsiChannelCount)
+            Assert.Greater(control._online.OsiChannel(1).PointCount, 0)
+            control._online.Close()
+            IO.File.Delete(control.OnlineFilename)
         End Using
         IO.Directory.Delete(dir, True)
     End Sub
@@ -619,6 +665,29 @@ Public Class ProgramTests
         Finally
             stub600.Kill()
         End Try
+    End Sub
+
+    <Test>
+    Public Sub Series600Sensor_ParamPanel_LoadsItsParams_AndAnUploadChangesTheNextRead()
+        Dim port600 As Integer
+        Dim stub600 = StartStub("--series600", port600)
+        Dim dev As New Series600SensorDevice(New DaldatorTcpPort("127.0.0.1", port600))
+        Using host As New Form ' the window the panel's upload handler invokes on, as in the program
+            host.Show()
+            Try
+                Dim panel = CType(dev.ParamPanel, ParamPanel)
+                Assert.AreEqual(PortRequestResult.SUCCESS, panel.LoadParameters(0).Result)
+                Assert.IsTrue(panel.Button_load.Enabled) ' Reload
+                Assert.IsFalse(dev.C0Param__ADC0PGA.LoadRequired)
+                OpenPort(dev.PORT)
+                Assert.AreEqual(PortRequestResult.SUCCESS, dev.C0Param__ADC0PGA.UploadParam("3").Result)
+                dev.C0Param__ADC0PGA.LoadParam()
+                Assert.AreEqual("8", dev.C0Param__ADC0PGA.ParamValueToDisplayText) ' code 3: gain 8
+            Finally
+                dev.Dispose()
+                stub600.Kill()
+            End Try
+        End Using
     End Sub
 
     <Test>

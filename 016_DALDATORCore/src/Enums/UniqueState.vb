@@ -2,7 +2,7 @@ Namespace Enums
 ''' <summary>
 ''' Which channels a scaling, selection or view applies to: the unique (own-scaled, right-hand) channels, the others, or all.
 ''' The readers mark a unique channel with -1 (CInt(True), CType(-1, UniqueState)) and any other with 0.
-''' The channel sides are the group names the Osi controls open with: Left (= Stand, Nothing) holds the
+''' The channel sides are the group names the Osi controls open with: Left (= Stand, NotUnique, Nothing) holds the
 ''' default channels, Right (= NotGiven) the other side; Channel_A/Channel_B and LeftOnly/RightOnly are the same two sides.
 ''' </summary>
 Public Enum UniqueState
@@ -19,8 +19,8 @@ Public Enum UniqueState
     NonUnique
     Stand = Left
     Dynamisch = 9
-    NotUnique
-    Zero
+    NotUnique = Left
+    Zero = 11
     One
     Two
     Channel_A = Left

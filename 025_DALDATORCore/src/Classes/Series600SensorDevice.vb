@@ -40,6 +40,7 @@ Namespace Classes
 		''' </summary>
 		Public Sub New()
 			DeviceName = New DaldatorParam_na_DeviceName(Me)
+			DeviceFirmwareVersion = New DaldatorParam_DeviceFirmwareVersion(Me) ' read by ParamPanel; without a device ID it answers itself
 			' Drops whatever the base constructor added, so the list holds exactly these entries
 			' in this order, DeviceName first.
 			ParamList.Clear()
