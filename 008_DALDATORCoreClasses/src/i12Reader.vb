@@ -225,7 +225,9 @@ Partial Public Class i12Reader
         Seek(_FileNr, pos)
         FileGet(_FileNr, versionString)
         versionString = Trim(versionString)
-        If versionString = FileFormat.Format5.ToString Then
+        ' The field is 6 characters wide: the first device name, written at +6, cuts the
+        ' writer's format name to "Format" for Format5.
+        If versionString = Left(FileFormat.Format5.ToString, 6) Then
             Return FileFormat.Format5
         Else
             Return FileFormat.Noformat

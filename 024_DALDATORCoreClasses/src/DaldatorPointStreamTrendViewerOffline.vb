@@ -377,7 +377,7 @@ Public Class DaldatorPointStreamTrendViewerOffline
 
                     '!reader reads the sample!
                     Me._reader.ReadStreamSample(Me, channelNumber, sampleNr, sampleDate, sampleValue, Nothing)
-                    sampleValue = Pyrometry.Temperature.CorrectEmissivity(sampleValue, _temperatureCorrectionDetectorEffectiveWaveLength, _temperatureCorrectionUserEmissivity)
+                    If isCelsiusUnit(readerHeaderData.RangeYunitArray, channelNumber) Then sampleValue = Pyrometry.Temperature.CorrectEmissivity(sampleValue, _temperatureCorrectionDetectorEffectiveWaveLength, _temperatureCorrectionUserEmissivity)
                     checkReadStreamSampleInputs(sampleNr, sampleDate, sampleValue, pointCount, lastSampleDate)
 
                     ' pointCount holds the sample number of the previous point.
@@ -789,6 +789,16 @@ Public Class DaldatorPointStreamTrendViewerOffline
 
     Private _temperatureCorrectionDetectorEffectiveWaveLength As Single
     Private _temperatureCorrectionUserEmissivity As Single
+    ''' <summary>
+    ''' True for a channel (1-based) in degrees Celsius, as its unit tells ("°C", "C" as i12 files
+    ''' store it, "°" as the Schmiede reader names it): the temperature correction works on °C
+    ''' readings, and leaves other channels (emissivity in %, a channel with no unit) as read.
+    ''' </summary>
+    Private Shared Function isCelsiusUnit(ByVal units() As String, ByVal channelNumber As Integer) As Boolean
+        If units Is Nothing OrElse channelNumber > units.Length OrElse units(channelNumber - 1) Is Nothing Then Return False
+        Dim unit As String = units(channelNumber - 1).Replace("°", String.Empty).Trim.ToUpper
+        Return unit = "C" OrElse (unit.Length = 0 AndAlso units(channelNumber - 1).Contains("°"))
+    End Function
     ''' <summary>
     ''' Keeps the detector's effective wavelength (µm) and the user's emissivity (%) that a
     ''' temperature-corrected view of the history is loaded with.
@@ -1227,7 +1237,7 @@ RepeatDo: Continue Do
         ' one.
         For i As Integer = fileExtentionList_cache.Count - 1 To 0 Step -1
             For Each aReader As DALDATOR.Core.INTERFACEs.IPointStreamReader In Me.ReaderCollection
-                If aReader.FileExtention.ToLower = fileExtentionList_cache(i) AndAlso fullFilename.ToLower.EndsWith(fileExtentionList_cache(i)) Then
+                If aReader.FileExtention.ToLower = fileExtentionList_cache(i).ToLower AndAlso fullFilename.ToLower.EndsWith(fileExtentionList_cache(i).ToLower) Then
 
                     ' Returns a fresh instance of the matching reader's type, never the shared
                     ' registered one. The reader type therefore needs a public parameterless

@@ -52,12 +52,13 @@ Public Class ViewerTests
         End Using
     End Sub
 
-    ''' <summary>A 2-device, 3-sample i12 file: sample nr of device dev has the temperature nr*100+dev.</summary>
+    ''' <summary>A 2-device, 3-sample i12 file in the format that keeps the device names (Format5): sample nr of
+    ''' device dev has the temperature nr*100+dev.</summary>
     Private Function WriteI12(Optional ByVal extension As String = ".i12", Optional ByVal address2 As String = "2") As String
         Dim f As String = TempFile(extension)
         Dim header As New i12HeaderData(2, 3, {"Pyro A", "Pyro B"}, {"12345", "67890"}, {1000.0F, 2000.0F}, {0.0F, 100.0F},
                                         StartDate, StartDate.AddSeconds(2), {"1", address2}, {"C", "C"}, {"0.01", "0.01"}, {"off", "off"},
-                                        i12Channel2Flag.None, FileFormat.i12New)
+                                        i12Channel2Flag.None, FileFormat.Format5)
         Using w As New i12Writer(f)
             w.WriteHeader(header)
             For nr As Integer = 1 To 3
@@ -533,6 +534,69 @@ Public Class ViewerTests
     End Sub
 
     <Test>
+    Public Sub ViewerDialog_NamesTheChannelsOfAnI12FileAfterItsDevices()
+        Using dialog As DaldatorPointStreamTrendViewerDialog = OpenInViewerDialog(WriteI12(), New Runtime.CompilerServices.StrongBox(Of Integer))
+            Dim table = DirectCast(dialog.DataGridView, DataGridView)
+            Assert.AreEqual({"Pyro A", "Pyro B"}, table.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("ChannelName").Value)).ToArray())
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub ViewerDialog_LoadsARoiDFile()
+        Dim f As String = TempFile(".RoiD")
+        File.WriteAllLines(f, {"Date" & vbTab & "Time" & vbTab & "Sec after 00:00" & vbTab & "Pyrometer" & vbTab & "Emissivity",
+                               "2026-12-14" & vbTab & "10:00:00" & vbTab & "36000250" & vbTab & "850" & vbTab & "95",
+                               "2026-12-14" & vbTab & "10:00:01" & vbTab & "36001500" & vbTab & "870" & vbTab & "96"})
+        Using dialog As DaldatorPointStreamTrendViewerDialog = OpenInViewerDialog(f, New Runtime.CompilerServices.StrongBox(Of Integer))
+            Dim viewer = DirectCast(dialog.SelectedViewer, IOsiControl)
+            Assert.IsTrue(dialog.SelectedViewer.IsLoadSuccess)
+            Assert.AreEqual(870.0F, viewer.OsiChannel(0).PointArray(1).Y)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub ViewerDialog_PrintPreviewFromItsFileMenuAsksForTheCommentAndShowsThePage()
+        Assume.That(Drawing.Printing.PrinterSettings.InstalledPrinters.Count > 0, "Mono previews only for an installed printer (.ci/run adds one)")
+        Using dialog As DaldatorPointStreamTrendViewerDialog = OpenInViewerDialog(WriteDataLog(), New Runtime.CompilerServices.StrongBox(Of Integer))
+            Dim item = dialog.MenuStrip.Items.OfType(Of ToolStripMenuItem).SelectMany(Function(m) m.DropDownItems.OfType(Of ToolMenuItemCarSystemFilePreview)).Single()
+            Dim printed As Boolean, asked As Integer, shown As New List(Of String), pagePixels As Integer = -1
+            AddHandler dialog.FileManager._FilePrintEnd, Sub(s, e) printed = True
+            ' The comment question is answered; once printed, the preview's page is looked at and the preview
+            ' closed; any other window but the printing status (an error box) is closed and its title kept in shown.
+            Dim answer As New Timer With {.Interval = 100}, until As Date = Date.Now.AddSeconds(30)
+            AddHandler answer.Tick, Sub()
+                                        For Each box In Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot dialog AndAlso f.Visible).ToList()
+                                            If TypeOf box Is PointStreamTrendCommentDialog Then
+                                                asked += 1
+                                                DirectCast(box.Controls("Button_Accept"), Button).PerformClick()
+                                            ElseIf TypeOf box Is PrintPreviewDialog Then
+                                                If Not printed AndAlso Date.Now < until Then Continue For
+                                                Dim page = box.Controls.OfType(Of PrintPreviewControl).Single()
+                                                Try
+                                                    Using image As New Bitmap(page.Width, page.Height)
+                                                        page.DrawToBitmap(image, New Rectangle(Point.Empty, image.Size))
+                                                        pagePixels = Enumerable.Range(0, image.Width * image.Height).Count(Function(i) image.GetPixel(i Mod image.Width, i \ image.Width).ToArgb = Color.White.ToArgb)
+                                                    End Using
+                                                Catch ex As Exception
+                                                    shown.Add(ex.Message) ' a page the preview cannot paint
+                                                End Try
+                                                box.Close()
+                                            ElseIf box.GetType().DeclaringType IsNot GetType(PrintControllerWithStatusDialog) Then
+                                                shown.Add(box.Text) : box.Close()
+                                            End If
+                                        Next
+                                    End Sub
+            answer.Start()
+            item.PerformClick()
+            answer.Dispose()
+            CollectionAssert.IsEmpty(shown)
+            Assert.AreEqual(1, asked)
+            ' The preview shows the page (white) on its grey ground.
+            Assert.Greater(pagePixels, 1000)
+        End Using
+    End Sub
+
+    <Test>
     Public Sub ViewerDialog_TemperatureCorrectionFromItsContextMenuReloadsTheFileCorrected()
         Dim loads As New Runtime.CompilerServices.StrongBox(Of Integer)
         Using dialog As DaldatorPointStreamTrendViewerDialog = OpenInViewerDialog(WriteDataLog(), loads)
@@ -552,6 +616,8 @@ Public Class ViewerTests
             Assert.AreSame(viewer, dialog.SelectedViewer)
             Assert.AreEqual(3, viewer.OsiChannel(0).PointCount)
             Assert.AreEqual(Pyrometry.Temperature.CorrectEmissivity(31.0F, 2.35F, 50.0F), viewer.OsiChannel(0).PointArray(2).Y)
+            ' Only the temperature channel ("C"): the emissivity channel ("%") keeps its readings.
+            Assert.AreEqual(32.0F, viewer.OsiChannel(1).PointArray(2).Y)
         End Using
     End Sub
 

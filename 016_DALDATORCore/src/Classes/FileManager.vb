@@ -769,6 +769,7 @@ Namespace Classes
 
 #Region "PRINT PAGES"
 		Private _printImageArray As Bitmap()
+		Private _printBeginning, _printBeginSkipped As Boolean
 		Private _printPageCounter As Integer
 		''' <summary>
 		''' Frees every page image through BitmapEx.Delete. Afterwards PrintJobAvialable reports
@@ -802,9 +803,18 @@ Namespace Classes
 		''' restarts at zero.
 		''' </summary>
 		Private Sub _PrintDocumentObj_BeginPrint(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintEventArgs) Handles _PrintDocument.BeginPrint
+			' Mono's preview prints again when it repaints while a handler shows a dialog (the comment
+			' question): that print is skipped, and the preview is laid out anew from this one.
+			If Me._printBeginning Then e.Cancel = True : Me._printBeginSkipped = True : Return
 			Me._printPageCounter = 0
 			Dim ea As New FilePrintBeginEventArgs(Me._PrintDialog, Me._PrintDocument, Me._printFast, Me._printPreviewed, e.PrintAction)
-			Me._printImageArray = Me.onFilePrintBeginMethod(ea)
+			Me._printBeginning = True
+			Try
+				Me._printImageArray = Me.onFilePrintBeginMethod(ea)
+			Finally
+				Me._printBeginning = False
+			End Try
+			If Me._printBeginSkipped Then Me._printBeginSkipped = False : Me._PrintPreviewDialog.PrintPreviewControl.InvalidatePreview()
 
 			' With no images the job is cancelled. The message is skipped when a handler cancelled
 			' on purpose.
