@@ -331,4 +331,29 @@ Public Class ChartTests
         End Using
     End Sub
 
+    <Test>
+    Public Sub HistoryScrollBar_JoinedToAnOnlineViewerGrowsWithTheSamplesStreamingIn()
+        Dim viewer As New DaldatorPointStreamTrendViewerOnline With {.Dock = DockStyle.Fill}
+        Dim scrollBar As New DaldatorOsiScrollBarHistory With {.Dock = DockStyle.Bottom}
+        Using form As New Form With {.Size = New Size(900, 700), .StartPosition = FormStartPosition.Manual, .Location = New Point(-2000, -2000)}
+            form.Controls.Add(viewer)
+            form.Controls.Add(scrollBar)
+            form.Show()
+            viewer.Open(New OpenOnlineData(1, 1000, {New RangeF(0, 100)}, {"C"}, pointHistoryInterval:=10000))
+            ' Joined as the explorer does when it selects the viewer, before any sample came.
+            scrollBar.SetOsiControl(viewer)
+            Assert.AreEqual(0, scrollBar.Maximum)
+            Dim channel As IOsiChannel = viewer.OsiChannel(0)
+            Dim start As Date = channel.RangeXstartDate
+            For i As Integer = 0 To 30
+                viewer.SetSample(0, start.AddMilliseconds(i * 100), CSng(i))
+                viewer.Refresh()
+            Next
+            ' Each paint of the viewer brings the bar up to the history: 3 s of samples, a 1 s window.
+            Assert.AreEqual(3001, scrollBar.Maximum)
+            scrollBar.ShowStart()
+            Assert.AreEqual(New RangeF(0, 1000), channel.RangeX)
+        End Using
+    End Sub
+
 End Class

@@ -398,6 +398,131 @@ Public Class ViewerTests
     End Sub
 
     <Test>
+    Public Sub ExplorerEx_StatusBarShowsTheLoadedFileAndItsChannels()
+        Dim f As String = WriteDataLog()
+        Dim explorer As New ExplorerEx
+        Using form As Form = ShowOffScreen(explorer)
+            Dim loads As New Runtime.CompilerServices.StrongBox(Of Integer)
+            CountLoads(explorer.Explorer, loads)
+            explorer.LoadFile(f)
+            PumpUntil(Function() loads.Value = 1)
+            Dim status = explorer.Controls.OfType(Of StatusStrip).Single().Items
+            Assert.AreEqual("2 [Channels]", status("_Label_DeviceCount").Text)
+            Assert.AreEqual("3 [Samples]", status("_Label_SampleCount").Text)
+            Assert.IsTrue(status("_Label_FullFilename_offline").Visible)
+            Assert.AreEqual(f, status("_Label_FullFilename_offline").Text)
+        End Using
+    End Sub
+
+    ''' <summary>Answers the scale question a comment tool asks when both channel groups hold channels with
+    ''' its right button (the unique channels' scale), as a user clicks it.</summary>
+    Private Shared Function AnswerUniqueDialog() As Timer
+        Dim answer As New Timer With {.Interval = 100}
+        AddHandler answer.Tick, Sub()
+                                    For Each dialog In Application.OpenForms.OfType(Of OsiUniqueDialog)().ToList()
+                                        DirectCast(dialog.Controls.Find("Button_Right", True)(0), Button).PerformClick()
+                                    Next
+                                End Sub
+        answer.Start()
+        Return answer
+    End Function
+
+    <Test>
+    Public Sub ExplorerEx_CommentsDrawnFromItsMenuFollowTheirDataOnZoomAndLoadBackInPlace()
+        ' One sample a second: 2 s, long enough to be zoomed in.
+        Dim f As String = TempFile(".dl.txt")
+        WriteDataLogFile(f, 1000, Nothing)
+        _files.Add(f & DaldatorPointStreamTrendViewerComment.ConstComment)
+        Dim explorer As New ExplorerEx
+        Using form As Form = ShowOffScreen(explorer)
+            Dim loads As New Runtime.CompilerServices.StrongBox(Of Integer)
+            CountLoads(explorer.Explorer, loads)
+            Dim viewer = DirectCast(explorer.LoadFile(f), DaldatorPointStreamTrendViewerComment)
+            PumpUntil(Function() loads.Value = 1)
+            ' Channel 2 (unique, -10..10) chosen as in the channel selector.
+            viewer.SelectChannel(viewer.OsiChannel(1))
+            explorer.MenuItemCommentEditON.PerformClick()
+            Assert.AreEqual(DrawToolType.Pointer, viewer.ActiveTool)
+            Assert.IsTrue(viewer.IsCommentMode)
+            ' The mouse now works the comments: no cursor follows it.
+            Assert.IsFalse(explorer.MenuItemShowCursor.Enabled)
+            ' A label and a rectangle on the unique channels' scale, drawn with the mouse: the area's own events.
+            Dim area = DirectCast(viewer.DrawArea, Control)
+            Dim mouse = Sub(name As String, x As Integer, y As Integer) GetType(Control).GetMethod(name, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(area, {New MouseEventArgs(MouseButtons.Left, 1, x, y, 0)})
+            Using answer As Timer = AnswerUniqueDialog()
+                explorer.MenuItemCommentLabel.PerformClick()
+                mouse("OnMouseDown", 300, 200)
+                mouse("OnMouseUp", 300, 200)
+                explorer.MenuItemCommentRectangle.PerformClick()
+                mouse("OnMouseDown", 100, 50)
+                mouse("OnMouseMove", 200, 150)
+                mouse("OnMouseUp", 200, 150)
+            End Using
+            Dim rectangle = viewer.DrawArea.DrawList.Items.OfType(Of CommentRectangle).Single()
+            ' Zoomed in by a tenth at each end of both axes, the rectangle grows with its data (100 px to 125 px).
+            explorer.MenuItemCommentEditOff.PerformClick()
+            explorer.MenuItemZoomIn.PerformClick()
+            Assert.AreEqual(125, rectangle.GetHandleLocation(5).X - rectangle.GetHandleLocation(1).X, 1)
+            Assert.AreEqual(125, rectangle.GetHandleLocation(5).Y - rectangle.GetHandleLocation(1).Y, 1)
+            explorer.MenuItemZoomTotalView.PerformClick()
+            Assert.IsTrue(viewer.SaveCommentFile())
+
+            ' Loaded back, with channel 2 chosen again, each comment is where it was drawn.
+            Dim reopened = DirectCast(explorer.LoadFile(f), DaldatorPointStreamTrendViewerComment)
+            PumpUntil(Function() loads.Value = 2)
+            reopened.SelectChannel(reopened.OsiChannel(1))
+            Dim comments = reopened.DrawArea.DrawList.Items
+            Assert.IsTrue(comments.All(Function(c) DirectCast(c, IPointStreamCommentObject).Unique))
+            Dim label = comments.OfType(Of CommentLabel).Single()
+            Assert.AreEqual(300, label.Location.X, 1)
+            Assert.AreEqual(200, label.Location.Y, 1)
+            rectangle = comments.OfType(Of CommentRectangle).Single()
+            Assert.AreEqual(100, rectangle.GetHandleLocation(1).X, 1)
+            Assert.AreEqual(50, rectangle.GetHandleLocation(1).Y, 1)
+            Assert.AreEqual(200, rectangle.GetHandleLocation(5).X, 1)
+            Assert.AreEqual(150, rectangle.GetHandleLocation(5).Y, 1)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub ExplorerEx_CopyClipPutsTheTrendOnTheClipboard()
+        Dim explorer As New ExplorerEx
+        Using form As Form = ShowOffScreen(explorer)
+            Dim loads As New Runtime.CompilerServices.StrongBox(Of Integer)
+            CountLoads(explorer.Explorer, loads)
+            explorer.LoadFile(WriteDataLog())
+            PumpUntil(Function() loads.Value = 1)
+            ' The image the file manager puts on the clipboard (Mono's clipboard gives no image back).
+            Dim copied As Bitmap = Nothing
+            AddHandler explorer.MenuItemFileCopyClip.FileManager._FileCopyClip, Sub(s, e) copied = e.Image
+            Clipboard.Clear()
+            Dim shown As New List(Of String)
+            Using closer As Timer = AnswerDialogs(form, String.Empty, New Dictionary(Of String, String), New List(Of String), shown)
+                explorer.MenuItemFileCopyClip.PerformClick()
+            End Using
+            CollectionAssert.IsEmpty(shown)
+            Assert.IsTrue(Clipboard.ContainsImage())
+            ' The page the print shows: header, trend (channel 1 in red) and value table.
+            Assert.AreEqual(New Size(727, 1069), copied.Size)
+            Assert.IsTrue(Enumerable.Range(0, 727 * 1069).Any(Function(i) copied.GetPixel(i Mod 727, i \ 727).ToArgb = Color.Red.ToArgb))
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub ExplorerEx_DemoOfAnI12FileReplaysItAsLiveData()
+        Dim explorer As New ExplorerEx
+        Using form As Form = ShowOffScreen(explorer)
+            Dim viewer = DirectCast(explorer.Explorer.LoadDemoFileAsync(WriteI12()), IOsiControl)
+            ' The explorer's tab timer reads the viewer's data while the samples come in.
+            PumpUntil(Function() viewer.OsiChannelCount = 2 AndAlso viewer.OsiChannel(0).PointCount >= 4)
+            Assert.AreSame(viewer.OnlineData, viewer.OpenData)
+            ' Device 1's temperatures of the recording (101, 201, 301), replayed in a loop.
+            Assert.AreEqual({101.0F, 201.0F, 301.0F, 101.0F}, viewer.OsiChannel(0).PointArray.Select(Function(p) p.Y).SkipWhile(Function(v) v <> 101.0F).Take(4).ToArray())
+            Assert.IsTrue(explorer.Explorer.Close())
+        End Using
+    End Sub
+
+    <Test>
     Public Sub DemoViewer_ReplaysADataLogAsLiveSamplesUntilClosed()
         Dim f As String = WriteDataLog()
         Dim viewer As New DaldatorPointStreamTrendViewerDemo
@@ -494,7 +619,7 @@ Public Class ViewerTests
         Dim answer As New Timer With {.Interval = 100}
         AddHandler answer.Tick, Sub()
                                     For Each box In Application.OpenForms.Cast(Of Form).Where(Function(f) f IsNot owner AndAlso f.Visible).ToList()
-                                        Dim prompt = box.Controls.OfType(Of Label).Select(Function(l) l.Text).FirstOrDefault()
+                                        Dim prompt = If(box.Controls.OfType(Of Label).Select(Function(l) l.Text).FirstOrDefault(), String.Empty)
                                         If box.Text <> title OrElse Not answers.ContainsKey(prompt) Then shown.Add(box.Text & ": " & prompt) : box.Close() : Continue For
                                         If asked.Contains(prompt) Then Continue For ' answered, closing
                                         asked.Add(prompt)

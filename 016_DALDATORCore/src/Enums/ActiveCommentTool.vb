@@ -1,8 +1,9 @@
 Namespace Enums
 ''' <summary>
-''' The active comment tool compared against unknown: a tool above it is a comment tool.
+''' The active comment tool compared against unknown (no tool): a tool above it, the pointer of
+''' Edit on included, is a comment tool.
 ''' </summary>
 Public Enum ActiveCommentTool
-    unknown = 0
+    unknown = DrawToolType.None
 End Enum
 End Namespace

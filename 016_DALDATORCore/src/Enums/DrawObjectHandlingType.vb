@@ -24,10 +24,14 @@ Public Enum DrawObjectHandlingType
     MoveToFront
     MoveToBack
     Proprties
-    Create
-    [Edit]
-    Remove
-    EditMoveSelectionToFront
+    ''' <summary>
+    ''' Names the comment viewer reads for the types the draw area raises: an object created,
+    ''' resized (edited) or deleted.
+    ''' </summary>
+    Create = Created
+    [Edit] = Resized
+    Remove = Deleted
+    EditMoveSelectionToFront = 20
     EditMoveSelectionToBack
     EditShowPropertie
     EditCopy

@@ -20,7 +20,7 @@ Public Enum DrawToolType
     ''' </summary>
     None = -1
     [nothing] = None
-    _Unknow = -2
+    _Unknow = None
     ''' <summary>
     ''' Names the drawing, comment and menu code use for the tools above.
     ''' </summary>
@@ -37,7 +37,7 @@ Public Enum DrawToolType
     CommentLabel = Label
     CommentRectangle = Rectangle
     CommentEllipse = Ellipse
-    InputField = 7
+    InputField = Label
     All = 8
 End Enum
 End Namespace

@@ -4,7 +4,9 @@ Namespace Enums
 ''' </summary>
 ''' <remarks>The explorer's history reload names the modes an Osi control opens with as FileOffline
 ''' (= Offline, a file: it is read again), StreamOfflineHistoryOnline (= History, a history view:
-''' refreshed) and StreamOnlineHistoryOnline (= Online, a stream: its history is copied).</remarks>
+''' refreshed) and StreamOnlineHistoryOnline (= Online, a stream: its history is copied).
+''' The viewers report only None, Online, Offline, History and Demo (the demo viewer as
+''' DemoFileOpened); names that other code reads for these same modes are aliases of them.</remarks>
 ''' <remarks></remarks>
 Public Enum OsiOpenMode
     ''' <summary>
@@ -16,7 +18,7 @@ Public Enum OsiOpenMode
     Demo
     History
     [Default]
-    DemoFileOpened
+    DemoFileOpened = Demo
     FileOffline = Offline
     HistoryCopied = 8
     Metric
@@ -25,19 +27,19 @@ Public Enum OsiOpenMode
     StreamOnlineHistoryOffline = 12
     StreamOnlineHistoryOnline = Online
     Undefined = 14
-    OpenPositioning
-    OpenOnline
-    OpenOnlinePositioning
-    [open]
-    import
+    OpenPositioning = History
+    OpenOnline = Online
+    OpenOnlinePositioning = Demo
+    [open] = Offline
+    import = 19
     new_
-    OpenAsHistory
-    Sequential_toPutBack
-    Preview
-    Review
-    BingDBView
-    BinFileView
-    Closed
+    OpenAsHistory = History
+    Sequential_toPutBack = 22
+    Preview = Online
+    Review = Demo
+    BingDBView = History
+    BinFileView = Offline
+    Closed = 27
     osiOANTrend
 End Enum
 End Namespace

@@ -9,7 +9,7 @@ Public Enum PointStreamTrendCopyClipTarget
     TrendAndTable
     Trend = justTrend
     Table = justTable
-    ViewControl = 3
-    [Print] = 4
+    ViewControl = TrendAndTable
+    [Print] = TrendAndTable
 End Enum
 End Namespace
