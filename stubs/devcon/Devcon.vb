@@ -82,16 +82,18 @@ Namespace DevconStandIn
             Return 0
         End Function
 
-        ''' <summary>Installs the .inf's driver on every device with the hardware id; fails when none has it or the .inf does not list it.</summary>
+        ''' <summary>
+        ''' Installs the .inf's driver on every device with the hardware id, as Windows matches it:
+        ''' by the first of the device's ids that the .inf lists; fails when no such device is there.
+        ''' </summary>
         Private Function update(inf As String, hwid As String) As Integer
             Console.WriteLine("Updating drivers for {0} from {1}.", hwid, inf)
             If Not IO.File.Exists(inf) Then Return fail()
             Dim file As New InfFile(inf)
-            If Not file.Supports(hwid) Then Return fail()
-            Dim devices = UsbHost.Devices.Where(Function(d) UsbHost.HardwareIds(d).Any(Function(h) h.Equals(hwid, StringComparison.OrdinalIgnoreCase))).ToList
+            Dim devices = UsbHost.Devices.Where(Function(d) UsbHost.HardwareIds(d).Any(Function(h) h.Equals(hwid, StringComparison.OrdinalIgnoreCase)) AndAlso UsbHost.HardwareIds(d).Any(AddressOf file.Supports)).ToList
             If devices.Count = 0 Then Return fail()
             For Each id In devices
-                UsbHost.Bind(id, file, hwid)
+                UsbHost.Bind(id, file, UsbHost.HardwareIds(id).First(AddressOf file.Supports))
             Next
             Console.WriteLine("Drivers installed successfully.")
             Return 0

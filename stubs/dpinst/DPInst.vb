@@ -9,8 +9,9 @@ Namespace DevconStandIn
             If args.Length >= 2 AndAlso args(0).Equals("/PATH", StringComparison.OrdinalIgnoreCase) Then
                 Return install(args(1))
             ElseIf args.Length >= 2 AndAlso args(0).Equals("/U", StringComparison.OrdinalIgnoreCase) Then
-                ' The .inf path is not quoted by the caller: it runs up to the closing switch.
-                Dim inf = String.Join(" ", args.Skip(1).TakeWhile(Function(a) Not a.StartsWith("/")))
+                ' The .inf path is not quoted by the caller: it runs up to the closing switch, the
+                ' last argument (a path of this machine starts with "/" too).
+                Dim inf = String.Join(" ", args.Skip(1).Take(args.Length - 2))
                 If UsbHost.Unstage(inf) Then Return 1
                 Return failed(1)
             End If

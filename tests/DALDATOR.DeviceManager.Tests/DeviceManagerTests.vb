@@ -105,8 +105,9 @@ Public Class DeviceManagerTests
     ''' The devcon and DPInst stand-ins where the manager's wrappers look for them: the
     ''' backslash-named file they check exists, and the path Mono starts (backslashes turned to /).
     ''' </summary>
-    Private Sub installStandIns()
-        For Each tool In {Tuple.Create("devcon.exe", CType(window.DeviceManager.Devcon, Process)), Tuple.Create("DPInst.exe", CType(window.DeviceManager.DPInst, Process))}
+    Private Sub installStandIns(Optional ByVal manager As IDeviceManager = Nothing)
+        If manager Is Nothing Then manager = window.DeviceManager
+        For Each tool In {Tuple.Create("devcon.exe", CType(manager.Devcon, Process)), Tuple.Create("DPInst.exe", CType(manager.DPInst, Process))}
             Dim exe = IO.Path.Combine(TestContext.CurrentContext.TestDirectory, tool.Item1)
             Dim path = tool.Item2.StartInfo.FileName
             IO.File.Copy(exe, path)
@@ -351,6 +352,188 @@ Public Class DeviceManagerTests
         StringAssert.StartsWith("The installer has not found any connected USB device", messages(2))
         StringAssert.EndsWith("Retry?", messages(2))
     End Sub
+
+    ''' <summary>
+    ''' An OK-only message after a Yes/No one (the wizard's final report): its OK button stands where
+    ''' Yes stood, below the text, and is the control a click there reaches.
+    ''' </summary>
+    <Test>
+    Public Sub OkOnlyMessage_ShowsItsOkButtonWhereYesSits()
+        startManager()
+        Dim box = allControls(window).First(Function(c) c.GetType.Name = "DeviceManagerNotifyWindow__MessageBox")
+
+        Dim yes = answerMessage(box, MessageBoxButtons.YesNo, "_button_yes")
+        Dim ok = answerMessage(box, MessageBoxButtons.OK, "_button_ok")
+
+        Assert.AreEqual(yes, ok)
+    End Sub
+
+    <Test>
+    Public Sub UsbAdapterListingItsHardwareIdsAsWindows_IsInstalledByItsPackage()
+        writeFtdiPackage()
+        plugInFtdiAdapter()
+        Using key = Registry.LocalMachine.OpenSubKey(UsbKey & "\FT123456", True)
+            key.SetValue("HardwareID", {"USB\VID_0403&PID_6001&REV_0600", "USB\VID_0403&PID_6001"})
+        End Using
+        Dim manager = startManager().DeviceManager
+        installStandIns()
+        manager.DriverPackages__setup.Refresh()
+        manager.USBs.Refresh()
+        Dim usb = CType(manager.USBs, IList(Of IUSB))(0)
+
+        Assert.IsTrue(usb.DevconUpdateByBestDriverPackage.IsSuccess)
+        usb.Refresh()
+        Assert.IsTrue(usb.Installed)
+    End Sub
+
+    ''' <summary>
+    ''' Two workers ask at the same time: the panel shows one message after the other and both
+    ''' callers get their answer.
+    ''' </summary>
+    <Test>
+    Public Sub TwoMessagesAskedAtOnce_AreBothShownAndAnswered()
+        startManager()
+        Dim box = allControls(window).First(Function(c) c.GetType.Name = "DeviceManagerNotifyWindow__MessageBox")
+        Dim answers(1) As DialogResult
+        Dim askers = {0, 1}.Select(Function(i) New Threading.Thread(Sub() answers(i) = window.DeviceManager.ShowMessage("Message " & i, MsgBoxStyle.Information)) With {.IsBackground = True}).ToList
+        askers.ForEach(Sub(t) t.Start())
+
+        Dim shown As New List(Of String)
+        pumpUntil(Function()
+                      If box.Visible Then
+                          shown.Add(box.Controls("_label").Text)
+                          CType(box.Controls("_button_ok"), Button).PerformClick()
+                          pumpUntil(Function() Not box.Visible, 10)
+                      End If
+                      Return askers.All(Function(t) Not t.IsAlive)
+                  End Function, 30)
+
+        Assert.AreEqual({"Message 0", "Message 1"}, shown.OrderBy(Function(m) m).ToArray)
+        Assert.AreEqual({DialogResult.OK, DialogResult.OK}, answers)
+    End Sub
+
+    ''' <summary>
+    ''' The USB manager in its normal mode, as a caller shows it: once it has listed what it
+    ''' finds, its Manager menu holds Advanced and Close enabled, and Close closes the window; its
+    ''' command ends cleanly, so a manager opened afterwards offers its commands again.
+    ''' </summary>
+    <Test>
+    Public Sub ManagerDialog_ClosesThroughItsManagerMenu()
+        For Each opening In {"first", "second"}
+            Using dialog As New DeviceManagerDialog
+                If opening = "first" Then installStandIns(dialog.DeviceManager)
+                dialog.Show()
+                Assert.IsTrue(pumpUntil(Function() Not dialog.DeviceManager.IsBusy, 30), "the manager's first refresh ends")
+                Dim manager = CType(allControls(dialog).OfType(Of MenuStrip).First.Items(0), ToolStripDropDownItem)
+                manager.ShowDropDown()
+                Dim item = Function(name As String) manager.DropDownItems.OfType(Of ToolStripItem).First(Function(i) i.GetType.Name = name)
+                Dim close = item("ToolMenuItemDeviceManager__Exit")
+
+                Assert.IsTrue(item("ToolMenuItemDeviceManager__Advanced").Enabled, opening)
+                Assert.IsTrue(close.Enabled, opening)
+                close.PerformClick()
+                Assert.IsTrue(pumpUntil(Function() dialog.IsDisposed, 30), opening)
+            End Using
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Packages listed by one refresh thread, the next refresh on another (as the manager's pool
+    ''' threads take turns): that refresh closes the packages' context menus and ends.
+    ''' </summary>
+    <Test>
+    Public Sub RefreshAfterPackagesWereListedOnAnotherThread_Ends()
+        writeFtdiPackage()
+        Dim manager = startManager().DeviceManager
+        installStandIns()
+        Dim lister As New Threading.Thread(Sub() manager.DriverPackages__setup.Refresh()) With {.IsBackground = True}
+        lister.Start()
+        Assert.IsTrue(pumpUntil(Function() Not lister.IsAlive, 30))
+
+        Dim refresher As New Threading.Thread(Sub() manager.Refresh()) With {.IsBackground = True}
+        refresher.Start()
+
+        Assert.IsTrue(pumpUntil(Function() Not refresher.IsAlive, 30))
+        Assert.AreEqual(1, manager.DriverPackages__setup.Count)
+    End Sub
+
+    ''' <summary>
+    ''' An installed package removed through its context menu (answered Yes): DPInst uninstalls its
+    ''' .inf files from the INF folder and the list loses it; the command's refresh runs with
+    ''' refreshes blocked, so none starts beside it.
+    ''' </summary>
+    <Test>
+    Public Sub InstalledPackage_IsRemovedThroughItsContextMenu()
+        writeFtdiPackage()
+        Dim manager = startManager().DeviceManager
+        installStandIns()
+        manager.DriverPackages__setup.Refresh()
+        Assert.IsTrue(CType(manager.DriverPackages__setup, IList(Of IDriverPackage))(0).DPInstInstallDriverPackage.IsSuccess)
+        manager.DriverPackages__installed.Refresh()
+        Dim infFolder = IO.Path.Combine(folder, "win\INF")
+        Assert.AreEqual(2, IO.Directory.GetFiles(infFolder, "oem*.inf").Length)
+        Dim blockedWhileRefreshed As New List(Of Boolean)
+        AddHandler manager._Refreshed, Sub() blockedWhileRefreshed.Add(manager.RefreshBlocked)
+        Dim menu = CType(CType(manager.DriverPackages__installed, IList(Of IDriverPackage))(0), IT).ContextMenu
+        menu.Show(window, Point.Empty)
+        Dim remove = menu.Items.OfType(Of ToolStripItem).First(Function(i) i.GetType.Name = "ToolMenuItemDeviceManager__DriverPackage__installed__Remove")
+        remove.PerformClick()
+        menu.Close()
+        Dim box = allControls(window).First(Function(c) c.GetType.Name = "DeviceManagerNotifyWindow__MessageBox")
+        Assert.IsTrue(pumpUntil(Function() box.Visible, 30))
+        CType(box.Controls("_button_yes"), Button).PerformClick()
+
+        Assert.IsTrue(pumpUntil(Function() blockedWhileRefreshed.Count > 0 AndAlso Not manager.IsBusy, 30))
+        Assert.AreEqual(0, IO.Directory.GetFiles(infFolder, "oem*.inf").Length)
+        Assert.AreEqual(0, manager.DriverPackages__installed.Count)
+        Assert.IsTrue(blockedWhileRefreshed.All(Function(b) b))
+    End Sub
+
+    ''' <summary>
+    ''' The USB list shows an adapter found while refreshes are blocked (a command runs) only once
+    ''' the block ends: it reads the items after the refresh that rebuilds them.
+    ''' </summary>
+    <Test>
+    Public Sub UsbList_ShowsARefreshsAdapters_OnceTheManagerIsNoLongerBusy()
+        writeFtdiPackage()
+        plugInFtdiAdapter()
+        Dim manager = startManager().DeviceManager
+        installStandIns()
+        Dim tree = allControls(window).First(Function(c) c.GetType.Name = "DeviceManagerSplittedWindow__USBs").Controls.Cast(Of Control).SelectMany(Function(c) allControls(c)).OfType(Of TreeView).First
+        manager.RefreshBlocked = True
+
+        manager.Refresh()
+        pumpUntil(Function() tree.Nodes.Count > 0, 2)
+        Assert.AreEqual(0, tree.Nodes.Count)
+        manager.RefreshBlocked = False
+
+        Assert.IsTrue(pumpUntil(Function() tree.Nodes.Count = 1, 10))
+    End Sub
+
+    ''' <summary>
+    ''' Shows a message from a worker thread and answers it with the named button once the panel
+    ''' shows it, after checking that a click on the button reaches it; returns the button's place.
+    ''' </summary>
+    Private Function answerMessage(ByVal box As Control, ByVal buttons As MessageBoxButtons, ByVal buttonName As String) As Rectangle
+        Dim asker As New Threading.Thread(Sub() window.DeviceManager.ShowMessage("Done", MsgBoxStyle.Information, buttons, MessageBoxDefaultButton.Button1)) With {.IsBackground = True}
+        asker.Start()
+        Assert.IsTrue(pumpUntil(Function() box.Visible, 30))
+        Dim button = box.Controls(buttonName)
+        Dim place = button.Bounds
+        Assert.AreSame(button, box.GetChildAtPoint(New Point(place.X + place.Width \ 2, place.Y + place.Height \ 2), GetChildAtPointSkip.Invisible), buttonName)
+        CType(button, Button).PerformClick()
+        Assert.IsTrue(pumpUntil(Function() Not asker.IsAlive AndAlso Not box.Visible, 30))
+        Return place
+    End Function
+
+    Private Function pumpUntil(ByVal done As Func(Of Boolean), ByVal seconds As Integer) As Boolean
+        Dim deadline = Date.Now.AddSeconds(seconds)
+        Do Until done() OrElse Date.Now > deadline
+            Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Loop
+        Return done()
+    End Function
 
     Private Function allControls(ByVal parent As Control) As IEnumerable(Of Control)
         Return {parent}.Concat(parent.Controls.Cast(Of Control).SelectMany(Function(c) allControls(c)))

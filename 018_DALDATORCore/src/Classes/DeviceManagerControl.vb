@@ -72,7 +72,9 @@ Public Class DeviceManagerControl
 
   Private Sub setStateImage()
     ' Handlers may run off the UI thread; Invoke blocks until the call has finished on the UI
-    ' thread.
+    ' thread. A closed window has nothing to show: Mono still asks its destroyed window to
+    ' Invoke (.NET runs the call in place), and Close's command then ended on that exception.
+    If Me.IsDisposed Then Return
     If Me.InvokeRequired Then
       Me.Invoke(New System.Threading.ThreadStart(AddressOf setStateImage))
       Return

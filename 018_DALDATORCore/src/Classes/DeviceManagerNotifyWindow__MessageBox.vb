@@ -43,6 +43,8 @@ Partial Friend Class DeviceManagerNotifyWindow__MessageBox
     ''' cleared on hiding.
     ''' </summary>
     Friend Shared _ui As Control
+    ''' <summary>Each button's distances to the panel's right and bottom edges, which its Bottom|Right anchor keeps.</summary>
+    Private ReadOnly _anchorDistances As New Dictionary(Of Control, Size)
 
     Public Sub New(ByVal parent As System.Windows.Forms.Control, ByVal deviceManager As IDeviceManager)
         MyBase.New(parent, deviceManager)
@@ -55,6 +57,9 @@ Partial Friend Class DeviceManagerNotifyWindow__MessageBox
         ' OK, Retry and Yes share one slot. No button set in OnShowing shows two of them together.
         _button_ok.Location = _button_yes.Location 'because the designerview will only show the last button 
         _button_retry.Location = _button_yes.Location 'because the designerview will only show the last button 
+        For Each b As Control In {_button_ok, _button_retry, _button_yes, _button_no, _button_cancel}
+            _anchorDistances(b) = New Size(ClientSize.Width - b.Right, ClientSize.Height - b.Bottom)
+        Next
         _richTextBox.Size = _label.Size
         _richTextBox.Location = _label.Location
         _richTextBox.Anchor = _label.Anchor
@@ -99,20 +104,24 @@ Partial Friend Class DeviceManagerNotifyWindow__MessageBox
             ' Shown synchronously on the calling thread because the panel's host is not visible.
             e.DialogResult = MessageBox.Show(e.Message, My.Application.Info.ProductName, e.Buttons, icon)
         Else
-            ' Setting _e first makes Shown true, so setState shows the panel.
-            _e = e
-            setState()
-            ' The wait below blocks until a button, a form closing event or an operating mode
-            ' change sets the event. On the UI thread no click could ever be processed to set it.
-            If Not Thread.CurrentThread.IsBackground Then Throw New Exception("current caller thread must be background thread")
-            _autoResetEvent.WaitOne()
-            ' Clearing _e makes Shown false, so setState hides the panel again.
-            _e = Nothing
-            setState()
-            If _topLevelControl IsNot Nothing Then
-                _topLevelControl.AcceptButton = Nothing
-                _topLevelControl.CancelButton = Nothing
-            End If
+            ' The panel holds one request: a request made while another is shown waits for its
+            ' answer (it overwrote _e, and the first caller was never released).
+            SyncLock _autoResetEvent
+                ' Setting _e first makes Shown true, so setState shows the panel.
+                _e = e
+                setState()
+                ' The wait below blocks until a button, a form closing event or an operating mode
+                ' change sets the event. On the UI thread no click could ever be processed to set it.
+                If Not Thread.CurrentThread.IsBackground Then Throw New Exception("current caller thread must be background thread")
+                _autoResetEvent.WaitOne()
+                ' Clearing _e makes Shown false, so setState hides the panel again.
+                _e = Nothing
+                setState()
+                If _topLevelControl IsNot Nothing Then
+                    _topLevelControl.AcceptButton = Nothing
+                    _topLevelControl.CancelButton = Nothing
+                End If
+            End SyncLock
         End If
     End Sub
     ''' <summary>
@@ -140,6 +149,13 @@ Partial Friend Class DeviceManagerNotifyWindow__MessageBox
     Public Overrides Sub OnShowing()
         MyBase.OnShowing()
         If _label IsNot Nothing AndAlso _e IsNot Nothing Then
+            ' Mono lays out only visible controls, and once the panel is shown or hidden it takes a
+            ' hidden button's anchor from where the button stands: one hidden while the panel grew
+            ' stayed under the text (OK and Retry after a Yes/No message). Each button is put where
+            ' its anchor keeps it (on .NET it stands there already).
+            For Each b In _anchorDistances.Keys
+                b.Location = New Point(ClientSize.Width - _anchorDistances(b).Width - b.Width, ClientSize.Height - _anchorDistances(b).Height - b.Height)
+            Next
             _button_ok.Visible = False : _button_retry.Visible = False : _button_yes.Visible = False : _button_no.Visible = False : _button_cancel.Visible = False : _label.Visible = False
             ' Texts keep the English defaults when no language is available.
             Dim langSet As Boolean = DeviceManager__lng IsNot Nothing AndAlso DeviceManager__lng.Language IsNot Nothing

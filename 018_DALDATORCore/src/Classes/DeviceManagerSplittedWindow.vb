@@ -72,6 +72,10 @@ Namespace Classes
 
             If _setStateRequired.Count = 0 Then
                 Return
+            ElseIf _items IsNot Nothing AndAlso _items.DeviceManager IsNot Nothing AndAlso _items.DeviceManager.IsBusy Then
+                ' The request waits while the manager is busy, as the notify tree does: a running
+                ' refresh disposes and rebuilds the items the update reads.
+                Return
             Else
                 _setStateRequired.RemoveAt(0)
 

@@ -214,6 +214,10 @@ Namespace Classes
                    System.IO.NotifyFilters.LastWrite Or _
                    System.IO.NotifyFilters.LastAccess Or _
                    System.IO.NotifyFilters.Security
+              ' Mono's watcher (inotify) reports every read as a LastAccess change, so the refresh
+              ' reading the packages started the next one, endlessly, and the manager stayed busy;
+              ' NTFS updates access times an hour apart at most, if at all.
+              If Type.GetType("Mono.Runtime") IsNot Nothing Then FileSystemWatcher1.NotifyFilter = FileSystemWatcher1.NotifyFilter And Not System.IO.NotifyFilters.LastAccess
 
               ' Handlers are attached with AddHandler, and the disable branch removes exactly
               ' these six before disposing each watcher.

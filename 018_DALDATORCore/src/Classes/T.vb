@@ -277,7 +277,10 @@ Partial Public MustInherit Class T
 
 	Protected Friend Sub createAndSetToolContextMenu()
 		If DeviceManager IsNot Nothing AndAlso Not IsTemplate AndAlso Not IsCache Then
-			_contextMenu = createToolContextMenu()
+			' Made on the program's thread: Mono makes a menu's window with the menu, on the thread
+			' that makes it (.NET when it is first shown), and a window of a refresh's thread never
+			' painted (an empty box) and held every later Invoke (closeMenu on _Refreshed) for good.
+			If InvokableControl IsNot Nothing Then invoke(Sub() _contextMenu = createToolContextMenu()) Else _contextMenu = createToolContextMenu()
 		End If
 	End Sub
 

@@ -74,9 +74,12 @@ Public MustInherit Class ToolMenuItemDeviceManagercore
             Common.DeviceManager.Functions.DeviceManger.WriteLine(Common.DeviceManager.Functions.DeviceManger.StudySubject.wrapperCommands, "")
             Common.DeviceManager.Functions.DeviceManger.WriteLine(Common.DeviceManager.Functions.DeviceManger.StudySubject.wrapperCommands, "==========")
             Common.DeviceManager.Functions.DeviceManger.WriteLine(Common.DeviceManager.Functions.DeviceManger.StudySubject.wrapperCommands, "===============================================================")
+            ' The refresh runs still blocked (RefreshByBlocking releases the block after it): run
+            ' unblocked, the changes the command made (watched folders, registry) started an async
+            ' refresh beside it, which disposed the items this one was reading.
+            If refreshNeeded Then Me.DeviceManager.RefreshByBlocking()
             ' Cleared in every outcome, so a failure never leaves refresh blocked.
             Me.DeviceManager.RefreshBlocked = False
-            If refreshNeeded Then Me.DeviceManager.Refresh()
             ' Released only after the refresh, which still goes through DeviceManager.
             Me._deviceManager_temporary = Nothing
             Me._isBusy = False
@@ -114,6 +117,19 @@ Public MustInherit Class ToolMenuItemDeviceManagercore
     Public MustOverride ReadOnly Property FunctionEnabled() As Boolean
 
     Protected WithEvents _deviceManager As Core.INTERFACEs.IDeviceManager
+
+    ''' <summary>
+    ''' The base refreshes an item of a drop-down when its owner item opens, found as OwnerItem when
+    ''' the owner changes; Mono raises OwnerChanged before it sets OwnerItem (.NET takes it from the
+    ''' owning drop-down), so the item kept the state it had when made: disabled, without a manager.
+    ''' </summary>
+    Private WithEvents _ownerItem__mono As System.Windows.Forms.ToolStripDropDownItem
+    Private Sub Me_OwnerChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.OwnerChanged
+        _ownerItem__mono = If(OwnerItem Is Nothing AndAlso TypeOf Owner Is System.Windows.Forms.ToolStripDropDown, TryCast(CType(Owner, System.Windows.Forms.ToolStripDropDown).OwnerItem, System.Windows.Forms.ToolStripDropDownItem), Nothing)
+    End Sub
+    Private Sub _ownerItem__mono_DropDownOpening(ByVal sender As Object, ByVal e As System.EventArgs) Handles _ownerItem__mono.DropDownOpening
+        SetState()
+    End Sub
 
     Protected Overridable Sub OnDeviceManager__MonitoredContentChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _deviceManager._MonitoredContentChanged
     End Sub
