@@ -245,6 +245,11 @@ Partial Public Class DeviceCollection
 			_selectedparameternames.Clear()
 			For Each dev As Device In Me
 				_selectedparameternames.AddRange(dev.SelectedParameters)
+				' Its sensors' parameters are selected on their own headers (AllSupportedParameters
+				' takes them too).
+				For Each sen As Sensor In dev.Sensors
+					_selectedparameternames.AddRange(sen.SelectedParameters)
+				Next
 			Next
 			_selectedparameternames.Sort(Py._selectedparameternamescomparer)
 			Return _selectedparameternames

@@ -118,6 +118,13 @@ Namespace DALDATOR.Devices.Forms
         Private Sub SetFormEnabledFalse()
             _form.Enabled = False
         End Sub
+        ''' <summary>
+        ''' FormClosing disabled the form, and Mono closes no disabled form (.NET does).
+        ''' </summary>
+        Private Sub CloseForm()
+            _form.Enabled = True
+            _form.Close()
+        End Sub
 
         ''' <summary>
         ''' When discovery or disposal is still pending, the close is cancelled and _closeme is set,
@@ -174,13 +181,19 @@ Namespace DALDATOR.Devices.Forms
             ' whatever thread raises the event.
             If _closeme Then
                 _closeme = False
-                Me.Invoke(New ThreadStart(AddressOf _form.Close))
+                Me.Invoke(New ThreadStart(AddressOf CloseForm))
             End If
         End Sub
         Private Sub _devices_Disposed(sender As Object, e As EventArgs) Handles _devices.Disposed
+            ' Read on the UI thread: the collection may be gone before the FormClosing that
+            ' disposed it has set _closeme.
+            If Me.InvokeRequired Then
+                Me.Invoke(New EventHandler(AddressOf _devices_Disposed), sender, e)
+                Return
+            End If
             If _closeme Then
                 _closeme = False
-                Me.Invoke(New ThreadStart(AddressOf _form.Close))
+                Me.Invoke(New ThreadStart(AddressOf CloseForm))
             End If
         End Sub
 

@@ -48,7 +48,7 @@ Namespace DALDATOR.Devices.Forms
     Friend Sub UpatePresentation()
         Dim upall As Boolean = False
         If PresentedDeviceCollection IsNot Nothing Then
-            For Each dev In PresentedDeviceCollection
+            For Each dev In PresentedDeviceCollection.ToArray()
                 Me.UpatePresentationByDevice(dev)
             Next
             upall = PresentedDeviceCollection.AllConnected
@@ -428,6 +428,11 @@ Namespace DALDATOR.Devices.Forms
                 Exit Sub
 
 
+            Case Enums.EventName.DiscoverBegin
+                ' The discovery empties the collection first; its nodes go with it.
+                ParentTreeViewReleaseNodes(False)
+                Exit Sub
+
             Case Enums.EventName.DiscoverCompleted
                 ' A completion reported while discovery still runs skips the rebuild. Otherwise it
                 ' falls through to UpatePresentation, as do aborted and skipped discoveries.
@@ -439,6 +444,9 @@ Namespace DALDATOR.Devices.Forms
                 Exit Sub
         End Select
 
+        ' While a discovery fills the collection, the tree is rebuilt at its completion, not
+        ' beside the discovery's thread.
+        If DiscoverRunning Then Exit Sub
         Me.UpatePresentation()
 
     End Sub

@@ -185,8 +185,11 @@ Partial Friend Class DeviceParameterDisplayWithThresholdsTrackBarDoubleControl
     End Sub
 
     Public Overloads Sub InvokeUpdatePresentationInitialize()
-        If Me.InvokeRequired Then
-            Me.Invoke(New Threading.ThreadStart(AddressOf Me.InvokeUpdatePresentationInitialize))
+        ' Before this control has a window, Mono asks only its own (.NET the display's): the
+        ' display's thread is asked, so the window is not made on the reading thread.
+        Dim owner As Control = If(Me.IsHandleCreated OrElse Me.Display Is Nothing, Me, Me.Display)
+        If owner.InvokeRequired Then
+            owner.Invoke(New Threading.ThreadStart(AddressOf Me.InvokeUpdatePresentationInitialize))
             Exit Sub
         End If
         Try

@@ -69,7 +69,8 @@ Public MustInherit Class DeviceProgressBar
     ''' </summary>
     Protected Overridable Sub _presentation_SourceObjectRaisingEvent(e As DALDATOR.Devices.RaiseEventArgs) Handles _presentation.SourceObjectRaisingEvent
         If Me.InvokeRequired Then
-            Me.Invoke(New Threading.WaitCallback(AddressOf _presentation_SourceObjectRaisingEvent), e)
+            ' Mono: a bar whose menu closed lost its window, and Invoke finds nothing to run on.
+            If Me.IsHandleCreated Then Me.Invoke(New Threading.WaitCallback(AddressOf _presentation_SourceObjectRaisingEvent), e)
         Else
             If Presentation.PresentedDeviceCollection IsNot Nothing Then
                 If TypeOf Me Is DeviceProgressBarConnect Then

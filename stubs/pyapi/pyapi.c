@@ -220,7 +220,9 @@ static Unit *target(const char *port, const char *adr, int baud, const char *sen
   init();
   int p = port_index(port);
   if (p < 0) { lasterr = E_NO_PORT; return NULL; }
-  if (!opened[p]) { lasterr = E_PORT_CLOSED; return NULL; }
+  /* reads and writes by settings open a closed port on demand: 019 opens ports itself only to
+     keep them open (a configuration loaded without that connects its devices through here) */
+  opened[p] = 1;
   Device *d = find_device(port, adr ? adr : "", baud);
   if (!d) { lasterr = E_TIME_OUT; return NULL; }
   *dev = d;

@@ -134,8 +134,6 @@ Public Class ApiTests
         Assert.AreEqual("tout", ReadParamPropertyBySettings(ParameterProperty.ItemOpto, True, "temp", "COM1", "42", 19200, "", True, False, Nothing))
         Assert.AreEqual("DRV?", ReadParamPropertyBySettings(ParameterProperty.DrvNumb, True, "temp", "COM1", "42", 19200, "", True, False, Nothing))
         Assert.AreEqual("time out", DALDATOR.API.Err.Err.ReadLastErrorMessage("COM1"))
-        Assert.AreEqual("ARGS??", ReadParamPropertyBySettings(ParameterProperty.ItemValu, True, "temp", "COM3", "00", 19200, "", True, False, Nothing))
-        Assert.AreEqual("port closed", DALDATOR.API.Err.Err.ReadLastErrorMessage("COM3"))
     End Sub
 
     <Test>

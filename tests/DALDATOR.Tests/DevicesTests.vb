@@ -294,8 +294,12 @@ Public Class DevicesTests
     End Sub
 
     <Test, Timeout(60000)>
-    Public Sub Form3_OpensAndItsEngineHandsTheDevicesTheDriverFindsToTheDeviceList()
-        Using form As New DALDATOR.Form3()
+    Public Sub Form3_OpensAsTheMainFormOfItsProgramAndItsEngineHandsTheDevicesTheDriverFindsToTheDeviceList()
+        Using form = StartForm3()
+            ' Its own program starts it, not DALDATOR.exe.
+            Assert.IsInstanceOf(Of DALDATOR.Form3)(form)
+            Assert.AreSame(form.GetType().Assembly, form.GetType().Assembly.EntryPoint?.DeclaringType?.Assembly)
+            Assert.AreNotSame(GetType(DALDATOR.HauptForm).Assembly, form.GetType().Assembly)
             form.Show()
             Dim list = CType(form.Controls("DeviceList1"), DALDATOR.Devices.Forms.Interfaces.IDevicePresentationTool)
             Dim engine = CType(form.Controls("Engine1"), DALDATOR.Devices.Forms.DeviceControl)
@@ -333,26 +337,133 @@ Public Class DevicesTests
         Assert.AreEqual(3, devs.Length, String.Join(vbLf, _errors))
     End Sub
 
+    ''' <summary>Form3 as its program's start creates it: the main form that My.MyApplication of
+    ''' its own assembly (DALDATOR.DeviceKit.exe) makes.</summary>
+    Private Shared Function StartForm3() As Windows.Forms.Form
+        Dim flags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+        Dim app = Activator.CreateInstance(GetType(DALDATOR.Form3).Assembly.GetType("DALDATOR.My.MyApplication"), True)
+        app.GetType().GetMethod("OnCreateMainForm", flags).Invoke(app, Nothing)
+        Return CType(app.GetType().GetProperty("MainForm", flags).GetValue(app), Windows.Forms.Form)
+    End Function
+
+    ''' <summary>The nodes of devices, sensors and parameters a page of Form3's device list shows.</summary>
+    Private Shared Function ShownNodes(tv As Windows.Forms.TreeView) As List(Of DALDATOR.Devices.Forms.DeviceListTreeView.TreeNodeEx)
+        Dim shown As New List(Of DALDATOR.Devices.Forms.DeviceListTreeView.TreeNodeEx)
+        Dim walk As Action(Of Windows.Forms.TreeNodeCollection) =
+            Sub(nodes)
+                For Each n As Windows.Forms.TreeNode In nodes
+                    If TypeOf n Is DALDATOR.Devices.Forms.DeviceListTreeView.TreeNodeEx Then shown.Add(CType(n, DALDATOR.Devices.Forms.DeviceListTreeView.TreeNodeEx))
+                    walk(n.Nodes)
+                Next
+            End Sub
+        walk(tv.Nodes)
+        Return shown
+    End Function
+
+    ''' <summary>Clicks an entry of the Options menu of a page of Form3's device list.</summary>
+    Private Shared Sub ClickOption(Of T As Windows.Forms.ToolStripItem)(list As Windows.Forms.TabControl, page As Integer)
+        Dim options = list.TabPages(page).Controls.OfType(Of Windows.Forms.MenuStrip)().Single().Items.OfType(Of Windows.Forms.ToolStripMenuItem)().First()
+        ' Opening the menu brings its entries up to date, as it does for the user.
+        options.ShowDropDown()
+        options.DropDownItems.OfType(Of T)().Single().PerformClick()
+        options.HideDropDown()
+    End Sub
+
+    ''' <summary>Discovers again as the user does, through the Options menu of the devices page, and
+    ''' returns once the collection holds the new discovery's devices.</summary>
+    Private Sub DiscoverAgain(list As Windows.Forms.TabControl)
+        Dim devs = CType(CType(list, DALDATOR.Devices.Forms.Interfaces.IDevicePresentationTool).PresentedObject, DeviceCollection)
+        Dim before As Device() = devs.ToArray()
+        ' The user clicks once the pages show the first discovery's devices.
+        Dim until As DateTime = DateTime.Now.AddSeconds(20)
+        Do
+            Windows.Forms.Application.DoEvents()
+        Loop Until list.TabPages.Cast(Of Windows.Forms.TabPage)().All(Function(p) ShownNodes(p.Controls.OfType(Of DALDATOR.Devices.Forms.DeviceListTreeView)().Single()).Where(Function(n) TypeOf n.Object Is Device).Count() = before.Length) OrElse DateTime.Now > until
+        ClickOption(Of DALDATOR.Devices.Forms.MenuStrip.DeviceDiscoverMenuStripItemDiscoverRun)(list, 0)
+        ' The discovery empties the collection and fills it with new devices.
+        Do
+            Windows.Forms.Application.DoEvents()
+        Loop Until (Not devs.DiscoverRunning AndAlso OnComPorts(devs.ToArray()).Length = 3 AndAlso Not devs.ToArray().Intersect(before).Any()) OrElse DateTime.Now > until
+        Assert.AreEqual(3, OnComPorts(devs.ToArray()).Except(before).Count(), String.Join(vbLf, _errors))
+        For i As Integer = 1 To 50
+            Windows.Forms.Application.DoEvents()
+            Threading.Thread.Sleep(10)
+        Next
+    End Sub
+
     ''' <summary>Closes Form3 as its user does: the engine saves its configuration and disposes the
-    ''' collection (which stops its reads), then closes the form again. Mono ignores that second
-    ''' Close of the form the engine disabled meanwhile, so the wait ends with the collection.</summary>
+    ''' collection (which stops its reads), then closes the form.</summary>
     Private Shared Sub CloseForm3(form As Windows.Forms.Form)
-        Dim devs = CType(CType(form.Controls("Engine1"), DALDATOR.Devices.Forms.DeviceControl).PresentedObject, DALDATOR.Devices.Interfaces.IDisposable)
         form.Close()
         Dim until As DateTime = DateTime.Now.AddSeconds(20)
-        Do Until form.IsDisposed OrElse devs.IsDisposed OrElse DateTime.Now > until
-            Windows.Forms.Application.DoEvents()
-        Loop
-        ' The engine hands its Close to the UI thread once the collection is gone.
-        until = DateTime.Now.AddMilliseconds(300)
         Do Until form.IsDisposed OrElse DateTime.Now > until
             Windows.Forms.Application.DoEvents()
         Loop
     End Sub
 
     <Test, Timeout(60000)>
+    Public Sub Form3_DiscoveringAgainShowsEachDeviceOnce()
+        Using form = StartForm3()
+            form.Show()
+            Dim list = CType(form.Controls("DeviceList1"), Windows.Forms.TabControl)
+            WaitForTheDevicesOfForm3(CType(list, DALDATOR.Devices.Forms.Interfaces.IDevicePresentationTool))
+            DiscoverAgain(list)
+            ' Every page shows the devices of the new discovery, each once.
+            Dim devs = CType(CType(list, DALDATOR.Devices.Forms.Interfaces.IDevicePresentationTool).PresentedObject, DeviceCollection)
+            For Each page As Windows.Forms.TabPage In list.TabPages
+                Dim devices = ShownNodes(page.Controls.OfType(Of DALDATOR.Devices.Forms.DeviceListTreeView)().Single()).Select(Function(n) n.Object).OfType(Of Device)().ToArray()
+                CollectionAssert.AreEquivalent(devs.ToArray(), devices, page.Text & ": " & String.Join(", ", devices.Select(Function(d) d.ToString())))
+            Next
+            Assert.AreEqual(0, _errors.Count, String.Join(vbLf, _errors))
+            CloseForm3(form)
+        End Using
+        IO.File.Delete("STANDARD.CFG")
+    End Sub
+
+    <Test, Timeout(60000)>
+    Public Sub Form3_DoubleClickingAParameterOpensItsValuesAndWritesTheChosenOne()
+        Using form = StartForm3()
+            form.Show()
+            Dim list = CType(form.Controls("DeviceList1"), Windows.Forms.TabControl)
+            WaitForTheDevicesOfForm3(CType(list, DALDATOR.Devices.Forms.Interfaces.IDevicePresentationTool))
+            ' A second discovery first: the page then shows the new devices' parameters.
+            DiscoverAgain(list)
+            list.SelectedIndex = 1
+            Dim params = list.TabPages(1).Controls.OfType(Of DALDATOR.Devices.Forms.DeviceListTreeView)().Single()
+            Dim emi As DALDATOR.Devices.Forms.DeviceListTreeView.TreeNodeEx = Nothing
+            Dim until As DateTime = DateTime.Now.AddSeconds(20)
+            Do
+                Windows.Forms.Application.DoEvents()
+                emi = ShownNodes(params).FirstOrDefault(Function(n) n.ParameterHeader?.ShortName = "emi")
+            Loop Until emi IsNot Nothing OrElse DateTime.Now > until
+            Dim dev = CType(emi.ParameterHeader.SourceObject, Device)
+            ' The user double-clicks the node: its combo box opens over it with the values.
+            GetType(Windows.Forms.TreeView).GetMethod("OnNodeMouseDoubleClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(params, {New Windows.Forms.TreeNodeMouseClickEventArgs(emi, Windows.Forms.MouseButtons.Left, 2, 0, 0)})
+            Dim cb = emi.ComboBox
+            Try
+                Do
+                    Windows.Forms.Application.DoEvents()
+                Loop Until cb.Items.Count > 1 OrElse DateTime.Now > until
+                Assert.IsTrue(cb.Items.Count > 1, cb.Text & vbLf & String.Join(vbLf, _errors))
+                ' The chosen value is written to the device and read back.
+                cb.SelectedIndex = cb.Items.IndexOf("0.850")
+                Do
+                    Windows.Forms.Application.DoEvents()
+                Loop Until dev.ReadParameterPropertyUnmasked("emi") = "0.850" OrElse DateTime.Now > until
+                Assert.AreEqual("0.850", dev.ReadParameterPropertyUnmasked("emi"), String.Join(vbLf, _errors))
+                Assert.AreEqual(0, _errors.Count, String.Join(vbLf, _errors))
+            Finally
+                ' The closed combo box left the tree: it goes with the test, not with the form.
+                cb.Dispose()
+            End Try
+            CloseForm3(form)
+        End Using
+        IO.File.Delete("STANDARD.CFG")
+    End Sub
+
+    <Test, Timeout(60000)>
     Public Sub Form3_CheckingAParameterPutsALiveDisplayOfItIntoItsDisplays()
-        Using form As New DALDATOR.Form3()
+        Using form = StartForm3()
             form.Show()
             Dim list = CType(form.Controls("DeviceList1"), Windows.Forms.TabControl)
             WaitForTheDevicesOfForm3(CType(list, DALDATOR.Devices.Forms.Interfaces.IDevicePresentationTool))
@@ -375,12 +486,82 @@ Public Class DevicesTests
     End Sub
 
     <Test, Timeout(60000)>
-    Public Sub Form3_SavesItsDevicesInItsConfigurationFileOnClosing()
-        Using form As New DALDATOR.Form3()
+    Public Sub Form3_CheckingASecondParameterPutsASecondLiveDisplay()
+        Using form = StartForm3()
+            form.Show()
+            Dim list = CType(form.Controls("DeviceList1"), Windows.Forms.TabControl)
+            WaitForTheDevicesOfForm3(CType(list, DALDATOR.Devices.Forms.Interfaces.IDevicePresentationTool))
+            Dim selection = list.TabPages(2).Controls.OfType(Of DALDATOR.Devices.Forms.DeviceListTreeView)().Single()
+            Dim temps As DALDATOR.Devices.Forms.DeviceListTreeView.TreeNodeEx() = {}
+            Dim until As DateTime = DateTime.Now.AddSeconds(20)
+            Do
+                Windows.Forms.Application.DoEvents()
+                temps = ShownNodes(selection).Where(Function(n) n.ParameterHeader?.ShortName = "temp").ToArray()
+            Loop Until temps.Length >= 4 OrElse DateTime.Now > until
+            ' Two temperatures checked one after the other: each gets its live display.
+            temps(0).Checked = True
+            For i As Integer = 1 To 100
+                Windows.Forms.Application.DoEvents()
+                Threading.Thread.Sleep(10)
+            Next
+            temps(3).Checked = True
+            Dim seen As New Dictionary(Of String, HashSet(Of Single)) From {{"01", New HashSet(Of Single)}, {"02", New HashSet(Of Single)}}
+            Do
+                Windows.Forms.Application.DoEvents()
+                For Each n In seen.Keys
+                    Dim disp = form.Controls("Displays1").Controls.Find("Displays1__DeviceParameterDisplayWithThresholds" & n, True).OfType(Of DALDATOR.Devices.Forms.DeviceParameterDisplayWithThresholds)().SingleOrDefault()
+                    If disp IsNot Nothing AndAlso disp.ThresholdReadValue <> 0 Then seen(n).Add(disp.ThresholdReadValue)
+                Next
+            Loop Until seen.Values.All(Function(v) v.Count >= 2) OrElse DateTime.Now > until
+            Assert.IsTrue(seen.Values.All(Function(v) v.Count >= 2), String.Join(vbLf, _errors))
+            CloseForm3(form)
+        End Using
+        IO.File.Delete("STANDARD.CFG")
+    End Sub
+
+    <Test, Timeout(60000)>
+    Public Sub Form3_CheckingARedLabInputPutsALiveDisplayOfIt()
+        Using form = StartForm3()
+            form.Show()
+            Dim list = CType(form.Controls("DeviceList1"), Windows.Forms.TabControl)
+            WaitForTheDevicesOfForm3(CType(list, DALDATOR.Devices.Forms.Interfaces.IDevicePresentationTool))
+            Dim selection = list.TabPages(2).Controls.OfType(Of DALDATOR.Devices.Forms.DeviceListTreeView)().Single()
+            Dim reading As DALDATOR.Devices.Forms.DeviceListTreeView.TreeNodeEx = Nothing
+            Dim until As DateTime = DateTime.Now.AddSeconds(20)
+            Do
+                Windows.Forms.Application.DoEvents()
+                reading = ShownNodes(selection).FirstOrDefault(Function(n) n.ParameterHeader?.ShortName = "ai_reading")
+            Loop Until reading IsNot Nothing OrElse DateTime.Now > until
+            ' The inputs and lines of a board are its sensors: A_CH0's reading, then DIO0's state.
+            reading.Checked = True
+            For i As Integer = 1 To 100
+                Windows.Forms.Application.DoEvents()
+                Threading.Thread.Sleep(10)
+            Next
+            ShownNodes(selection).First(Function(n) n.ParameterHeader?.ShortName = "io_state").Checked = True
+            ' The input is read over and over into its display, as a pyrometer's temperature.
+            Dim disp As DALDATOR.Devices.Forms.DeviceParameterDisplayWithThresholds = Nothing
+            Do
+                Windows.Forms.Application.DoEvents()
+                disp = form.Controls("Displays1").Controls.Find("Displays1__DeviceParameterDisplayWithThresholds01", True).OfType(Of DALDATOR.Devices.Forms.DeviceParameterDisplayWithThresholds)().SingleOrDefault()
+            Loop Until (disp IsNot Nothing AndAlso disp.ThresholdReadValue <> 0) OrElse DateTime.Now > until
+            Assert.IsNotNull(disp, String.Join(vbLf, _errors))
+            Assert.AreSame(reading.ParameterHeader, disp.PresentedParameterHeader)
+            Assert.AreNotEqual(0, disp.ThresholdReadValue, String.Join(vbLf, _errors))
+            CloseForm3(form)
+        End Using
+        IO.File.Delete("STANDARD.CFG")
+    End Sub
+
+    <Test, Timeout(60000)>
+    Public Sub Form3_SavesItsDevicesInItsConfigurationFileOnClosingAndCloses()
+        Using form = StartForm3()
             form.Show()
             WaitForTheDevicesOfForm3(CType(form.Controls("DeviceList1"), DALDATOR.Devices.Forms.Interfaces.IDevicePresentationTool))
             Assert.AreEqual(0, _errors.Count, String.Join(vbLf, _errors))
             CloseForm3(form)
+            ' The window is gone: the program, whose main form it is, ends.
+            Assert.IsTrue(form.IsDisposed)
         End Using
         Dim loaded As DeviceCollection = DeviceCollection.LoadFromFile("STANDARD.CFG")
         Try
@@ -400,16 +581,25 @@ Public Class DevicesTests
     Public Sub Form3_LoadsTheDevicesOfItsConfigurationFileAtItsStart()
         _devs.Discover()
         _devs.SaveToFile(IO.Path.GetFullPath("STANDARD.CFG"), FileSaveReason.SaveToFile)
+        ' A new start finds the driver's ports closed, as the closing of the last one left them.
+        _devs.ClosePorts()
         Dim created As New List(Of Integer)
         Dim onCreated As DeviceCollection.DeviceCollectionCreatedEventHandler = Sub(s, e) created.Add(OnComPorts(e.DeviceCollection.ToArray()).Length)
         AddHandler DeviceCollection.DeviceCollectionCreated, onCreated
         Try
-            Using form As New DALDATOR.Form3()
+            Using form = StartForm3()
                 form.Show()
                 Dim list = CType(form.Controls("DeviceList1"), DALDATOR.Devices.Forms.Interfaces.IDevicePresentationTool)
                 WaitForTheDevicesOfForm3(list)
                 ' The engine's collection is the file's: it held the three devices when it was created.
                 CollectionAssert.AreEqual({3}, created)
+                ' The loaded devices connect: their parameters are read.
+                Dim devs = CType(list.PresentedObject, DeviceCollection)
+                Dim until As DateTime = DateTime.Now.AddSeconds(20)
+                Do
+                    Windows.Forms.Application.DoEvents()
+                Loop Until OnComPorts(devs.ToArray()).All(Function(d) d.IsConnected) OrElse DateTime.Now > until
+                Assert.IsTrue(OnComPorts(devs.ToArray()).All(Function(d) d.IsConnected AndAlso d.SupportedParameters.Length > 0), String.Join(", ", devs))
                 CloseForm3(form)
             End Using
         Finally
@@ -460,6 +650,52 @@ Public Class DevicesTests
                 If IO.Directory.Exists(folder) Then IO.Directory.Delete(folder, True)
             End Try
             Assert.AreEqual(0, _errors.Count, String.Join(vbLf, _errors))
+        End Using
+        IO.File.Delete("STANDARD.CFG")
+    End Sub
+
+    <Test, Timeout(60000)>
+    Public Sub InfraPyr_DeletingABackupReportsEachDeletedParameter()
+        Dim folder As String = IO.Path.Combine(IO.Path.GetTempPath(), "devicestests_infrapyr_delete")
+        Dim before As String = DALDATOR.MySettings.DllApiSettings.FolderPyr
+        DALDATOR.MySettings.DllApiSettings.FolderPyr = folder
+        Using form As New DALDATOR.Devices.Tools.InfraPyr()
+            form.Show()
+            Dim app = form.Controls("DevicePyrApp1")
+            Dim list = CType(app.Controls.Find("DeviceListComboBox1", True).Single(), Windows.Forms.ComboBox)
+            Dim delete = CType(app.Controls.Find("DevicePyrDeleteBackupAutoButton1", True).Single(), Windows.Forms.Button)
+            Dim until As DateTime = DateTime.Now.AddSeconds(20)
+            Do
+                Windows.Forms.Application.DoEvents()
+            Loop Until list.Items.OfType(Of Device)().Count() >= 3 OrElse DateTime.Now > until
+            Dim dev = list.Items.OfType(Of Device)().First()
+            list.SelectedItem = dev
+            Do
+                Windows.Forms.Application.DoEvents()
+            Loop Until delete.Enabled OrElse DateTime.Now > until
+            ' The device's backup, then its Delete: the report dialog counts the deleted parameters.
+            dev.RunPyrTask(Py.PyrTask.BackupAuto, Nothing, False, False)
+            Dim report As String = Nothing
+            Dim closer As EventHandler = Sub(sender, e)
+                                             Dim dlg = Windows.Forms.Application.OpenForms.OfType(Of DALDATOR.Devices.Forms.DevicePyrForm)().FirstOrDefault()
+                                             If dlg Is Nothing Then Return
+                                             Dim tv = dlg.Controls.Find("DevicePyrTreeView1", True).OfType(Of Windows.Forms.TreeView)().Single()
+                                             If tv.Nodes.Count > 0 AndAlso tv.Nodes(0).Text.Contains(" deleted,") Then report = tv.Nodes(0).Text
+                                             If report IsNot Nothing OrElse DateTime.Now > until Then dlg.Close()
+                                         End Sub
+            Try
+                Assert.AreEqual(1, IO.Directory.GetFiles(folder).Length, String.Join(vbLf, _errors))
+                until = DateTime.Now.AddSeconds(20)
+                AddHandler Windows.Forms.Application.Idle, closer
+                delete.PerformClick()
+                Assert.AreEqual(0, IO.Directory.GetFiles(folder).Length, String.Join(vbLf, _errors))
+                ' PYRO 10 has seven parameters that a backup holds (emi, trans, t90, start, end, unit, name).
+                StringAssert.EndsWith("(7 deleted, 0 error)", report)
+            Finally
+                RemoveHandler Windows.Forms.Application.Idle, closer
+                DALDATOR.MySettings.DllApiSettings.FolderPyr = before
+                If IO.Directory.Exists(folder) Then IO.Directory.Delete(folder, True)
+            End Try
         End Using
         IO.File.Delete("STANDARD.CFG")
     End Sub

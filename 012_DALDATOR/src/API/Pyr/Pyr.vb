@@ -178,12 +178,21 @@ Namespace API.Pyr
           Case Task.Load
             result = Load(file, t, onpyr)
           Case Task.Delete
+            Dim lines = IO.File.ReadAllLines(file)
             IO.File.Delete(file)
+            result = Report(task, file, t, lines, onpyr)
           Case Task.Print
             Print(file)
+            result = Report(task, file, t, IO.File.ReadAllLines(file), onpyr)
         End Select
       Catch ex As Exception
         result = ex.Message
+        ' A file that cannot be had (no backup to delete) is reported as a failed step.
+        Dim fe = NewArgs(task, file, t)
+        fe.bprogressed = True
+        fe.hresult = CType(Err.Err.ERROR_GENERAL, Err.Err.ERR)
+        fe.ErrorMessage = result
+        onpyr?.Invoke(fe)
       End Try
       e = NewArgs(task, file, t)
       e.bcompleted = True
@@ -244,6 +253,23 @@ Namespace API.Pyr
         If Raise(onpyr, e) Then Return Canceled()
       Next
       Return lasterror
+    End Function
+
+    ''' <summary>
+    ''' Reports each parameter of a deleted or printed file, as Save and Load report theirs.
+    ''' </summary>
+    Private Function Report(task As Task, file As String, t As Target, lines As String(), onpyr As OnPyrSaveLoadDelegate) As String
+      Dim number = 0
+      For Each line In lines
+        Dim eq = line.IndexOf("="c)
+        If line.StartsWith("[") OrElse eq < 1 Then Continue For
+        number += 1
+        Dim e = NewArgs(task, file, t)
+        e.bprogressed = True
+        e.eprogressed = New PyrProgressed With {.paramnumber = number, .paramname = line.Substring(0, eq), .paramcurvalue = line.Substring(eq + 1)}
+        If Raise(onpyr, e) Then Return Canceled()
+      Next
+      Return ""
     End Function
 
     Private Sub Print(file As String)
