@@ -121,7 +121,7 @@ Namespace DALDATOR.Devices.Forms
     Friend Sub UpatePresentationByDevice(dev As Device)
         UpatePresentationBySourceObject(dev)
         If dev IsNot Nothing AndAlso dev.Sensors IsNot Nothing Then
-            For Each sen As Sensor In dev.Sensors
+            For Each sen As Sensor In dev.Sensors.ToArray()
                 UpatePresentationBySourceObject(sen)
                 If Me.CancelDiscoverPending Then Exit For
             Next

@@ -513,7 +513,7 @@ Public Class DevicesTests
                     If disp IsNot Nothing AndAlso disp.ThresholdReadValue <> 0 Then seen(n).Add(disp.ThresholdReadValue)
                 Next
             Loop Until seen.Values.All(Function(v) v.Count >= 2) OrElse DateTime.Now > until
-            Assert.IsTrue(seen.Values.All(Function(v) v.Count >= 2), String.Join(vbLf, _errors))
+            Assert.IsTrue(seen.Values.All(Function(v) v.Count >= 2), String.Join(", ", seen.Select(Function(kv) kv.Key & ": " & kv.Value.Count)) & vbLf & String.Join(vbLf, _errors))
             CloseForm3(form)
         End Using
         IO.File.Delete("STANDARD.CFG")
