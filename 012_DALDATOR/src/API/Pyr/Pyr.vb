@@ -177,13 +177,10 @@ Namespace API.Pyr
             result = Save(file, t, sensors, onpyr)
           Case Task.Load
             result = Load(file, t, onpyr)
-          Case Task.Delete
+          Case Task.Delete, Task.Print
             Dim lines = IO.File.ReadAllLines(file)
-            IO.File.Delete(file)
+            If task = Task.Delete Then IO.File.Delete(file) Else Print(file, lines)
             result = Report(task, file, t, lines, onpyr)
-          Case Task.Print
-            Print(file)
-            result = Report(task, file, t, IO.File.ReadAllLines(file), onpyr)
         End Select
       Catch ex As Exception
         result = ex.Message
@@ -272,8 +269,7 @@ Namespace API.Pyr
       Return ""
     End Function
 
-    Private Sub Print(file As String)
-      Dim lines = IO.File.ReadAllLines(file)
+    Private Sub Print(file As String, lines As String())
       Using doc As New PrintDocument
         doc.DocumentName = IO.Path.GetFileName(file)
         AddHandler doc.PrintPage, Sub(sender, pe)
