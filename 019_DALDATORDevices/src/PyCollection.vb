@@ -10,6 +10,14 @@ Public MustInherit Class PyCollection(Of T)
     Inherits System.Collections.Generic.List(Of T)
     Implements Interfaces.IDisposable
 
+    ''' <summary>
+    ''' For Each walks a copy: the discovery, connect, read and DoEvents threads fill, empty and walk
+    ''' the same collection at once, and List's own enumerator throws once the list changed.
+    ''' </summary>
+    Public Shadows Function GetEnumerator() As IEnumerator(Of T)
+        Return DirectCast(ToArray(), IEnumerable(Of T)).GetEnumerator()
+    End Function
+
 #Region " DESTRUCTOR "
 
     ''' <summary>

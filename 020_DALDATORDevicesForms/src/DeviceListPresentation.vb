@@ -48,7 +48,7 @@ Namespace DALDATOR.Devices.Forms
     Friend Sub UpatePresentation()
         Dim upall As Boolean = False
         If PresentedDeviceCollection IsNot Nothing Then
-            For Each dev In PresentedDeviceCollection.ToArray()
+            For Each dev In PresentedDeviceCollection
                 Me.UpatePresentationByDevice(dev)
             Next
             upall = PresentedDeviceCollection.AllConnected
@@ -121,7 +121,7 @@ Namespace DALDATOR.Devices.Forms
     Friend Sub UpatePresentationByDevice(dev As Device)
         UpatePresentationBySourceObject(dev)
         If dev IsNot Nothing AndAlso dev.Sensors IsNot Nothing Then
-            For Each sen As Sensor In dev.Sensors.ToArray()
+            For Each sen As Sensor In dev.Sensors
                 UpatePresentationBySourceObject(sen)
                 If Me.CancelDiscoverPending Then Exit For
             Next
@@ -444,9 +444,9 @@ Namespace DALDATOR.Devices.Forms
                 Exit Sub
         End Select
 
-        ' While a discovery fills the collection, the tree is rebuilt at its completion, not
-        ' beside the discovery's thread.
-        If DiscoverRunning Then Exit Sub
+        ' While a discovery is asked for or fills the collection, the tree is rebuilt at its
+        ' completion, not beside the discovery's thread (which empties the collection first).
+        If DiscoverRunning OrElse DiscoverPending Then Exit Sub
         Me.UpatePresentation()
 
     End Sub
