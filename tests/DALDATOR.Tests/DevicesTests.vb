@@ -505,6 +505,8 @@ Public Class DevicesTests
                 Threading.Thread.Sleep(10)
             Next
             temps(3).Checked = True
+            ' The displays have their own time to read, as the tree had.
+            until = DateTime.Now.AddSeconds(20)
             Dim seen As New Dictionary(Of String, HashSet(Of Single)) From {{"01", New HashSet(Of Single)}, {"02", New HashSet(Of Single)}}
             Do
                 Windows.Forms.Application.DoEvents()
