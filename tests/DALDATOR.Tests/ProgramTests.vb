@@ -691,6 +691,22 @@ Public Class ProgramTests
     End Sub
 
     <Test>
+    Public Sub Series600Sensor_MeasuredRawSignal_IsItsHexAnswerAsANumber()
+        Dim port600 As Integer
+        Dim stub600 = StartStub("--series600", port600)
+        Dim dev As New Series600SensorDevice(New DaldatorTcpPort("127.0.0.1", port600))
+        OpenPort(dev.PORT)
+        Try
+            Dim e As New DALDATOR.Core.EventArgs.ParamMeasureEventArgs(0, 2000, 1) ' as the measurement asks each ticked parameter
+            dev.RawValue0Param.Measure(e)
+            Assert.AreEqual(107187.0F, e.MeasuredValue) ' R0 answers 0001A2B3
+        Finally
+            dev.Dispose()
+            stub600.Kill()
+        End Try
+    End Sub
+
+    <Test>
     Public Sub UppSpeaker_DoesNotAnswerR0_NoSeries600Found()
         Dim progress As New DiscoverAsyncProgress()
         Dim port As New DaldatorTcpPort("127.0.0.1", _tcpPort)

@@ -680,7 +680,7 @@ Public Class ViewerTests
     End Sub
 
     <Test>
-    Public Sub ViewerDialog_PrintPreviewFromItsFileMenuAsksForTheCommentAndShowsThePage()
+    Public Sub ViewerDialog_PrintPreviewFromItsFileMenuAsksForTheCommentAndShowsThePage_AndAFastPrintAfterItReachesThePrinter()
         Assume.That(Drawing.Printing.PrinterSettings.InstalledPrinters.Count > 0, "Mono previews only for an installed printer (.ci/run adds one)")
         Using dialog As DaldatorPointStreamTrendViewerDialog = OpenInViewerDialog(WriteDataLog(), New Runtime.CompilerServices.StrongBox(Of Integer))
             Dim item = dialog.MenuStrip.Items.OfType(Of ToolStripMenuItem).SelectMany(Function(m) m.DropDownItems.OfType(Of ToolMenuItemCarSystemFilePreview)).Single()
@@ -713,11 +713,17 @@ Public Class ViewerTests
                                     End Sub
             answer.Start()
             item.PerformClick()
-            answer.Dispose()
             CollectionAssert.IsEmpty(shown)
             Assert.AreEqual(1, asked)
             ' The preview shows the page (white) on its grey ground.
             Assert.Greater(pagePixels, 1000)
+            ' A fast print after the preview is a job of the printer (CUPS lists it).
+            Dim jobs = Function() Process.Start(New ProcessStartInfo("lpstat", "-W all -o") With {.UseShellExecute = False, .RedirectStandardOutput = True}).StandardOutput.ReadToEnd().Split(ChrW(10)).Length
+            Dim before As Integer = jobs()
+            dialog.MenuStrip.Items.OfType(Of ToolStripMenuItem).SelectMany(Function(m) m.DropDownItems.OfType(Of ToolMenuItemCarSystemFileFastPrint)).Single().PerformClick()
+            answer.Dispose()
+            CollectionAssert.IsEmpty(shown)
+            Assert.AreEqual(before + 1, jobs())
         End Using
     End Sub
 

@@ -691,13 +691,16 @@ Namespace Classes
 				.Width = 800
 				.Left = 0
 				.Top = 0
+				Dim printController As System.Drawing.Printing.PrintController = Me._PrintDocument.PrintController
 				Try
 					' FilePreviewed is True only while the preview is open. BeginPrint reads it to
-					' close the preview when there is nothing to print.
+					' close the preview when there is nothing to print. Mono's preview leaves its own
+					' PrintController on the document; the Finally gives the document's back.
 					Me._printPreviewed = True
 					.ShowDialog()
 				Finally
 					Me._printPreviewed = False
+					Me._PrintDocument.PrintController = printController
 				End Try
 			End With
 			Me.onPreviewFileClosedMethod(System.EventArgs.Empty)

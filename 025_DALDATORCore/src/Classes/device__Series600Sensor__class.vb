@@ -250,6 +250,11 @@ Namespace Classes
         Public Overrides Sub Measure(ByVal e As EventArgs.ParamMeasureEventArgs)
             MyBase.Measure(e)
         End Sub
+        Protected Overrides Function Measure__Answer2MeasuredValue_OnSuccess(ByVal e As EventArgs.ParamMeasureEventArgs) As Single
+            ' The hex answer is parsed as the load parses it.
+            If UppData.TryParse(e.PortResponse.Answer) Then e.MeasuredValue = CSng(UppData.CurValue)
+            Return e.MeasuredValue
+        End Function
 
         Public Overrides ReadOnly Property ParamSupported() As Boolean
             Get
