@@ -117,6 +117,21 @@ Public Class DeviceManagerTests
     End Sub
 
     <Test>
+    Public Sub RegistryReads_FromTwoThreadsAtOnce_GetTheValueThatIsThere()
+        ' as the wizard's refresh thread and its window read the same device keys at the same moment
+        writeUsbKey("FT123456", "USB Serial Converter")
+        Dim misses As Integer
+        Dim read As Threading.ThreadStart = Sub()
+                                                For i = 1 To 5000
+                                                    If RegistryEx.GetValue("HKEY_LOCAL_MACHINE\" & UsbKey & "\FT123456", "DeviceDesc") <> "USB Serial Converter" Then Threading.Interlocked.Increment(misses)
+                                                Next
+                                            End Sub
+        Dim other As New Threading.Thread(read)
+        other.Start() : read() : other.Join()
+        Assert.AreEqual(0, misses)
+    End Sub
+
+    <Test>
     Public Sub SetupDriverPackages_AreListedFromTheDriverPackageListsOfTheUsbDriversFolder()
         Dim inf = writeInf(IO.Path.Combine(folder, "usb drivers", "FTDI", "ftdiport.inf"), "FTDI", "6001")
         IO.File.WriteAllLines(IO.Path.Combine(folder, "usb drivers", "FTDI", "driverPackage.txt"), {"// FTDI serial converter", "x86=" & inf, "x64=" & inf})

@@ -467,8 +467,7 @@ Public Class ProgramTests
             manager.Measurement.MeasuringStart() ' goes on after the pause, in the same recording
             Threading.Thread.Sleep(300)
             Assert.AreEqual(1, startCount)
-            control.DeviceManager = Nothing ' its stop handler asks for a file name: saved below instead
-            manager.Measurement.MeasuringStop()
+            ClearAndStop(control, manager) ' its stop handler asks for a file name: saved below instead
             Dim saved = IO.Path.Combine(dir, "run.dl.txt")
             control.SaveOnlineFileAs(saved) ' as its stop handler does once a name is chosen, before it closes the online viewer
             control._online.Close()
@@ -509,8 +508,7 @@ Public Class ProgramTests
             manager.Measurement.MeasuringStart()
             Dim wasStarted = started.WaitOne(5000)
             Threading.Thread.Sleep(500)
-            control.DeviceManager = Nothing
-            manager.Measurement.MeasuringStop()
+            ClearAndStop(control, manager)
             Assert.IsTrue(wasStarted) ' the start handler ran to its end: both channels on their shared scale
             Assert.AreEqual(2, control._online.OsiChannelCount)
             Assert.Greater(control._online.OsiChannel(1).PointCount, 0)
@@ -518,6 +516,22 @@ Public Class ProgramTests
             IO.File.Delete(control.OnlineFilename)
         End Using
         IO.Directory.Delete(dir, True)
+    End Sub
+
+    ''' <summary>
+    ''' Clears the control's manager (and with it its stop handler) and stops the measurement at the end
+    ''' of a round, on the measurement's own thread after the control's handler, so that no later sample
+    ''' reaches the cleared control and no window is left open.
+    ''' </summary>
+    Private Shared Sub ClearAndStop(ByVal control As MeasurementControl, ByVal manager As DeviceManager)
+        Dim done As New Threading.ManualResetEvent(False)
+        AddHandler manager.Measurement.SampleCountChanged, Sub(s, e)
+                                                               If done.WaitOne(0) Then Return
+                                                               control.DeviceManager = Nothing
+                                                               manager.Measurement.MeasuringStop()
+                                                               done.Set()
+                                                           End Sub
+        Assert.IsTrue(done.WaitOne(5000))
     End Sub
 
     ''' <summary>

@@ -188,33 +188,38 @@ Public Class RegistryEx
         SubReg
     End Enum
 
+    Private Shared ReadOnly _readLock As New Object
+
     Private Shared Property Registry(hkey As String, Optional returnRes As WORK = WORK.None, Optional valueName As String = Nothing, Optional valueKind As RegistryValueKind = RegistryValueKind.DWord) As Object
         Get
-            Dim reg As RegistryKey = OpenSubKey(hkey, False)
-            Try
-                If reg Is Nothing Then
-                Else
-                    Select Case returnRes
-                        Case WORK.Value
-                            ' The key is closed before returning the value or names. Only the
-                            ' SubReg case hands the open key out.
-                            Dim v As String = CStr(reg.GetValue(valueName))
-                            reg.Close()
-                            reg = Nothing
-                            Return v
-                        Case WORK.SubKeyNames
-                            Dim r As String() = DirectCast(reg.GetSubKeyNames(), String())
-                            reg.Close()
-                            reg = Nothing
-                            Return r
-                        Case WORK.SubReg
-                            Return reg
-                    End Select
-                End If
-            Catch ex As Exception
-            End Try
-            ' Reached for an unknown hive, a missing key, WORK.None, or any caught exception.
-            Return Nothing
+            ' One read at a time: Mono's registry, read from two threads at once, misses values that are there.
+            SyncLock _readLock
+                Dim reg As RegistryKey = OpenSubKey(hkey, False)
+                Try
+                    If reg Is Nothing Then
+                    Else
+                        Select Case returnRes
+                            Case WORK.Value
+                                ' The key is closed before returning the value or names. Only the
+                                ' SubReg case hands the open key out.
+                                Dim v As String = CStr(reg.GetValue(valueName))
+                                reg.Close()
+                                reg = Nothing
+                                Return v
+                            Case WORK.SubKeyNames
+                                Dim r As String() = DirectCast(reg.GetSubKeyNames(), String())
+                                reg.Close()
+                                reg = Nothing
+                                Return r
+                            Case WORK.SubReg
+                                Return reg
+                        End Select
+                    End If
+                Catch ex As Exception
+                End Try
+                ' Reached for an unknown hive, a missing key, WORK.None, or any caught exception.
+                Return Nothing
+            End SyncLock
         End Get
 
 
