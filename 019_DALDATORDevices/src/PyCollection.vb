@@ -12,11 +12,16 @@ Public MustInherit Class PyCollection(Of T)
 
     ''' <summary>
     ''' For Each walks a copy: the discovery, connect, read and DoEvents threads fill, empty and walk
-    ''' the same collection at once, and List's own enumerator throws once the list changed.
+    ''' the same collection at once, and List's own enumerator throws once the list changed. The
+    ''' copy is taken, and items are added and removed, under one lock: List's ToArray beside an Add
+    ''' or a Remove threw or held Nothing in place of an item.
     ''' </summary>
     Public Shadows Function GetEnumerator() As IEnumerator(Of T)
-        Return DirectCast(ToArray(), IEnumerable(Of T)).GetEnumerator()
+        SyncLock _itemsLock
+            Return DirectCast(ToArray(), IEnumerable(Of T)).GetEnumerator()
+        End SyncLock
     End Function
+    Private Shared ReadOnly _itemsLock As New Object
 
 #Region " DESTRUCTOR "
 
@@ -258,7 +263,9 @@ Public MustInherit Class PyCollection(Of T)
         If MyBase.Contains(obj) Then
             Return False
         End If
-        MyBase.Add(obj)
+        SyncLock _itemsLock
+            MyBase.Add(obj)
+        End SyncLock
         If andTryToConnectIt AndAlso Not Me.ToPy(obj).IsConnected Then
             Me.ToPy(obj).Connect(throwExceptionOnFailedConnection)
         End If
@@ -420,7 +427,10 @@ Public MustInherit Class PyCollection(Of T)
     End Sub
 
     Public Overridable Shadows Function Remove(obj As T) As Boolean
-        Dim result As Boolean = MyBase.Remove(obj)
+        Dim result As Boolean
+        SyncLock _itemsLock
+            result = MyBase.Remove(obj)
+        End SyncLock
         Return result
     End Function
 

@@ -39,8 +39,9 @@ typedef struct {
   const char *items[9];            /* masked texts of a list parameter */
 } Param;
 
+/* Presenting a parameter lists every step from min to max: temp steps by 1, not 0.1 (25,001 entries took seconds). */
 static const Param params[] = {
-  {"temp", "temperature", "measured object temperature", "measurement", "ms", 1, T_FLT, 1, 1, ON_SEN, 0.1, 0, 2500, 0, "\xC2\xB0" "C", {0}},
+  {"temp", "temperature", "measured object temperature", "measurement", "ms", 1, T_FLT, 1, 1, ON_SEN, 1, 0, 2500, 0, "\xC2\xB0" "C", {0}},
   {"tint", "internal temperature", "temperature inside the device", "measurement", "tm", 1, T_FLT, 1, 1, ON_DEV, 0.1, -20, 100, 0, "\xC2\xB0" "C", {0}},
   {"emi", "emissivity", "emissivity of the measured object", "settings", "em", 0, T_FLT, 3, 0, ON_SEN, 0.001, 0.1, 1, 1, "", {0}},
   {"trans", "transmittance", "transmittance of a window in the optical path", "settings", "et", 0, T_FLT, 3, 0, ON_SEN, 0.001, 0.1, 1, 1, "", {0}},

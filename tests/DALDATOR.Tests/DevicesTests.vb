@@ -59,6 +59,31 @@ Public Class DevicesTests
         Assert.AreEqual(0, _errors.Count)
     End Sub
 
+    ''' <summary>The devices' loop asks AnyConnecting of the collection while a discovery or a
+    ''' removal empties it on another thread.</summary>
+    <Test>
+    Public Sub AnyConnecting_WhileAnotherThreadRemovesAndAddsADevice_ReadsEveryDeviceThatIsThere()
+        Dim found As Device() = OnComPorts(_devs.Discover())
+        Dim failed As Integer = 0
+        Dim until As DateTime = DateTime.Now.AddSeconds(1)
+        Dim reader As New Threading.Thread(
+            Sub()
+                Do While DateTime.Now < until
+                    Try
+                        Dim connecting As Boolean = _devs.AnyConnecting
+                    Catch ex As Exception
+                        failed += 1
+                    End Try
+                Loop
+            End Sub)
+        reader.Start()
+        Do While reader.IsAlive
+            _devs.Remove(found(0))
+            _devs.Add(found(0), False)
+        Loop
+        Assert.AreEqual(0, failed)
+    End Sub
+
     <Test>
     Public Sub Discover_AddsTheRedLabBoardsAsDevicesWithTheirInputsAndLinesAsSensors()
         Dim port As String = DALDATOR.AP3.RedLab.MySettings.LNG_REDLAB_PORT_NAME
