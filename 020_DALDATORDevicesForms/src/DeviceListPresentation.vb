@@ -4,7 +4,8 @@ Namespace DALDATOR.Devices.Forms
 ''' <summary>
 ''' Tree presentation of a device collection or a single device. Node creation is delegated to
 ''' handlers of the Required_* events, which hand the new node back through _newnode. All tree edits
-''' are marshalled onto the thread that owns Parent.
+''' are marshalled onto the thread that owns Parent, or while it has no window the control above
+''' it that has one (Invoker).
 ''' </summary>
 <System.ComponentModel.TypeConverter(GetType(System.ComponentModel.ExpandableObjectConverter))> Friend Class DeviceListPresentation
     Inherits DevicePresentation
@@ -65,10 +66,11 @@ Namespace DALDATOR.Devices.Forms
 
     Friend Sub ParentTreeViewReleaseNodes(saveselection As Boolean)
         If Parent Is Nothing Then Return
-        If Parent.InvokeRequired Then
+        Dim owner As Control = Invoker(Parent)
+        If owner?.InvokeRequired Then
             ' Called off the UI thread, this re-enters on the owning thread with the flag boxed as
             ' the WaitCallback state, then returns so the release runs only once.
-            Parent.Invoke(New WaitCallback(Sub(n As Object) ParentTreeViewReleaseNodes(CBool(n))), saveselection)
+            owner.Invoke(New WaitCallback(Sub(n As Object) ParentTreeViewReleaseNodes(CBool(n))), saveselection)
             Return
         End If
 
@@ -207,8 +209,9 @@ Namespace DALDATOR.Devices.Forms
     Public Event Required_ExpandAll(e As EventArgs)
     Protected Sub Raise_Required_ExpandAll(e As EventArgs)
         If Parent Is Nothing Then Return
-        If Parent.InvokeRequired Then
-            Parent.Invoke(New WaitCallback(Sub(ea As Object) Raise_Required_ExpandAll(ea)), e)
+        Dim owner As Control = Invoker(Parent)
+        If owner?.InvokeRequired Then
+            owner.Invoke(New WaitCallback(Sub(ea As Object) Raise_Required_ExpandAll(ea)), e)
         Else
             RaiseEvent Required_ExpandAll(e)
         End If
@@ -218,8 +221,9 @@ Namespace DALDATOR.Devices.Forms
     Public Event Required_FocusLastAddedNode(node As ITreeNodeEx)
     Protected Sub Raise_Required_FocusLastAddedNode(node As ITreeNodeEx)
         If Parent Is Nothing Then Exit Sub
-        If Parent.InvokeRequired Then
-            Parent.Invoke(New WaitCallback(Sub(n As Object) Raise_Required_FocusLastAddedNode(n)), node)
+        Dim owner As Control = Invoker(Parent)
+        If owner?.InvokeRequired Then
+            owner.Invoke(New WaitCallback(Sub(n As Object) Raise_Required_FocusLastAddedNode(n)), node)
         Else
             RaiseEvent Required_FocusLastAddedNode(node)
         End If
@@ -270,8 +274,9 @@ Namespace DALDATOR.Devices.Forms
         If Parent Is Nothing Then Return
 
 
-        If Parent.InvokeRequired Then
-            Parent.Invoke(New ThreadStart(AddressOf _devices2_SelectedParameterChanged_handler))
+        Dim owner As Control = Invoker(Parent)
+        If owner?.InvokeRequired Then
+            owner.Invoke(New ThreadStart(AddressOf _devices2_SelectedParameterChanged_handler))
         Else
             Dim Found As Boolean = False
             ' The parameter header is tried before the source object, so a parameter node wins
@@ -503,9 +508,10 @@ Namespace DALDATOR.Devices.Forms
     End Sub
     Friend Sub AddParameterNode(nodes As Object)
         If Parent Is Nothing Then Return
-        If Parent.InvokeRequired Then
+        Dim owner As Control = Invoker(Parent)
+        If owner?.InvokeRequired Then
             ' WaitCallback takes Object, so AddressOf resolves to this overload.
-            Parent.Invoke(New WaitCallback(AddressOf AddParameterNode), nodes)
+            owner.Invoke(New WaitCallback(AddressOf AddParameterNode), nodes)
         Else
             If ToolDeviceListSettings.ShowOption = Settings.DeviceListShowOption.ShowOnlyDevicesAndSensors Then Exit Sub
 
@@ -553,7 +559,9 @@ Namespace DALDATOR.Devices.Forms
     <System.Diagnostics.DebuggerNonUserCode()> _
     Friend Function GetSensorNodeByPy(py As Py) As Object
         Dim n_sen As ITreeNodeEx = Me.FindNodeByObject(py)
-        If n_sen Is Nothing Then
+        ' A sensor that a new discovery or a disposal took from its device meanwhile, on another
+        ' thread, has no device left to hang a node on, and gets none.
+        If n_sen Is Nothing AndAlso py.ToSensor.Device IsNot Nothing Then
             Raise_Required_NewSensorNodeRequired(New SourceObjectEventArgs(py))
             n_sen = _newnode
             _newnode = Nothing
@@ -572,8 +580,9 @@ Namespace DALDATOR.Devices.Forms
 
     Friend Sub AddSenNode(nodes As Object)
         If Parent Is Nothing Then Return
-        If Parent.InvokeRequired Then
-            Parent.Invoke(New WaitCallback(AddressOf AddSenNode), nodes)
+        Dim owner As Control = Invoker(Parent)
+        If owner?.InvokeRequired Then
+            owner.Invoke(New WaitCallback(AddressOf AddSenNode), nodes)
         Else
             nodes(0).Nodes.Add(nodes(1))
             Me.Raise_Required_ExpandAll(EventArgs.Empty)
@@ -617,8 +626,9 @@ Namespace DALDATOR.Devices.Forms
 
     Friend Sub AddDevNode(nodes As Object)
         If Parent Is Nothing Then Return
-        If Parent.InvokeRequired Then
-            Parent.Invoke(New WaitCallback(AddressOf AddDevNode), nodes)
+        Dim owner As Control = Invoker(Parent)
+        If owner?.InvokeRequired Then
+            owner.Invoke(New WaitCallback(AddressOf AddDevNode), nodes)
         Else
             ' With no port node, for example when SortByPort is off, the device goes to the tree
             ' root. The Contains test keeps a repeated call from adding it twice.
@@ -710,8 +720,9 @@ Namespace DALDATOR.Devices.Forms
     Private Delegate Sub UpdateNodeTextDelgate(node As ITreeNodeEx, thisobj As Object)
     Friend Sub UpdateNodeText(node As ITreeNodeEx, thisobj As Object)
         If Parent Is Nothing Then Exit Sub
-        If Parent.InvokeRequired Then
-            Parent.Invoke(New UpdateNodeTextDelgate(AddressOf Me.UpdateNodeText), node, thisobj)
+        Dim owner As Control = Invoker(Parent)
+        If owner?.InvokeRequired Then
+            owner.Invoke(New UpdateNodeTextDelgate(AddressOf Me.UpdateNodeText), node, thisobj)
         Else
             ' A Boolean forces the flag, Nothing clears it, and any other object sets it only on
             ' nodes presenting that exact object. Text is rebuilt only when the flag ends up True.
@@ -748,8 +759,9 @@ Namespace DALDATOR.Devices.Forms
     Friend Sub FindDeviceOrSensorNodeByText(nodes As Object, what_should_be_updated_string As String)
 
         If Parent Is Nothing Then Exit Sub
-        If Parent.InvokeRequired Then
-            Parent.Invoke(New FindDeviceOrSensorNodeByTextDelegate(AddressOf Me.FindDeviceOrSensorNodeByText), nodes, what_should_be_updated_string)
+        Dim owner As Control = Invoker(Parent)
+        If owner?.InvokeRequired Then
+            owner.Invoke(New FindDeviceOrSensorNodeByTextDelegate(AddressOf Me.FindDeviceOrSensorNodeByText), nodes, what_should_be_updated_string)
         Else
 
 
@@ -869,10 +881,11 @@ Namespace DALDATOR.Devices.Forms
 
     Friend Sub UpdateAllNodesSelectedNumber()
         If Parent Is Nothing Then Exit Sub
-        If Parent.InvokeRequired Then
+        Dim owner As Control = Invoker(Parent)
+        If owner?.InvokeRequired Then
             Try 'May be disposed.
                 ' Invoke throws when Parent is already disposed; the update is then dropped.
-                Parent.Invoke(New ThreadStart(AddressOf UpdateAllNodesSelectedNumber))
+                owner.Invoke(New ThreadStart(AddressOf UpdateAllNodesSelectedNumber))
             Catch ex As Exception
 
             End Try
@@ -960,8 +973,9 @@ Namespace DALDATOR.Devices.Forms
 
     Friend Sub AddPortNode(nodes As Object)
         If Parent Is Nothing Then Return
-        If Parent.InvokeRequired Then
-            Parent.Invoke(New WaitCallback(AddressOf AddPortNode), nodes)
+        Dim owner As Control = Invoker(Parent)
+        If owner?.InvokeRequired Then
+            owner.Invoke(New WaitCallback(AddressOf AddPortNode), nodes)
         Else
             ParentTreeView.Nodes.Add(nodes(0))
             Me.Raise_Required_ExpandAll(EventArgs.Empty)

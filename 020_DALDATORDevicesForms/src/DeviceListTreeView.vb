@@ -1079,11 +1079,13 @@ Partial Public Class DeviceListTreeView
                 If img Is Nothing Then Return
                 If ParentTreeView Is Nothing Then Return
 
-                ' An image is added to the owner's ImageList once per key. The add goes through
-                ' Invoke so it happens on the UI thread. The owner must have an ImageList.
-                If ParentTreeView.ImageList.Images.ContainsKey(imgkey) = False Then
-                    ParentTreeView.Invoke(New AddImageDelegate(AddressOf ParentTreeView.ImageList.Images.Add), imgkey, img)
-                End If
+                ' An image is added to the owner's ImageList once per key. The check and the add go
+                ' through Invoke so they happen on the UI thread (Mono's ImageList, read on another
+                ' thread while the UI thread adds, throws). The owner must have an ImageList.
+                Dim images As ImageList.ImageCollection = ParentTreeView.ImageList.Images
+                Dim add As New AddImageDelegate(Sub(key, image) If Not images.ContainsKey(key) Then images.Add(key, image))
+                Dim owner As Control = DevicePresentation.Invoker(ParentTreeView)
+                If owner?.InvokeRequired Then owner.Invoke(add, imgkey, img) Else add(imgkey, img)
                 If curkey <> imgkey Then
                     curkey = imgkey
                 End If

@@ -188,22 +188,24 @@ Public Class DevicePresentation
     Friend _eList As New List(Of RaiseEventArgs)
     ''' <summary>
     ''' Replays the events that IsHandleCreatedEx queued, in arrival order, once the parent has a
-    ''' handle. A replay can add items to _eList or remove them, and a List must not change while
-    ''' For Each walks it. So the loop handles one item, removes it if the replay has not already
-    ''' done so, and starts over until a pass finds nothing.
+    ''' handle. A replay can add items to _eList or remove them, and the raising threads change it
+    ''' meanwhile. So the loop takes the first item, replays it, removes it if the replay has not
+    ''' already done so, and starts over until the list is empty; _eList is read and changed only
+    ''' under its own lock, and no event is raised under it.
     ''' </summary>
     Private Sub _parent_HandleCreated(sender As Object, e As EventArgs) Handles _parent.HandleCreated
         Try
-            Dim repeat As Boolean
+            Dim ee As RaiseEventArgs
             Do
-                repeat = False
-                For Each ee As RaiseEventArgs In _eList
-                    Me.RaisePresentedObjectEvent(ee)
+                SyncLock _eList
+                    ee = _eList.FirstOrDefault()
+                End SyncLock
+                If ee Is Nothing Then Exit Do
+                Me.RaisePresentedObjectEvent(ee)
+                SyncLock _eList
                     _eList.Remove(ee)
-                    repeat = True
-                    Exit For
-                Next
-            Loop While repeat
+                End SyncLock
+            Loop
         Catch ex As Exception
             Py.HandleException(Me, ex)
         End Try
@@ -241,6 +243,8 @@ Public Class DevicePresentation
             ret = True
         End If
 
+        ' The raising threads and the replay share _eList: it is walked and changed under its lock.
+        SyncLock _eList
         If ret Then
             For Each dta In _eList
                 If dta.EventName = e.EventName Then
@@ -263,6 +267,7 @@ Public Class DevicePresentation
             Next
             _eList.Add(e)
         End If
+        End SyncLock
 
         Return ret
     End Function
@@ -1767,6 +1772,21 @@ Public Class DevicePresentation
     Friend Overridable Sub SetParentVisibleFalse()
         SetParentVisible(False)
     End Sub
+    ''' <summary>
+    ''' The control whose thread InvokeRequired and Invoke use for c, as .NET picks it: c, or while
+    ''' it has no window the nearest control above it that has one; Nothing while none has one, or
+    ''' once c is disposed (.NET leaves a disposed control no window), and the caller goes on
+    ''' itself. Mono asks only c's own window and keeps the thread that made it: a worker went on
+    ''' itself on the tree of a page not shown yet and could make its window there, and the UI
+    ''' thread, closing the form, waited for good in Invoke on a disposed tree whose window was a
+    ''' worker's (Mono only; on .NET this changes nothing).
+    ''' </summary>
+    Friend Shared Function Invoker(c As Control) As Control
+        Do Until c Is Nothing OrElse (c.IsHandleCreated AndAlso Not c.IsDisposed)
+            c = c.Parent
+        Loop
+        Return c
+    End Function
     ''' <summary>
     ''' Does nothing until the parent has a handle, or while the parent or this presentation is
     ''' disposing or disposed. Off the UI thread it calls itself again through Invoke. Enabled

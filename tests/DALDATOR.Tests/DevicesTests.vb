@@ -493,11 +493,17 @@ Public Class DevicesTests
             Dim list = CType(form.Controls("DeviceList1"), Windows.Forms.TabControl)
             WaitForTheDevicesOfForm3(CType(list, DALDATOR.Devices.Forms.Interfaces.IDevicePresentationTool))
             Dim selection = list.TabPages(2).Controls.OfType(Of DALDATOR.Devices.Forms.DeviceListTreeView)().Single()
-            Dim temp = CType(selection.Nodes(0), Windows.Forms.TreeNode).Nodes.Cast(Of DALDATOR.Devices.Forms.DeviceListTreeView.TreeNodeEx)().First(Function(n) n.ParameterHeader?.ShortName = "temp")
+            ' The selection page builds its nodes on its own thread once the devices are there.
+            Dim temp As DALDATOR.Devices.Forms.DeviceListTreeView.TreeNodeEx = Nothing
+            Dim until As DateTime = DateTime.Now.AddSeconds(20)
+            Do
+                Windows.Forms.Application.DoEvents()
+                temp = ShownNodes(selection).FirstOrDefault(Function(n) n.ParameterHeader?.ShortName = "temp")
+            Loop Until temp IsNot Nothing OrElse DateTime.Now > until
             temp.Checked = True
             ' The displays read the checked parameter over and over: the stand-in's temperature drifts.
             Dim seen As New HashSet(Of Single)
-            Dim until As DateTime = DateTime.Now.AddSeconds(20)
+            until = DateTime.Now.AddSeconds(20)
             Do
                 Windows.Forms.Application.DoEvents()
                 Dim disp = form.Controls("Displays1").Controls.Find("Displays1__DeviceParameterDisplayWithThresholds01", True).OfType(Of DALDATOR.Devices.Forms.DeviceParameterDisplayWithThresholds)().SingleOrDefault()
