@@ -1527,14 +1527,16 @@ Partial Public MustInherit Class Py
 
     ' Nothing runs while the port is blocked, while any instance in the collection is
     ' connecting, during or after disposal, or while QueuePresentSupportedParameters is still
-    ' adding items. A half-queued batch is therefore never started.
-    If IsPortBlocked OrElse AnyConnecting OrElse DoQueueList Is Nothing OrElse IsDisposing OrElse IsDisposed OrElse _busy_queuepresentsupportedparameters Then Exit Sub
+    ' adding items. A half-queued batch is therefore never started. The queue is read once:
+    ' Dispose may set it to Nothing on another thread while this pass runs.
+    Dim queue As DoEventQueueCollection = DoQueueList
+    If IsPortBlocked OrElse AnyConnecting OrElse queue Is Nothing OrElse IsDisposing OrElse IsDisposed OrElse _busy_queuepresentsupportedparameters Then Exit Sub
 
     Dim dql As New List(Of DoEventQueue)
     Dim dql2 As New List(Of DoEventQueue)
     ' Works on a new list. Items queued while this pass runs go into DoQueueList, not into dql,
     ' and wait for the next pass.
-    dql.AddRange(DoQueueList.ToArray())
+    dql.AddRange(queue.ToArray())
 
     For Each dq In dql
       If dq Is Nothing Then Continue For

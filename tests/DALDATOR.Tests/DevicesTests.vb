@@ -134,6 +134,35 @@ Public Class DevicesTests
         Assert.IsTrue(Single.Parse(read.ParameterReadValue.Replace(",", "."), Globalization.CultureInfo.InvariantCulture) > 0)
     End Sub
 
+    ''' <summary>Disposes itself when its pass asks IsDisposed, as a discovery or a close on another
+    ''' thread can dispose it right after the pass has found its queue set.</summary>
+    Private Class DisposedDuringItsPass : Inherits Device
+        Private _disposeAtCheck As Boolean
+        Public Sub New()
+            MyBase.New("COM1")
+        End Sub
+        Public Overrides ReadOnly Property IsDisposed As Boolean
+            Get
+                If Not _disposeAtCheck Then Return MyBase.IsDisposed
+                _disposeAtCheck = False
+                Dispose()
+                Return False
+            End Get
+        End Property
+        Public Sub Pass()
+            QueueReadParameterProperty("tint", API.Parameter.Parameter.ParameterProperty.ItemValu)
+            _disposeAtCheck = True
+            DoEvents()
+        End Sub
+    End Class
+
+    <Test>
+    Public Sub DoEvents_OfADeviceDisposedDuringItsPass_EndsThePassWithoutError()
+        Dim dev As New DisposedDuringItsPass()
+        Assert.DoesNotThrow(AddressOf dev.Pass)
+        Assert.IsTrue(dev.IsDisposed)
+    End Sub
+
     <Test>
     Public Sub SavePyrAndLoadPyr_RestoreTheParametersOfOneDevice()
         _devs.Discover()
