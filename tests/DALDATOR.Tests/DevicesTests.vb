@@ -135,11 +135,12 @@ Public Class DevicesTests
     End Sub
 
     ''' <summary>Disposes itself when its pass asks IsDisposed, as a discovery or a close on another
-    ''' thread can dispose it right after the pass has found its queue set.</summary>
+    ''' thread can dispose it right after the pass has found its queue set. Its port is one no other
+    ''' test uses, so no other collection blocks it, and nothing is queued, so no loop of its own starts.</summary>
     Private Class DisposedDuringItsPass : Inherits Device
         Private _disposeAtCheck As Boolean
         Public Sub New()
-            MyBase.New("COM1")
+            MyBase.New("COM9")
         End Sub
         Public Overrides ReadOnly Property IsDisposed As Boolean
             Get
@@ -150,7 +151,6 @@ Public Class DevicesTests
             End Get
         End Property
         Public Sub Pass()
-            QueueReadParameterProperty("tint", API.Parameter.Parameter.ParameterProperty.ItemValu)
             _disposeAtCheck = True
             DoEvents()
         End Sub
