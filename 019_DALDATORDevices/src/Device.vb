@@ -274,7 +274,9 @@ Public Class Device : Inherits Py
   ''' </summary>
   Protected Friend Overrides Sub DoEvents()
     MyBase.DoEvents()
-    For Each sen In Sensors.ToArray()
+    ' The collection's own copy, taken under its lock: List's ToArray beside a disposal's Remove
+    ' on another thread held Nothing in place of a sensor.
+    For Each sen In Sensors
       sen.DoEvents()
     Next
   End Sub
