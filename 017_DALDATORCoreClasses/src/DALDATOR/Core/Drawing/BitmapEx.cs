@@ -435,7 +435,7 @@ namespace DALDATOR.Core.Drawing
 				// continuously without per-row offsets.
 				for (int y = 0; y < BMD.Height; y++)
 				{
-					for (int x = 0; x < BMD.Width - 3; x++)
+					for (int x = 0; x < BMD.Width; x++)
 					{
 						*ptr = ByteArray[i_index]; ptr++;
 						*ptr = ByteArray[i_index+1]; ptr++;
@@ -510,17 +510,17 @@ namespace DALDATOR.Core.Drawing
 				byte * ptr = (byte *)((void *)(System.IntPtr)BMD.Scan0);
 				for (int y = 0; y < BMD.Height; y++)
 				{
-					for (int x = 0; x < BMD.Width - 3; x++)
+					for (int x = 0; x < BMD.Width; x++)
 					{
 						*ptr = BlueArray[ByteArray[i_index]]; 
 						ptr++;
 						i_index ++;
 						
-						*ptr = GreenArray[ByteArray[i_index+1]]; 
+						*ptr = GreenArray[ByteArray[i_index]]; 
 						ptr++;
 						i_index ++;
 						
-						*ptr = RedArray[ByteArray[i_index+2]]; 
+						*ptr = RedArray[ByteArray[i_index]]; 
 						ptr++;
 						i_index ++;
 					}
