@@ -258,6 +258,7 @@ namespace DALDATOR.Core.Classes
 					FileManager._FileClose -= new DALDATOR.Core.INTERFACEs.IFileManager._FileCloseEventHandler(_vFileManager_FileClose);
 					FileManager._FileNew -= new DALDATOR.Core.INTERFACEs.IFileManager._FileNewEventHandler(_vFileManager_FileNew);
 					FileManager.Dispose();
+					_vFileManager = null;
 				}
 
 				if (vFileManager!=null)
