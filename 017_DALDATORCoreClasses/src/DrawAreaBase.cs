@@ -1213,9 +1213,10 @@ namespace DALDATOR.Core.Classes
             IDrawObject[] Objects = ClipboardObjects;
             if (Objects == null) return false;
 
-            // SetDataObject with the array stores it under a format named after its type; paste
-            // relies on that format name containing the identifier.
-            Clipboard.SetDataObject(Objects);
+            // The DataObject stores the array under a format named after its type (Mono gives a bare
+            // array no format); paste relies on that format name containing the identifier. A copy
+            // (true) hands paste new objects, not the originals.
+            Clipboard.SetDataObject(new DataObject(Objects), true);
             OnDrawObjectEditted(new DrawObjectEdittedEventArgs(Objects, DrawObjectHandlingType.EditCopy));
 
             return true;
