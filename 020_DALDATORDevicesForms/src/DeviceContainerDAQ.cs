@@ -82,12 +82,12 @@ namespace DALDATOR.Devices.Forms
 
         protected override void AddChildren()
         {
-            // None and List modes refresh the existing children; only Grid mode uses the base
+            // Dock modes refresh the existing children; only Grid mode uses the base
             // insertion logic.
             switch (InsertControlMode)
             {
-                case DeviceContainerHostInsertControlMode.None:
-                case DeviceContainerHostInsertControlMode.List:
+                case DeviceContainerHostInsertControlMode.DockVertical:
+                case DeviceContainerHostInsertControlMode.DockHorizontal:
                     {
                         UpdateChildren();
                         break;
