@@ -69,13 +69,14 @@ namespace DALDATOR.Framework.Core.Classes
                     // Each channel is disposed and the foreach restarted, because disposing a
                     // channel can remove it from this list and modify it during enumeration. The
                     // loop ends only once an enumeration finds no item, so a channel that stays in
-                    // the list is disposed again on every pass and the loop never ends.
+                    // the list after disposal is removed from it explicitly.
                     while (restart)
                     {
                         restart = false;
                         foreach (DALDATOR.Framework.Core.INTERFACEs.IOsiChannel ch in this)
                         {
                             ch.Dispose();
+                            this.Remove(ch);
                             restart = true;
                             break;
                         }
@@ -195,9 +196,12 @@ namespace DALDATOR.Framework.Core.Classes
 
         protected override void SetItem(int index, DALDATOR.Framework.Core.INTERFACEs.IOsiChannel item)
         {
+            DALDATOR.Framework.Core.INTERFACEs.IOsiChannel oldItem = this[index];
             base.SetItem(index, item);
             // Keeps the display control's children in step with the list: a channel put into the
             // list is also placed on the control.
+            if (!object.ReferenceEquals(oldItem, item))
+                RemoveControl(oldItem);
             AddControl(item);
         }
 
