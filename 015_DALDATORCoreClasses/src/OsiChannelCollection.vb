@@ -41,6 +41,7 @@ Public Class OsiChannelCollection
                 restart = False
                 For Each _osiChannel In Me
                     DirectCast(_osiChannel, IDisposable).Dispose()
+                    Remove(_osiChannel)
                     restart = True
                     Exit For
                 Next
@@ -143,7 +144,9 @@ Public Class OsiChannelCollection
     End Sub
 
     Protected Overrides Sub SetItem(index As Integer, item As IOsiChannel)
+        Dim oldItem = Me(index)
         MyBase.SetItem(index, item)
+        If oldItem IsNot item Then Me.RemoveControl(oldItem)
         Me.AddControl(item)
     End Sub
 

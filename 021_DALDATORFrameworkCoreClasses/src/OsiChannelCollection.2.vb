@@ -54,12 +54,13 @@ Namespace DALDATOR.Framework.Core.Classes
             If disposing Then
                 ' Each pass disposes the first channel and restarts enumeration, since disposing
                 ' may remove it from this collection. The loop ends only when a pass finds no
-                ' items, so every channel's Dispose must take it out of the collection.
+                ' items, so a channel that its Dispose leaves here is removed explicitly.
                 Dim disposedOne As Boolean = True
                 Do While disposedOne
                     disposedOne = False
                     For Each channel As INTERFACEs.IOsiChannel In Me
                         channel.Dispose()
+                        Remove(channel)
                         disposedOne = True
                         Exit For
                     Next
@@ -194,7 +195,9 @@ Namespace DALDATOR.Framework.Core.Classes
         ''' Set the channel at the specify index to this collection and insert it into _osiControl if isvalid
         ''' </summary>
         Protected Overrides Sub SetItem(ByVal index As Integer, ByVal item As INTERFACEs.IOsiChannel)
+            Dim oldItem = Me(index)
             MyBase.SetItem(index, item)
+            If oldItem IsNot item Then RemoveControl(oldItem)
 
             AddControl(item)
         End Sub

@@ -74,6 +74,7 @@ Namespace DALDATOR.Framework.Core.Classes
                Do
                   For Each item As IOsiChannel In Me
                      DirectCast(item, IDisposable).Dispose()
+                     Remove(item)
                      Continue Do
                   Next
                   Exit Do
@@ -202,7 +203,9 @@ Namespace DALDATOR.Framework.Core.Classes
       End Sub
 
       Protected Overrides Sub SetItem(index As Integer, item As IOsiChannel)
+         Dim oldItem = Me(index)
          MyBase.SetItem(index, item)
+         If oldItem IsNot item Then RemoveControl(oldItem)
 
          AddControl(item)
       End Sub
