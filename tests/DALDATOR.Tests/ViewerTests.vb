@@ -771,4 +771,20 @@ Public Class ViewerTests
         End Using
     End Sub
 
+    <Test>
+    Public Sub DrawArea_CopyAndPasteAddAMovedCopyAndLeaveTheOriginal()
+        Dim area As New DALDATORDrawAreaFile
+        Using form As Form = ShowOffScreen(area)
+            Dim original As New DrawRectangle(10, 10, 30, 30)
+            area.AddNewDrawObject(original)
+            original.Selected = True
+            area.EditCopy()
+            area.EditPaste(50, 50)
+            Assert.AreEqual(2, area.DrawList.Count)
+            Dim pasted = area.DrawList.Items.Cast(Of IDrawObject)().Single(Function(o) o IsNot original)
+            Assert.IsTrue(pasted.PointInObject(65, 65))
+            Assert.IsTrue(original.PointInObject(15, 15) AndAlso Not original.PointInObject(65, 65))
+        End Using
+    End Sub
+
 End Class
