@@ -72,11 +72,11 @@ namespace DALDATOR.Core.Classes
                 // support flag is still checked.
                 foreach (DrawObject vDrawObject in vDrawObjects)
                 {
-                    ctrHelp(vCurProperty, ctrGetvalue(vCurProperty, vDrawObject), vDrawObject.SupportedProperties, vStartValue, ref vIsDefined, ref vIsSupported);
+                    ctrHelp(vCurProperty, ctrGetvalue(vCurProperty, vDrawObject), vDrawObject.SupportedProperties, vStartValue, ref vIsSupported, ref vIsDefined);
                 }
 
                 // The read-only state is taken from the first object only.
-                ctrSetCreatedProperty(vCurProperty, new DrawListProperty(vIsDefined, vIsSupported, ((IReadOnly)vDrawObjects[0]).ReadOnly, vStartValue));
+                ctrSetCreatedProperty(vCurProperty, new DrawListProperty(vIsSupported, vIsDefined, ((IReadOnly)vDrawObjects[0]).ReadOnly, vStartValue));
             }
         }
 
