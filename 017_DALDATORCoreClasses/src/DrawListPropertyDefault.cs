@@ -3,8 +3,8 @@ using System;
 namespace DALDATOR.Core.Classes
 {
 	/// <summary>
-	/// Holds a property value shared by the selected objects; Defined stays true only while all
-	/// read values agree.
+	/// Holds a property value shared by the selected objects; Defined marks a value that the
+	/// properties dialog applies to them.
 	/// </summary>
 	public class DrawListProperty
 	{
@@ -39,8 +39,8 @@ namespace DALDATOR.Core.Classes
 		}
 
 		/// <summary>
-		/// Called once per object: a value differing from the one kept makes the property
-		/// undefined.
+		/// Takes the dialog's value: one equal to the value kept makes the property undefined, as
+		/// there is nothing to apply; another one is kept as the new value.
 		/// </summary>
 		public void ReadValue(object value)
 		{
