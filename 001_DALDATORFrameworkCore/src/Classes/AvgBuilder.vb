@@ -104,11 +104,12 @@ Public Class AvgBuilder
         If Me.IsDisposed Then Throw New ObjectDisposedException(Me.GetType.Name)
         If _disly__values Is Nothing Then Throw New ObjectDisposedException("_disly__values")
         If _sampl__values Is Nothing Then Throw New ObjectDisposedException("_sampl__values")
-        ' GetAvg is not reentrant. The flag is cleared only on a normal return, so an exception
-        ' from the filter or an _AvgBuilt handler leaves it set, and every later call throws.
+        ' GetAvg is not reentrant. The flag is cleared on every exit, including an exception
+        ' from the filter or an _AvgBuilt handler.
         If _isBusy_getAvg Then Throw New ExErrorProgramingException(New Exception("GetAvg must sysnc calculated !"))
         _isBusy_getAvg = True
         GetAvg = 0
+        Try
 
         Select Case AvgMode
             Case Enums.AvgMode.SampleIntervall
@@ -168,7 +169,9 @@ Public Class AvgBuilder
                 GetAvg = _filterClass.GetAvg(value)
 
         End Select
+        Finally
         _isBusy_getAvg = False
+        End Try
         Return GetAvg
     End Function
     '------------------------------------------------------------------------------------------------
