@@ -19,7 +19,7 @@ Public Class t90Builder
 
             If _init = False Then
                 ' beim initialisieren die dauer zwischen sample ermitteln
-                _lastDurationSample2Sample = (CLng((Now - _lastDate).TotalMilliseconds) / 2)
+                _lastDurationSample2Sample = CLng((Now - _lastDate).TotalMilliseconds)
             End If
 
             If t90 = 0 Then Return sample
