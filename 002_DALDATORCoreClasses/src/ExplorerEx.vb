@@ -86,7 +86,10 @@ Public Class ExplorerEx
         ' False means no error if Control is already absent, so unregistering twice does not fail.
         k.DeleteSubKey("Control", False)
         Dim ctrl As RegistryKey = k.OpenSubKey("InprocServer32", True)
-        k.DeleteSubKey("CodeBase", False)
+        If Not (ctrl Is Nothing) Then
+            ctrl.DeleteValue("CodeBase", False)
+            ctrl.Close()
+        End If
         k.Close()
     End Sub
 
@@ -430,6 +433,11 @@ Public Class ExplorerEx
             _menuStrip.Visible = _menuStrip.Items.Count > 0
         Else
             _menuStrip.Visible = False
+        End If
+
+        If Not _menuItemsShortCutVisible Then
+            setShortCutNull(_menuStrip.Items)
+            setShortCutNull(Me.ContextMenuStrip.Items)
         End If
 
         ctrRemoveToolTipInfo(Me.ContextMenuStrip.Items)
@@ -1780,8 +1788,8 @@ Public Class ExplorerEx
                         End With
                     End If
 
-                    If IO.File.Exists(fullFilename) Then
-                        fileSizeText = FileEx.GetFileSize(fullFilename)
+                    If IO.File.Exists(saveFullFilename) Then
+                        fileSizeText = FileEx.GetFileSize(saveFullFilename)
                     End If
 
                     If Me.StatusSampleRateVisible Then
