@@ -341,6 +341,7 @@ Namespace AP3
                 AddHandler DALDATOR.API.Parameter.Parameter.AP3DLL_ReadForbiddenParameters, AddressOf APNDLL_ReadForbiddenParameters
                 AddHandler DALDATOR.API.File.File.AP3DLL_FileStreamLoadBegin, AddressOf APNDLL_FileStreamLoadBegin
                 AddHandler DALDATOR.API.File.File.AP3DLL_FileStreamLoading, AddressOf APNDLL_FileStreamLoading
+                AddHandler DALDATOR.API.File.File.AP3DLL_FileStreamSaveBegin, AddressOf APNDLL_FileStreamSaveBegin
                 AddHandler DALDATOR.API.File.File.AP3DLL_FileStreamSaving, AddressOf APNDLL_FileStreamSaving
                 ' This is logged only by the construction that attached the handlers.
                 DALDATOR.MyLogger.DllApiDebugger.WriteLine("DALDATOR.AP3.DLL binded ...")
