@@ -236,7 +236,9 @@ Namespace AP3
                 Return False
             End If
             Dim prm = GetRedLabParameter(parameter_name, port, devadr, devbaud, senadr, ponfound)
-            result = prm.ReadParamMaskBySettings(val2msk)
+            If prm IsNot Nothing Then
+                result = prm.ReadParamMaskBySettings(val2msk)
+            End If
             If Not String.IsNullOrEmpty(_errormessage) Then
                 result = _errormessage
             End If
@@ -373,7 +375,7 @@ Namespace AP3
             For Each rvv In rlist
                 Dim dv As API.Discover.DiscoverModule.devset = RL.SensorsSettings(0)
                 If senno > 0 Then
-                    senadr = RL.SensorsSettings(senno, prm.IsDIO, prm.IsAI)
+                    sv = RL.SensorsSettings(senno, prm.IsDIO, prm.IsAI)
                 End If
                 Dim rreq = New API.Cfg.Cfg.ReloadRequiredEventArgs(devno, senno, bhasdigits, bneedsunit, parameter_name, newvalue, rvv, dv, sv)
                 pReloadRequired(rreq)
@@ -411,7 +413,7 @@ Namespace AP3
             End If
 
             Dim RL As RedLab = FindRedLabBySettings(devadr)
-            If Not String.IsNullOrEmpty(_errormessage) Then
+            If RL Is Nothing OrElse Not String.IsNullOrEmpty(_errormessage) Then
                 Return Nothing
             End If
             Return RL.FindSupportedParameterByShortName(parameter_name)
@@ -610,7 +612,11 @@ Namespace AP3
                 End If
                 Me._senadr = senadr
                 Me._masked = bmasked
-                Me.Value = newvalue
+                Try
+                    Me.Value = newvalue
+                Catch ex As Exception
+                    _errormessage = ex.Message
+                End Try
                 If String.IsNullOrEmpty(_errormessage) Then
                     Return ReadPropertyValue(senadr, API.Parameter.Parameter.ParameterProperty.param_value, bmasked)
                 Else
@@ -1014,12 +1020,12 @@ Namespace AP3
                 Set(newvalue As String)
                     Select Case Me._paramenum
                         Case RedLabParameterName.RL_name, RedLabParameterName.RL_sn, RedLabParameterName.RL_fw : Throw New NotSupportedException
-                        Case RedLabParameterName.ai_inputmode : _redlab.AInputMode = [Enum].Parse(GetType(AInputMode), newvalue)
+                        Case RedLabParameterName.ai_inputmode : _redlab.AInputMode = [Enum].Parse(GetType(AInputMode), If(Masked, newvalue, AInputModeList(CInt(newvalue))))
                         ' Only stores the range; it takes effect at the next reading of that
                         ' channel.
-                        Case RedLabParameterName.ai_range : _ai_range(iAI) = [Enum].Parse(GetType(Range), newvalue)
+                        Case RedLabParameterName.ai_range : _ai_range(iAI) = [Enum].Parse(GetType(Range), If(Masked, newvalue, AInputRangeList(CInt(newvalue))))
                         Case RedLabParameterName.ai_reading : Throw New NotSupportedException
-                        Case RedLabParameterName.io_direction : _redlab.DIOdirection(iDIO) = [Enum].Parse(GetType(DigitalPortDirection), newvalue)
+                        Case RedLabParameterName.io_direction : _redlab.DIOdirection(iDIO) = [Enum].Parse(GetType(DigitalPortDirection), If(Masked, newvalue, DIODirectionList(CInt(newvalue))))
                         Case RedLabParameterName.io_state : _redlab.DO(iDIO, [Enum].Parse(GetType(DigitalLogicState), newvalue))
 
                     End Select
@@ -1042,8 +1048,11 @@ Namespace AP3
                             If diostateprm Is Nothing Then
                                 Return True
                             Else
-                                Return CInt([Enum].Parse(GetType(DigitalPortDirection),
-                                                       CStr(diostateprm.ReadPropertyValue(senadr, API.Parameter.Parameter.ParameterProperty.param_value, Masked)))) =
+                                Dim dirval = CStr(diostateprm.ReadPropertyValue(senadr, API.Parameter.Parameter.ParameterProperty.param_value, Masked))
+                                If Not Masked Then
+                                    dirval = DIODirectionList(CInt(dirval))
+                                End If
+                                Return CInt([Enum].Parse(GetType(DigitalPortDirection), dirval)) =
                                                        DigitalPortDirection.DigitalOut
                             End If
                         Case Else
