@@ -243,12 +243,12 @@ Public Class PointStreamViewerDataLogger
         End If
 
         Dim writerOpenedByMe As Boolean = False
-        If Not Me.IsWriterOpen Then
-            Me.OpenStreamWriter(osiControl, targetFullFilename)
-            writerOpenedByMe = True
-        End If
 
         Try
+            If Not Me.IsWriterOpen Then
+                Me.OpenStreamWriter(osiControl, targetFullFilename)
+                writerOpenedByMe = True
+            End If
             Dim channelCount As Integer
             Dim sampleCount As Integer
             Dim startDate As Date
@@ -275,6 +275,8 @@ Public Class PointStreamViewerDataLogger
             rangeXcorrected = New RangeF(startSampleNr, endSampleNr)
             ' Puts the range in ascending order.
             If rangeXcorrected.Diff < 0 Then rangeXcorrected = rangeXcorrected.Reverse
+            startSampleNr = CInt(rangeXcorrected.Min)
+            endSampleNr = CInt(rangeXcorrected.Max)
             'since data logger data file contains not only data but time, a sample must exist(no real)
             If Not rangeXfromFile.Contains(startSampleNr) Then Throw New ArgumentOutOfRangeException("startSampleNr")
             'since data logger data file contains not only data but time, a sample must exist(no real)
@@ -381,15 +383,16 @@ Public Class PointStreamViewerDataLogger
             rangeYarray(index).Max = CDbl(messageStringArray(5)(index))
             rangeYunitArray(index) = messageStringArray(6)(index)
             rangeYnameArray(index) = messageStringArray(7)(index)
-            penArray(index) = New Pen(System.Drawing.Color.FromArgb(CInt(messageStringArray(8)(index))))
-            uniqueArray(index) = CType(CInt(messageStringArray(9)(index)), Enums.UniqueState)
+            If messageStringArray(8)(index) <> "" Then penArray(index) = New Pen(System.Drawing.Color.FromArgb(CInt(messageStringArray(8)(index))))
+            If messageStringArray(9)(index) <> "" Then uniqueArray(index) = CType(CInt(messageStringArray(9)(index)), Enums.UniqueState)
         Next
         Me._rangeXstartDate = startDate
 
         Me._readerSampleCount = samplesCount
 
-        ' Block 10 is read as attached values only when the last block's first entry holds no ';'.
-        If messageStringArray.Length > 10 AndAlso messageStringArray(messageStringArray.Length - 1).Length > 0 AndAlso Not messageStringArray(messageStringArray.Length - 1)(0).Contains(_splittChar) Then
+        ' Block 10 is read as attached values when all fifteen blocks are present, or when the last
+        ' block's first entry holds no ';'.
+        If messageStringArray.Length > 14 OrElse (messageStringArray.Length > 10 AndAlso messageStringArray(messageStringArray.Length - 1).Length > 0 AndAlso Not messageStringArray(messageStringArray.Length - 1)(0).Contains(_splittChar)) Then
 
             'attached
             Array.Resize(attachedValueArray, messageStringArray(10).Length)
@@ -398,10 +401,11 @@ Public Class PointStreamViewerDataLogger
             Next
         End If
 
-        ' Flag blocks are taken to be the last four blocks, recognised by a ';' in their first
-        ' entries. Names, values, texts and visibility are split per channel and paired by
-        ' position.
-        If messageStringArray.Length > 3 AndAlso messageStringArray(messageStringArray.Length - 1).Length > 0 AndAlso messageStringArray(messageStringArray.Length - 1)(0).Contains(_splittChar) AndAlso messageStringArray(messageStringArray.Length - 2).Length > 0 AndAlso messageStringArray(messageStringArray.Length - 2)(0).Contains(_splittChar) AndAlso messageStringArray(messageStringArray.Length - 3).Length > 0 AndAlso messageStringArray(messageStringArray.Length - 3)(0).Contains(_splittChar) AndAlso messageStringArray(messageStringArray.Length - 3).Length > 0 AndAlso messageStringArray(messageStringArray.Length - 4)(0).Contains(_splittChar) Then
+        ' Flag blocks are taken to be the last four blocks, recognised when at least the fourteen
+        ' blocks the writer writes without attached values are present with a filled first flag
+        ' entry, or by a ';' in their first entries. Names, values, texts and visibility are split
+        ' per channel and paired by position.
+        If (messageStringArray.Length > 13 AndAlso messageStringArray(messageStringArray.Length - 1).Length > 0 AndAlso messageStringArray(messageStringArray.Length - 1)(0) <> "") OrElse (messageStringArray.Length > 3 AndAlso messageStringArray(messageStringArray.Length - 1).Length > 0 AndAlso messageStringArray(messageStringArray.Length - 1)(0).Contains(_splittChar) AndAlso messageStringArray(messageStringArray.Length - 2).Length > 0 AndAlso messageStringArray(messageStringArray.Length - 2)(0).Contains(_splittChar) AndAlso messageStringArray(messageStringArray.Length - 3).Length > 0 AndAlso messageStringArray(messageStringArray.Length - 3)(0).Contains(_splittChar) AndAlso messageStringArray(messageStringArray.Length - 3).Length > 0 AndAlso messageStringArray(messageStringArray.Length - 4)(0).Contains(_splittChar)) Then
             'flags
             Dim flagList As New List(Of OsiFlagData())
             For channelIndex As Integer = 0 To channelCount - 1
@@ -410,9 +414,14 @@ Public Class PointStreamViewerDataLogger
                 Dim flagTextArray As String() = messageStringArray(messageStringArray.Length - 2)(channelIndex).Split(_splittChar)
                 Dim flagVisibleArray As String() = messageStringArray(messageStringArray.Length - 1)(channelIndex).Split(_splittChar)
                 Dim flagList2 As New List(Of OsiFlagData)
-                For flagIndex As Integer = 0 To flagNameArray.Length - 1
-                    flagList2.Add(New OsiFlagData(flagNameArray(flagIndex), CSng(flagValueArray(flagIndex)), flagTextArray(flagIndex), CType(Nothing, Bitmap), CBool(flagVisibleArray(flagIndex)), Enums.OsiFlagParam.All))
-                Next
+                ' A channel stored without flags gets the temperature flags.
+                If flagNameArray.Length > 1 OrElse flagNameArray(0) <> "" Then
+                    For flagIndex As Integer = 0 To flagNameArray.Length - 1
+                        flagList2.Add(New OsiFlagData(flagNameArray(flagIndex), CSng(flagValueArray(flagIndex)), flagTextArray(flagIndex), CType(Nothing, Bitmap), CBool(flagVisibleArray(flagIndex)), Enums.OsiFlagParam.All))
+                    Next
+                Else
+                    flagList2.AddRange(OsiFlagCollection.TemperaturFlags.ToArray)
+                End If
                 flagList.Add(flagList2.ToArray)
             Next
             flagArray = flagList.ToArray
