@@ -5,6 +5,7 @@ Public Class DataLoggerReader
     Private _streamReader As StreamReader
     Private _isDisposed As Boolean
     Private _headerLinecounter As Integer
+    Private _lineCounter As Integer
 
     Public Sub New()
     End Sub
@@ -33,6 +34,7 @@ Public Class DataLoggerReader
 
     Public Sub Open(fullFilename As String)
         Me._streamReader = New StreamReader(fullFilename)
+        Me._lineCounter = 0
     End Sub
     Public Sub Close()
         If Me._streamReader IsNot Nothing Then
@@ -49,9 +51,11 @@ Public Class DataLoggerReader
     Public Function ReadHeader() As String()()
         If Not Me.IsOpen Then Throw New Exception("Reader closed")
 
-        Dim currentFilePosition As Long = Me._streamReader.BaseStream.Position
+        Dim currentLinePosition As Integer = Me._lineCounter
 
         Me._streamReader.BaseStream.Seek(0, SeekOrigin.Begin)
+        Me._streamReader.DiscardBufferedData()
+        Me._lineCounter = 0
         Me._headerLinecounter = 0
         Dim headerLineCount As Integer = CInt(readHeaderLine())
 
@@ -70,7 +74,14 @@ Public Class DataLoggerReader
 
         ' The position is restored only when it was not 0. A first call leaves the reader just
         ' past the header, so the next ReadSample returns the first sample line.
-        If currentFilePosition <> 0 Then Me._streamReader.BaseStream.Seek(currentFilePosition, SeekOrigin.Begin)
+        If currentLinePosition <> 0 Then
+            Me._streamReader.BaseStream.Seek(0, SeekOrigin.Begin)
+            Me._streamReader.DiscardBufferedData()
+            Me._lineCounter = 0
+            While Me._lineCounter < currentLinePosition AndAlso Me._streamReader.ReadLine() IsNot Nothing
+                Me._lineCounter += 1
+            End While
+        End If
 
         Return headerLineArrayList.ToArray
     End Function
@@ -81,6 +92,7 @@ Public Class DataLoggerReader
     End Function
 
     Private Function readLine() As String
+        Me._lineCounter += 1
         Return Trim(Me._streamReader.ReadLine())
     End Function
 
@@ -93,6 +105,7 @@ Public Class DataLoggerReader
 
         'readLine
         Dim lineString As String = Me._streamReader.ReadLine()
+        Me._lineCounter += 1
 
         ' End of file means the header's sample count promised more lines than were written.
         If lineString Is Nothing Then
