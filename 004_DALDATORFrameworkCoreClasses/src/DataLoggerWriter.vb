@@ -213,9 +213,9 @@ Public Class DataLoggerWriter_
 #Region "Open/Close"
   Public Sub Open(ByVal fullFilename As String)
 
-    _streamWriter = New StreamWriter(fullFilename)
+    Dim stream As Stream = New FileStream(fullFilename, FileMode.Create, FileAccess.Write)
 
-    Dim stream As Stream = New FileStream(fullFilename, FileMode.Open, FileAccess.Write)
+    _streamWriter = New StreamWriter(stream)
     Dim formatter As IFormatter = New BinaryFormatter
     Dim e As FileSerializationEventArgs = New FileSerializationEventArgs(formatter, stream, fullFilename)
   End Sub
