@@ -59,6 +59,7 @@ Implements IPointStreamDemo
     ''' </summary>
     Public Overridable Sub Open(ByVal sender As IPointStreamViewerOffline, ByVal demoData As OsiDemoData) Implements IPointStreamDemo.Open
     Dim success As Boolean = False
+    _closeRquired = False
     _demoData = demoData
     _sender = sender
 
@@ -74,6 +75,7 @@ Implements IPointStreamDemo
       success = True
     Finally
       If Not success Then
+        If _reader IsNot Nothing Then _reader.CloseStreamReader()
         If _demoData IsNot Nothing Then
           DirectCast(_demoData, OsiOpenData).Dispose()
           _demoData = Nothing
@@ -108,6 +110,10 @@ Implements IPointStreamDemo
       _progressThread = Thread.CurrentThread
 
         Thread.Sleep(300)
+      If _closeRquired Then
+        success = True
+        Exit Sub
+      End If
 
       ' There is no exit condition: after the last sample the file is reopened and replayed from
       ' the start.
@@ -121,9 +127,10 @@ Implements IPointStreamDemo
         For sampleNumber As Integer = 1 To _offlineData.SampleCount
           ' Pause is checked only between samples. The wait ends when SetPaused(False) signals the
           ' event.
-          If PauseRequired Then
+          Dim pauseEvent As AutoResetEvent = _autoResetEvent
+          If pauseEvent IsNot Nothing Then
             _paused = True
-            _autoResetEvent.WaitOne()
+            pauseEvent.WaitOne()
             _paused = False
           End If
           For channelNumber As Integer = 1 To DirectCast(_offlineData, OsiOpenData).ChannelCount
@@ -154,7 +161,13 @@ Implements IPointStreamDemo
                   Dim time As DateTime = DateTime.Now
                   time = time.AddMilliseconds(diff)
                   While time > DateTime.Now
+                    _progressing = True
                     RaiseEvent _Progress(Me, New PointStreamViewerDemoProgressEventArgs(channelNumber, sampleNumber, time1))
+                    _progressing = False
+                    If _closeRquired Then
+                      success = True
+                      Exit Sub
+                    End If
                     Basics.Sleep(1, DemoData.SleepMode)
                   End While
                 End If
@@ -188,7 +201,7 @@ Implements IPointStreamDemo
     End Try
   End Sub
   ''' <summary>
-  ''' Does nothing when playback is not running, and then _End is not raised.
+  ''' When playback has not started yet, only flags the close; the worker then stops as it starts and raises _End.
   ''' </summary>
   Public Overridable Sub Close() Implements IPointStreamDemo.Close
     If IsBusy Then
@@ -202,6 +215,8 @@ Implements IPointStreamDemo
         abortThreadSync()
         fireEndEvent()
       End If
+    Else
+      _closeRquired = True
     End If
   End Sub
   Private Sub abortThreadSync()
@@ -280,9 +295,10 @@ Implements IPointStreamDemo
       For n1 As Integer = 1 To DirectCast(_offlineData, OsiOpenData).ChannelCount
         With (DirectCast(_offlineData, OsiOpenData).RangeYarray(n1 - 1))
           ' Widens each channel's Y range by a tenth of Diff on each side. With Diff 100, Max 100
-          ' becomes 110. Diff is read again after Max changes.
-          .Max += .Diff * 0.1
-          .Min -= .Diff * 0.1
+          ' becomes 110. Diff is read once before either bound changes.
+          Dim widen As Double = .Diff * 0.1
+          .Max += widen
+          .Min -= widen
         End With
       Next n1
       Return New OsiOnlineData(Me)
