@@ -33,6 +33,7 @@ Public Class RoiDReader
 
         ' The header pass read to the end of the file, so a fresh reader restarts at the top. The
         ' header line is then skipped so the first ReadLine returns sample 0.
+        IPointStreamReader_CloseStreamReader()
         Me._StreamReader = New StreamReader(Me._FullFilename)
         Me._StreamReader.ReadLine()
         ' Starting at -1 makes the first request for sample 0 read a line.
@@ -132,10 +133,10 @@ Public Class RoiDReader
             readLine = Me._StreamReader.ReadLine()
 
             ' The first line gives startDate and the last gives endDate. Middle dates are
-            ' discarded. With a single sample line, only the first branch runs, so endDate keeps
-            ' its incoming value.
+            ' discarded. With a single sample line, endDate is set to startDate.
             If samplesCount = 1 Then
                 analyseReadLine_Sample(readLine, startDate, sampleValueArray)
+                If Me._StreamReader.EndOfStream Then endDate = startDate
             ElseIf Me._StreamReader.EndOfStream Then
                 analyseReadLine_Sample(readLine, endDate, sampleValueArray)
             Else
@@ -240,6 +241,7 @@ Public Class RoiDReader
     Dim _IsDisposed As Boolean
     Protected Overridable Sub Dispose(disposing As Boolean)
         If Not Me._IsDisposed Then
+            If disposing Then IPointStreamReader_CloseStreamReader()
         End If
         Me._IsDisposed = True
     End Sub
