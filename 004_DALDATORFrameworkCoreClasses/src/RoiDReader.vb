@@ -263,7 +263,7 @@ Partial Class RoiDReader
         ' Parsing uses the current culture.
         [date] = DateTime.Parse(String.Format("{0} {1}", itemArray(0), itemArray(1)))
         ' Mid is 1-based, so characters 6 to 8 of the third column become milliseconds, e.g.
-        ' "00042.125" adds 125 ms. A shorter column yields "", and CDbl then throws.
+        ' "36000250" adds 250 ms. A shorter column yields "", and CDbl then throws.
         [date] = [date].AddMilliseconds(CDbl(Mid(itemArray(2), 6, 3)))
 
     End Sub
