@@ -57,6 +57,7 @@ Public Class i12Demo
     Friend WithEvents _i12Reader As i12Reader
 
     Friend _ProgressThread As Thread
+    Private _CloseRequested As Boolean
     ''' <summary>
     '''     Fully qualified filename
     ''' </summary>
@@ -89,14 +90,21 @@ Public Class i12Demo
 
         ' The filename must be set before the work item is queued, because the worker reads it.
         Me._i12FullFilename = i12FullFilename
+        Me._CloseRequested = False
         ThreadPool.QueueUserWorkItem(AddressOf ProgressMethod)
     End Sub
 
     Friend Sub ProgressMethod()
         Try
-            ' IsBusy is False until this line runs, so a Close issued right after Open returns
-            ' without aborting.
-            Me._ProgressThread = Thread.CurrentThread
+            ' IsBusy is False until this line runs; a Close issued before it is seen here and
+            ' ends the worker at once.
+            SyncLock Me
+                Me._ProgressThread = Thread.CurrentThread
+                If Me._CloseRequested Then
+                    Me._i12Reader = Nothing
+                    Return
+                End If
+            End SyncLock
 
             Thread.Sleep(300)
 
@@ -132,7 +140,9 @@ Public Class i12Demo
                 Me._i12Reader = Nothing
             End If
 
-            Me._ProgressThread = Nothing
+            SyncLock Me
+                Me._ProgressThread = Nothing
+            End SyncLock
             Me._i12FullFilename = Nothing
         End Try
     End Sub
@@ -155,10 +165,15 @@ Public Class i12Demo
 
     Public Overridable Sub Close()
         ' When nothing is replaying, Close returns early and _End is not raised.
-        If Not Me.IsBusy Then Exit Sub
+        Dim progressThread As Thread
+        SyncLock Me
+            Me._CloseRequested = True
+            If Not Me.IsBusy Then Exit Sub
+            progressThread = Me._ProgressThread
+        End SyncLock
 
-        ' Abort Progess-thread
-        Me._ProgressThread.Abort()
+        ' Abort Progess-thread outside the lock, which the worker's Finally takes
+        progressThread.Abort()
 
         ' Ensure that all evens wasn't executed
         Dim timeOut As Date = Date.Now.AddMilliseconds(5000)
