@@ -71,9 +71,9 @@ Partial Public Class i12Reader
 
     Public Sub Close()
 
-        ' IsOpend is also false when the temporary file no longer exists. In that case this
-        ' returns before FileClose runs.
-        If Not IsOpend Then
+        ' Only a missing file number returns early, so the file number is still closed when the
+        ' temporary file no longer exists.
+        If _FileNr <= 0 Then
             Return
         End If
 
@@ -291,7 +291,7 @@ Partial Public Class i12Reader
     Public Function ReadMinimum(ByVal deviceNr As Integer) As Single Implements INTERFACEs.Ii12Reader.ReadMinimum
 
         If deviceNr = 3 AndAlso IsPI6000() Then
-            Return 10000
+            Return 0
         End If
 
         Dim value As Single
@@ -323,7 +323,7 @@ Partial Public Class i12Reader
         offset = offset + 16 * (deviceNr - 1)
         Seek(_FileNr, offset)
         FileGet(_FileNr, value, , False)
-        If value = "E" Then
+        If Trim(value) = "E" Then
             value = ""
         End If
         value = Trim(value)
@@ -586,7 +586,7 @@ Partial Public Class i12Reader
 
             For sampleNr As Integer = startSampleNr To endSampleNr
 
-                _ProgressData.SetValue(sampleNr)
+                _ProgressData.SetValue(sampleNr - startSampleNr + 1)
 
                 For channelNr As Integer = 1 To header.DevicesNrs
                     ' Samples are read raw (ccPI6000 False), so PI6000 data is written in its
@@ -798,8 +798,8 @@ Partial Public Class i12Reader
             End If
 
             .Add("Emi", emiText)
-            .Item("Min").Width = 60
-            .Item("Max").Width = 60
+            If index > -1 Then .Item("Min").Width = 60
+            If index > -1 Then .Item("Max").Width = 60
             .Item("Emi").Width = 60
         End With
 
@@ -810,8 +810,8 @@ Partial Public Class i12Reader
         Dim rowIndex As Integer = 0
         For Each row As DataGridViewRow In dataGridView.Rows
             row.Cells("Emi").Value = ""
-            row.Cells("Min").Value = ""
-            row.Cells("Max").Value = ""
+            If dataGridView.Columns.Contains("Min") Then row.Cells("Min").Value = ""
+            If dataGridView.Columns.Contains("Max") Then row.Cells("Max").Value = ""
             rowIndex = rowIndex + 1
         Next
 
@@ -825,16 +825,16 @@ Partial Public Class i12Reader
 
         If Not samplePresented Then
             channelRow.Cells("Emi").Value = "-"
-            channelRow.Cells("Min").Value = "-"
-            channelRow.Cells("Max").Value = "-"
+            If dataGridView.Columns.Contains("Min") Then channelRow.Cells("Min").Value = "-"
+            If dataGridView.Columns.Contains("Max") Then channelRow.Cells("Max").Value = "-"
             Return
         End If
 
         ' Min and Max show the device range from the file, not the padded axis range.
         Dim sample As i12SampleData = _SampleCollection(sampleData.ChannelNr - 1)(sampleData.SampleNr - 1)
         channelRow.Cells("Emi").Value = sample.EmissivityText
-        channelRow.Cells("Min").Value = _RangeArray(sampleData.ChannelNr - 1).Min.ToString("0.00")
-        channelRow.Cells("Max").Value = _RangeArray(sampleData.ChannelNr - 1).Max.ToString("0.00")
+        If dataGridView.Columns.Contains("Min") Then channelRow.Cells("Min").Value = _RangeArray(sampleData.ChannelNr - 1).Min.ToString("0.00")
+        If dataGridView.Columns.Contains("Max") Then channelRow.Cells("Max").Value = _RangeArray(sampleData.ChannelNr - 1).Max.ToString("0.00")
         sample = Nothing
 
     End Sub
