@@ -633,7 +633,7 @@ Partial Public Class i12Reader
             writer.WriteHeader(header)
             _ProgressData.SetMaximum(header.Count)
             For sampleCounter As Integer = startSampleNr To endSampleNr
-                _ProgressData.SetValue(sampleCounter)
+                _ProgressData.SetValue(sampleCounter - startSampleNr + 1)
                 For deviceCounter As Integer = 1 To header.DevicesNrs
                     ' The range is inclusive and rebased, so source sample startSampleNr is
                     ' written as sample 1. ReadSample gets False here, so the Integrate
