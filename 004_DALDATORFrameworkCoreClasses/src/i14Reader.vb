@@ -32,9 +32,8 @@ Public Class i14Reader
         channelCount = 10
         samplesCount = 10
         startDate = Now
-        ' Resize keeps existing lists. A repeated call therefore appends further points and
-        ' adds no new ranges.
-        Array.Resize(_measurementPoints, channelCount)
+        ' Each call starts with fresh lists, so a repeated call rebuilds its points and ranges.
+        ReDim _measurementPoints(channelCount - 1)
 
         Dim l_rangeYarray As New List(Of RangeF)
 
