@@ -49,6 +49,7 @@ Public Class PointStreamDemo
     ''' </summary>
     Private _closeRquired As Boolean
     Private _progressing As Boolean
+    Private _startPending As Integer
 
     ''' <summary>
     ''' sets true if this instance got disposed
@@ -113,6 +114,10 @@ Public Class PointStreamDemo
             ' There is no Catch, so the exception still propagates after this cleanup. _Begin
             ' is raised and playback queued only after a successful open.
             If Not success Then
+                If Me._reader IsNot Nothing Then
+                    Me._reader.CloseStreamReader()
+                    Me._reader = Nothing
+                End If
                 If Me._demoData IsNot Nothing Then
                     Me._demoData.Dispose()
                     Me._demoData = Nothing
@@ -132,7 +137,8 @@ Public Class PointStreamDemo
         RaiseEvent _Begin(Me, Me._onlineData)
 
         ' The playback thread sets _progressThread only once it starts, so until then IsBusy
-        ' is False and Close does nothing.
+        ' is False and Close cancels the pending start instead.
+        Me._startPending = 1
         ThreadPool.QueueUserWorkItem(AddressOf ProgressMethod)
     End Sub
 
@@ -148,6 +154,9 @@ Public Class PointStreamDemo
         Try
             ' to have progressing not ongoing if pointstreamviewer got disposed in between
             Me._progressThread = Thread.CurrentThread
+            If Interlocked.Exchange(Me._startPending, 0) = 0 Then
+                Return
+            End If
 
             Thread.Sleep(300)
 
@@ -172,9 +181,10 @@ Public Class PointStreamDemo
                 ' first, for every total point
                 For i As Integer = 1 To Me._offlineData.SampleCount
                     ' to wait if pausing
-                    If Me.PauseRequired Then
+                    Dim pauseEvent As AutoResetEvent = Me._autoResetEvent
+                    If pauseEvent IsNot Nothing Then
                         Me._paused = True
-                        Me._autoResetEvent.WaitOne()
+                        pauseEvent.WaitOne()
 
                         Me._paused = False
                     End If
@@ -268,15 +278,17 @@ Public Class PointStreamDemo
                 ' totally unexpected behaviour that must be logged
                 Basics.HandleException(Me, ex)
 
+                ' to end the demo and release its data
+                success = True
+
                 ' to reset the occured exception
                 ' enough is enough
                 Basics.ResetException(ex)
             End If
 
         Finally
-            ' This runs for a graceful close, an abort and an error alike. Only a graceful
-            ' close raises End here, the abort path raises it from Close, and after an error
-            ' no End event is raised.
+            ' This runs for a graceful close, an abort and an error alike. A graceful close
+            ' or an error raises End here, and the abort path raises it from Close.
             Me._paused = False
 
             ' to complete the demo
@@ -299,7 +311,7 @@ Public Class PointStreamDemo
 #Region "Close"
 
     ''' <summary>
-    ''' Does nothing unless the playback thread is running, and Dispose relies on that to make
+    ''' Does nothing unless the playback thread is running or pending, and Dispose relies on that to make
     ''' repeated closes harmless.
     ''' </summary>
     Public Overridable Sub Close() Implements IPointStreamDemo.Close
@@ -313,8 +325,14 @@ Public Class PointStreamDemo
 
         ' to not allow multiple close requests
         If Not Me.IsBusy Then
-            ' this demo has nothing to dispose, because this has been done already
-            Return
+            ' a pending start is cancelled, otherwise this demo has nothing to dispose,
+            ' because this has been done already
+            If Interlocked.Exchange(Me._startPending, 0) = 1 Then
+                Me.fireEndEvent()
+                Return
+            End If
+            ' The playback thread may have taken the pending start since the check above.
+            If Not Me.IsBusy Then Return
         End If
 
         ' While a sample's progress event runs, the close is deferred to the check after that
@@ -339,7 +357,10 @@ Public Class PointStreamDemo
     Private Sub abortThreadSync()
         Dim timeOut As DateTime
 
-        Me._progressThread.Abort()
+        Dim progressThread As Thread = Me._progressThread
+        If progressThread IsNot Nothing Then
+            progressThread.Abort()
+        End If
         ' Spins for at most 1000 ms until the thread's Finally clears _progressThread. After
         ' the timeout Close goes on regardless.
         timeOut = DateTime.Now.AddMilliseconds(1000)
@@ -358,6 +379,7 @@ Public Class PointStreamDemo
 
         Me._closeRquired = False
         Me._progressing = False
+        Me._startPending = 0
 
         If Me._onlineData IsNot Nothing Then
             Me._onlineData.Dispose()
