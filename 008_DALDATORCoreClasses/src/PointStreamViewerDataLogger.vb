@@ -271,7 +271,7 @@ Partial Public Class PointStreamViewerDataLogger
             ' A channel's flags are joined with ";" into one line per property. A channel with
             ' an empty flag array leaves its entries Nothing, and they are written as empty
             ' lines.
-            If flagArray Is Nothing OrElse flagArray(index) Is Nothing Then
+            If flagArray Is Nothing OrElse index >= flagArray.Length OrElse flagArray(index) Is Nothing Then
                 strFlagName(index) = ""
                 strFlagValue(index) = ""
                 strFlagText(index) = ""
@@ -350,11 +350,11 @@ Partial Public Class PointStreamViewerDataLogger
             isPointStreamReaderClosed = True
         End If
         Dim isPointStreamWriterClosed As Boolean = False
-        If Not IsWriterOpen() Then
-            OpenStreamWriter(Nothing, targetFullFilename)
-            isPointStreamWriterClosed = True
-        End If
         Try
+            If Not IsWriterOpen() Then
+                OpenStreamWriter(Nothing, targetFullFilename)
+                isPointStreamWriterClosed = True
+            End If
             Dim sourceChannelCount As Integer
             Dim sourceSamplesCount As Integer
             Dim sourceStartDate As Date
@@ -403,6 +403,7 @@ Partial Public Class PointStreamViewerDataLogger
             ' forward one line per call and checks the sample and channel numbers.
             For currentSampleNr As Integer = 1 To sourceSamplesCount
                 For currentChannelNr As Integer = 1 To sourceChannelCount
+                    currentAttachedValueArray = Nothing
                     ReadStreamSample(sender, currentChannelNr, currentSampleNr, currentSampleDate, currentSampleValue, currentAttachedValueArray)
                     If currentSampleNr >= startSampleNr AndAlso currentSampleNr <= endSampleNr Then
                         ' Counts once per sample, so the target is numbered 1, 2, 3 and so on.
@@ -410,14 +411,9 @@ Partial Public Class PointStreamViewerDataLogger
                         ' sourceStartDate is replaced before the first write of the start
                         ' sample, so that sample gets offset 0. Source offsets of 4000 and
                         ' 4100 ms become 0 and 100. When start and end are the same sample,
-                        ' only the first Case runs, and sourceEndDate keeps the source file's
-                        ' end date.
-                        Select Case currentSampleNr
-                            Case startSampleNr
-                                sourceStartDate = currentSampleDate
-                            Case endSampleNr
-                                sourceEndDate = currentSampleDate
-                        End Select
+                        ' both dates are taken from that sample.
+                        If currentSampleNr = startSampleNr Then sourceStartDate = currentSampleDate
+                        If currentSampleNr = endSampleNr Then sourceEndDate = currentSampleDate
                         ' TotalMilliseconds is converted to Integer, so offsets beyond
                         ' Integer.MaxValue ms (about 24.8 days after the start sample)
                         ' overflow.
@@ -499,6 +495,7 @@ Public Class DataLoggerReader
     Private _streamReader As System.IO.StreamReader
     Private _isDisposed As Boolean
     Private _headerLinecounter As Integer
+    Private _readLinecounter As Integer
     Public Sub New()
     End Sub
     Public Sub New(ByVal fullFilename As String)
@@ -520,6 +517,7 @@ Public Class DataLoggerReader
 
     Public Sub Open(ByVal fullFilename As String)
         _streamReader = New System.IO.StreamReader(fullFilename)
+        _readLinecounter = 0
     End Sub
 
     Public Sub Close()
@@ -537,8 +535,10 @@ Public Class DataLoggerReader
     ''' </summary>
     Public Function ReadHeader() As String()()
         If Not IsOpen Then Throw New Exception("Reader closed")
-        Dim previousPosition As Long = _streamReader.BaseStream.Position
+        Dim previousLinecount As Integer = _readLinecounter
         _streamReader.BaseStream.Seek(0, IO.SeekOrigin.Begin)
+        _streamReader.DiscardBufferedData()
+        _readLinecounter = 0
 
         _headerLinecounter = 0 'one reset
         Dim sectionCount As Integer = readHeaderLine()
@@ -557,8 +557,13 @@ Public Class DataLoggerReader
         Next
         ' When called at position 0, the reader is left just after the header, so ReadSample
         ' continues with the first sample line.
-        If Not previousPosition = 0 Then
-            _streamReader.BaseStream.Seek(previousPosition, IO.SeekOrigin.Begin)
+        If Not previousLinecount = 0 Then
+            _streamReader.BaseStream.Seek(0, IO.SeekOrigin.Begin)
+            _streamReader.DiscardBufferedData()
+            _readLinecounter = 0
+            For lineCurrent As Integer = 1 To previousLinecount
+                readLine()
+            Next
         End If
         Return result.ToArray
     End Function
@@ -569,6 +574,7 @@ Public Class DataLoggerReader
     End Function
 
     Private Function readLine() As String
+        _readLinecounter += 1
         Return Trim(_streamReader.ReadLine())
     End Function
 
@@ -579,6 +585,7 @@ Public Class DataLoggerReader
     Public Function ReadSample(ByVal sampleNr As Integer, ByVal channelNr As Integer) As String()
         If Not IsOpen Then Throw New Exception("Reader closed")
         Dim result As String = _streamReader.ReadLine()
+        _readLinecounter += 1
         If result Is Nothing Then Throw New Exception("Error programming: SampleCount has been wrong written by DataLoggerWriter")
         Return result.Split(";")
     End Function
@@ -771,10 +778,10 @@ Public Class DataLoggerWriter_
     End Sub
 
     Public Sub Open(ByVal fullFilename As String)
-        _streamWriter = New System.IO.StreamWriter(fullFilename)
+        Dim stream As IO.Stream = New IO.FileStream(fullFilename, IO.FileMode.Create, IO.FileAccess.Write)
+        _streamWriter = New System.IO.StreamWriter(stream)
 
 
-        Dim stream As IO.Stream = New IO.FileStream(fullFilename, IO.FileMode.Open, IO.FileAccess.Write)
         Dim formatter As IFormatter = New Formatters.Binary.BinaryFormatter
         Dim arg As New DALDATOR.Core.EventArgs.FileSerializationEventArgs(formatter, stream, fullFilename)
 
