@@ -159,9 +159,10 @@ Protected _SampleValueArray() As Single
       samplesCount += 1
 
 		_Line = _StreamReader.ReadLine
-		' With a single sample line, only startDate is set and endDate is left as passed.
+		' With a single sample line, endDate is set equal to startDate.
 		If samplesCount = 1 Then
 			analyseReadLine_Sample(_Line, startDate, valueArray)
+			If _StreamReader.EndOfStream Then endDate = startDate
 
 		ElseIf _StreamReader.EndOfStream Then
 			analyseReadLine_Sample(_Line, endDate, valueArray)
@@ -257,9 +258,10 @@ Private Sub analyseReadLine_Date(itemArray() As String, ByRef [date] As Date)
   Protected Overridable Shadows Sub Dispose(ByVal disposing As Boolean)
     If Not Me.IsDisposed Then
       If disposing Then
+        IPointStreamReader_CloseStreamReader()
       End If
     End If
-    ' Does not touch the stream; CloseStreamReader releases it.
+    ' Releases the stream if it is still open.
     Me._IsDisposed = True
   End Sub
 
