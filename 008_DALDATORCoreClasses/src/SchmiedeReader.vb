@@ -110,6 +110,8 @@ Public Class SchmiedeReader
 
         If _Lines Is Nothing Then
             _Lines = New List(Of String)
+        Else
+            _Lines.Clear()
         End If
 
         'reset ranges
