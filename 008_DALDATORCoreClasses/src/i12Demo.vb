@@ -24,6 +24,7 @@ Public Class i12Demo
   Friend WithEvents _i12Reader As i12Reader
   Friend _ProgressThread As Threading.Thread
   Friend _i12FullFilename As String
+  Private _CloseRequested As Boolean
 
   Public Sub New()
     MyBase.New()
@@ -56,6 +57,7 @@ Public Class i12Demo
 
   Public Overridable Sub Open(ByVal i12FullFilename As String)
     _i12Reader = New i12Reader(i12FullFilename)
+    Try
     Dim header As i12HeaderData = _i12Reader.ReadHeader
 
 
@@ -76,15 +78,21 @@ Public Class i12Demo
     '--------------
 
 
-    _i12Reader.Close()
+    Finally
+      _i12Reader.Close()
+      _i12Reader = Nothing
+    End Try
     _i12FullFilename = i12FullFilename
     ' The reader was closed above. The worker reopens it and owns it from here on.
+    _CloseRequested = False
     System.Threading.ThreadPool.QueueUserWorkItem(AddressOf ProgressMethod)
   End Sub
 
   Friend Sub ProgressMethod()
     Try
       _ProgressThread = System.Threading.Thread.CurrentThread
+      System.Threading.Thread.MemoryBarrier()
+      If _CloseRequested Then Return
       System.Threading.Thread.Sleep(300)
       _i12Reader = New i12Reader(_i12FullFilename)
       Do While 1 = 1
@@ -121,8 +129,11 @@ Public Class i12Demo
   End Sub
 
   Public Overridable Sub Close()
-    If Not IsBusy Then Return
-    _ProgressThread.Abort()
+    _CloseRequested = True
+    System.Threading.Thread.MemoryBarrier()
+    Dim progressThread As Threading.Thread = _ProgressThread
+    If progressThread Is Nothing Then Return
+    progressThread.Abort()
     ' Waits up to 5000 ms for the worker's Finally to run. _End is raised even if that time runs
     ' out.
     Dim t As Date = Date.Now.AddMilliseconds(5000)
