@@ -18,38 +18,44 @@ Public Class i12HeaderDataHelper
   <System.ComponentModel.Category(" ")> _
   Public ReadOnly Property DevicesNrs() As Integer
     Get
-      ' Unlike the device properties, these read the wrapped header directly with no check for
-      ' Nothing.
+      ' Unlike the device properties, these have no placeholder; with no header they return the
+      ' default value of their type.
+      If _i12HeaderData Is Nothing Then Return Nothing
       Return _i12HeaderData.DevicesNrs
     End Get
   End Property
   <System.ComponentModel.Category(" ")> _
   Public ReadOnly Property Count() As Long
     Get
+      If _i12HeaderData Is Nothing Then Return Nothing
       Return _i12HeaderData.Count
     End Get
   End Property
   <System.ComponentModel.Category(" ")> _
   Public ReadOnly Property StartDate() As Date
     Get
+      If _i12HeaderData Is Nothing Then Return Nothing
       Return _i12HeaderData.StartDate
     End Get
   End Property
   <System.ComponentModel.Category(" ")> _
   Public ReadOnly Property EndDate() As Date
     Get
+      If _i12HeaderData Is Nothing Then Return Nothing
       Return _i12HeaderData.EndDate
     End Get
   End Property
   <System.ComponentModel.Category(" ")> _
   Public ReadOnly Property Channel2Flag() As Enums.i12Channel2Flag
     Get
+      If _i12HeaderData Is Nothing Then Return Nothing
       Return _i12HeaderData.Channel2Flag
     End Get
   End Property
   <System.ComponentModel.Category(" ")> _
   Public ReadOnly Property i12Format() As Enums.FileFormat
     Get
+      If _i12HeaderData Is Nothing Then Return Nothing
       Return _i12HeaderData.i12Format
     End Get
   End Property
