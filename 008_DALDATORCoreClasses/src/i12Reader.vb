@@ -592,7 +592,7 @@ Partial Public Class i12Reader
             fileWriter.WriteHeader(headerData)
             _ProgressData.SetMaximum(headerData.Count)
             For measurementNr = startSampleNr To endSampleNr
-                _ProgressData.SetValue(measurementNr)
+                _ProgressData.SetValue(measurementNr - startSampleNr + 1)
                 For channelNr = 1 To headerData.DevicesNrs
                     ' Samples are renumbered from 1 in the new file. False keeps the stored
                     ' values unchanged.
@@ -780,8 +780,10 @@ Partial Public Class i12Reader
             ' append Emi
             .Add("Emi", EmiText)
             ' Min and Max exist only if the sample value column was found.
-            .Item("Min").Width = 60
-            .Item("Max").Width = 60
+            If myColumnIndex > -1 Then
+                .Item("Min").Width = 60
+                .Item("Max").Width = 60
+            End If
             .Item("Emi").Width = 60
         End With
     End Sub
@@ -792,8 +794,8 @@ Partial Public Class i12Reader
         Dim ccChannel As Integer = 0
         For Each channelRow As DataGridViewRow In dataGridView.Rows
             channelRow.Cells("Emi").Value = ""
-            channelRow.Cells("Min").Value = ""
-            channelRow.Cells("Max").Value = ""
+            If dataGridView.Columns.Contains("Min") Then channelRow.Cells("Min").Value = ""
+            If dataGridView.Columns.Contains("Max") Then channelRow.Cells("Max").Value = ""
             ccChannel += 1
         Next
     End Sub
@@ -801,15 +803,15 @@ Partial Public Class i12Reader
         If channelRow Is Nothing Then Exit Sub
         If Not samplePresented Then
             channelRow.Cells("Emi").Value = "-"
-            channelRow.Cells("Min").Value = "-"
-            channelRow.Cells("Max").Value = "-"
+            If dataGridView.Columns.Contains("Min") Then channelRow.Cells("Min").Value = "-"
+            If dataGridView.Columns.Contains("Max") Then channelRow.Cells("Max").Value = "-"
         Else
             ' ReadStreamSample must already have read this sample for this channel. Min and
             ' Max show the file's stored range, not the spread axis range.
             With _SampleCollection(sampleData.ChannelNr - 1)(sampleData.SampleNr - 1)
                 channelRow.Cells("Emi").Value = .EmissivityText
-                channelRow.Cells("Min").Value = _RangeArray(sampleData.ChannelNr - 1).Min.ToString("0.00")
-                channelRow.Cells("Max").Value = _RangeArray(sampleData.ChannelNr - 1).Max.ToString("0.00")
+                If dataGridView.Columns.Contains("Min") Then channelRow.Cells("Min").Value = _RangeArray(sampleData.ChannelNr - 1).Min.ToString("0.00")
+                If dataGridView.Columns.Contains("Max") Then channelRow.Cells("Max").Value = _RangeArray(sampleData.ChannelNr - 1).Max.ToString("0.00")
             End With
         End If
     End Sub
