@@ -30,9 +30,8 @@ Public Class i14Reader
 
         startDate = Now
 
-        ' Preserve keeps any lists filled by an earlier call, and points are then appended to
-        ' them.
-        ReDim Preserve _measurementPoints(channelCount - 1)
+        ' A fresh array drops any lists filled by an earlier call, so each read starts empty.
+        ReDim _measurementPoints(channelCount - 1)
         Dim testData() As Single = {-100, -50, 0, 50, 100, 0}
         Dim testDataIndex As Integer = 0
         Dim rangeYs As New List(Of RangeF)
