@@ -44,19 +44,27 @@ Namespace My
     ''' created and its embedded libraries are first needed.
     ''' </summary>
     Private WithEvents MyDomain As AppDomain = AppDomain.CurrentDomain
+    Private coreAssembly As Reflection.Assembly
+    Private deviceManagerAssembly As Reflection.Assembly
+    Private shell32Assembly As Reflection.Assembly
+    Private wuApiLibAssembly As Reflection.Assembly
     ''' <summary>
-    ''' Raised only when normal probing fails. The requested name is matched by substring and loaded
-    ''' from embedded bytes; any other name returns Nothing and the load fails as usual.
+    ''' Raised only when normal probing fails. The requested name is matched by simple name and loaded
+    ''' once from embedded bytes; any other name returns Nothing and the load fails as usual.
     ''' </summary>
     Private Function MyDomain_AssemblyResolve(sender As Object, args As System.ResolveEventArgs) As Reflection.Assembly Handles MyDomain.AssemblyResolve
-      If args.Name.Contains("DALDATOR.Core") Then
-        Return [Assembly].Load(My.Resources.Resources.DALDATOR_Core)
-      ElseIf args.Name.Contains("Interop.Shell32") Then
-        Return [Assembly].Load(My.Resources.Resources.Interop_Shell32)
-      ElseIf args.Name.Contains("Interop.WUApiLib") Then
-        Return [Assembly].Load(My.Resources.Resources.Interop_WUApiLib)
-      ElseIf args.Name.Contains("DALDATOR.DeviceManager") Then
-        Return [Assembly].Load(My.Resources.Resources.DALDATOR_DeviceManager)
+      If String.Equals(New AssemblyName(args.Name).Name, "DALDATOR.Core", StringComparison.OrdinalIgnoreCase) Then
+        If coreAssembly Is Nothing Then coreAssembly = [Assembly].Load(My.Resources.Resources.DALDATOR_Core)
+        Return coreAssembly
+      ElseIf String.Equals(New AssemblyName(args.Name).Name, "Interop.Shell32", StringComparison.OrdinalIgnoreCase) Then
+        If shell32Assembly Is Nothing Then shell32Assembly = [Assembly].Load(My.Resources.Resources.Interop_Shell32)
+        Return shell32Assembly
+      ElseIf String.Equals(New AssemblyName(args.Name).Name, "Interop.WUApiLib", StringComparison.OrdinalIgnoreCase) Then
+        If wuApiLibAssembly Is Nothing Then wuApiLibAssembly = [Assembly].Load(My.Resources.Resources.Interop_WUApiLib)
+        Return wuApiLibAssembly
+      ElseIf String.Equals(New AssemblyName(args.Name).Name, "DALDATOR.DeviceManager", StringComparison.OrdinalIgnoreCase) Then
+        If deviceManagerAssembly Is Nothing Then deviceManagerAssembly = [Assembly].Load(My.Resources.Resources.DALDATOR_DeviceManager)
+        Return deviceManagerAssembly
       Else
         Return Nothing
       End If
