@@ -43,9 +43,9 @@ Public Class drvInstallerDialog
 
   Sub ctrLanguageManager()
     Try
-      ' Resolved against the current directory, not the program folder, so the languages found
-      ' depend on where the tool is started.
-      Dim tLanguagesPath As String = DirectoryEx.CcDir(CurDir) & "Languages"
+      ' Resolved against the program folder, so the languages found do not depend on where the
+      ' tool is started.
+      Dim tLanguagesPath As String = DirectoryEx.CcDir(My.Application.Info.DirectoryPath) & "Languages"
       If Directory.Exists(tLanguagesPath) Then
         _languageManager = New LanguageManager(tLanguagesPath)
         If _languageManager.Languages.Count > 0 Then
