@@ -20,10 +20,10 @@ Namespace API.Image
                                        ByVal paramname As String) As Boolean
       Dim wanted = GetWantedImage(port, devadr, devbaud, senadr, paramname)
 
-      ' Settings that fit no kind return True with no image, and the event is not raised.
+      ' Settings that fit no kind return False with no image, and the event is not raised.
       If wanted = WantedImage.BadGetImageArguments Then
         image = Nothing
-        Return True
+        Return False
       End If
 
       ' Cleared first, so a non-Nothing image after the event can only have come from a handler.
