@@ -232,18 +232,18 @@ Public Class DALDATORTrackBarDoubleControl
                 _vOrientation = value
 
                 ' Horizontal expects a tall control and Vertical a wide one; if the shape does
-                ' not match, width and height are swapped. The early Return skips Invalidate
-                ' only when no swap was needed.
+                ' not match, width and height are swapped. The early Exit Select skips only
+                ' the swap when no swap was needed.
                 Select Case _vOrientation
                     Case Orientation.Horizontal
                         If Height >= Width Then
-                            Return
+                            Exit Select
                         End If
                         Size = New Size(Height, Width)
 
                     Case Orientation.Vertical
                         If Width >= Height Then
-                            Return
+                            Exit Select
                         End If
                         Size = New Size(Height, Width)
                 End Select
@@ -687,6 +687,9 @@ Public Class DALDATORTrackBarDoubleControl
                 Dim thumbHorizontalSize As Size
                 If TrackBarRenderer.IsSupported Then
                     thumbHorizontalSize = TrackBarRenderer.GetBottomPointingThumbSize(g, TrackBarThumbState.Normal)
+                Else
+                    ' Size used when visual styles are unavailable.
+                    thumbHorizontalSize = New Size(11, 21)
                 End If
                 Dim half As Integer = CInt(thumbHorizontalSize.Width / 2.0)
                 Dim trackHorizontalSize As Integer = Me.GetTrackRectangle(half).Width
@@ -830,8 +833,8 @@ Public Class DALDATORTrackBarDoubleControl
         Dim newValueLow As Integer = ValueLow - 1
 
         If IsValidValueTHUMBDiff(newValueLow, newValueHigh) Then
-            ValueHigh = newValueHigh
             ValueLow = newValueLow
+            ValueHigh = newValueHigh
         End If
 
         Invalidate()
