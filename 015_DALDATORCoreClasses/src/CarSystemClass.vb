@@ -22,11 +22,10 @@ Public Class CarSystemClass : Inherits Classes.DALDATORBaseClassEx : Implements 
     'rangeX
     Private _rangeX As DALDATOR.Core.Structures.RangeF
     ''' <summary>
-    ''' This is an Integer although SetRangeXgridUserStep takes a Double. The assignment rounds to a
-    ''' whole number, with halves going to even: 2.5 becomes 2 and 0.4 becomes 0. A step that rounds
-    ''' to 0, together with a zero grid count, switches the axis to automatic grids.
+    ''' This is a Double, matching SetRangeXgridUserStep, so fractional steps are kept as given. A
+    ''' step of 0, together with a zero grid count, switches the axis to automatic grids.
     ''' </summary>
-    Private _rangeXgridUserStep As Integer
+    Private _rangeXgridUserStep As Double
     Private _rangeXgridCount As Integer
 
     Private _rangeXtext As String
@@ -43,10 +42,10 @@ Public Class CarSystemClass : Inherits Classes.DALDATORBaseClassEx : Implements 
     'rangeY
     Private _rangeY As DALDATOR.Core.Structures.RangeF
     ''' <summary>
-    ''' This is an Integer although SetRangeYgridUserStep takes a Double. A step of 0.4 is stored as
-    ''' 0, and with a zero grid count that makes RangeYgridAuto report True.
+    ''' This is a Double, matching SetRangeYgridUserStep. A step of 0 with a zero grid count makes
+    ''' RangeYgridAuto report True.
     ''' </summary>
-    Private _rangeYgridUserStep As Integer
+    Private _rangeYgridUserStep As Double
     Private _rangeYgridCount As Integer
 
     Private _rangeYtext As String
@@ -291,7 +290,7 @@ Public Class CarSystemClass : Inherits Classes.DALDATORBaseClassEx : Implements 
     End Function
 
     Public Function DrawLogo(ByVal logo As Bitmap, ByVal textAlign As ContentAlignment) As Rectangle Implements ICarSystem.DrawLogo
-        Me._renderer.DrawLogo(Me.g, Me.CarSysBounds, logo, textAlign)
+        Return Me._renderer.DrawLogo(Me.g, Me.CarSysBounds, logo, textAlign)
     End Function
 
 
@@ -365,6 +364,7 @@ Public Class CarSystemClass : Inherits Classes.DALDATORBaseClassEx : Implements 
                 map.Location = New Point(CInt(.Left + (.Width - size.Width) / 2), .Bottom - size.Height)
             End With
             Me.g.DrawString(Me.RangeXtext, Me.Font, brush, map)
+            Return map
         End Using
     End Function
     Public Overridable Function DrawTitleY() As Rectangle Implements ICarSystem.DrawTitleY
@@ -380,6 +380,7 @@ Public Class CarSystemClass : Inherits Classes.DALDATORBaseClassEx : Implements 
                 map.Location = New Point(.Left, CInt(.Top + (.Height - size.Width) / 2))
             End With
             DrawingEx.DrawRotatedString(Me.g, Me.RangeYtext, Me.Font, map.Location, brush, 270)
+            Return map
         End Using
     End Function
 
@@ -1021,14 +1022,14 @@ Public Class CarSystemClass : Inherits Classes.DALDATORBaseClassEx : Implements 
 #Region "Range"
 
     Public Overridable Function SetRangeX(ByVal value As DALDATOR.Core.Structures.Range) As Boolean Implements INTERFACEs.ICarSystem.SetRangeX
-        Me.SetRangeX(value.RoundF)
+        Return Me.SetRangeX(value.RoundF)
     End Function
     ''' <summary>
     ''' The integer range is converted with RoundF and stored through the RangeF overload, so the
     ''' same spread handling applies.
     ''' </summary>
     Public Overridable Function SetRangeY(ByVal value As DALDATOR.Core.Structures.Range) As Boolean Implements INTERFACEs.ICarSystem.SetRangeY
-        Me.SetRangeY(value.RoundF)
+        Return Me.SetRangeY(value.RoundF)
     End Function
     Public Overridable Function SetRangeX(ByVal value As DALDATOR.Core.Structures.RangeF) As Boolean Implements INTERFACEs.ICarSystem.SetRangeX
         ' This early return compares the incoming range with the stored field, which already has

@@ -1979,13 +1979,13 @@ Partial Public Class CarSystemRenderer
     ''' <param name="rect"></param>
     ''' <param name="logo"></param>
     ''' <param name="align"></param>
-    Public Overridable Sub DrawLogo(g As Graphics, rect As Rectangle, logo As Bitmap _
-                                    , align As Drawing.ContentAlignment)
+    Public Overridable Function DrawLogo(g As Graphics, rect As Rectangle, logo As Bitmap _
+                                    , align As Drawing.ContentAlignment) As Rectangle
 
         '' ############################################################################ ''
         ''   Param-Check
         '' ############################################################################ ''
-        If BitmapEx.IsEmptyOrNull(logo) Then Return
+        If BitmapEx.IsEmptyOrNull(logo) Then Return Rectangle.Empty
 
         '' ############################################################################ ''
         ''   yLoc
@@ -2045,8 +2045,9 @@ Partial Public Class CarSystemRenderer
         ''   Im Bedarfsfall horizontal und vertik. anpassen
         '' ############################################################################ ''
         g.DrawImage(logo, rectL)
+        Return rectL
 
-    End Sub
+    End Function
 
     ''' <summary>
     ''' Draws the Image.
