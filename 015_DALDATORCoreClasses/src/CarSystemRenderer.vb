@@ -341,7 +341,7 @@ Partial Public Class CarSystemRenderer
         Dim xPos As Integer
         Dim pTop As Point
         xPos = GetPositionY(rect, yRangeCarSys, 0)
-        pTop = New Point(xPos, rect.Top)
+        pTop = New Point(rect.Left, xPos)
         If Not rect.Contains(pTop) Then Return
 
         DrawLine(g,
@@ -1575,18 +1575,21 @@ Partial Public Class CarSystemRenderer
                         If yValue < xMin Then xMin = yValue
                         If yValue > xMax Then xMax = yValue
                     Next
+                    Dim yEndRaw As Single = y_EndLast
+                    Dim xMinRaw As Single = xMin
+                    Dim xMaxRaw As Single = xMax
                     y_EndLast = drawPoints_getPositionY(rect, yRangeCarSys, xPixel, y_EndLast, yFlags, yFlagDetectValue, pFlagNaN, iFlagList, yLastValue, nNaN)
-                    If xMin = y_EndLast Then
+                    If xMin = yEndRaw Then
                         xMin = y_EndLast
                     Else
                         xMin = drawPoints_getPositionY(rect, yRangeCarSys, xPixel, xMin, yFlags, yFlagDetectValue, pFlagNaN, iFlagList, yLastValue, nNaN)
                     End If
-                    If xMax = xMin Then
+                    If xMax = xMinRaw Then
                         xMax = xMin
                     Else
                         xMax = drawPoints_getPositionY(rect, yRangeCarSys, xPixel, xMax, yFlags, yFlagDetectValue, pFlagNaN, iFlagList, yLastValue, nNaN)
                     End If
-                    If yT = xMax Then
+                    If yT = xMaxRaw Then
                         yT = xMax
                     Else
                         yT = drawPoints_getPositionY(rect, yRangeCarSys, xPixel, yT, yFlags, yFlagDetectValue, pFlagNaN, iFlagList, yLastValue, nNaN)
@@ -1992,13 +1995,13 @@ Partial Public Class CarSystemRenderer
         '' ############################################################################ ''
         Dim xLoc, yLoc As Integer
         ' Only logo is checked here, so g must not be Nothing. For Middle, the top edge is Top +
-        ' (Height + logo height) / 3: rect height 300 with a logo 60 high gives Top + 120.
+        ' (Height - logo height) / 2: rect height 300 with a logo 60 high gives Top + 120.
         Select Case align
             Case ContentAlignment.TopCenter, ContentAlignment.TopLeft, ContentAlignment.TopRight
                 yLoc = rect.Top
 
             Case ContentAlignment.MiddleCenter, ContentAlignment.MiddleLeft, ContentAlignment.MiddleRight
-                yLoc = rect.Top + (rect.Height + logo.Height) / 3
+                yLoc = rect.Top + (rect.Height - logo.Height) / 2
 
             Case ContentAlignment.BottomCenter, ContentAlignment.BottomLeft, ContentAlignment.BottomRight
                 yLoc = rect.Bottom - logo.Height
@@ -2016,9 +2019,9 @@ Partial Public Class CarSystemRenderer
                 ''   rect.Left - xMittig
                 '' ############################################################################ ''
             Case ContentAlignment.TopCenter, ContentAlignment.MiddleCenter, ContentAlignment.BottomCenter
-                ' For Center, the left edge is Left + (Width + logo width) / 4: width 400 with a
-                ' logo 100 wide gives Left + 125.
-                xLoc = rect.Left + (rect.Width + logo.Width) / 4
+                ' For Center, the left edge is Left + (Width - logo width) / 2: width 400 with a
+                ' logo 100 wide gives Left + 150.
+                xLoc = rect.Left + (rect.Width - logo.Width) / 2
 
                 '' ############################################################################ ''
                 ''   rect.Right - xRight
@@ -2430,13 +2433,14 @@ Partial Public Class CarSystemRenderer
             '' ########################################################################################################################################################
             If grid > 0 Then
                 Dim t As Long
-                ' t is a Long, so the bounds and the Step are rounded to whole numbers. The step
+                ' t is a Long, so the bounds and the Step are rounded to whole numbers, and a
+                ' step under 1 is taken as 1. The step
                 ' grows by 1 until no more than gridCount values fit. For range 0 to 100 and
                 ' gridCount 5, GetGrid gives 20, which yields 0, 20, ..., 100, six values. A step
                 ' of 21 yields 0, 21, 42, 63, 84, five values, and is kept. A grid of 0 or less
                 ' skips the loop and leaves the list empty.
                 Do
-                    For t = rangeCarSys.Min To rangeCarSys.Max Step grid
+                    For t = rangeCarSys.Min To rangeCarSys.Max Step Math.Max(grid, 1)
                         grids.Add(t)
                     Next t
                     If grids.Count > gridCount Then
@@ -2704,12 +2708,12 @@ Partial Public Class CarSystemRenderer
             Select Case axis
                 Case Axis.YAchse
                     For i = 0 To ticks.Count - 1
-                        ticks(i) = New Rectangle(ticks(i).Location.X, carSystemBounds.Height - ticks(i).Location.Y + 2, ticks(i).Width, ticks(i).Height)
+                        ticks(i) = New Rectangle(ticks(i).Location.X, carSystemBounds.Top + carSystemBounds.Bottom - ticks(i).Location.Y + 2, ticks(i).Width, ticks(i).Height)
                     Next
 
                 Case Axis.XAchse
                     For i = 0 To ticks.Count - 1
-                        ticks(i) = New Rectangle(carSystemBounds.Width - ticks(i).Location.X + 2, ticks(i).Location.Y, ticks(i).Width, ticks(i).Height)
+                        ticks(i) = New Rectangle(carSystemBounds.Left + carSystemBounds.Right - ticks(i).Location.X + 2, ticks(i).Location.Y, ticks(i).Width, ticks(i).Height)
                     Next
 
             End Select
@@ -3378,7 +3382,7 @@ nxi:
 
         ' rect and the ranges are read only when the corners are axis values, so Nothing is passed
         ' for pixel corners.
-        DrawMouseRect(g, Nothing, Nothing, Nothing, New OsiPointF(p1.X, p1.Y), New OsiPointF(p2.X, p2.Y), foreColor, backColor, True)
+        Return DrawMouseRect(g, Nothing, Nothing, Nothing, New OsiPointF(p1.X, p1.Y), New OsiPointF(p2.X, p2.Y), foreColor, backColor, True)
 
     End Function
 
@@ -3391,7 +3395,7 @@ nxi:
                                             , foreColor As Color _
                                             , backColor As Color) As Rectangle
 
-        DrawMouseRect(g, rect, xRangeCarSys, yRangeCarSys, p1, p2, foreColor, backColor, False)
+        Return DrawMouseRect(g, rect, xRangeCarSys, yRangeCarSys, p1, p2, foreColor, backColor, False)
     End Function
 
     ''' <summary>
@@ -3436,6 +3440,7 @@ nxi:
         '' ############################################################################ ##############################################################################################
         Dim rectZoom As Rectangle = DrawingEx.GetNormalizedRectangle(pF1, pF2)
         ControlPaint.DrawFocusRectangle(g, rectZoom, foreColor, backColor)
+        Return rectZoom
 
 
     End Function
@@ -3664,12 +3669,12 @@ nxi:
         ''   S2 - Runden
         '' ############################################################################ ############################################################################################
         If yRange.Diff < 0 Then yRange.Reverse()
-        ' The value moves one unit away from zero and is then truncated: 3.2 gives 4, 3.0 gives 4,
+        ' The value is rounded away from zero and then truncated: 3.2 gives 4, 3.0 stays 3,
         ' -2.5 gives -3, and 0 stays 0.
         If y > 0 Then
-            y += 1
+            y = Math.Ceiling(y)
         ElseIf y < 0 Then
-            y -= 1
+            y = Math.Floor(y)
         End If
         yRange.CC(y)
         y = Math.Truncate(y)
