@@ -124,6 +124,7 @@ Public Class ToolMenuItemCarSystemZoomIn
         Get
             ' Base conditions are checked first. Zoom in additionally requires ZoomInPossible.
             If MyBase.FunctionEnabled = False Then Return False
+            If TypeOf Me Is ToolMenuItemCarSystemZoomOut Then Return True
             Return ZoomControl.ZoomInPossible
         End Get
     End Property
