@@ -93,6 +93,8 @@ Namespace Global.DALDATOR.Core.Obsolete.Classes
     End Function
 
     Private Sub ReleaseCurGraphics()
+      If _gBitmap Is Nothing = False Then _gBitmap.Dispose()
+      _gBitmap = Nothing
       DALDATOR.Core.Classes.BitmapEx.Delete(_BitmapToDraw)
     End Sub
     Private Sub ReleaseOldGraphics()
