@@ -527,16 +527,14 @@ Public Class DaldatorCarSystemControl
     ''' </summary>
     Public Overridable Function DrawTitleX() As System.Drawing.Rectangle Implements ICarSystem.DrawTitleX
         CheckIfCritical()
-        _carSystem.DrawTitleX()
-        Return Nothing
+        Return _carSystem.DrawTitleX()
     End Function
     ''' <summary>
     ''' Returns the centered rectangle
     ''' </summary>
     Public Overridable Function DrawTitleY() As System.Drawing.Rectangle Implements ICarSystem.DrawTitleY
         CheckIfCritical()
-        _carSystem.DrawTitleY()
-        Return Nothing
+        Return _carSystem.DrawTitleY()
     End Function
 
     ''' <summary>
@@ -814,8 +812,7 @@ Public Class DaldatorCarSystemControl
 
     Public Function DrawLogo(ByVal logo As System.Drawing.Bitmap, ByVal textAlign As System.Drawing.ContentAlignment) As System.Drawing.Rectangle Implements ICarSystem.DrawLogo
         CheckIfCritical()
-        _carSystem.DrawLogo(logo, textAlign)
-        Return Nothing
+        Return _carSystem.DrawLogo(logo, textAlign)
     End Function
 
     Public Overridable Sub DrawGridsX(ByVal grids() As Double, ByVal drawPen As System.Drawing.Pen) Implements ICarSystem.DrawGridsX
@@ -1637,7 +1634,7 @@ Public Class DaldatorCarSystemControl
     Public Overridable Function GetRangeXticksRectArray(ByVal grids() As Double) As System.Drawing.Rectangle() Implements IScaling.GetRangeXticksRectArray
         CheckIfCritical()
         Dim scaling As IScaling = DirectCast(_carSystem, IScaling)
-        Return scaling.GetRangeXticksRectArray()
+        Return scaling.GetRangeXticksRectArray(grids)
     End Function
     Public Overridable Function GetRangeYticksRectArray() As System.Drawing.Rectangle() Implements IScaling.GetRangeYticksRectArray
         CheckIfCritical()
@@ -1648,7 +1645,7 @@ Public Class DaldatorCarSystemControl
     Public Overridable Function GetRangeYticksRectArray(ByVal grids() As Double) As System.Drawing.Rectangle() Implements IScaling.GetRangeYticksRectArray
         CheckIfCritical()
         Dim scaling As IScaling = DirectCast(_carSystem, IScaling)
-        Return scaling.GetRangeYticksRectArray()
+        Return scaling.GetRangeYticksRectArray(grids)
     End Function
 
     Public Overridable Function GetRangeXticksRectArray(ByVal grids() As Double, ByVal tickOption As Enums.ScalingTickOption) As System.Drawing.Rectangle() Implements IScaling.GetRangeXticksRectArray
