@@ -196,9 +196,11 @@ Public Class DaldatorOsiChannelSelector
                         End If
                         osiChannel = Nothing
                     Next i
-                    ' The same-scaling entry goes first, but only when there are at least two
-                    ' channels to share a scale.
-                    If Me.Items.Count > 1 Then
+                    ' The same-scaling entry goes first, but only in Unique mode or for one side
+                    ' (Left or Right, whose entry SelectChannel takes), and only when there are at
+                    ' least two channels to share a scale. Other modes would list the all-channel
+                    ' entry, which SelectChannel refuses.
+                    If (Me.Unique = UniqueState.Unique OrElse Me.Unique = UniqueState.Left OrElse Me.Unique = UniqueState.Right) AndAlso Me.Items.Count > 1 Then
                         Me.Items.Insert(0, Me.OsiControl.SameScalingChannel(Me.Unique))
                     End If
                 Catch ex As Exception
@@ -211,6 +213,7 @@ Public Class DaldatorOsiChannelSelector
                 RemoveHandler _osiControl._SelectedChannelChanged, AddressOf _osiControl__SelectedChannelChanged
                 Try
                     Dim osiChannel As IOsiChannel = Me.OsiControl.SelectedChannel(Me.Unique)
+                    If Me.Unique = UniqueState.Unique Then osiChannel = DirectCast(sel, IOsiChannel)
                     If osiChannel IsNot Nothing Then
                         ' A selected channel missing from the list leaves the combo box with
                         ' no selection after Clear.
