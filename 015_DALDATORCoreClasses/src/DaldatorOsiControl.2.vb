@@ -118,6 +118,7 @@ Partial Public Class DaldatorOsiControl
             If channel.RangeX.Diff < 0 Then
                 Dim rev As RangeF = channel.RangeX
                 rev.Reverse()
+                xRangeI = rev
             End If
             If xRangeI.Min < start_ Then start_ = xRangeI.Min
             If xRangeI.Max > end_ Then end_ = xRangeI.Max
