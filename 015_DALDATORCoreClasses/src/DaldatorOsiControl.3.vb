@@ -52,7 +52,7 @@ Partial Public Class DaldatorOsiControl
 
         ' The initial pass copies from online to history with channel Nothing, so only the
         ' channel-independent cases in handleHistorySync take effect.
-        Me.handleHistorySync(Nothing, _online, _history, CStr(Me._channelSelectedEventEnabled))
+        Me.handleHistorySync(Nothing, _online, _history, _constEvent_xy)
         Me.handleHistorySync(Nothing, _online, _history, _constEvent_PenChanged)
         Me.handleHistorySync(Nothing, _online, _history, _constEvent_PenColorChanged)
         Me.handleHistorySync(Nothing, _online, _history, _constEvent_PointMarkedChanged)
@@ -237,10 +237,10 @@ Partial Public Class DaldatorOsiControl
                                 Select Case states.Item(0).Unique
                                     Case UniqueState.NonUnique
                                         uniqueFilter = UniqueState.Unique
-                                        uniqueFilter = UniqueState.NonUnique
+                                        nonUniqueFilter = UniqueState.NonUnique
                                     Case UniqueState.Unique
                                         nonUniqueFilter = UniqueState.NonUnique
-                                        nonUniqueFilter = UniqueState.Unique
+                                        uniqueFilter = UniqueState.Unique
                                 End Select
 
                                 states.Clear()
