@@ -307,7 +307,7 @@ Partial Public Class DaldatorOsiControl
     Public Overloads ReadOnly Property RangeYunit(ByVal unique As Enums.UniqueState) As String Implements INTERFACEs.IOsiControl.RangeYunit
         Get
             ' The sentinel marks that no channel has been read yet. For a group without
-            ' channels it is returned unchanged. Once units differ, the result stays empty.
+            ' channels the result is empty. Once units differ, the result stays empty.
             Dim ctr As String = "..ctr"
             Dim unit As String = ctr
             For Each ch As IOsiChannel In OsiChannels(unique)
@@ -317,6 +317,7 @@ Partial Public Class DaldatorOsiControl
                     unit = String.Empty
                 End If
             Next
+            If unit = ctr Then unit = String.Empty
             Dim result As String = unit
             ctr = Nothing
             unit = Nothing
