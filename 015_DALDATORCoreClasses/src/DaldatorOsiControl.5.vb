@@ -538,8 +538,8 @@ Partial Public Class DaldatorOsiControl
 
                 newScalingRange.RangeXshift = shift
             End If
-            If channelScaling.RangeX.Diff < 0 AndAlso newScalingRange.RangeX.Diff > 0 Then newScalingRange.RangeX.Reverse()
-            If channelScaling.RangeXzoom.Diff < 0 AndAlso newScalingRange.RangeXzoom.Diff > 0 Then newScalingRange.RangeXzoom.Reverse()
+            If channelScaling.RangeX.Diff < 0 AndAlso newScalingRange.RangeX.Diff > 0 Then newScalingRange.RangeX = newScalingRange.RangeX.Reverse()
+            If channelScaling.RangeXzoom.Diff < 0 AndAlso newScalingRange.RangeXzoom.Diff > 0 Then newScalingRange.RangeXzoom = newScalingRange.RangeXzoom.Reverse()
 
             ' The same fit test is applied to the copied leading range. A failure also stops
             ' the sync for all remaining channels.
