@@ -435,6 +435,7 @@ Partial Public Class DaldatorOsiControl
         Dim rangeY As RangeF = IIf(isZoomed, CType(Me, INTERFACEs.IZoomControl).RangeYzoom, Nothing)
         blockRefresh = False
         Dim selectionChanged As Boolean = False
+        Dim cancelled As Boolean = False
         Try
             Try
                 If Not value Is _lastSelectedChannel _
@@ -453,7 +454,8 @@ Partial Public Class DaldatorOsiControl
                     RemoveChannelsHandlers(unique)
 
                     Dim esceArg As New SelectedChannelChangingEventArgs(oldChannel, ochn, CBool(unique))
-                    OnSelectedChannelChanging(esceArg)
+                    cancelled = OnSelectedChannelChanging(esceArg)
+                    If cancelled Then Return
 
                     Me.SameScalingChannel(unique).SetSelected(ochn Is Me.SameScalingChannel(unique))
                     For Each or1 As INTERFACEs.IOsiChannel In Me.OsiChannels(unique)
@@ -482,12 +484,12 @@ Partial Public Class DaldatorOsiControl
             Finally
                 ' SelectedChannelChanged is raised once per call: here when the selection
                 ' moved, below when it did not.
-                If _lastSelectedChannel IsNot ochn Then
+                If Not cancelled AndAlso _lastSelectedChannel IsNot ochn Then
                     _lastSelectedChannel = ochn
                     selectionChanged = True
                     OnSelectedChannelChanged(New SelectedChannelChangedEventArgs(ochn))
                 End If
-                If Not ochn Is Nothing Then CType(ochn, System.Windows.Forms.Control).Visible = True
+                If Not cancelled AndAlso Not ochn Is Nothing Then CType(ochn, System.Windows.Forms.Control).Visible = True
             End Try
 
             If Not selectionChanged Then
