@@ -104,6 +104,10 @@ Partial Public Class DaldatorOsiControl
 
 #Region "Zoom Range"
 
+    ' Zoom width per axis before the latest change, used to tell zoom in, zoom out and moved apart.
+    Private _zoomDiffBeforeX As Integer
+    Private _zoomDiffBeforeY As Integer
+
     ''' <summary>
     ''' The error-level Obsolete attribute makes direct calls a compile error. The override is
     ''' still reached through the base type or the interface.
@@ -123,6 +127,7 @@ Partial Public Class DaldatorOsiControl
             Return False
         End If
         Dim previous As RangeF = RangeXzoom
+        _zoomDiffBeforeX = CInt(Math.Abs(previous.Diff))
         MyBase.SetRangeXzoom(value)
 
         ' The base may alter the value, so it is read back. A negative result restores the
@@ -237,6 +242,7 @@ Partial Public Class DaldatorOsiControl
             Return False
         End If
         Dim previous As RangeF = RangeYzoom
+        _zoomDiffBeforeY = CInt(Math.Abs(previous.Diff))
         MyBase.SetRangeYzoom(value)
 
         value = RangeYzoom
@@ -366,11 +372,12 @@ Partial Public Class DaldatorOsiControl
                         End If
                 End Select
             Next
-            ' Widths are compared as whole numbers after CInt against the current X zoom.
+            ' Widths are compared as whole numbers after CInt against the width before the change on the same axis.
             ' Exactly one of zoom in, zoom out or moved is raised, and ZoomRangeChanged always
             ' follows.
             Dim newDiff As Integer = CInt(Math.Abs(rangeZoom.Diff))
-            Dim currDiff As Integer = CInt(Math.Abs(DirectCast(Me, IZoomControl).RangeXzoom.Diff))
+            Dim currDiff As Integer = If(axis = Core.Enums.Axis.X, _zoomDiffBeforeX, _zoomDiffBeforeY)
+            If axis = Core.Enums.Axis.X Then _zoomDiffBeforeX = newDiff Else _zoomDiffBeforeY = newDiff
             Dim isZoomIn As Boolean = newDiff < currDiff
             Dim isZoomOut As Boolean = newDiff > currDiff
             Dim isZoomMoved As Boolean = newDiff = currDiff
