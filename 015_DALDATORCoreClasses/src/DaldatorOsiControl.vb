@@ -130,6 +130,8 @@ Partial Public Class DaldatorOsiControl
 
         OsiOpenData.Delete(_offlineData)
         OsiOpenData.Delete(_onlineData)
+        _offlineData = Nothing
+        _onlineData = Nothing
     End Sub
 
     ''<summary>
@@ -138,6 +140,10 @@ Partial Public Class DaldatorOsiControl
     Protected Overridable Function SetOnlineData(ByVal onlineData As OsiOnlineData) As OsiOfflineData
         ' The field is switched to the new data before the old data is deleted, so it never
         ' refers to deleted data.
+        If _onlineData Is onlineData Then
+            Return OfflineData
+        End If
+
         Dim oldData = _onlineData
         _onlineData = onlineData
 
@@ -381,8 +387,10 @@ Partial Public Class DaldatorOsiControl
     Public Overridable Function BackupCopyClipMousePointSampleData() As Boolean Implements ICsharpOsiControl.BackupCopyClipMousePointSampleData
         If Not IsOpen Then Return False
 
-        ' Stops at the first channel that already holds a backup and returns False. Channels
-        ' enumerated before it keep the backup just made for them.
+        ' Returns False without making any backup when a channel already holds one.
+        For Each ctrl As OsiChannel In OsiChannels(UniqueState.Both)
+            If ctrl.BackupCopyClipMousePointSampleAvailable Then Return False
+        Next
         For Each ctrl As OsiChannel In OsiChannels(UniqueState.Both)
             If Not ctrl.BackupCopyClipMousePointSampleAvailable Then
                 ctrl.BackupCopyClipMousePointSampleData()
@@ -423,12 +431,16 @@ Partial Public Class DaldatorOsiControl
             ' The saved flags are restored by position. This relies on AllOsiChannels
             ' enumerating in the same order both times and on no channel being added or
             ' removed during MyBase.CopyClip.
-            Dim bmp As Bitmap = MyBase.CopyClip(imageWidth, imageHeight, backGroundColor, userImage)
-            i = 0
-            For Each channel As OsiChannel In Me.AllOsiChannels
-                channel._copyingClip = copyingClips.Item(i)
-                i += 1
-            Next
+            Dim bmp As Bitmap
+            Try
+                bmp = MyBase.CopyClip(imageWidth, imageHeight, backGroundColor, userImage)
+            Finally
+                i = 0
+                For Each channel As OsiChannel In Me.AllOsiChannels
+                    channel._copyingClip = copyingClips.Item(i)
+                    i += 1
+                Next
+            End Try
             Return bmp
         Finally
             If b Then ResetCopyClipMousePointSample()
