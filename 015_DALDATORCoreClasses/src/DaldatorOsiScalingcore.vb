@@ -129,7 +129,7 @@ Partial Public MustInherit Class DaldatorOsiScalingcore
                If Not Me._TopInputShown Then
                   Me._TopInputShown = True
                   Me._toolTip.Hide(Me)
-                  If Me.BottomRectVisible Then
+                  If Me.TopRectVisible Then
                      If Not String.IsNullOrEmpty(Me._msgScalingUpperRangeInfo) Then
                         Me._toolTip.Show(Me._msgScalingUpperRangeInfo, Me)
                      End If
@@ -976,6 +976,9 @@ Partial Public MustInherit Class DaldatorOsiScalingcore
             If Me._osi.RangeYzoomed Then
                Me._startRange = Me.OsiControl.RangeYzoom
             Else
+               If Me.OsiControl.SelectedChannel(Unique) Is Nothing Then
+                  Return
+               End If
                Me._startRange = Me.OsiControl.SelectedChannel(Unique).RangeYzoom
             End If
             ' getMouseCarSystem converts through _startRange, so _startRange must be assigned
@@ -1211,9 +1214,9 @@ lb1:
                Select Case maxScrollRange.Diff
                   Case Is >= 0
                      If newRange.Min < maxScrollRange.Min Then
-                        moveAdd = Math.Abs(newRange.Min) - Math.Abs(maxScrollRange.Min)
+                        moveAdd = maxScrollRange.Min - newRange.Min
                      ElseIf newRange.Max > maxScrollRange.Max Then
-                        moveAdd = Math.Abs(maxScrollRange.Max) - Math.Abs(newRange.Max)
+                        moveAdd = maxScrollRange.Max - newRange.Max
                      End If
                   Case Is < 0
                   Case Else
