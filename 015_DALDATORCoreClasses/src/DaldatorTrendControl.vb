@@ -70,7 +70,7 @@ Public Class DaldatorTrendControl : Inherits DaldatorOsiControl : Implements ITr
 
         If TypeOf osiChannel Is TrendChannel Then
             Dim trendChan As TrendChannel = CType(osiChannel, TrendChannel)
-            trendChan.SetSelected(True)
+            trendChan.SetSelected(False)
             trendChan = Nothing
         End If
 
