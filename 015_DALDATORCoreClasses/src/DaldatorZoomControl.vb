@@ -664,7 +664,7 @@ Partial Public Class DaldatorZoomControl
 
   Public Overridable Function SetRangeXzoom(ByVal value As RangeF) As Boolean Implements IZoomControl.SetRangeXzoom
 
-    If value = Me.RangeXzoom Then
+    If value = Me.RangeXzoom AndAlso Me._forceNextSetXXX = False Then
       Return False
     End If
 
@@ -1225,9 +1225,19 @@ Partial Public Class DaldatorZoomControl
 
 #Region " RangeY "
 
+  ''' <summary>
+  ''' Switches only the flag and reports whether it changed. Callers switch it off briefly to
+  ''' read a channel's own RangeY and then back, so the zoom is left as it is and no event is
+  ''' raised.
+  ''' </summary>
   Public Overridable Function SetRangeYoverrided(ByVal value As Boolean) As Boolean Implements IZoomControl.SetRangeYoverrided
+    If Me._RangeYoverrided = value Then
+      Return False
+    End If
+
     _RangeYoverrided = value
 
+    Return True
   End Function
 
   ''' <summary>
@@ -1503,7 +1513,7 @@ Partial Public Class DaldatorZoomControl
   Public Overridable Function SetRangeYzoom(ByVal value As RangeF) As Boolean Implements IZoomControl.SetRangeYzoom
 
 
-    If value = Me.RangeYzoom Then
+    If value = Me.RangeYzoom AndAlso Me._forceNextSetXXX = False Then
       Return False
     End If
 
@@ -1784,7 +1794,8 @@ D:
       End If
 
       Dim rgZoom As RangeF = Me.RangeYzoom
-      Return rgZoom.Max > Me.RangeY.Max
+      Dim rgTot As RangeF = Me.RangeY
+      Return Math.Min(rgZoom.Min, rgZoom.Max) > Math.Min(rgTot.Min, rgTot.Max)
     End Get
   End Property
 
@@ -1795,7 +1806,8 @@ D:
       End If
 
       Dim rgZoom As RangeF = Me.RangeYzoom
-      Return rgZoom.Min < Me.RangeY.Min
+      Dim rgTot As RangeF = Me.RangeY
+      Return Math.Max(rgZoom.Min, rgZoom.Max) < Math.Max(rgTot.Min, rgTot.Max)
     End Get
   End Property
 
