@@ -72,8 +72,8 @@ Public Class DaldatorZoomScrollBar
             If rangeZoom.Min < rangeTotal.Min Then rangeZoom.Min = rangeTotal.Min
             If rangeZoom.Max > rangeTotal.Max Then rangeZoom.Max = rangeTotal.Max
         Else
-            If rangeZoom.Min > rangeTotal.Min Then rangeZoom.Min = rangeTotal.Min
-            If rangeZoom.Max < rangeTotal.Max Then rangeZoom.Max = rangeTotal.Max
+            If rangeZoom.Min < rangeTotal.Max Then rangeZoom.Min = rangeTotal.Max
+            If rangeZoom.Max > rangeTotal.Min Then rangeZoom.Max = rangeTotal.Min
         End If
 
         Dim value As Integer = scrollBar.Value
@@ -91,9 +91,9 @@ Public Class DaldatorZoomScrollBar
 
                         Dim vmin As Integer = scrollBar.Minimum
                         ' Maximum - LargeChange + 1 is the highest Value a user can reach, so
-                        ' Maximum 100 with LargeChange 21 gives 80. This uses the bar's
-                        ' current LargeChange, not the new span computed above.
-                        Dim vmax As Integer = scrollBar.Maximum - scrollBar.LargeChange + 1
+                        ' Maximum 100 with LargeChange 21 gives 80. This uses the new span
+                        ' computed above, as LargeChange will be after the += 1 below.
+                        Dim vmax As Integer = scrollBar.Maximum - (largeChange + 1) + 1
                         value = New LinearEq().GetY(rangeZoom.Min, New RangeF(vmin, vmax), New RangeF(vmax, vmin))
                     End If
 
@@ -105,7 +105,7 @@ Public Class DaldatorZoomScrollBar
                         value = rangeZoom.Min
                     Else
                         Dim vmin As Integer = scrollBar.Minimum
-                        Dim vmax As Integer = scrollBar.Maximum - scrollBar.LargeChange + 1
+                        Dim vmax As Integer = scrollBar.Maximum - (largeChange + 1) + 1
                         value = New LinearEq().GetY(rangeZoom.Min, New RangeF(vmin, vmax), New RangeF(vmax, vmin))
                     End If
             End Select
