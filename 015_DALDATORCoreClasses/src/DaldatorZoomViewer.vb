@@ -176,12 +176,12 @@ Public Class DaldatorZoomViewer
 		End If
 
 
-		Dim difX As Integer = mp.X - _StartPoint.X - 1
-		Dim difY As Integer = mp.Y - _StartPoint.Y - 1
+		Dim difX As Integer = mp.X - _StartPoint.X
+		Dim difY As Integer = mp.Y - _StartPoint.Y
 		Dim testX, testY As Boolean
 		' The offset is always applied to the ranges captured at mouse down, so each move sets the
 		' total shift from the start point, not an increment. Example: start X 10, mouse X 15
-		' gives difX 4.
+		' gives difX 5.
 		Dim _RangeX = New RangeF(_RangeXzoom.Min, _RangeXzoom.Max)
 		Dim moveX = _RangeX.Add(difX)
 
