@@ -254,12 +254,12 @@ Public Class OsiChannelUniqueCollection
         If Me.IsDisposed Then
             Exit Sub
         End If
-        ' Clearing the WithEvents fields detaches the rebuild handlers before the base
-        ' disposes the channels listed here. Those channels are also held by the source
-        ' collection.
+        ' Clearing the WithEvents fields detaches the rebuild handlers, and the list is then
+        ' emptied, so the base disposes none of the channels owned by the source collection.
         Me._OsiControl = Nothing
         Me._OsiControlc = Nothing
         Me._OsiChannels = Nothing
+        Me.Clear()
         MyBase.Dispose(disposing)
     End Sub
 #End Region
