@@ -1037,7 +1037,7 @@ Public MustInherit Class ToolMenuItemCarSystemZoomcore
         MyBase.SetCarSystem(value)
         ' Only a control that implements IZoomControl is stored. Through WithEvents, storing
         ' it also starts forwarding its range and enabled changes to SetState.
-        If TypeOf value Is IZoomControl Then _ZoomControl = CType(value, IZoomControl)
+        If TypeOf value Is IZoomControl Then _ZoomControl = CType(value, IZoomControl) Else _ZoomControl = Nothing
     End Sub
 
 #End Region
