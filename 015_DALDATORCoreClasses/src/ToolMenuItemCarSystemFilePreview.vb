@@ -49,8 +49,8 @@ Public Class ToolMenuItemCarSystemFilePreview
 
     Public Overrides ReadOnly Property ItemShortCutKeys As Windows.Forms.Keys
         Get
-            ' Ctrl+V, which is also the usual paste shortcut.
-            Return System.Windows.Forms.Keys.Control Or System.Windows.Forms.Keys.V
+            ' No shortcut, so the usual paste shortcut stays with the text fields.
+            Return System.Windows.Forms.Keys.None
         End Get
     End Property
 
