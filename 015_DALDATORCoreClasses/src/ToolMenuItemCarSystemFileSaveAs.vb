@@ -132,11 +132,13 @@ Public Class ToolMenuItemCarSystemFileSaveAs
                     FileExtentions.Add(StorageFileExtention)
                     StorageShortFilename = IO.Path.GetFileName(Me.Viewer.FullFilename)
 
-                    ' Guards Replace against an empty name. Every occurrence of the extension is
-                    ' removed, not only the ending. For example, "run.dat" with ".dat" gives
+                    ' Guards against an empty name. Only a trailing extension is removed, in any
+                    ' letter case. For example, "run.dat" with ".dat" gives
                     ' "run".
                     If Not (String.IsNullOrEmpty(StorageShortFilename)) Then
-                        StorageShortFilename = StorageShortFilename.Replace(.Reader.FileExtention, String.Empty)
+                        If StorageShortFilename.EndsWith(.Reader.FileExtention, StringComparison.OrdinalIgnoreCase) Then
+                            StorageShortFilename = StorageShortFilename.Substring(0, StorageShortFilename.Length - .Reader.FileExtention.Length)
+                        End If
                     End If
                 Else
                     Dim AlternatefileExtention As FileExtention = Nothing
