@@ -628,8 +628,10 @@ Public Class ToolMenuItemCarSystemTools
         _CommentEditOn = createToolMenuItemCarSystemCommentEditOn()
         _CommentLabel = createToolMenuItemCarSystemCommentLabel()
         _CommentPoint = createToolMenuItemCarSystemCommentPoint()
+        _CommentLine = createToolMenuItemCarSystemCommentLine()
         _CommentRectangle = createToolMenuItemCarSystemCommentRectangle()
         _CommentEllipse = createToolMenuItemCarSystemCommentEllipse()
+        _CommentPolygon = createToolMenuItemCarSystemCommentPolygon()
         _CommentDeleteAll = createToolMenuItemCarSystemCommentDeleteAll()
         _CommentDeleteSelected = createToolMenuItemCarSystemCommentDeleteSelected()
 
