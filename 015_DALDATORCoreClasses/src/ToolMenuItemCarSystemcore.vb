@@ -53,6 +53,7 @@ Public MustInherit Class ToolMenuItemCarSystemcore
             _timer.Enabled = False
             _timer.Dispose()
             _timer = Nothing
+            Exit Sub
         End If
         InvokeSetState()
     End Sub
@@ -145,6 +146,8 @@ Public MustInherit Class ToolMenuItemCarSystemcore
         _carSystem = Nothing
         _fileManager = Nothing
         _explorer = Nothing
+        _viewer = Nothing
+        _drawArea = Nothing
         MyBase.Dispose(disposing)
     End Sub
 
@@ -229,6 +232,7 @@ Public MustInherit Class ToolMenuItemCarSystemcore
         Catch ex As Exception
             If TypeOf (ex) Is ObjectDisposedException Then Exit Sub
             HandleException(Me, ex)
+            Exit Sub
         End Try
         ' Reached when already on the UI thread, so SetState runs directly.
         SetState()
