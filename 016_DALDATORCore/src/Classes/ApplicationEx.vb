@@ -225,13 +225,16 @@ Namespace Classes
 
     ''' <summary>
     ''' With a ThreadException handler attached, Windows Forms sends unhandled UI-thread exceptions
-    ''' here instead of showing its default dialog. Only the flag is kept; the exception object is
-    ''' not.
+    ''' here instead of showing its default dialog. The flag is set and the exception is shown in a
+    ''' ThreadExceptionDialog; choosing Quit exits the application.
     ''' </summary>
     Friend Shared Sub ApplicationEx_OnThreadException(sender As Object, e As Threading.ThreadExceptionEventArgs)
 
       _vIsError = True
       Debug.WriteLine(sender, Reflection.MethodBase.GetCurrentMethod.Name)
+      Using vDialog As New Windows.Forms.ThreadExceptionDialog(e.Exception)
+        If vDialog.ShowDialog() = Windows.Forms.DialogResult.Abort Then Windows.Forms.Application.Exit()
+      End Using
 
     End Sub
 
