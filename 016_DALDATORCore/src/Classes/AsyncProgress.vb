@@ -17,6 +17,7 @@ Namespace Classes
         Private _status As CurStatus = CurStatus.Stopped
         Private _e As ProgressEventArgs
         Private _waitTime As Integer
+        Private ReadOnly _syncRoot As New Object
 
 #End Region
 
@@ -122,15 +123,20 @@ Namespace Classes
             Try
                 ' If Stop runs after queuing but before this point, it sets Stopped and the work
                 ' is skipped. The Finally block still runs and raises ProgressCompleted.
-                If _status <> CurStatus.StartPending Then
-                    Exit Sub
-                End If
+                SyncLock _syncRoot
+                    If _status <> CurStatus.StartPending Then
+                        Exit Sub
+                    End If
 
-                setStateVar(CurStatus.Running)
+                    setStateVar(CurStatus.Running)
 
-                _thread = Thread.CurrentThread
+                    _thread = Thread.CurrentThread
+                End SyncLock
                 ' The name is the type name followed by the hash code, e.g. "AsyncProgress12345".
-                _thread.Name = Me.[GetType]().Name & Me.GetHashCode()
+                ' A pool thread keeps a name once set, so only an unnamed thread is named.
+                If _thread.Name Is Nothing Then
+                    _thread.Name = Me.[GetType]().Name & Me.GetHashCode()
+                End If
 
                 ' This is the second ProgressBegin, now on the worker thread, so handlers receive
                 ' it twice per run. Cancel here still passes through Finally.
@@ -172,12 +178,18 @@ Namespace Classes
         Public Sub [Stop]()
             ' With no worker thread yet, setting Stopped makes the queued work item exit at its
             ' status check.
-            If _thread Is Nothing Then
-                setStateVar(CurStatus.Stopped)
-            Else
-                setStateVar(CurStatus.StopPending)
+            Dim t As Thread
+            SyncLock _syncRoot
+                t = _thread
+                If t Is Nothing Then
+                    setStateVar(CurStatus.Stopped)
+                Else
+                    setStateVar(CurStatus.StopPending)
+                End If
+            End SyncLock
+            If t IsNot Nothing Then
                 ' StopPending leaves IsRunning True until the Finally block sets Stopped.
-                _thread.Abort()
+                t.Abort()
             End If
         End Sub
 
