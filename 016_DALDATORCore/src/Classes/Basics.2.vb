@@ -259,7 +259,8 @@ Partial Public Class Basics
         Dim iFontGraphicSize As Drawing.Size
 
         ' Grows the size one point at a time and stops at the first font whose measured text
-        ' exceeds the target in either width or height. That font is handed out and the caller
+        ' exceeds the target in either width or height, or at once when the measured text has
+        ' no size at all. That font is handed out and the caller
         ' must dispose it. Every smaller font is disposed in the loop.
         Do
             If iFont IsNot Nothing Then
@@ -269,7 +270,7 @@ Partial Public Class Basics
 
             iFontGraphicSize = System.Windows.Forms.TextRenderer.MeasureText(iHorizontalText, iFont)
 
-            If iFontGraphicSize.Width > vToDrawGraphicSize.Width OrElse iFontGraphicSize.Height > vToDrawGraphicSize.Height Then
+            If iFontGraphicSize.Width > vToDrawGraphicSize.Width OrElse iFontGraphicSize.Height > vToDrawGraphicSize.Height OrElse iFontGraphicSize.IsEmpty Then
                 vOutFont = iFont
                 vOutFontGraphicSize = iFontGraphicSize
 
