@@ -38,11 +38,11 @@ Namespace Classes
         ''' second or less, and negative spans, give "0ms".
         ''' </summary>
         Public Shared Function EstimatedTimeToString(span As TimeSpan) As String
-            If span.TotalDays > 1 Then
+            If span.TotalDays >= 1 Then
                 Return String.Format("{0} day {1} hrs", span.Days.ToString("0"), span.Hours.ToString("0"))
-            ElseIf span.TotalHours > 1 Then
+            ElseIf span.TotalHours >= 1 Then
                 Return String.Format("{0} hrs {1} min", span.Hours.ToString("0"), span.Minutes.ToString("0"))
-            ElseIf span.TotalMinutes > 1 Then
+            ElseIf span.TotalMinutes >= 1 Then
                 Return String.Format("{0} min {1} sec", span.Minutes.ToString("0"), span.Seconds.ToString("0"))
             ElseIf span.TotalSeconds > 1 Then
                 Return String.Format("{0} sec", span.Seconds.ToString("0"))
@@ -463,7 +463,7 @@ Retry:
                     myx.Close()
                 End If
             Catch vEx As Exception
-                If Not vThrowEx Is Nothing Then vThrowEx = vEx
+                If vThrowEx Is Nothing Then vThrowEx = vEx
             End Try
             ExceptionEx.Throw(vThrowEx)
         End Sub
@@ -474,8 +474,8 @@ Retry:
             Dim vThrowEx As Exception = Nothing
             Try
                 CheckFile(vXmlPath, FileAccess.Read)
-                Dim fs As FileStream = New FileStream(vXmlPath, FileMode.Open, FileAccess.Read)
                 Dim ser As New XmlSerializer(vType)
+                Dim fs As FileStream = New FileStream(vXmlPath, FileMode.Open, FileAccess.Read)
                 myx = New XmlTextReader(fs)
                 ' With no resolver, DTDs and external entities referenced by the file are not
                 ' fetched.
@@ -490,7 +490,7 @@ Retry:
                     myx.Close()
                 End If
             Catch vEx As Exception
-                If Not vThrowEx Is Nothing Then vThrowEx = vEx
+                If vThrowEx Is Nothing Then vThrowEx = vEx
             End Try
             ExceptionEx.Throw(vThrowEx)
             Return vobj
