@@ -92,16 +92,16 @@ Partial Public Class Basics : Inherits DALDATOR.Core.Classes.Pyrometry.Basics
     End Function
 
     Public Shared Sub Sleepµs(ByVal µs As Integer)
-        Static microWatch As Stopwatch
-        Static microTicks As Long
-        Static lastMicroseconds As Integer
+        Dim microWatch As Stopwatch
+        Dim microTicks As Long
+        Dim lastMicroseconds As Integer
         If µs <= 0 Then Return
         If microWatch Is Nothing Then
             microWatch = New Stopwatch()
         End If
 
-        ' The tick count is recomputed only when the requested duration differs from the previous
-        ' call. The stopwatch and cache are shared by every caller.
+        ' The tick count is computed for the requested duration. The stopwatch and cache are
+        ' local to each call.
         If lastMicroseconds <> µs Then
             lastMicroseconds = µs
             ' Example: with a frequency of 10,000,000 ticks per second, 250 µs gives 2500 ticks.
@@ -118,9 +118,9 @@ Partial Public Class Basics : Inherits DALDATOR.Core.Classes.Pyrometry.Basics
     End Sub
 
     Public Shared Function Sleep(ByVal ms As Integer) As Long
-        Static milliWatch As Stopwatch
-        Static milliTicks As Long
-        Static lastMilliseconds As Integer
+        Dim milliWatch As Stopwatch
+        Dim milliTicks As Long
+        Dim lastMilliseconds As Integer
         ' A zero or negative duration returns 0 without starting the stopwatch.
         If ms <= 0 Then Return 0
         If milliWatch Is Nothing Then
