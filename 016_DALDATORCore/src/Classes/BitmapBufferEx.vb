@@ -50,6 +50,7 @@ Namespace Classes
       _vBitmapData = vBitmap.LockBits(New Rectangle(0, 0, vBitmap.Width, vBitmap.Height), ImageLockMode.ReadWrite, vBitmap.PixelFormat)
       ' LockBits runs before any field is set, so if it fails the buffer stays closed.
       _vBitmap = vBitmap
+      If Not _vGraphics Is Nothing Then _vGraphics.Dispose()
       _vGraphics = GraphicsEx.Create(vBitmap)
       BitmapEx.Resize(_vBuffer, vBitmap)
 
@@ -114,13 +115,13 @@ Namespace Classes
 
       'Set.
       _vIsBusy = True
-      ' Index is a byte offset into _vBuffer. For example, Index 12 writes R, G, B to bytes 12, 13
+      ' Index is a byte offset into _vBuffer. For example, Index 12 writes B, G, R to bytes 12, 13
       ' and 14. Index + 2 must stay inside the buffer, and only _vBuffer changes until it is
       ' written back with Write.
       For vPointer As Integer = 0 To vPixelsPath.Length - 1
-        _vBuffer(vPixelsPath(vPointer).Index + 0) = vColor.R
+        _vBuffer(vPixelsPath(vPointer).Index + 0) = vColor.B
         _vBuffer(vPixelsPath(vPointer).Index + 1) = vColor.G
-        _vBuffer(vPixelsPath(vPointer).Index + 2) = vColor.B
+        _vBuffer(vPixelsPath(vPointer).Index + 2) = vColor.R
       Next
       _vIsBusy = False
 
@@ -227,7 +228,7 @@ Namespace Classes
           _vBitmap = Nothing
           _vBuffer = Nothing
           If Not _vGraphics Is Nothing Then
-            ' The Graphics created in Open is disposed only here, never in Close.
+            ' The last Graphics created in Open is disposed here, never in Close.
             _vGraphics.Dispose()
             _vGraphics = Nothing
           End If
