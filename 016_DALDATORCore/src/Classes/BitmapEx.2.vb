@@ -57,11 +57,13 @@ Partial Public Class BitmapEx
         graphicsObject = Nothing
     End Sub
     Public Overloads Shared Function ToBitmap(ByVal vByteArray() As Byte) As Bitmap
-        Dim vMemoryStream As MemoryStream = New MemoryStream(vByteArray)
-        Dim vImage As Image = Drawing.Image.FromStream(vMemoryStream)
-        ' Image.FromStream needs its stream for the image's lifetime. Drawing it into a new Bitmap
-        ' gives a result that no longer depends on the MemoryStream.
-        Return New Bitmap(vImage)
+        Using vMemoryStream As MemoryStream = New MemoryStream(vByteArray)
+            Using vImage As Image = Drawing.Image.FromStream(vMemoryStream)
+                ' Image.FromStream needs its stream for the image's lifetime. Drawing it into a new Bitmap
+                ' gives a result that no longer depends on the MemoryStream.
+                Return New Bitmap(vImage)
+            End Using
+        End Using
     End Function
 
     ''' <summary>
@@ -131,6 +133,12 @@ Partial Public Class BitmapEx
                     vSourceBuffer = vSourceBufferEx.Read()
                     Using vDestBufferEx As New BitmapBufferEx
                         vDestBufferEx.Open(vDestBitmap)
+                        Dim vDestSizeBuffer As Byte() = Nothing
+                        Resize(vDestSizeBuffer, vDestBitmap)
+                        If vDestSizeBuffer IsNot Nothing AndAlso vSourceBuffer IsNot Nothing AndAlso vSourceBuffer.Length > vDestSizeBuffer.Length Then
+                            Array.Resize(vSourceBuffer, vDestSizeBuffer.Length)
+                        End If
+                        vDestSizeBuffer = Nothing
                         vDestBufferEx.Write(vSourceBuffer)
                         vDestBufferEx.Close()
                     End Using
@@ -241,7 +249,7 @@ Partial Public Class BitmapEx
             'in 16 bit colordepth ,2 byte for each pixel
             vPixelCount = .Width * .Height
             ' Example: 640 by 480 at 24bpp needs 921600 bytes.
-            vSize = vPixelCount * vPixelByteCount
+            vSize = (((.Width * vPixelByteCount) + 3) \ 4) * 4 * .Height
             Array.Resize(vBuffer, vSize)
         End With
     End Sub
