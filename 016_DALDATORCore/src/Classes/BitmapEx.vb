@@ -154,8 +154,11 @@ Partial Public Class BitmapEx
     Public Overridable Function SaveImage(ByVal vFullFilename As String, ByVal vFormat As ImageFormat) As Boolean Implements IBitmapEx.SaveImage
         If Locked Then Return False
         _vLocked = True
-        _vBitmap.Save(vFullFilename, vFormat)
-        _vLocked = False
+        Try
+            _vBitmap.Save(vFullFilename, vFormat)
+        Finally
+            _vLocked = False
+        End Try
 
         Return True
     End Function
