@@ -134,9 +134,9 @@ Namespace Classes
 
             ' Clearing the pending flag reopens SetBitmapByteArrayReferences to accept the next
             ' frame. If the draw throws, these lines are skipped and the flags stay set.
-            _vSetChanged = False
             _vSetBitmapByteArray_Byte = False
             _vSetBitmapByteArray_BRGB = False
+            _vSetChanged = False
 
             ' OnBitmapAvailable drops events unless this flag is set, so only a completed update
             ' reaches subscribers.
@@ -161,6 +161,7 @@ Namespace Classes
             ' takes effect at the next frame.
             _vThreadFPSUpdate.Priority = _vLiveVideoThreadPriority
             _vThreadFPSUpdate.Name = "ThreadFPSUpdate"
+            _vThreadDoFPSUpdateRunning = True
             _vThreadFPSUpdate.Start()
         End Sub
 
@@ -378,7 +379,7 @@ Namespace Classes
         End Property
 
         ''' <summary>
-        ''' This flag is set by the thread itself when it starts, so it still reads False right
+        ''' This flag is set by Start before the thread starts, so it already reads True right
         ''' after Start returns.
         ''' </summary>
         Public Overridable ReadOnly Property IsRunning As Boolean Implements IBitmapExUpdater.IsRunning
