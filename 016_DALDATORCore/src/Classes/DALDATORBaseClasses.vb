@@ -111,7 +111,7 @@ WhileRemove:
             For Each mItem In Me
                 Dim mCountBefore As Integer = Count
                 ' Late-bound call on Object.
-                If TypeOf mItem Is System.IDisposable Then mItem.Dispose()
+                If disposing AndAlso TypeOf mItem Is System.IDisposable Then mItem.Dispose()
                 If Contains(mItem) Then Remove(mItem)
                 If mCountBefore <> Count Then GoTo WhileRemove
             Next
