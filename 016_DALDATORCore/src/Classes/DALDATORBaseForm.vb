@@ -32,8 +32,11 @@ Partial Public Class DALDATORBaseForm
     Protected Overrides Sub OnFormClosed(e As FormClosedEventArgs)
         Try
             ' The base call comes first, so the splash stays up while the FormClosed handlers run.
-            MyBase.OnFormClosed(e)
-            BaseClass.CloseSplashScreen(Me, "OnFormClosed")
+            Try
+                MyBase.OnFormClosed(e)
+            Finally
+                BaseClass.CloseSplashScreen(Me, "OnFormClosed")
+            End Try
         Catch ex As Exception
             BaseClass.SetError(ex, False)
         End Try
