@@ -87,8 +87,7 @@ Public Class DALDATORBaseSettings
 
     End If
 
-    ' The old collection is cleared before the new one replaces it.
-    Me._vNameValueCollectionEx.Clear()
+    ' The new collection replaces the old one, which stays as it is for any others that hold it.
     Call Me.SetCache(vNameValueCollectionEx)
 
   End Sub
@@ -225,7 +224,7 @@ Public Class DALDATORBaseSettings
 
   Private Sub CheckIfKeyInUse(ByVal vList As List(Of String), ByVal vKey As String, ByVal vSettingsBaseClass As INTERFACEs.IBaseClass)
     If vList.Contains(vKey) = True Then
-      Throw New ExSettingsKeyInUse(vKey, Me._vBaseClass)
+      Throw New ExSettingsKeyInUse(vKey, vSettingsBaseClass)
     End If
   End Sub
 
