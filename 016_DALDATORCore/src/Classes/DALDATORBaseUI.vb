@@ -388,7 +388,7 @@ Namespace Classes
         Public Event _EElementEventBegin(ByVal sender As Object, ByVal e As EventArgs.EventBeginEventArgs) Implements INTERFACEs.IBaseUIEvent._EElementEventBegin
         Protected Overridable Sub OnElementEventBegin(ByVal sender As Object, ByVal e As EventArgs.EventBeginEventArgs) Implements INTERFACEs.IBaseUIEvent.OnElementEventBegin
             If Basics.InvokableBase(sender) Then
-                sender.Invoke(New INTERFACEs.IBaseUIEvent.OnElementEventBeginDelegate(AddressOf Me.OnElementEventBegin), e)
+                sender.Invoke(New INTERFACEs.IBaseUIEvent.OnElementEventBeginDelegate(AddressOf Me.OnElementEventBegin), New Object() {sender, e})
             Else
                 Me.WriteLineOnElementEventBegin(sender)
                 Me.BaseUI.OnElementEventBegin(sender, e)
@@ -397,7 +397,7 @@ Namespace Classes
         Public Event _EElementEventEnd(ByVal sender As Object, ByVal e As System.EventArgs) Implements INTERFACEs.IBaseUIEvent._EElementEventEnd
         Protected Overridable Sub OnElementEventEnd(ByVal sender As Object, ByVal e As System.EventArgs) Implements INTERFACEs.IBaseUIEvent.OnElementEventEnd
             If Basics.InvokableBase(sender) Then
-                sender.Invoke(New INTERFACEs.IBaseUIEvent.OnElementEventEndDelegate(AddressOf Me.OnElementEventEnd), e)
+                sender.Invoke(New INTERFACEs.IBaseUIEvent.OnElementEventEndDelegate(AddressOf Me.OnElementEventEnd), New Object() {sender, e})
             Else
                 Me.WriteLineOnElementEventEnd(sender)
                 Me.BaseUI.OnElementEventEnd(sender, e)
@@ -406,7 +406,7 @@ Namespace Classes
         Public Event _EElementEvent(ByVal sender As Object, ByVal e As Object) Implements INTERFACEs.IBaseUIEvent._EElementEvent
         Protected Overridable Sub OnElementEvent(ByVal sender As Object, ByVal e As Object) Implements INTERFACEs.IBaseUIEvent.OnElementEvent
             If Basics.InvokableBase(sender) Then
-                sender.Invoke(New INTERFACEs.IBaseUIEvent.OnElementEventDelegate(AddressOf Me.OnElementEvent), e)
+                sender.Invoke(New INTERFACEs.IBaseUIEvent.OnElementEventDelegate(AddressOf Me.OnElementEvent), New Object() {sender, e})
             Else
                 Me.WriteLineOnElementEvent(sender)
                 Me.BaseUI.OnElementEvent(sender, e)
@@ -710,11 +710,15 @@ Namespace Classes
                     Me._vIgnoreNextGuiUpdate = False
                     Exit Sub
                 End If
-                ' Updates run one at a time per instance. A synchronous update sent to the UI
-                ' thread keeps this lock until the UI thread finishes it.
-                SyncLock Me
+                ' Updates on the control's thread run one at a time per instance. An update sent
+                ' to the UI thread from another thread is passed on without holding this lock.
+                If Basics.InvokableBase(Me.BaseControl) Then
                     Me.OnGuiUpdating(New EventArgs.GuiUpdatingEventArgs(vCauser, e, vAsync))
-                End SyncLock
+                Else
+                    SyncLock Me
+                        Me.OnGuiUpdating(New EventArgs.GuiUpdatingEventArgs(vCauser, e, vAsync))
+                    End SyncLock
+                End If
             Catch ex As Exception
                 Me.DisableGuiUpdateTimer()
                 Me.BaseClass.SetError(ex, False)
