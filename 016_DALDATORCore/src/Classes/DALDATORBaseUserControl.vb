@@ -102,6 +102,10 @@ Public Class DALDATORBaseUserControl
     Protected Overrides Sub OnHandleDestroyed(e As System.EventArgs)
         Try
             BaseClass.ShowSplashScreen(Me, "OnHandleDestroying")
+        Catch ex As Exception
+            BaseClass.SetError(ex, False)
+        End Try
+        Try
             MyBase.OnHandleDestroyed(e)
         Catch ex As Exception
             BaseClass.SetError(ex, False)
