@@ -38,7 +38,7 @@ Public Class DALDATORFilterClass
 
     Public Sub SetOrdnung(ByVal value As FilterOrdnung) Implements INTERFACEs.IFilter.SetOrdnung
         ' An unchanged order keeps both the weights and the buffered readings.
-        If _filterOrdnung = value Then Return
+        If _filterOrdnung = value AndAlso _factorsArray IsNot Nothing Then Return
 Start:
         _filterOrdnung = value
         Select Case _filterOrdnung
