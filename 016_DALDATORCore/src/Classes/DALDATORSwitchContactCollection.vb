@@ -158,13 +158,27 @@ Namespace Classes
 
         Public Overridable Shadows Sub AddRange(ByVal collection As System.Collections.Generic.IEnumerable(Of INTERFACEs.ISwitchContact)) Implements INTERFACEs.ISwitchContactCollection.AddRange
 
-            MyBase.AddRange(collection)
+            For Each vItem As ISwitchContact In collection
+                Me.Add(vItem)
+            Next
 
         End Sub
 
         Public Overridable Shadows Sub SetRange(ByVal collection As System.Collections.Generic.IEnumerable(Of INTERFACEs.ISwitchContact)) Implements INTERFACEs.ISwitchContactCollection.SetRange
 
+            For Each vOldItem As ISwitchContact In Me
+                RemoveHandler vOldItem._EThresholdChanged, AddressOf Me.SwitchContact_ThresholdChanged
+                RemoveHandler vOldItem._ENameChanged, AddressOf Me.SwitchContact_NameChanged
+                RemoveHandler vOldItem._EColorChanged, AddressOf Me.SwitchContact_ColorChanged
+            Next
+
             MyBase.SetRange(collection)
+
+            For Each vNewItem As ISwitchContact In Me
+                AddHandler vNewItem._EThresholdChanged, AddressOf Me.SwitchContact_ThresholdChanged
+                AddHandler vNewItem._ENameChanged, AddressOf Me.SwitchContact_NameChanged
+                AddHandler vNewItem._EColorChanged, AddressOf Me.SwitchContact_ColorChanged
+            Next
 
         End Sub
 
