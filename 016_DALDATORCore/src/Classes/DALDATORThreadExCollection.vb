@@ -34,20 +34,24 @@ Namespace Classes
         ''' </summary>
         Private Sub ThreadEx__EDoWorkEndAutoReset(ByVal sender As Object, ByVal e As DoWorkEventArgs)
 
-            If Me._vDoWorkEndNames Is Nothing Then
-                Me._vDoWorkEndNames = New List(Of String)
-            End If
+            SyncLock Me._vDoWorkEndLock
 
-            If Not Me._vDoWorkEndNames.Contains(CType(sender, IThreadEx).Name) Then
-                Me._vDoWorkEndNames.Add(CType(sender, IThreadEx).Name)
-            End If
+                If Me._vDoWorkEndNames Is Nothing Then
+                    Me._vDoWorkEndNames = New List(Of String)
+                End If
 
-            ' The list is cleared before Set so the next cancel round counts from zero. For
-            ' example, with 3 members the third distinct name sets the event.
-            If Me._vDoWorkEndNames.Count = Me.Count Then
-                Me._vDoWorkEndNames.Clear()
-                Me._vDoWorkEndAutoReset.Set()
-            End If
+                If Not Me._vDoWorkEndNames.Contains(CType(sender, IThreadEx).Name) Then
+                    Me._vDoWorkEndNames.Add(CType(sender, IThreadEx).Name)
+                End If
+
+                ' The list is cleared before Set so the next cancel round counts from zero. For
+                ' example, with 3 members the third distinct name sets the event.
+                If Me._vDoWorkEndNames.Count = Me.Count Then
+                    Me._vDoWorkEndNames.Clear()
+                    Me._vDoWorkEndAutoReset.Set()
+                End If
+
+            End SyncLock
 
         End Sub
 
@@ -121,6 +125,8 @@ Namespace Classes
             ' The wait is skipped when every worker already stopped during the loop above.
             If Me.IsBusy Then
                 Me._vDoWorkEndAutoReset.WaitOne()
+            Else
+                Me._vDoWorkEndAutoReset.Reset()
             End If
 
         End Sub
@@ -403,11 +409,19 @@ Namespace Classes
 
             MyBase.AddRange(collection)
 
+            For Each vThreadEx As IThreadEx In collection
+                AddHandler_ThreadEx(vThreadEx)
+            Next
+
         End Sub
 
         Public Overridable Shadows Sub SetRange(ByVal collection As System.Collections.Generic.IEnumerable(Of IThreadEx)) Implements INTERFACEs.IThreadExCollection.SetRange
 
             MyBase.SetRange(collection)
+
+            For Each vThreadEx As IThreadEx In collection
+                AddHandler_ThreadEx(vThreadEx)
+            Next
 
         End Sub
 
@@ -498,6 +512,7 @@ Namespace Classes
             Me.WriteLine(Me.ToString & " Deleted")
 
             Me._vBaseClass = Nothing
+            Me._vDoWorkEndAutoReset.Close()
             Me._vDoWorkEndAutoReset = Nothing
 
             MyBase.Dispose()
@@ -518,6 +533,7 @@ Namespace Classes
         Private _vBaseClass As IBaseClass
         Private _vDoWorkEndAutoReset As AutoResetEvent = New AutoResetEvent(False)
         Private _vDoWorkEndNames As List(Of String)
+        Private ReadOnly _vDoWorkEndLock As New Object
         Private _vIsClearing As Boolean
         Private _vIsDisposing As Boolean
 
