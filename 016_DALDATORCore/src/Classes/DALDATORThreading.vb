@@ -50,7 +50,7 @@ Public Class DALDATORThreading
     ''' </summary>
     Private Sub _vBackgroundWorker_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles _vBackgroundWorker.DoWork
         Try
-            System.Threading.Thread.CurrentThread.Name = Name
+            If System.Threading.Thread.CurrentThread.Name Is Nothing Then System.Threading.Thread.CurrentThread.Name = Name
             UpdateThreadExInfo()
             OnDoWork(e)
 
@@ -186,7 +186,6 @@ Public Class DALDATORThreading
 
     Private Sub DoRun(ByVal vProgressSupported As Boolean, ByVal vObject As Object)
         If IsBusy Then
-            _vBackgroundWorker.RunWorkerAsync()
             Exit Sub
         End If
 
@@ -200,6 +199,7 @@ Public Class DALDATORThreading
         ' Always on, so the CancelAsync calls in DoWork and DoCancel are allowed.
         _vBackgroundWorker.WorkerSupportsCancellation = True
 
+        _vDoWorkEndAutoReset.Reset()
         _vBackgroundWorker.RunWorkerAsync(vObject)
     End Sub
 
@@ -456,6 +456,7 @@ Public Class DALDATORThreading
         _vDoWorkDelegate = Nothing
         _vDoProgressDelegate = Nothing
         _vBackgroundWorker.Dispose()
+        _vDoWorkEndAutoReset.Close()
         _vDoWorkEndAutoReset = Nothing
         _vIDCounter -= 1
         MyBase.Dispose()
