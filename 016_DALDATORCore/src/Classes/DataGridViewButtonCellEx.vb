@@ -42,9 +42,11 @@ Namespace Classes
                                       ByVal advancedBorderStyle As System.Windows.Forms.DataGridViewAdvancedBorderStyle, _
                                       ByVal paintParts As System.Windows.Forms.DataGridViewPaintParts)
 
-            ' The incoming paintParts is replaced whether Enabled or not, so only background,
-            ' border and error icon are drawn. Button face, text, focus and selection never are.
-            paintParts = DataGridViewPaintParts.Background Or DataGridViewPaintParts.Border Or DataGridViewPaintParts.ErrorIcon
+            ' While disabled, the incoming paintParts is replaced so only background,
+            ' border and error icon are drawn. Button face, text, focus and selection are not.
+            If Not Me.Enabled Then
+                paintParts = DataGridViewPaintParts.Background Or DataGridViewPaintParts.Border Or DataGridViewPaintParts.ErrorIcon
+            End If
             MyBase.Paint(graphics, clipBounds, cellBounds, rowIndex, elementState, value, formattedValue, errorText, cellStyle, advancedBorderStyle, paintParts)
 
         End Sub
