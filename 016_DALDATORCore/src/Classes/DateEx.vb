@@ -37,7 +37,7 @@ Namespace Classes
         Public Shared Function ElapsedTimeToString(timeSpan As TimeSpan) As String
             ' With DateTime.MinValue as the start, years and months are counted from the
             ' calendar's first day, not from a real start date.
-            Return ElapsedTimeToString(timeSpan, DateTime.MinValue, -1)
+            Return ElapsedTimeToString(If(timeSpan < TimeSpan.Zero, TimeSpan.Zero, timeSpan), DateTime.MinValue, -1)
         End Function
 
         Public Shared Function ElapsedTimeToString(startDate As DateTime, curDate As DateTime, grid As Double) As String
