@@ -36,7 +36,7 @@ Namespace Classes
         ''' Shared state handed from each Write method to DoWriteLine. Every public writer must
         ''' set it immediately before calling DoWriteLine.
         ''' </summary>
-        Private Shared DebugMsgType1 As DebugMsgType
+        <ThreadStatic> Private Shared DebugMsgType1 As DebugMsgType
 
 #End Region
 
@@ -174,8 +174,8 @@ Namespace Classes
                     vResult = vSenderCTRL.ClassName
                 ElseIf TypeOf sender Is INTERFACEs.IBaseClassEx Then
 
-                    Dim vSenderCTRL = DirectCast(sender, INTERFACEs.IBaseClass)
-                    vResult = vSenderCTRL.ClassName
+                    Dim vSenderCTRL = DirectCast(sender, INTERFACEs.IBaseClassEx)
+                    vResult = vSenderCTRL.BaseClass.ClassName
                 Else
                     vResult = sender.ToString
                 End If
