@@ -141,6 +141,9 @@ Namespace Classes
                     Case Else
                         str = "Err programming"
                 End Select
+                If Not String.IsNullOrEmpty(vMessage) Then
+                    str = str & ": " & vMessage
+                End If
             End If
 
             Return str
