@@ -145,6 +145,7 @@ Public Class FileManagerData
         End Get
         Set(ByVal value As String)
             _openDialogData.Filter = value
+            _saveDialogData.Filter = value
         End Set
     End Property
     Public Property DialogIniDir() As String
@@ -153,6 +154,7 @@ Public Class FileManagerData
         End Get
         Set(ByVal value As String)
             _openDialogData.InitialDirectory = value
+            _saveDialogData.InitialDirectory = value
         End Set
     End Property
     Public Property FullFileName() As String
