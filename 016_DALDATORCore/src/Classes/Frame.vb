@@ -248,8 +248,13 @@ Namespace Classes
         End Sub
 
         Public Overridable Sub SetPixel(ByVal X As Integer, ByVal Y As Integer, ByVal Value As Structures.PixelEx) Implements IFrameBuffer.SetPixel
-            ' Offsets follow the top-down, unpadded layout whatever BottomTop says.
-            Dim vPixelIndex As Integer = FrameType.BytePerPixel * (X + Y * FrameType.Width)
+            ' Offsets follow the same layout as GetPixel, including BottomTop and row padding.
+            Dim vPixelIndex As Integer
+            If BottomTop = True Then
+                vPixelIndex = FrameType.BytesPerLine * (FrameType.Height - Y - 1) + (X * FrameType.BytePerPixel)
+            Else
+                vPixelIndex = FrameType.BytePerPixel * (X + Y * FrameType.Width)
+            End If
 
             Me.ByteArray(vPixelIndex + 0) = Value.R
             Me.ByteArray(vPixelIndex + 1) = Value.G
