@@ -375,12 +375,21 @@ ResetEventSource:
 
   Private Sub DoLost()
 
-    Me._vStatusFlags.EventSource = "_ELost"
-    Me.OnLost(New System.EventArgs)
-    Me._vStatusFlags.EventSource = Nothing
-
-    'free thread var
-    Me._vThread = Nothing
+    Try
+      Me._vStatusFlags.EventSource = "_ELost"
+      Me.OnLost(New System.EventArgs)
+      Me._vStatusFlags.EventSource = Nothing
+    Catch ex As Exception
+      ' This runs on its own thread, where a throw would end the process: the error is recorded
+      ' and not thrown on. SetError throws even with False while its message box is disabled.
+      Try
+        Me.BaseClass.SetError(ex, False)
+      Catch
+      End Try
+    Finally
+      'free thread var
+      Me._vThread = Nothing
+    End Try
 
   End Sub
 
