@@ -103,7 +103,7 @@ Public Class GrabberStatusFlags
         Set(value As Boolean)
             _vIsFound = value
             If value Then
-                SetStatusMessage("{1} grabber found")
+                SetStatusMessage("Grabber found")
             Else
                 SetStatusMessage("No grabber found")
             End If
