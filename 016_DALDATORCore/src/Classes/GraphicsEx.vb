@@ -26,7 +26,7 @@ Namespace Classes
         ''' </summary>
         Public Shared Sub DrawFrame(ByRef vGraphics As Graphics, ByVal vSize As Size, ByRef vPen As Pen)
             If GraphicsEx.IsNullOrEmpty(vGraphics) Then Throw New Exception("No graphics control is presented")
-            vGraphics.DrawRectangle(Pens.Red, New Rectangle(New Point(0, 0), (vSize - New Size(1, 1))))
+            vGraphics.DrawRectangle(vPen, New Rectangle(New Point(0, 0), (vSize - New Size(1, 1))))
         End Sub
         ''' <summary>
         ''' The caller owns the Graphics that is returned and must dispose it, for example with
@@ -41,10 +41,10 @@ Namespace Classes
             Return vControl.CreateGraphics
         End Function
         ''' <summary>
-        ''' Does nothing when IsNullOrEmpty is true, including for a Graphics whose clip is empty.
+        ''' Does nothing when the graphics is Nothing; a Graphics whose clip is empty is still disposed.
         ''' </summary>
         Public Shared Sub Delete(ByRef vGraphics As Graphics)
-            If GraphicsEx.IsNullOrEmpty(vGraphics) Then Exit Sub
+            If vGraphics Is Nothing Then Exit Sub
             vGraphics.Dispose()
             vGraphics = Nothing
         End Sub
