@@ -128,9 +128,9 @@ Namespace Classes
 
 		Protected Friend Overridable Sub SetClassType(ByVal value As Type) Implements INTERFACEs.IClassInfoFunction.SetClassType
 			If value Is Nothing Then Return
-			' The type check compares against value.GetType.Name, so the early return depends on
-			' that name rather than on value.Name.
-			If (Not ClassType Is Nothing) AndAlso ClassType.Name = value.GetType.Name Then
+			' The type check compares against value.Name, so the early return depends on the
+			' type's own name.
+			If (Not ClassType Is Nothing) AndAlso ClassType.Name = value.Name Then
 				Return
 			End If
 			Dim tNewClassName As String = Nothing
