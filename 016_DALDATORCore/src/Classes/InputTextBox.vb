@@ -84,8 +84,8 @@ Namespace Classes
         ''' afterwards, leaving AcceptRequired False.
         ''' </summary>
         Public Overridable Sub SetValue(ByVal value As Single)
-            If (_value = value) Then Return
             Me.SetTempValue(value)
+            If (_value = value) Then Return
             _value = Me.TempValue
             OnValueChanged(System.EventArgs.Empty)
         End Sub
