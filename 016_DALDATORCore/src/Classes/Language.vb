@@ -67,6 +67,7 @@ Public Class Language
         _NameValueCollectionEx.Clear()
         _Name = Nothing
         _Culture = Nothing
+        _CultureInfo = Nothing
         _IsLoading = True
 
         Dim fii As String = Nothing
@@ -155,8 +156,11 @@ Public Class Language
             ' The flag image path is built from the folder of the last file read plus the file
             ' name stored under LanguageImage.
             Dim bmp As String = DirectoryEx.CcDir(fii) & [Get](Core.Enums.Translate.LanguageImage, "")
+            _Image = Nothing
             If My.Computer.FileSystem.FileExists(bmp) Then
-                _Image = New Bitmap(bmp)
+                Using src As New Bitmap(bmp)
+                    _Image = New Bitmap(src)
+                End Using
             End If
         End Try
     End Sub
