@@ -58,6 +58,7 @@ Partial Public Class LanguageEditDialog
     Private Sub _FileManager__FileLoad(ByVal sender As Object, ByVal e As EventArgs.FileCancelEventArgs) Handles _FileManager._FileLoad
         ' Closing first means only the opened file is loaded. SelectLanguage then raises the
         ' change handler, which rebuilds the grid and title.
+        If Me._LangaugeManager Is Nothing Then e.Cancel = True : Exit Sub
         Me._LangaugeManager.Close()
         Me._LangaugeManager.Load(New String() {e.FullFilename})
         Me._LangaugeManager.SelectLanguage()
@@ -77,6 +78,7 @@ Partial Public Class LanguageEditDialog
         Dim name As String
         Dim value As String
         ' Every grid row is written back, including untouched rows for missing keys.
+        If Me._LangaugeManager Is Nothing OrElse Me._LangaugeManager.SelectedLanguage Is Nothing Then e.Cancel = True : Exit Sub
         For Each xRow As DataGridViewRow In Me._DataGridView.Rows
             name = CStr(xRow.Cells(0).Value)
             value = CStr(xRow.Cells(1).Value)
