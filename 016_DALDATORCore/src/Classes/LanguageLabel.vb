@@ -54,8 +54,8 @@ Partial Public Class LanguageLabel
 #Region "Set/Get Method"
 
     Public Sub SetLanguage(ByVal value As INTERFACEs.ILanguage)
-        ' The same instance is a no-op. Nothing clears both the text and the flag.
-        If Me._Language Is value Then Exit Sub
+        ' The same non-null instance is a no-op. Nothing clears both the text and the flag.
+        If value IsNot Nothing AndAlso Me._Language Is value Then Exit Sub
         Me._Language = value
         If value Is Nothing Then
             Me.Text = String.Empty
