@@ -260,7 +260,7 @@ Namespace Classes
             End If
         End Sub
 
-        Private Declare Function SetProcessWorkingSetSize Lib "kernel32.dll" (ByVal process As IntPtr, ByVal minimumWorkingSetSize As Integer, ByVal maximumWorkingSetSize As Integer) As Integer
+        Private Declare Function SetProcessWorkingSetSize Lib "kernel32.dll" (ByVal process As IntPtr, ByVal minimumWorkingSetSize As IntPtr, ByVal maximumWorkingSetSize As IntPtr) As Integer
 
         ''' <summary>
         ''' Flush the Memory-Pool
@@ -284,7 +284,7 @@ Namespace Classes
                 ' Passing -1 for both sizes asks Windows to remove as many pages as possible from
                 ' the process working set. Pages come back on demand. This only happens on Win32NT
                 ' platforms.
-                SetProcessWorkingSetSize(Diagnostics.Process.GetCurrentProcess.Handle, -1, -1)
+                SetProcessWorkingSetSize(Diagnostics.Process.GetCurrentProcess.Handle, New IntPtr(-1), New IntPtr(-1))
             End If
         End Sub
 
