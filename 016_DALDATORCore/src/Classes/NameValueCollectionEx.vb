@@ -23,11 +23,11 @@ Public Class NameValueCollectionEx
     End Sub
 
     ''' <summary>
-    ''' Linear scan over the keys using VB string equality.
+    ''' Linear scan over the keys, ignoring letter case as the base collection does.
     ''' </summary>
     Public Function Contains(ByVal name As String) As Boolean
         For Each key As String In Me.Keys
-            If key = name Then
+            If String.Equals(key, name, StringComparison.InvariantCultureIgnoreCase) Then
                 Return True
             End If
         Next
