@@ -102,12 +102,12 @@ Public Class OsiChannelPointCollection
         ' A start below 0 becomes 0 and an end past the last point becomes Count - 1, so with
         ' Count 10, (-3, 20) yields 0..9, length 10. Reversed bounds are swapped, so (7, 2) yields
         ' 2..7, length 6.
-        If iStart < 0 Then iStart = 0
-        If iEnd > Me.Count - 1 Then iEnd = Me.Count - 1
         If iStart > iEnd Then
             Dim i As Integer = iStart
             iStart = iEnd : iEnd = i
         End If
+        If iStart < 0 Then iStart = 0
+        If iEnd > Me.Count - 1 Then iEnd = Me.Count - 1
 
         ' With zero or one point, a fresh array of all points is returned, ignoring the range and
         ' the X rewrite.
