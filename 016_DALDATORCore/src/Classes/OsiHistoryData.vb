@@ -57,6 +57,7 @@ Public Class OsiHistoryData
         ' The source control must have OnlineData with history settings; a copy of those settings
         ' is used.
         MyBase.New(fullfilename, headerData, sourceOnlineControl.OnlineData.HistoryTabpageSettings.Copy, Nothing)
+        _sourceOnlineControl = sourceOnlineControl
     End Sub
     Sub New(ByVal sourceOnlineControl As IOsiControl, _
             ByVal targetOfflineControl As IOsiControl, _
