@@ -97,6 +97,7 @@ Public Class OsiOpenData : Implements INTERFACEs.IDisposableEx
         Me._penArray = penArray
         Me._uniqueArray = uniqueArray
         Me._sampleCount = sampleCount
+        Me._pointMarked = pointMarked
         Me._tabpageSettings = tabpageSettings
         Me._rangeXgridCount = rangeXgridCount
         Me._rangeXgridHistoryBoardCount = rangeXgridHistoryBoardCount
