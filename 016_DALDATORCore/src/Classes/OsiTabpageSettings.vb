@@ -31,11 +31,11 @@ Public Class OsiTabpageSettings
         Me.New(fullFilename, System.Drawing.Color.Empty)
     End Sub
     ''' <summary>
-    ''' The default image is a new Bitmap built from the Viewer_16 resource, so each instance gets a
-    ''' separate Bitmap object.
+    ''' The default image is the Bitmap returned by the Viewer_16 resource, which is a new object on
+    ''' each access, so each instance gets a separate Bitmap object.
     ''' </summary>
     Public Sub New(ByVal fullFilename As String, ByVal textEndColor As System.Drawing.Color)
-        Me.New(fullFilename, textEndColor, New System.Drawing.Bitmap(Global.DALDATOR.Core.My.Resources.Viewer_16))
+        Me.New(fullFilename, textEndColor, Global.DALDATOR.Core.My.Resources.Viewer_16)
     End Sub
     Public Sub New(ByVal fullFilename As String, ByVal textEndColor As System.Drawing.Color, ByVal image As System.Drawing.Bitmap)
         Me.New(fullFilename, textEndColor, image, True)
