@@ -114,8 +114,10 @@ Namespace Classes
                 Return
             End If
 
-            ' Blocks until SetPaused(False) calls Set. The event starts unsignaled.
-            _autoResetEvent.WaitOne()
+            ' Blocks until SetPaused(False) calls Set. The event starts unsignaled. When that call
+            ' already dropped the event, there is nothing to wait for and the resume events follow.
+            Dim waitEvent As AutoResetEvent = _autoResetEvent
+            If waitEvent IsNot Nothing Then waitEvent.WaitOne()
             ' The resume events are raised on the worker thread after it wakes.
             _pauseEnabled = False
             OnPauseChanged(System.EventArgs.Empty)
