@@ -110,7 +110,9 @@ Namespace Classes
 
                 Else
                     '%=103/400*100     25% = 100 000/400000*100
-                    int_TEMP = CInt(DirectoryEx.GetDirSize(Me._Watchfolder.Path, 0) / Me._MaxFolderSize * 100)
+                    Dim watcher As FileSystemWatcher = Me._Watchfolder
+                    If watcher Is Nothing Then Return False
+                    int_TEMP = CInt(DirectoryEx.GetDirSize(watcher.Path, 0) / Me._MaxFolderSize * 100)
                 End If
 
             ElseIf Me._MaxFilesCount > -1 Then
