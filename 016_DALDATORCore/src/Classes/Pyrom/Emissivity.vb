@@ -29,7 +29,7 @@ Namespace Classes.Pyrom
     ''' </summary>
     Private _vRange As Range
     ''' <summary>
-    ''' Returned by DoReadValue when the result is neither Ok nor Err.
+    ''' Last good reading in tenths; returned by DoReadValue when the result is neither Ok nor Err.
     ''' </summary>
     Private _value As Int32
 
@@ -70,12 +70,13 @@ Namespace Classes.Pyrom
       Select Case p.Result
         Case CHECKRESULT.Ok
           ' Tenths to units, e.g. answer "950" gives 95.
+          _value = CInt(CDbl(p.Answer))
           Return Val(CDbl(p.Answer) / 10)
         Case CHECKRESULT.Err
           ' -1 is cached as the value and raises the change event like a real reading.
           Return -1
         Case Else
-          Return _value
+          Return Val(_value / 10)
       End Select
 
 
@@ -87,7 +88,7 @@ Namespace Classes.Pyrom
 
     Protected Overrides Sub DoWriteValue(ByVal value As Object)
 
-      value = "em" & EncodeValue(CInt(Val(value)), 10, CODING.Dec, 4)
+      value = "em" & EncodeValue(CInt(Val(value) * 10), 1, CODING.Dec, 4)
 
       Dim p As IProtocol = Send(CStr(value))
 
