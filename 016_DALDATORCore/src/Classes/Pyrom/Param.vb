@@ -307,6 +307,8 @@ Namespace Classes.Pyrom
         SetError(ex)
       End Try
 
+      _vDeviceImpl = Nothing
+
       MyBase.Dispose()
     End Sub
 
