@@ -15,7 +15,7 @@ Namespace Classes.Pyrom
 
     Public Sub New(ByVal vDeviceImpl As Obsolete.INTERFACEs.IDevice)
       MyBase.New(vDeviceImpl, Enums.ParamName.TemperatureSubRange, Enums.ParamGroup.PyromFunc)
-      SetClassType(GetType(TemperatureRange))
+      SetClassType(GetType(TemperatureSubRange))
 
     End Sub
 
