@@ -13,7 +13,7 @@ Namespace Classes.Pyrom
 #Region "Construct"
         Public Sub New(ByVal vDeviceImpl As Obsolete.INTERFACEs.IDevice)
             MyBase.New(vDeviceImpl, Enums.ParamName.Unit, Enums.ParamGroup.PyromFunc)
-            CType(MyBase.BaseClass, DALDATORErrorClass).SetClassType(GetType(Temperature))
+            CType(MyBase.BaseClass, DALDATORErrorClass).SetClassType(GetType(Unit))
         End Sub
 #End Region
 
