@@ -186,10 +186,9 @@ Namespace Classes.Pyrometry
                                ByRef vKd As Double, _
                                ByRef vMaxError As Double) As Integer
             ' The coefficients and vMaxError reach the caller only through the ByRef arguments.
-            Lut.CalABCD(vSIn, vTIn, vKa, vKb, vKc, vKd, vMaxError)
-            ' Nothing converts to 0 for an Integer result, so this wrapper returns 0 on every
-            ' call. Callers cannot read validity from the return value.
-            Return Nothing  'Not using the value from the Lut function
+            ' Lut.CalABCD returns the accepted point count (it throws on bad samples), which maps
+            ' to 1 for valid coefficients.
+            Return If(Lut.CalABCD(vSIn, vTIn, vKa, vKb, vKc, vKd, vMaxError) > 0, 1, 0)
         End Function
 #End Region
 
@@ -249,7 +248,7 @@ Namespace Classes.Pyrometry
                                                       Optional ByVal msgPause As String = "Pause") As String
             ' An empty returnFormat is passed through unchanged; Temperature decides how to treat
             ' it. The message arguments let callers localise each status text.
-            GetTemperatureToString = Temperature.GetTemperatureToString(value, range, returnFormat, msgPILOT, msgEmpty, msgWAIT, msgErr1, msgErr2, msgErrRng, msgOVER, msgLOW, "Pause")
+            GetTemperatureToString = Temperature.GetTemperatureToString(value, range, returnFormat, msgPILOT, msgEmpty, msgWAIT, msgErr1, msgErr2, msgErrRng, msgOVER, msgLOW, msgPause)
         End Function
 
         ''' <summary>
