@@ -69,16 +69,20 @@ Namespace Classes.Pyrometry
                           vMode As Enums.LutCalMode)
 
             Dim intPointCnt As Integer
-            ' PointCnt is the number of accepted points returned by CalABCD, not the input length,
-            ' so the table ends at that point's value.
             Dim PointCnt As Integer = CalABCD(vSIn, vTIn, vKa, vKb, vKc, vKd, vMaxError)
+            ' The table ends at the last point CalABCD accepted: rejected points after it are
+            ' skipped, so a rejected point in the middle does not cut the table short.
+            Dim intLast As Integer = vSIn.Length - 1
+            Do While intLast > 0 AndAlso (vSIn(intLast) = vTIn(intLast) OrElse vTIn(intLast) <= vTIn(intLast - 1))
+                intLast -= 1
+            Loop
 
             Dim intHighValue As Integer
             If vMode = Enums.LutCalMode.SDepT Then
                 'High value from the input array
-                intHighValue = vTIn(PointCnt - 1)
+                intHighValue = vTIn(intLast)
             Else
-                intHighValue = vSIn(PointCnt - 1)
+                intHighValue = vSIn(intLast)
             End If
 
             Dim intLowValue As Integer 'Low value from the input array
@@ -145,8 +149,8 @@ Namespace Classes.Pyrometry
             PointCnt = CShort(vSIn.Length)
 
             vZ = 0
-            ' Counts points whose S differs from T and whose T rises over the previous one. Only
-            ' the count is kept; the fit then takes the first vZ input points in order.
+            ' Counts points whose S differs from T and whose T rises over the previous one. The
+            ' fit then takes these accepted points in order.
             For i As Integer = 0 To PointCnt - 1
                 If (vSIn(i) <> vTIn(i)) Then
                     If i = 0 Then
@@ -167,9 +171,13 @@ Namespace Classes.Pyrometry
 
             ' These arrays are 1-based: index 0 stays unused and the points occupy 1 to PointCnt.
             ReDim vSPrimTmp(PointCnt), vST(PointCnt), vS(PointCnt)
-            For iCnt As Integer = 1 To PointCnt
-                vSPrimTmp(iCnt) = vSIn(iCnt - 1)
-                vST(iCnt) = vTIn(iCnt - 1)
+            Dim intAccepted As Integer = 0
+            For i As Integer = 0 To vSIn.Length - 1
+                If (vSIn(i) <> vTIn(i)) AndAlso (i = 0 OrElse vTIn(i) > vTIn(i - 1)) Then
+                    intAccepted += 1
+                    vSPrimTmp(intAccepted) = vSIn(i)
+                    vST(intAccepted) = vTIn(i)
+                End If
             Next
 
             Dim intJ As Short = 3
@@ -244,8 +252,8 @@ NextStep:
             Loop
 
             'calculating the maximum error and return values
-            If (vErrorAtT1 > vErrorAtT3) Then
-                ' Ten times the residual at point 2 or point 4, picked by signed value; e.g. 0.3
+            If (Math.Abs(vErrorAtT1) > Math.Abs(vErrorAtT3)) Then
+                ' Ten times the residual at point 2 or point 4, picked by magnitude; e.g. 0.3
                 ' gives 3.0.
                 vMaxError = Math.Abs(vErrorAtT1) * 10.0
             Else
