@@ -36,10 +36,10 @@ Namespace Classes
         Public Overridable Function IsEdge(ByVal vPixelX As Integer, ByVal vPixelY As Integer) As Boolean Implements INTERFACEs.ISpotFigure.IsEdge
             ' Right and Bottom are exclusive, so the last column and row inside are Right - 1 and
             ' Bottom - 1.
-            Dim vIsEdgeX = (vPixelX = Me.Left OrElse vPixelX = Me.Right - 1)
-            Dim vIsEdgeY = (vPixelY = Me.Top OrElse vPixelY = Me.Bottom - 1)
-            ' Each axis is tested alone. A point with x = Left is reported as edge for any y, even
-            ' one outside the rectangle.
+            Dim vIsEdgeX = (vPixelX = Me.Left OrElse vPixelX = Me.Right - 1) AndAlso vPixelY >= Me.Top AndAlso vPixelY < Me.Bottom
+            Dim vIsEdgeY = (vPixelY = Me.Top OrElse vPixelY = Me.Bottom - 1) AndAlso vPixelX >= Me.Left AndAlso vPixelX < Me.Right
+            ' Each axis is tested together with the other axis's range, so a point outside the
+            ' rectangle is not reported as edge.
             Return vIsEdgeX OrElse vIsEdgeY
         End Function
 
@@ -169,7 +169,7 @@ Namespace Classes
             Dim vCalc As Integer
 
             'Get Middle
-            vCircle_Middle_X = (Me.Height / 2) + Me.X
+            vCircle_Middle_X = (Me.Width / 2) + Me.X
             vCircle_Middle_Y = (Me.Height / 2) + Me.Y
 
             'Get Radius
