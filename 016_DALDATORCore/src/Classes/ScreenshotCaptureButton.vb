@@ -155,7 +155,7 @@ Public Class ScreenshotCaptureButton : Inherits Button
                 Owner = Me.TopLevelControl
                 'screen capture
                 Dim _screenshot As New ScreenShotCapture
-                Dim bmp As Bitmap = _screenshot.CaptureWindow(Owner.Handle)
+                Using bmp As Bitmap = _screenshot.CaptureWindow(Owner.Handle)
 
                 'handle failed
                 If BitmapEx.IsEmptyOrNull(bmp) Then
@@ -164,10 +164,10 @@ Public Class ScreenshotCaptureButton : Inherits Button
 
                 'cursors
                 Dim _cursor As Cursor = Cursor.Current
-                Dim bmpCursor As Bitmap = Basics.GetImageFromCursor(_cursor, Brushes.Transparent)
+                Using bmpCursor As Bitmap = Basics.GetImageFromCursor(_cursor, Brushes.Transparent)
 
                 'draw cursor
-                Dim grx As Graphics = Graphics.FromImage(bmp)
+                Using grx As Graphics = Graphics.FromImage(bmp)
 
                 'shift of cursor position
                 Dim shiftX, shiftY As Integer
@@ -191,8 +191,9 @@ Public Class ScreenshotCaptureButton : Inherits Button
                 Clipboard.SetImage(bmp)
 
                 'dispose
-                bmp.Dispose()
-                grx.Dispose()
+                End Using
+                End Using
+                End Using
             End If
         Catch ex As Exception
             Basics.HandleException(Me, ex)
