@@ -271,7 +271,7 @@ Namespace Classes
 
 
     Public Sub SetAcceptButton(ByVal value As TextBoxInputAcceptButton)
-      If Not Me._AcceptButton Is Nothing AndAlso value Is Nothing Then Me._AcceptButton.SetTextBoxInput(Nothing)
+      If Not Me._AcceptButton Is Nothing AndAlso Not Me._AcceptButton Is value Then Me._AcceptButton.SetTextBoxInput(Nothing)
       Me._AcceptButton = value
       If value Is Nothing Then Exit Sub
       ' The button is linked back so its click acts on this box.
@@ -279,14 +279,14 @@ Namespace Classes
     End Sub
 
     Public Sub SetCancelButton(ByVal value As TextBoxInputCancelButton)
-      If Not Me._CancelButton Is Nothing AndAlso value Is Nothing Then Me._CancelButton.SetTextBoxInput(Nothing)
+      If Not Me._CancelButton Is Nothing AndAlso Not Me._CancelButton Is value Then Me._CancelButton.SetTextBoxInput(Nothing)
       Me._CancelButton = value
       If value Is Nothing Then Exit Sub
       Me._CancelButton.SetTextBoxInput(Me)
     End Sub
 
     Public Sub SetFocusControl(ByVal value As Control)
-      If TypeOf Me._FocusControl Is TextBoxInputFocusButton AndAlso Not Me._FocusControl Is Nothing AndAlso value Is Nothing Then
+      If TypeOf Me._FocusControl Is TextBoxInputFocusButton AndAlso Not Me._FocusControl Is Nothing AndAlso Not Me._FocusControl Is value Then
         CType(Me._FocusControl, TextBoxInputFocusButton).SetTextBoxInput(Nothing)
       End If
 
@@ -442,6 +442,12 @@ Namespace Classes
 
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
       If Me.IsDisposed Then Exit Sub
+      For Each item As TextBoxInput In Me._List
+        RemoveHandler item._EAccepting, AddressOf Me._TextBoxInput__EAccepting
+        RemoveHandler item._EvalueChanged, AddressOf Me._TextBoxInput__EvalueChanged
+        RemoveHandler item.TextChanged, AddressOf Me._TextBoxInput_TextChanged
+        RemoveHandler item.KeyDown, AddressOf Me._TextBoxInput_KeyDown
+      Next
       Me._List.Clear()
       MyBase.Dispose(disposing)
     End Sub
@@ -831,7 +837,7 @@ Namespace Classes
       ' Copies the computed, shadowed Enabled and Visible values to the base control.
       MyBase.Enabled = Me.Enabled
       MyBase.Visible = Me.Visible
-      Me.Text = Me.Text
+      Me.Text = MyBase.Text
     End Sub
 
 #End Region
