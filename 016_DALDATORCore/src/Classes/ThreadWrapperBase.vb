@@ -36,12 +36,15 @@ Namespace Classes
         End Property
 
         ''' <summary>
-        ''' IsRunning turns true before DoTask and false once DoTask returns on the worker thread.
+        ''' IsRunning turns true before DoTask and false once DoTask ends on the worker thread.
         ''' </summary>
         Private Sub StartTask()
             _IsRunning = True
-            DoTask()
-            _IsRunning = False
+            Try
+                DoTask()
+            Finally
+                _IsRunning = False
+            End Try
         End Sub
     End Class
 End Namespace
