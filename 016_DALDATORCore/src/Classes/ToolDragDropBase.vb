@@ -36,6 +36,7 @@ Namespace Classes
     Protected Overridable Sub Dispose(disposing As Boolean)
       If _IsDisposed Then Exit Sub
       If disposing Then
+        If _container IsNot Nothing Then _container.AllowDrop = _AllowDrop_Backup
         ' Clearing the WithEvents field unhooks the DragEnter and DragDrop handlers.
         _container = Nothing
       End If
