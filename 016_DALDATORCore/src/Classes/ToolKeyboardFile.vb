@@ -577,7 +577,7 @@ DrawFiles:
                         FileManager.SaveFile(CType(Nothing, IWin32Window))
 
                     Case Keys.S Or Keys.Shift
-                        FileManager.SaveFile(CType(Nothing, IWin32Window))
+                        FileManager.SaveFileAs(CType(Nothing, IWin32Window))
 
                     Case Keys.N
                         FileManager.NewFile(Nothing, True)
