@@ -32,6 +32,7 @@ Public Class ToolMenuItemFile
     ''' </summary>
     Public Sub New(ByVal vFileManager As IFileManager)
         Me._FileManager = vFileManager
+        Me.releaseControl(Me._Preview)
         Me.ReleaseToolMenuItems()
         Me.CreateToolMenuItems()
         Me.InsertToolMenuItems()
