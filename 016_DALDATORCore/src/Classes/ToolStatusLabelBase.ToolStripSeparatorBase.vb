@@ -6,7 +6,7 @@ Namespace Classes
         Inherits ToolStripSeparator
 
         ''' <summary>
-        ''' Base painting is not called. Both shapes sit at the clip rectangle: a line along its top
+        ''' Base painting is not called. Both shapes sit at the item bounds: a line along its top
         ''' and a band 23 wide at its left.
         ''' </summary>
         Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
@@ -15,12 +15,12 @@ Namespace Classes
 
             size = Size.Round(e.Graphics.MeasureString(Text, Font))
 
-            Dim x1 As Integer = e.ClipRectangle.Left
-            Dim x2 As Integer = e.ClipRectangle.Right
-            Dim y As Integer = e.ClipRectangle.Top
+            Dim x1 As Integer = 0
+            Dim x2 As Integer = Me.Width
+            Dim y As Integer = 0
 
             e.Graphics.DrawLine(Pens.LightBlue, x1, y, x2, y)
-            e.Graphics.FillRectangle(Brushes.LightBlue, New Rectangle(x1, y, backWidth, e.ClipRectangle.Height))
+            e.Graphics.FillRectangle(Brushes.LightBlue, New Rectangle(x1, y, backWidth, Me.Height))
         End Sub
     End Class
 End Namespace
