@@ -37,7 +37,12 @@ Public MustInherit Class ToolTextBoxInputRangeItemBase
 
     Public Overrides Function Accept() As Boolean
         If ToolTextBoxInputRangeItemBase._ForceRangeAccept Then Return MyBase.Accept
-        ToolTextBoxInputRangeItemBase.HandleRangeAccept(Me.Get_Min(), Me.Get_Max())
+        Dim vMin As ToolTextBoxInputRangeItemBase = Me.Get_Min()
+        Dim vMax As ToolTextBoxInputRangeItemBase = Me.Get_Max()
+        ' As in the base, True only when a pending edit is taken; a min above the max cancels both.
+        Dim committed As Boolean = Not (vMin.BackgroundValue > vMax.BackgroundValue) AndAlso (vMin.AcceptRequired OrElse vMax.AcceptRequired)
+        ToolTextBoxInputRangeItemBase.HandleRangeAccept(vMin, vMax)
+        Return committed
     End Function
     Friend Shared Sub HandleRangeAccept(ByVal vMin As ToolTextBoxInputRangeItemBase, ByVal vMax As ToolTextBoxInputRangeItemBase)
         ToolTextBoxInputRangeItemBase._ForceRangeAccept = True
