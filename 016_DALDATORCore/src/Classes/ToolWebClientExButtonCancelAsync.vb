@@ -53,7 +53,7 @@ Namespace Classes
             ByVal e As System.EventArgs
                              )
 
-            If Not Enabled Then
+            If Not Enabled OrElse Me._WebClientEx Is Nothing Then
                 Exit Sub
             End If
 
