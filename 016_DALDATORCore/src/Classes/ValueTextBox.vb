@@ -130,7 +130,8 @@ Namespace Classes
             Try
                 RemoveHandler TextChanged, AddressOf TextBox_TextChanged
                 If (Digits < 0) Then
-                    MyBase.Text = TempValue.ToString()
+                    ' Text mode keeps the typed text as it is.
+                    Return
                 Else
                     MyBase.Text = TempValue.ToString(DblFormat)
                 End If
@@ -161,7 +162,7 @@ Namespace Classes
                     text = text.Replace(",", dot)
                 End If
 
-                If (MinusAllowed = False AndAlso text.StartsWith("-")) Then GoTo RemoveOneCharFromTextOutOfMyBase
+                If (MinusAllowed = False AndAlso text.StartsWith("-")) Then text = text.TrimStart("-"c)
 ' A trailing separator is kept while typing. Once unfocused, such text is left as it is. Finally
 ' still re-parses TempValue.
 MinusOK:        If (Me.Focused = False AndAlso text.EndsWith(dot)) Then Return
