@@ -57,8 +57,8 @@ Namespace Classes
                 Exit Sub
             End If
 
-            ' The completion event still follows a cancel, so DownloadFileSucceed is then set from
-            ' the byte counts.
+            ' The completion event still follows a cancel, and DownloadFileSucceed is then set to
+            ' False.
             Call Me._WebClientEx.CancelAsync()
 
         End Sub

@@ -135,10 +135,10 @@ Namespace Classes
         End Sub
 
         Private Sub WebClientEx_DownloadFileCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs) Handles Me.DownloadFileCompleted
-            ' Success means the received count equals the reported total. An unknown length
-            ' reports -1, which never matches. If no progress event arrived, both are 0 and this
-            ' yields True.
-            Me._DownloadFileSucceed = (Me._TotalBytesToReceive = Me._BytesReceived)
+            ' Success means no error or cancellation and the received count equals the reported
+            ' total. An unknown length reports -1, which never matches. If no progress event
+            ' arrived, both are 0 and this yields True.
+            Me._DownloadFileSucceed = (e.Error Is Nothing AndAlso Not e.Cancelled AndAlso Me._TotalBytesToReceive = Me._BytesReceived)
             Me.SetState()
         End Sub
 
@@ -166,7 +166,7 @@ Namespace Classes
                     Return Nothing
                 End If
 
-                Dim _KBSec As Long
+                Dim _KBSec As String
                 Dim Einheit As String
 
 
@@ -174,7 +174,7 @@ Namespace Classes
                     Case -1
                         Return Helper.Messages.WAIT
                     Case Is <= 1023
-                        _KBSec = Me.TransferRate
+                        _KBSec = Me.TransferRate.ToString()
                         Einheit = "Byte"
                     Case Is <= 1048576
                         _KBSec = (Me.TransferRate / 1024).ToString("0.0")
