@@ -1,5 +1,5 @@
 ' Stand-in for the Windows Shell COM interop (Interop.Shell32): the shell's view of a folder or a zip
-' file as a Folder, as 016's Zipper and Unzipper use it (NameSpace, Items, CopyHere), done with
+' file as a Folder, as 016's Zipper and Unzipper use it (NameSpace, Items, Count, CopyHere), done with
 ' System.IO.Compression.
 Namespace Shell32
 
@@ -72,6 +72,12 @@ Namespace Shell32
                         For Each f In Directory.GetFiles(itemPath, "*", SearchOption.AllDirectories)
                             zip.CreateEntryFromFile(f, root & "/" & f.Substring(itemPath.TrimEnd(IO.Path.DirectorySeparatorChar).Length + 1).Replace(IO.Path.DirectorySeparatorChar, "/"c))
                         Next
+                        ' Empty folders are kept as folder entries, as the shell keeps them.
+                        For Each d In Directory.GetDirectories(itemPath, "*", SearchOption.AllDirectories)
+                            If Directory.GetFileSystemEntries(d).Length = 0 Then
+                                zip.CreateEntry(root & "/" & d.Substring(itemPath.TrimEnd(IO.Path.DirectorySeparatorChar).Length + 1).Replace(IO.Path.DirectorySeparatorChar, "/"c) & "/")
+                            End If
+                        Next
                     Else
                         zip.CreateEntryFromFile(itemPath, IO.Path.GetFileName(itemPath))
                     End If
@@ -94,6 +100,18 @@ Namespace Shell32
         Friend Sub New(ByVal path As String)
             Me.Path = path
         End Sub
+
+        ''' <summary>
+        ''' The items at the top of the folder or zip file.
+        ''' </summary>
+        Public ReadOnly Property Count As Integer
+            Get
+                If Directory.Exists(Path) Then Return Directory.GetFileSystemEntries(Path).Length
+                Using zip = ZipFile.OpenRead(Path)
+                    Return zip.Entries.Select(Function(e) e.FullName.Split("/"c)(0)).Distinct().Count()
+                End Using
+            End Get
+        End Property
     End Class
 
 End Namespace

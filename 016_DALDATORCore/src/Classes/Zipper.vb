@@ -39,13 +39,34 @@ Namespace Classes
             Try
                 ' The empty archive has to exist before NameSpace can open it as a target folder.
                 CreateEmptyZipFile(zipFullFilename)
-                Shell.NameSpace(zipFullFilename).CopyHere(inputFolder)
+                Dim target As Shell32.Folder = Shell.NameSpace(zipFullFilename)
+                target.CopyHere(inputFolder)
 
-                ' True means only that CopyHere was called; failures come back as exceptions.
+                ' CopyHere returns before the shell has finished writing the archive, so wait for it.
+                ' Only a file or a folder with entries gets into the archive; for a missing input or
+                ' an empty folder the shell writes nothing, so there is nothing to wait for.
+                If IO.File.Exists(inputFolder) OrElse (IO.Directory.Exists(inputFolder) AndAlso IO.Directory.GetFileSystemEntries(inputFolder).Length > 0) Then
+                    Do While target.Items().Count = 0 OrElse IsFileInUse(zipFullFilename)
+                        Application.DoEvents()
+                        Threading.Thread.Sleep(100)
+                    Loop
+                End If
+
+                ' True means the shell has finished writing the archive.
                 Return True
 
             Finally
                 Shell = Nothing
+            End Try
+        End Function
+
+        Private Shared Function IsFileInUse(ByVal path As String) As Boolean
+            Try
+                Using fs As IO.FileStream = IO.File.Open(path, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.None)
+                End Using
+                Return False
+            Catch ex As IO.IOException
+                Return True
             End Try
         End Function
 
