@@ -265,7 +265,7 @@ Public Class _ToolMenuItemBase
                 iToList.Add(iStrip)
             End If
         Next
-        If (TypeOf vTypeOfArray Is _ToolMenuItemBase) Then
+        If (TypeOf vTypeOfArray Is _ToolMenuItemBase AndAlso iToList.TrueForAll(Function(o) TypeOf o Is _ToolMenuItemBase)) Then
             Dim iToList2 As New List(Of _ToolMenuItemBase)
             For Each iTM As _ToolMenuItemBase In iToList
                 iToList2.Add(iTM)
