@@ -98,14 +98,14 @@ Namespace Classes
             Dim count As Integer = CInt(header.Count)
             ' New dates and count are computed only for a proper subrange. Selecting the whole
             ' file keeps the header's own dates and count.
-            If (thisRange.Diff() > 0) AndAlso (thisRange.Diff() < validRange.Diff()) Then
+            If (thisRange.Diff() >= 0) AndAlso (thisRange.Diff() < validRange.Diff()) Then
 
                 ' The start date is taken from channel 1 at the first selected sample.
                 startDate = i12Reader.FromMeasuringtimeToDate(header, _
-                i12Reader.ReadSample(header.DevicesNrs, 1, startSampleNr, True))
+                i12Reader.ReadSample(header.DevicesNrs, 1, Math.Min(startSampleNr, endSampleNr), True))
                 ' The end date is taken from the last channel at the last selected sample.
                 endDate = i12Reader.FromMeasuringtimeToDate(header, _
-                i12Reader.ReadSample(header.DevicesNrs, header.DevicesNrs, endSampleNr, True))
+                i12Reader.ReadSample(header.DevicesNrs, header.DevicesNrs, Math.Max(startSampleNr, endSampleNr), True))
                 ' The count is inclusive. For example, samples 10 to 19 give a Diff of 9 and a
                 ' count of 10.
                 count = Math.Abs(thisRange.Diff()) + 1
