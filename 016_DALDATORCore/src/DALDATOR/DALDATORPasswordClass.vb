@@ -27,7 +27,7 @@ Public Class DALDATORPasswordClass
         Try
 
             _vFileSystemWatcher1 = New FileSystemWatcher
-            _vFileSystemWatcher1.Path = _vDirectoryName
+            _vFileSystemWatcher1.Path = Path.GetDirectoryName(Path.GetFullPath(_vFilePath))
             _vFileSystemWatcher1.Filter = _vFiler
             _vFileSystemWatcher1.IncludeSubdirectories = False
 
@@ -54,8 +54,8 @@ Public Class DALDATORPasswordClass
 
     Friend Sub GetPassword()
         Dim S1 As String = String.Empty
-        ' A missing file, an empty file or a read error all leave an empty password, which makes
-        ' Exists False.
+        ' A missing file or an empty file leaves an empty password, which makes Exists False; a
+        ' read error keeps the current password.
         If Not File.Exists(_vFilePath) Then
             S1 = String.Empty
 
@@ -71,7 +71,7 @@ Public Class DALDATORPasswordClass
 
                 End Using
             Catch ex As Exception
-
+                Return
             End Try
 
         End If
