@@ -18,7 +18,7 @@ Namespace Enums
         <Description("X Shift")> XShift = 8
 
         <Description("X Y Fixed")> XYFixed = 10
-        <Description("X Y Shift")> XYDefault = 16
+        <Description("X Y Default")> XYDefault = 16
         <Description("X Y Shift")> XYShift = 20
 
     End Enum
