@@ -35,7 +35,7 @@ Public Class FileSerializationEventArgs
             Return _failed
         End Get
         Set(ByVal value As Boolean)
-            _failed = True
+            _failed = value
         End Set
     End Property
     Public ReadOnly Property FileName() As String
