@@ -91,7 +91,7 @@ Public Class GuiUpdatingEventArgs
     ''' </summary>
     Public Overrides Function ToString() As String
         Dim vCauser As String = "null"
-        If Not Causer Is Nothing Then vCauser = Me.Causer
+        If Not Causer Is Nothing Then vCauser = Me.Causer.ToString
         Dim ve As String = "null"
         If Not e Is Nothing Then ve = Me.e.ToString
         Dim vType As String = "Sync" : If Me.Async Then vType = "Async"
