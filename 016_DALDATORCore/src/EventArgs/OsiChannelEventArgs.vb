@@ -66,7 +66,7 @@ End Class
 Public Class OsiControlEventArgs
     Inherits System.EventArgs
 
-    Public _osiControl As DALDATOR.Core.INTERFACEs.IOsiChannel
+    Public _osiControl As DALDATOR.Core.INTERFACEs.IOsiControl
     Public Sub New(ByVal osiControl As DALDATOR.Core.INTERFACEs.IOsiControl)
         MyBase.New()
         Me._osiControl = osiControl
