@@ -46,7 +46,7 @@ Partial Public Class TextBoxInputAcceptingEventArgs
 
         Me._value = value
 
-        Me._IsEmpty = Me Is TextBoxInputAcceptingEventArgs.Empty
+        Me._IsEmpty = TextBoxInputAcceptingEventArgs.Empty Is Nothing
     End Sub
 #End Region 'CONSTRUCTOR
 
@@ -58,6 +58,7 @@ Partial Public Class TextBoxInputAcceptingEventArgs
     Public Shared Shadows Operator =(ByVal x As TextBoxInputAcceptingEventArgs, ByVal y As TextBoxInputAcceptingEventArgs) As Boolean
 
         If x Is y Then Return True
+        If x Is Nothing OrElse y Is Nothing Then Return False
         If x.Value <> y.Value Then Return False
         Return True
 
@@ -70,6 +71,7 @@ Partial Public Class TextBoxInputAcceptingEventArgs
     Public Shared Shadows Operator <>(ByVal x As TextBoxInputAcceptingEventArgs, ByVal y As TextBoxInputAcceptingEventArgs) As Boolean
 
         If x Is y Then Return False
+        If x Is Nothing OrElse y Is Nothing Then Return True
         If x.Value <> y.Value Then Return True
         Return False
 
@@ -78,10 +80,10 @@ Partial Public Class TextBoxInputAcceptingEventArgs
 
 #Region "FUNCTIONEs"
     Public Overloads Overrides Function Equals(ByVal obj As Object) As Boolean
-        Return Me = obj
+        Return Me = TryCast(obj, TextBoxInputAcceptingEventArgs)
     End Function
     Public Overloads Overrides Function GetHashCode() As Integer
-        Return MyBase.GetHashCode
+        Return Me.Value.GetHashCode
 
     End Function ' Equals
     Public Overrides Function ToString() As String
