@@ -239,10 +239,10 @@ Public Class DALDATORProtocolClass
         If String.IsNullOrEmpty(vAddINF) Then
             SetSendData(vProtocol, -1)
         Else
-            ' Example: "01WR5" with "5" gives position 4. IndexOf finds the first occurrence,
-            ' which can come before the suffix.
+            ' Example: "01WR5" with "5" gives position 4. The position is taken from the suffix,
+            ' not from an earlier occurrence.
             If vProtocol.EndsWith(vAddINF) Then
-                SetSendData(vProtocol, vProtocol.IndexOf(vAddINF))
+                SetSendData(vProtocol, vProtocol.Length - vAddINF.Length)
             Else
                 ' Example: "01WR" with "12" becomes "01WR12", and AddINF starts at index 4.
                 ' vProtocol must not be Nothing here.
@@ -491,9 +491,11 @@ Public Class DALDATORProtocolClass
             Return Protocol
         End Get
         Set(value As String)
-            ' Reparses the whole command with the current AddINF, which resets the answer and sets
-            ' SendDate to Now.
+            ' Reparses the whole command with the current AddINF, which resets the answer. A
+            ' SendDate already set is kept.
+            Dim vSendDate As Date = SendDate
             SetSendData(value, AddINF)
+            If vSendDate <> Nothing Then SetSendDate(vSendDate)
         End Set
     End Property
     <Category("Xml")>
@@ -504,7 +506,9 @@ Public Class DALDATORProtocolClass
         Set(value As String)
             ' If Protocol does not already end with the value, the value is appended. Example:
             ' "01WR12" with "34" becomes "01WR1234".
+            Dim vSendDate As Date = SendDate
             SetSendData(Protocol, value)
+            If vSendDate <> Nothing Then SetSendDate(vSendDate)
         End Set
     End Property
     <Category("Xml")>
@@ -522,8 +526,10 @@ Public Class DALDATORProtocolClass
             Return Answer
         End Get
         Set(value As String)
-            ' Stamps RecievedDate with Now and recomputes Duration and Result.
+            ' Recomputes Duration and Result. A RecievedDate already set is kept.
+            Dim vRecievedDate As Date = RecievedDate
             SetRecievedData(value, AnswerRecievedArray)
+            If vRecievedDate <> Nothing Then SetRecievedDate(vRecievedDate)
         End Set
     End Property
     <Category("Xml")>
@@ -532,7 +538,9 @@ Public Class DALDATORProtocolClass
             Return AnswerRecievedArray
         End Get
         Set(value As String())
+            Dim vRecievedDate As Date = RecievedDate
             SetRecievedData(Answer, value)
+            If vRecievedDate <> Nothing Then SetRecievedDate(vRecievedDate)
         End Set
     End Property
     <Category("Xml")>
