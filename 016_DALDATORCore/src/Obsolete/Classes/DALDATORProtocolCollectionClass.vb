@@ -20,7 +20,7 @@ Namespace Obsolete.Classes
     ''' ctor from collection
     ''' </summary>
     Public Sub New(ByVal vCollection As ICollection(Of DALDATORProtocolCollectionClass))
-        MyBase.New(CType(vCollection, System.Collections.Generic.ICollection(Of Object)), CType(GetType(DALDATORProtocolCollectionClass), DALDATOR.Core.INTERFACEs.IBaseClassEx))
+        MyBase.New(If(vCollection Is Nothing, Nothing, New System.Collections.Generic.List(Of Object)(vCollection)))
     End Sub
 
 #End Region
