@@ -102,7 +102,9 @@ Namespace Obsolete.Classes
 
     Public Overloads Sub AddRange(ByVal collection() As System.Collections.Generic.IEnumerable(Of IPORT)) Implements IPORTCollection.AddRange
 
-        MyBase.AddRange(CType(collection, System.Collections.Generic.IEnumerable(Of Object)))
+        For Each vItems As System.Collections.Generic.IEnumerable(Of IPORT) In collection
+            MyBase.AddRange(CType(vItems, System.Collections.Generic.IEnumerable(Of Object)))
+        Next
     End Sub
 
     ''' <summary>
@@ -139,6 +141,7 @@ Namespace Obsolete.Classes
         End If
 
         MyBase.Remove(CType(vPORT, Object))     'Collection
+        If _vSelectedPORT Is vPORT Then _vSelectedPORT = Nothing
 
         OnPORTRemoved(New PORTEventArgs(vPORT))
     End Sub
