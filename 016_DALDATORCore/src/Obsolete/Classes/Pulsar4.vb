@@ -33,8 +33,8 @@ Public Class Pulsar4
                     ' leave "ms" as it is.
                     Case "ms"
                         Select Case iD
-                            Case Asc("X") ' Nothing to do
-                            Case Asc("T")
+                            Case "X" ' Nothing to do
+                            Case "T"
                                 Select Case vActiveChannel
                                     Case Core.Enums.Pulsar4Channel.RT : vProtocol &= "r"
                                     Case Core.Enums.Pulsar4Channel.GT : vProtocol &= "g"
@@ -65,8 +65,8 @@ Public Class Pulsar4
         If String.IsNullOrEmpty(vType) Then Return False
 
         Select Case vType
-            Case Asc("T") : Return True
-            Case Asc("X") : Return False
+            Case "T" : Return True
+            Case "X" : Return False
             Case Else : Return False
         End Select
     End Function
@@ -80,7 +80,7 @@ Public Class Pulsar4
         If String.IsNullOrEmpty(vType) Then Return False
 
         Select Case vType
-            Case Asc("T"), Asc("X") : Return True
+            Case "T", "X" : Return True
             Case Else : Return False
         End Select
     End Function
