@@ -20,6 +20,7 @@ Namespace Obsolete.Classes.Pyrom
         ''' </summary>
         Private _vRange As Structures.Range
         Private _value As Integer
+        Private _lastValue As Object
 
 #End Region
 
@@ -58,12 +59,14 @@ Namespace Obsolete.Classes.Pyrom
             Select Case vResult.Result
                 Case Core.Enums.CHECKRESULT.Ok
                     ' The answer is divided by 10, so an answer of "950" gives 95.
-                    Return Val(vResult.Answer / 10)
+                    _lastValue = Val(vResult.Answer / 10)
+                    Return _lastValue
                 Case Core.Enums.CHECKRESULT.Err
                     ' -1 is returned as a value, so the base caches it and raises a change event.
+                    _lastValue = -1
                     Return -1
                 Case Else 'Enums.CHECKRESULT.Undefined
-                    Return _value
+                    Return _lastValue
             End Select
         End Function
 
@@ -72,8 +75,9 @@ Namespace Obsolete.Classes.Pyrom
         End Sub
 
         Protected Overrides Sub DoWriteValue(value As Object)
-            ' CInt rounds to the nearest integer, with halves going to even, so 95.5 becomes 96.
-            value = "em" & Core.Classes.Basics.EncodeValue(CInt(Val(value)), 10, Core.Enums.CODING.Dec, 4)
+            ' The value is scaled by 10 before CInt rounds it, so 95.5 becomes 955.
+            Dim vWritten As Object = value
+            value = "em" & Core.Classes.Basics.EncodeValue(CInt(Val(value) * 10), 1, Core.Enums.CODING.Dec, 4)
             Dim vResult = Send(value)
 
             Select Case vResult.Result
@@ -83,6 +87,7 @@ Namespace Obsolete.Classes.Pyrom
                 Case Core.Enums.CHECKRESULT.Err
                     Throw New Exception("Error writting value")
             End Select
+            _lastValue = vWritten
         End Sub
 
 #End Region
