@@ -304,6 +304,7 @@ Namespace Obsolete.Classes
                 Catch ex As Exception
                     BaseClass.SetError(ex, True)
                 End Try
+                _vDeviceImpl = Nothing
                 BaseClass.Dispose()
             End If
         End Sub
