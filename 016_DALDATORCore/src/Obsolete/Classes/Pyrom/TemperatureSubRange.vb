@@ -19,7 +19,7 @@ Public Class TemperatureSubRange
     Sub New(ByVal vDeviceImpl As Obsolete.INTERFACEs.IDevice)
         ' Registered in the PyromFunc group, while TemperatureRange uses Properties.
         MyBase.New(vDeviceImpl, Enums.ParamName.TemperatureSubRange, Enums.ParamGroup.PyromFunc)
-        BaseClass.SetClassType(GetType(TemperatureRange))
+        BaseClass.SetClassType(GetType(TemperatureSubRange))
     End Sub
 
     ''' <summary>
