@@ -18,7 +18,7 @@ Public Class Unit
     ''' </summary>
     Sub New(ByVal vDeviceImpl As Obsolete.INTERFACEs.IDevice)
         MyBase.New(vDeviceImpl, Enums.ParamName.Unit, Enums.ParamGroup.PyromFunc)
-        BaseClass.SetClassType(GetType(Temperature))
+        BaseClass.SetClassType(GetType(Unit))
     End Sub
 
     ''' <summary>
@@ -66,7 +66,7 @@ Public Class Unit
         Select Case vProtocol.Result
             Case CHECKRESULT.Ok
             Case CHECKRESULT.Err
-
+                Throw New System.InvalidOperationException("Device rejected the unit write command.")
         End Select
     End Sub
 
