@@ -21,7 +21,7 @@ Public Class st
     Sub New(ByVal vDeviceImpl As Obsolete.INTERFACEs.IDevice)
         ' Passes the device, the name st and the Properties group to the base Param constructor.
         MyBase.New(vDeviceImpl, Enums.ParamName.st, Enums.ParamGroup.Properties)
-        BaseClass.SetClassType(GetType(pa))
+        BaseClass.SetClassType(GetType(st))
     End Sub
 
     ''' <summary>
