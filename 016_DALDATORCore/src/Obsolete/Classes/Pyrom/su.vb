@@ -21,7 +21,7 @@ Public Class su
     Sub New(ByVal vDeviceImpl As Obsolete.INTERFACEs.IDevice)
         ' Passes the device, the name su and the Properties group to the base Param constructor.
         MyBase.New(vDeviceImpl, Enums.ParamName.su, Enums.ParamGroup.Properties)
-        BaseClass.SetClassType(GetType(pa))
+        BaseClass.SetClassType(GetType(su))
     End Sub
 
     ''' <summary>
