@@ -66,7 +66,7 @@ Namespace Structures
                     For i As Integer = 1 To sourceControl.OsiChannelCount - 1
                         If _ramSampleCount > sourceControl.OsiChannel(i).Points.Count Then
                             _ramSampleCount = sourceControl.OsiChannel(i).Points.Count
-                            _ramLastSampleIndex = _ramSampleCount - _ramFirstSampleIndex - 1
+                            _ramLastSampleIndex = _ramFirstSampleIndex + _ramSampleCount - 1
                         End If
                     Next
                 End If
