@@ -318,7 +318,25 @@ Public Class RangeConverter
     End Function
     Public Overrides Function ConvertFrom(ByVal context As System.ComponentModel.ITypeDescriptorContext, ByVal culture As System.Globalization.CultureInfo, ByVal value As Object) As Object
         If TypeOf value Is Integer Then Return value
+        If TypeOf value Is String Then Return ParseRange(DirectCast(value, String), culture)
         Return MyBase.ConvertFrom(context, culture, value)
+    End Function
+    ''' <summary>
+    ''' Reads the text written by Range.ToString, e.g. "Min=1, Max=5, diff=4". The diff entry is ignored.
+    ''' </summary>
+    Private Shared Function ParseRange(ByVal text As String, ByVal culture As System.Globalization.CultureInfo) As Range
+        Dim r As New Range()
+        For Each part As String In text.Split(","c)
+            Dim kv() As String = part.Split("="c)
+            If kv.Length <> 2 Then Throw New FormatException(text)
+            Dim key As String = kv(0).Trim()
+            If String.Equals(key, "Min", StringComparison.OrdinalIgnoreCase) Then
+                r.Min = Integer.Parse(kv(1).Trim(), culture)
+            ElseIf String.Equals(key, "Max", StringComparison.OrdinalIgnoreCase) Then
+                r.Max = Integer.Parse(kv(1).Trim(), culture)
+            End If
+        Next
+        Return r
     End Function
 End Class
 End Namespace
