@@ -308,6 +308,13 @@ Public Class RangeConverterF
     End Function
     Public Overrides Function ConvertFrom(ByVal context As System.ComponentModel.ITypeDescriptorContext, ByVal culture As System.Globalization.CultureInfo, ByVal value As Object) As Object
         If TypeOf value Is Integer Then Return value
+        If TypeOf value Is String Then
+            Dim parts() As String = DirectCast(value, String).Split(New String() {", "}, StringSplitOptions.None)
+            If parts.Length >= 2 Then
+                Return New RangeF(Double.Parse(parts(0).Substring(parts(0).IndexOf("="c) + 1), culture), _
+                                  Double.Parse(parts(1).Substring(parts(1).IndexOf("="c) + 1), culture))
+            End If
+        End If
         Return MyBase.ConvertFrom(context, culture, value)
     End Function
 End Class
