@@ -32,7 +32,7 @@ Namespace Structures
 #Region "Methods"
 
         Public Overrides Function ToString() As String
-            Return String.Format("{0}.{1}cc", Me.Version.ToString, Me.CC)
+            Return String.Format("{0}.{1}cc", Me.Version, Me.CC)
         End Function
 
         Public Shared Function FromAnswer(answer As String) As VersionEx
@@ -57,8 +57,8 @@ Namespace Structures
                     GoTo BadAnswer
                 End If
 
-                For Each item As Char In answerSplitted
-                    If Not IsNumeric(item) Then
+                For Each item As String In answerSplitted
+                    If Not Int32.TryParse(item, System.Globalization.NumberStyles.None, Nothing, 0) Then
                         GoTo BadAnswer
                     End If
                 Next
@@ -106,11 +106,13 @@ CCDefault:
                 Else
                     Return Nothing
                 End If
+
+                Return New VersionEx(New Version(version), cc)
+            Catch ex As FormatException
+                Return Nothing
             Finally
                 temp = Nothing
             End Try
-
-            Return New VersionEx(New Version(version), cc)
         End Function
 
         ''' <summary>
