@@ -491,6 +491,7 @@ Namespace Classes
       MyBase.SetState()
 
       If USB Is Nothing Then Return
+      If USB.SupportedDriverPackages Is Nothing Then Return
       If _fourceSetState = True Then
         _fourceSetState = False
       Else
