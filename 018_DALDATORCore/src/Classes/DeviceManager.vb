@@ -245,7 +245,7 @@ Namespace Classes
             ' during this call. Finally releases it even when Refresh throws.
             Try
                 Me.RefreshBlocked = True
-                Me.Refresh()
+                Return Me.Refresh()
             Finally
                 Me.RefreshBlocked = False
             End Try
@@ -257,10 +257,12 @@ Namespace Classes
         Private Sub RefreshAsyncByBlockingIfNotBlockedAndSecuredMethod(ByVal rescan As Boolean)
             Try
                 ' A request made while a refresh is blocked is dropped, not queued.
-                If Me.RefreshBlocked Then
-                    Return
-                End If
-                Me.RefreshBlocked = True
+                SyncLock _refreshBlockedLock
+                    If Me.RefreshBlocked Then
+                        Return
+                    End If
+                    Me.RefreshBlocked = True
+                End SyncLock
                 If rescan Then
                     ' The rescan runs inside the block, so monitor events it triggers are deferred
                     ' instead of starting more refreshes.
@@ -300,44 +302,53 @@ Namespace Classes
             Dim idThread = "devicemanager__refresh"
             ' Records the current thread only when it is a background or pool thread, so Close can
             ' abort it.
+            Dim released As Boolean = False
             Me.setStateThread__start(idThread)
-            If Me.IsDisposed Then
-                Return False
-            ElseIf Me.DriverPackages__setup Is Nothing Then
-                Return False
-            ElseIf Me.DriverPackages__installed Is Nothing Then
-                Return False
-            ElseIf Me.USBs Is Nothing Then
-                Return False
-            Else
-                ' Each collection is refreshed on its own line, so all three refresh even when an
-                ' earlier one reports a change.
-                Dim flag As Boolean = Me.DriverPackages__setup.Refresh
-                Dim flag2 As Boolean = Me.DriverPackages__installed.Refresh
-                Dim flag3 As Boolean = Me.USBs.Refresh
-                Dim flag4 = flag OrElse flag2 OrElse flag3
-                ' Properties are refreshed before notifies, and both run before the state cache
-                ' and the Refreshed event, so handlers see the finished state.
-                Call Me.RefreshProperties()
-                Call Me.RefreshNotifies()
-                ' The busy flag must be cleared before the nested Refresh below, otherwise that
-                ' call would return False at once and the deferred change would be lost.
-                _isBusy__refreshing = False
-                Me.setStateThread__end(idThread)
-                Me.setStateCache()
-                Me.OnRefreshed(System.EventArgs.Empty)
-                ' Set by OnMonitoredContentChanged when a monitor event arrives while a refresh is
-                ' running or blocked. This pass performs the refresh that event would have
-                ' started.
-                If _refreshRequired Then
-                    _refreshRequired = False
-                    ' Or, not OrElse, so the extra pass always runs even when something already
-                    ' changed. Each pass may request another one, so refreshes repeat while
-                    ' monitor events keep arriving.
-                    flag4 = flag4 Or Me.Refresh
+            Try
+                If Me.IsDisposed Then
+                    Return False
+                ElseIf Me.DriverPackages__setup Is Nothing Then
+                    Return False
+                ElseIf Me.DriverPackages__installed Is Nothing Then
+                    Return False
+                ElseIf Me.USBs Is Nothing Then
+                    Return False
+                Else
+                    ' Each collection is refreshed on its own line, so all three refresh even when an
+                    ' earlier one reports a change.
+                    Dim flag As Boolean = Me.DriverPackages__setup.Refresh
+                    Dim flag2 As Boolean = Me.DriverPackages__installed.Refresh
+                    Dim flag3 As Boolean = Me.USBs.Refresh
+                    Dim flag4 = flag OrElse flag2 OrElse flag3
+                    ' Properties are refreshed before notifies, and both run before the state cache
+                    ' and the Refreshed event, so handlers see the finished state.
+                    Call Me.RefreshProperties()
+                    Call Me.RefreshNotifies()
+                    ' The busy flag must be cleared before the nested Refresh below, otherwise that
+                    ' call would return False at once and the deferred change would be lost.
+                    _isBusy__refreshing = False
+                    Me.setStateThread__end(idThread)
+                    released = True
+                    Me.setStateCache()
+                    Me.OnRefreshed(System.EventArgs.Empty)
+                    ' Set by OnMonitoredContentChanged when a monitor event arrives while a refresh is
+                    ' running or blocked. This pass performs the refresh that event would have
+                    ' started.
+                    If _refreshRequired Then
+                        _refreshRequired = False
+                        ' Or, not OrElse, so the extra pass always runs even when something already
+                        ' changed. Each pass may request another one, so refreshes repeat while
+                        ' monitor events keep arriving.
+                        flag4 = flag4 Or Me.Refresh
+                    End If
+                    Return flag4
                 End If
-                Return flag4
-            End If
+            Finally
+                If Not released Then
+                    _isBusy__refreshing = False
+                    Me.setStateThread__end(idThread)
+                End If
+            End Try
         End Function
         Protected Friend Overrides Sub RefreshProperties()
             Try
@@ -558,9 +569,9 @@ Namespace Classes
                 Select Case notify.Owner
                     Case TNotifyOwner.Fazit : obj = Me
                     Case TNotifyOwner.DRVs__setup : obj = Me.DriverPackages__setup.NotificationsObject
-                    Case TNotifyOwner.DRV__setup : Me._userNotifyList_DRV__setup.AddRange(userNotifyArray) : Me.DriverPackages__setup.ForceItemsRefreshByNextDeviceManagerRefresh()
+                    Case TNotifyOwner.DRV__setup : Me._userNotifyList_DRV__setup.Add(notify) : Me.DriverPackages__setup.ForceItemsRefreshByNextDeviceManagerRefresh()
                     Case TNotifyOwner.DRVs__inst : obj = Me.DriverPackages__installed.NotificationsObject
-                    Case TNotifyOwner.DRV__inst : Me._userNotifyList_DRV__installed.AddRange(userNotifyArray) : Me.DriverPackages__installed.ForceItemsRefreshByNextDeviceManagerRefresh()
+                    Case TNotifyOwner.DRV__inst : Me._userNotifyList_DRV__installed.Add(notify) : Me.DriverPackages__installed.ForceItemsRefreshByNextDeviceManagerRefresh()
                     Case TNotifyOwner.USBs : obj = Me.USBs.NotificationsObject
                     Case TNotifyOwner.USB, _
                             TNotifyOwner.USB_DeviceDesc, _
@@ -572,7 +583,7 @@ Namespace Classes
                             TNotifyOwner.USB_Param3, _
                             TNotifyOwner.USB_DRIVER, _
                             TNotifyOwner.USB_infx
-                        _userNotifyList_USB.AddRange(userNotifyArray) : Me.USBs.ForceItemsRefreshByNextDeviceManagerRefresh()
+                        _userNotifyList_USB.Add(notify) : Me.USBs.ForceItemsRefreshByNextDeviceManagerRefresh()
                     ' Any owner not listed is passed to ThrowNotImplementedException.
                     Case Else : Common.DeviceManager.Functions.DeviceManger.ThrowNotImplementedException(String.Format("{0}.{1}({2})", _
                                                                                                                       Me.GetType.Name, _
@@ -580,7 +591,7 @@ Namespace Classes
                                                                                                                       notify.Owner.ToString))
                 End Select
                 If obj IsNot Nothing Then
-                    obj.addSupportedNotifyArray(userNotifyArray)
+                    obj.addSupportedNotifyArray(New IUserNotify() {notify})
                 End If
             Next
             Return True
@@ -803,6 +814,7 @@ Namespace Classes
 
 
         Private _refreshBlocked As Boolean
+        Private ReadOnly _refreshBlockedLock As New Object
         Public Property RefreshBlocked() As Boolean Implements IDeviceManager.RefreshBlocked
             Get
                 Return _refreshBlocked
