@@ -111,6 +111,11 @@ Namespace Classes
         End Sub
 
         Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+            If disposing Then
+                Me._timer.Enabled = False
+                Me._timer.Dispose()
+                Me._deviceManager = Nothing
+            End If
             MyBase.Dispose(disposing)
         End Sub
 
@@ -314,9 +319,9 @@ ByLevel:    'entfernt möglicherweise MEHRERE nodes gleichzeitig
                                           .SelectedImageIndex = imageIndex}
             node.ImageIndex = node.SelectedImageIndex
 
-            ' sender must not be Nothing here. Sub-nodes use this same builder, so both levels
+            ' sender may be Nothing here, and then no context menu is set. Sub-nodes use this same builder, so both levels
             ' differ only in text and image.
-            node.ContextMenuStrip = sender.ContextMenu
+            If sender IsNot Nothing Then node.ContextMenuStrip = sender.ContextMenu
 
             Return node
         End Function
