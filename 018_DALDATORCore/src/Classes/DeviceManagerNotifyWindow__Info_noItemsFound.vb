@@ -26,6 +26,7 @@ Friend Class DeviceManagerNotifyWindow__Info_noItemsFound
     ''' </summary>
     Private Sub _splittedWindow__itemsChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _splittedWindow._itemsChanged
         Me._items = Me._splittedWindow.Items
+        Call Me.setState()
     End Sub
     
     Private Sub _items__MonitoredContentChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _items._MonitoredContentChanged
