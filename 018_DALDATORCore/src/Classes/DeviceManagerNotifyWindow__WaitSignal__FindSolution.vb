@@ -79,7 +79,7 @@ Partial Class DeviceManagerNotifyWindow__WaitSignal__FindSolution
                 Me.Invoke(Sub() Me._ui_init(Me._ui, e))
 
                 ' Any result other than No counts as accepting.
-                If Me._deviceManager.ForceShowMessage(String.Empty, MsgBoxStyle.Information, MessageBoxButtons.YesNo, MessageBoxDefaultButton.Button1) <> Windows.Forms.DialogResult.No Then
+                If Me._deviceManager.ForceShowMessage(info, MsgBoxStyle.Information, MessageBoxButtons.YesNo, MessageBoxDefaultButton.Button1) <> Windows.Forms.DialogResult.No Then
 
                     Dim selection As DeviceManagerNotifyWindow__WaitSignal__FindSolution__selection.selectionInfo = Me.Invoke(Function() Me._ui_accept(Me._ui))
 
