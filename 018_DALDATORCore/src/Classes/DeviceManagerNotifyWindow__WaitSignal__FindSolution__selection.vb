@@ -72,7 +72,7 @@ Friend Class DeviceManagerNotifyWindow__WaitSignal__FindSolution__selection
         ' The prompt always ends with a colon, whether or not the translated text already ended
         ' with a period.
         If strErrors.EndsWith(".") Then
-            strErrors = strErrors.Replace(".", ":")
+            strErrors = strErrors.Substring(0, strErrors.Length - 1) & ":"
         Else
             strErrors &= ":"
         End If
