@@ -102,8 +102,8 @@ Friend Class DeviceManagerNotifyWindow__WaitSignal__Wrapper
                                 Case ExeDevconCommand.Disable
                                     Me._commandText = disabling
                                 Case ExeDevconCommand.Update
-                                    ' Update shows the same verb as Install.
-                                    Me._commandText = installing
+                                    ' Update shows its own verb.
+                                    Me._commandText = updating
                                 Case ExeDevconCommand.Install
                                     Me._commandText = installing
                             End Select
