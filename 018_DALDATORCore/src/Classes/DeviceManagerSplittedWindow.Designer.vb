@@ -3,6 +3,9 @@ Namespace Classes
         Inherits DeviceManagerWindowWithBtns
 
         Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
             MyBase.Dispose(disposing)
 
             ObjectEx.Dispose(_items)
