@@ -221,8 +221,12 @@ Namespace Classes
                 If bm IsNot Nothing Then
                     _treeView.ImageList.Images.Add(bm)
                     ' Points at the image just added. For example, with two images already in the
-                    ' list the new one gets index 2. Items without an image keep the default.
+                    ' list the new one gets index 2. Items without an image get an empty one.
                     tNode.ImageIndex = _treeView.ImageList.Images.Count - 1 'image index
+                    tNode.SelectedImageIndex = _treeView.ImageList.Images.Count - 1
+                Else
+                    _treeView.ImageList.Images.Add(New System.Drawing.Bitmap(_treeView.ImageList.ImageSize.Width, _treeView.ImageList.ImageSize.Height))
+                    tNode.ImageIndex = _treeView.ImageList.Images.Count - 1
                     tNode.SelectedImageIndex = _treeView.ImageList.Images.Count - 1
                 End If
 
