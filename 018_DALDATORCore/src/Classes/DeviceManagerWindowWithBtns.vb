@@ -86,7 +86,7 @@ Partial Class DeviceManagerWindowWithBtns
         Set(ByVal value As IT)
             ' Assigning the same T again does nothing.
             If Not Me._T Is value Then
-                If Not Me._T Is Nothing Then
+                If Not Me._T Is Nothing AndAlso Not Me._T.InfoScreen Is Nothing Then
                     ' Detach the old info screen so it does not stay inside this panel.
                     Me._T.InfoScreen.Parent = Nothing
                     Me._T.InfoScreen.Dock = DockStyle.None
@@ -112,6 +112,7 @@ Partial Class DeviceManagerWindowWithBtns
                     ' The menu item is bound to one T, so it is disposed and rebuilt whenever T
                     ' changes.
                     Me._menuItem_findSolution.Dispose()
+                    Me._menuItem_findSolution = Nothing
                 End If
 
                 If Not Me._T Is Nothing Then
@@ -119,6 +120,7 @@ Partial Class DeviceManagerWindowWithBtns
                 End If
 
                 Me.setStateButtons()
+                Me.setStateLangauge()
             End If
         End Set
     End Property
