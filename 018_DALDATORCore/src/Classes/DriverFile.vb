@@ -111,6 +111,7 @@ Public Class DriverFile : Inherits Driverbase : Implements DALDATOR.Core.INTERFA
                             If line.Contains("DriverVer") OrElse line.Contains("driverver=") Then
                                 Try
                                     line = line.Replace("DriverVer", String.Empty)
+                                    line = line.Replace("driverver", String.Empty)
                                     line = line.Replace("=", String.Empty)
                                     Dim splt() As String = line.Split(New Char() {CChar(",")})
                                     Me._driverDate = Functions.DeviceManger.DateFromString(splt(0))
@@ -525,25 +526,13 @@ Public Class DriverFile : Inherits Driverbase : Implements DALDATOR.Core.INTERFA
                         End Select
                 End Select
             Else
-                ' Different providers: the sign comes from the first unequal pair found by
-                ' comparing each character of this provider against each character of the other.
-                ' Example: "AB" vs "AC" compares 'A' with 'A', then 'A' with 'C', and gives a
-                ' negative value. If either provider is empty, the result is 0.
-                For Each chThis As Char In thisProvider
-                    For Each chOther As Char In otherProvider
-                        Dim compareResult = chThis.CompareTo(chOther)
-                        Select Case compareResult
-                            Case Is > 0
-                                ' The value from Char.CompareTo is returned as is, so it need not
-                                ' be exactly 1 or -1.
-                                Return compareResult
-                            Case Is < 0
-                                Return compareResult
-                        End Select
-                    Next
-
-                Next
-                Return 0
+                ' Different providers: the sign comes from an ordinal comparison of the upper-case
+                ' providers, character by character at the same position. Example: "AB" vs "AC"
+                ' gives a negative value. An empty provider sorts before any other.
+                Dim compareResult = String.CompareOrdinal(thisProvider.ToUpper, otherProvider.ToUpper)
+                ' The value from CompareOrdinal is returned as is, so it need not
+                ' be exactly 1 or -1.
+                Return compareResult
             End If
 
         End Function
