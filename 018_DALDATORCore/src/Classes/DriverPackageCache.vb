@@ -43,15 +43,14 @@ Namespace Classes
             If varDriverPackage.DriverFiles.Count <> DriverFiles.Count Then Return False
 
             'Metadata
-            For Each varDriverFileSource As Classes.DriverFile In DriverFiles
-                ' Every source file is checked against every cached file, not only the one at the
-                ' same index. So Provider, DriverDate and DriverVersion must be the same across
-                ' all files of both packages to match.
-                For Each varDriverFileCache As Classes.DriverFile In varDriverPackage.DriverFiles
+            For IX As Integer = 0 To DriverFiles.Count - 1
+                ' Each source file is checked against the cached file at the same index, so
+                ' Provider, DriverDate and DriverVersion must match pairwise.
+                Dim varDriverFileSource As Classes.DriverFile = CType(DriverFiles.Item(IX), Classes.DriverFile)
+                Dim varDriverFileCache As Classes.DriverFile = CType(varDriverPackage.DriverFiles.Item(IX), Classes.DriverFile)
                     If varDriverFileSource.Provider <> varDriverFileCache.Provider Then Return False
                     If varDriverFileSource.DriverDate <> varDriverFileCache.DriverDate Then Return False
                     If varDriverFileSource.DriverVersion <> varDriverFileCache.DriverVersion Then Return False
-                Next
             Next
 
 
