@@ -76,7 +76,9 @@ Namespace Classes
         If _lastItmCount <> fileNames.Length OrElse _forceItemsRefreshByNextDeviceManagerRefresh Then
           _forceItemsRefreshByNextDeviceManagerRefresh = False
           isDirty = True
+          Dim progressBegun As Boolean = False
           If Progress.IsRunning = False Then
+            progressBegun = True
             Progress.RaiseProgressBegin()
           End If
 
@@ -130,7 +132,7 @@ Lb_Cont:
 
           sortList(_driverFiles)
           WriteLine(DeviceManger.StudySubject.newItems, "Neue Elemente Erstellt    >>DriverFiles..")
-          If Progress.IsRunning = False Then
+          If progressBegun Then
             Progress.RaiseProgressCompleted()
           End If
 
