@@ -287,10 +287,10 @@ Public Class DriverPackageCollection__setup
                     End If
                 Next
             End If
+            For Each subfolder As String In IO.Directory.GetDirectories(folder)
+                readAppDriverPackages(subfolder, driverPackages)
+            Next subfolder
         End If
-        For Each subfolder As String In IO.Directory.GetDirectories(folder)
-            readAppDriverPackages(subfolder, driverPackages)
-        Next subfolder
     End Sub
 
     Protected Overrides ReadOnly Property monitorPath As String
