@@ -115,7 +115,8 @@ Namespace Classes
             ' the parent that INF paths are made relative to.
             _target__infDir = getDirectoryName(driverPackageFolder)
             If String.IsNullOrEmpty(_target__infDir) = False Then _target__infDir = "\" & _target__infDir
-            _target__infDir = driverPackageFolder.Replace(_target__infDir, String.Empty)
+            Dim varInfDirIndex As Integer = driverPackageFolder.LastIndexOf(_target__infDir, StringComparison.Ordinal)
+            If varInfDirIndex >= 0 Then _target__infDir = driverPackageFolder.Remove(varInfDirIndex, _target__infDir.Length) Else _target__infDir = driverPackageFolder
 
             ' The target is rooted at the process current directory at construction time, not at
             ' the source location.
