@@ -59,7 +59,7 @@ Public Class ExeDPInstWrapper
                 sError = String.Format("{0}{1}{2}", sError, vbNewLine, sError__exeError)
             End If
         End If
-        If String.IsNullOrEmpty(sError) Then GoTo cont
+        If String.IsNullOrEmpty(sError) OrElse suppressCriticalMsgBox Then GoTo cont
         ShowMessage(sender, sError, MsgBoxStyle.Critical)
         Return True
 okOperation:
