@@ -35,10 +35,12 @@ Public Class AvgBuilder
         If _disly__values Is Nothing Then Throw New ObjectDisposedException("_disly__values")
         If _sampl__values Is Nothing Then Throw New ObjectDisposedException("_sampl__values")
         ' Overlapping calls throw. An _AvgBuilt handler runs while this flag is set, so calling
-        ' GetAvg from that handler throws.
+        ' GetAvg from that handler throws. The flag is cleared on every exit, including an
+        ' exception from the filter or an _AvgBuilt handler.
         If _isBusy_getAvg Then Throw New ExErrorProgramingException(New Exception("GetAvg must sysnc calculated !"))
         _isBusy_getAvg = True
         Dim ret As Double = 0
+        Try
         Select Case AvgMode
             Case AvgMode.AMtimed
                 ' AMtimed collects samples until the window expires. The first call after expiry
@@ -90,7 +92,9 @@ Public Class AvgBuilder
                 ' All other modes are delegated to the filter, and _interval plays no part.
                 ret = _filterClass.GetAvg(value)
         End Select
+        Finally
         _isBusy_getAvg = False
+        End Try
         Return ret
     End Function
 
