@@ -28,8 +28,8 @@ Public Class t90Builder
             ' Diese Summe wird jedoch mit dem invertierten Faktor geteilt (Messung self), daher keine default_faktor.
             If _lastDate.Ticks = 0 Then Return sample
             If _init = False Then
-                ' some adjustment for time in milliseconds and units of 2 -> slap it
-                _lastDurationSample2Sample = CLng(CLng((Date.Now - _lastDate).TotalMilliseconds) / 2)
+                ' The measured time between two samples, as the fps overload uses 1000 / fps.
+                _lastDurationSample2Sample = CLng((Date.Now - _lastDate).TotalMilliseconds)
 
             End If
             If t90 = 0 Then Return sample
