@@ -539,9 +539,9 @@ Public Class ExplorerEx
         
     End Function
     ''' <summary>
-    ''' Loads language files from the Languages folder under the current directory, and only when
-    ''' none are loaded yet. A language is then chosen by exact match of the thread culture name,
-    ''' then en-US, then none.
+    ''' Loads language files from the Languages folder beside the program, wherever it was started
+    ''' from, and only when none are loaded yet. A language is then chosen by exact match of the
+    ''' thread culture name, then en-US, then none.
     ''' </summary>
     Private Sub ctrLanguage()
         Try
@@ -550,7 +550,7 @@ Public Class ExplorerEx
             If _languageManager.Languages.Count = 0 Then
 
                 'Lade alle vorhanden Language-Dateien
-                _languageManager.Load(CurDir() & "\Languages")
+                _languageManager.Load(My.Application.Info.DirectoryPath & "\Languages")
             End If
 
         Catch ex As Exception
