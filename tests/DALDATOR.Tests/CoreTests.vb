@@ -45,6 +45,19 @@ Public Class CoreTests
     End Sub
 
     <Test>
+    Public Sub AvgBuilder_StaysUsableAfterAnAvgBuiltHandlerThrowsOnce()
+        Using b As New AvgBuilder(AvgMode.AMtimed, 100000)
+            Dim fail = True
+            AddHandler b._AvgBuilt, Sub(sender, e)
+                                        If fail Then fail = False : Throw New InvalidOperationException()
+                                    End Sub
+            ' The first call publishes its own value and raises _AvgBuilt, whose handler throws.
+            Assert.Throws(Of InvalidOperationException)(Sub() b.GetAvg(2.0))
+            Assert.AreEqual(2.0, b.GetAvg(8.0))
+        End Using
+    End Sub
+
+    <Test>
     Public Sub AvgBuilder_DisposedBuilderRefusesValues()
         Dim b As New AvgBuilder(AvgMode.AMnormal, 100)
         b.Dispose()
