@@ -248,6 +248,24 @@ Public Class ApiTests
         Assert.AreEqual("Bip2Volts", ReadParamPropertyBySettings(ParameterProperty.ItemValu, True, "ai_range", port, "00", 0, "A_CH0", True, False, Nothing))
     End Sub
 
+    <Test>
+    Public Sub RedLab_UnmaskedWritesTakeTheListIndexTheUnmaskedReadGives()
+        Dim binder As New DALDATOR.AP3.AP3Binder
+        Dim port = DALDATOR.AP3.RedLab.MySettings.LNG_REDLAB_PORT_NAME
+        DiscoverPlugIns(New List(Of DiscoverFoundEventArgs))
+        ReadParamCount()
+        ' Unmasked, a range is its index in the offered list: 1 is Bip2Volts.
+        WriteParamValBySettings("ai_range", "1", port, "00", 0, "A_CH2", 1, 0, Nothing, Nothing, 0)
+        Assert.AreEqual("Bip2Volts", ReadParamPropertyBySettings(ParameterProperty.ItemValu, True, "ai_range", port, "00", 0, "A_CH2", True, False, Nothing))
+        Assert.AreEqual("1", ReadParamPropertyBySettings(ParameterProperty.ItemValu, False, "ai_range", port, "00", 0, "A_CH2", True, False, Nothing))
+        ' A line set to output by its unmasked index has an editable state, read masked or not.
+        Dim output = CStr(DALDATOR.AP3.RedLab.DIODirectionList.IndexOf("DigitalOut"))
+        WriteParamValBySettings("io_direction", output, port, "01", 0, "DIO3", 1, 0, Nothing, Nothing, 0)
+        Assert.AreEqual("DigitalOut", ReadParamPropertyBySettings(ParameterProperty.ItemValu, True, "io_direction", port, "01", 0, "DIO3", True, False, Nothing))
+        Assert.AreEqual("True", ReadParamPropertyBySettings(ParameterProperty.ItemEdit, False, "io_state", port, "01", 0, "DIO3", True, False, Nothing))
+        Assert.AreEqual("True", ReadParamPropertyBySettings(ParameterProperty.ItemEdit, True, "io_state", port, "01", 0, "DIO3", True, False, Nothing))
+    End Sub
+
     Private Shared Function DiscoverPlugIns(found As List(Of DiscoverFoundEventArgs)) As Integer
         Dim devcnt = 0
         DALDATOR.MySettings.DllApiSettings.DiscoverDaldatorEnabled = False
