@@ -36,6 +36,17 @@ Public Class FrameworkTests
     End Sub
 
     <Test>
+    Public Sub DoubleTrackBar_SpanStepsDownWhenLowEqualsHigh()
+        Using t As New DALDATOR.Framework.Core.Classes.DALDATORTrackBarDoubleControl()
+            t.SetDefaultValues(10, 0, 6, 4, 2)
+            t.ValueLow = 6
+            t.DecrementTHUMBDiff()
+            Assert.AreEqual(5, t.ValueLow)
+            Assert.AreEqual(5, t.ValueHigh)
+        End Using
+    End Sub
+
+    <Test>
     Public Sub DoubleTrackBar_RejectsLowAboveHighAndValuesOutsideTheRange()
         Using t As New DALDATOR.Framework.Core.Classes.DALDATORTrackBarDoubleControl()
             t.SetDefaultValues(10, 0, 6, 4, 2)
