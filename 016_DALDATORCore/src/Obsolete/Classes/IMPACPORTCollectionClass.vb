@@ -93,7 +93,7 @@ Namespace Obsolete.Classes
     ''' Ctor from collection
     ''' </summary>
     Public Sub New(ByVal vCollection As ICollection(Of IPORT))
-        MyBase.New(CType(vCollection, System.Collections.Generic.ICollection(Of Object)), CType(GetType(IMPACPORTCollectionClass), DALDATOR.Core.INTERFACEs.IBaseClassEx))
+        MyBase.New(If(vCollection Is Nothing, Nothing, New System.Collections.Generic.List(Of Object)(vCollection)))
     End Sub
 
 #End Region
