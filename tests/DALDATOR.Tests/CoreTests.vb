@@ -539,6 +539,29 @@ Public Class CoreTests
     End Sub
 
     <Test>
+    Public Sub PasswordClass_KeepsThePasswordWhileTheFileCannotBeRead()
+        Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "daldator-pw-" & Guid.NewGuid.ToString("N"))
+        IO.Directory.CreateDirectory(dir)
+        Try
+            IO.File.WriteAllText(IO.Path.Combine(dir, "pw.txt"), "secret" & vbCrLf)
+            Using p As New DALDATOR.DALDATORPasswordClass(IO.Path.Combine(dir, "pw.txt"))
+                Dim changes As Integer = 0
+                AddHandler p._EStatusChanged, Sub(sender, e) Threading.Interlocked.Increment(changes)
+                ' An editor holds the file while it saves; another file of the same type changes meanwhile.
+                Using lock As New IO.FileStream(IO.Path.Combine(dir, "pw.txt"), IO.FileMode.Open, IO.FileAccess.ReadWrite, IO.FileShare.None)
+                    IO.File.WriteAllText(IO.Path.Combine(dir, "other.txt"), "x")
+                    Threading.Thread.Sleep(2000)
+                End Using
+                Assert.AreEqual(0, changes)
+                Assert.IsTrue(p.Exists)
+                Assert.IsTrue(p.UserLogInRequired)
+            End Using
+        Finally
+            IO.Directory.Delete(dir, True)
+        End Try
+    End Sub
+
+    <Test>
     Public Sub FileEx_ZipsAFolderAndUnzipsItAgain()
         Dim work As String = IO.Path.Combine(IO.Path.GetTempPath(), "daldator-zip-" & Guid.NewGuid.ToString("N"))
         Dim source As String = IO.Path.Combine(work, "source")
