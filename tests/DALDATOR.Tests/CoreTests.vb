@@ -630,6 +630,41 @@ Public Class CoreTests
 
 
     <Test>
+    Public Sub WebClientEx_AFailedDownloadIsNotReportedAsSucceeded()
+        Dim port As Integer = New Random().Next(20000, 40000)
+        Using listener As New Net.HttpListener()
+            listener.Prefixes.Add("http://127.0.0.1:" & port & "/")
+            listener.Start()
+            Dim server = Threading.Tasks.Task.Run(Sub()
+                                                      Dim ctx = listener.GetContext()
+                                                      ctx.Response.StatusCode = 404
+                                                      ctx.Response.Close()
+                                                  End Sub)
+            Dim target As String = IO.Path.GetTempFileName()
+            Dim previous As Threading.SynchronizationContext = Threading.SynchronizationContext.Current
+            Dim context As New OrderedContext()
+            Threading.SynchronizationContext.SetSynchronizationContext(context)
+            Try
+                Dim done As Boolean = False
+                Using client As New WebClientEx()
+                    AddHandler client.DownloadFileCompleted, Sub(sender, e) done = True
+                    client.DownloadFileAsync(New Uri("http://127.0.0.1:" & port & "/missing.bin"), target)
+                    Dim posted As Action = Nothing
+                    While Not done AndAlso context.Posted.TryTake(posted, 20000)
+                        posted()
+                    End While
+                    Assert.IsTrue(done)
+                    Assert.IsFalse(client.DownloadFileSucceed)
+                End Using
+            Finally
+                Threading.SynchronizationContext.SetSynchronizationContext(previous)
+                IO.File.Delete(target)
+            End Try
+            server.Wait(5000)
+        End Using
+    End Sub
+
+    <Test>
     Public Sub BitmapExUpdater_DrawsAFrameAndAnnouncesIt()
         Using updater As New BitmapExUpdater(2, 1, Imaging.PixelFormat.Format24bppRgb)
             Dim announced As Integer = 0
