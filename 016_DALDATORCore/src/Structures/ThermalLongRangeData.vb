@@ -594,7 +594,7 @@ Namespace Structures
                         For CI_BAK As Integer = 1 To sourceControl.OsiChannelCount - 1
                             If (_ramSampleCount > sourceControl.OsiChannel(CI_BAK).Points.Count) Then
                                 _ramSampleCount = sourceControl.OsiChannel(CI_BAK).Points.Count
-                                _ramLastSampleIndex = _ramSampleCount - _ramFirstSampleIndex - 1
+                                _ramLastSampleIndex = _ramFirstSampleIndex + _ramSampleCount - 1
                             End If
                         Next
                     End If
