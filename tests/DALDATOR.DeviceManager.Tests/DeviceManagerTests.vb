@@ -148,6 +148,23 @@ Public Class DeviceManagerTests
     End Sub
 
     <Test>
+    Public Sub SetupPackageScan_EndsTheProgressItBegins()
+        ' The scanning panel shows from the progress's begin to its completion.
+        Dim inf = writeInf(IO.Path.Combine(folder, "usb drivers", "FTDI", "ftdiport.inf"), "FTDI", "6001")
+        IO.File.WriteAllLines(IO.Path.Combine(folder, "usb drivers", "FTDI", "driverPackage.txt"), {"x86=" & inf, "x64=" & inf})
+        Dim progress = startManager().DeviceManager.DriverPackages__setup.Progress
+        Dim begun, completed As Integer
+        AddHandler progress._ProgressBegin, Sub() begun += 1
+        AddHandler progress._ProgressCompleted, Sub() completed += 1
+
+        window.DeviceManager.DriverPackages__setup.ForceItemsRefreshByNextDeviceManagerRefresh()
+        window.DeviceManager.DriverPackages__setup.Refresh()
+
+        Assert.AreEqual(1, begun)
+        Assert.AreEqual(1, completed)
+    End Sub
+
+    <Test>
     Public Sub ProblemNotices_AreRankedErrorsWarningsInfos_WithTheirSolutions()
         ' The FTDI package needs two .inf files (bus and port); its list names only one.
         Dim inf = writeInf(IO.Path.Combine(folder, "usb drivers", "FTDI", "ftdiport.inf"), "FTDI", "6001")
