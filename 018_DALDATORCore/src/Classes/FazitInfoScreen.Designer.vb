@@ -3,6 +3,7 @@ Partial Class FazitInfoScreen
     Friend WithEvents _treeView As DeviceManagerNotifyTreeView__Fazit
     Private components As System.ComponentModel.IContainer
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then Me._timer.Dispose()
         MyBase.Dispose(disposing)
         Me._deviceManager = Nothing
     End Sub

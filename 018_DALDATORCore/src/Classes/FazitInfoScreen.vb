@@ -7,7 +7,7 @@ Namespace Classes
 Partial Public Class FazitInfoScreen : Inherits TInfoScreen
     Friend WithEvents _deviceManager As IDeviceManager
     ''' <summary>
-    ''' Enabled at construction, so it ticks every second from the moment the screen exists.
+    ''' Enabled at construction, so it ticks every second from the moment the screen exists until it is disposed.
     ''' </summary>
     Private WithEvents _timer As New Timer() With {.Enabled = True, .Interval = 1000}
     Sub New(ByVal deviceManager As IDeviceManager)
