@@ -148,6 +148,32 @@ Public Class DeviceManagerTests
     End Sub
 
     <Test>
+    Public Sub SetupDriverPackage_WhoseInfWritesItsVersionKeyInLowerCase_IsReadWithItsVersion()
+        Dim inf = writeInf(IO.Path.Combine(folder, "usb drivers", "FTDI", "ftdiport.inf"), "FTDI", "6001")
+        IO.File.WriteAllText(inf, IO.File.ReadAllText(inf).Replace("DriverVer=", "driverver="))
+        IO.File.WriteAllLines(IO.Path.Combine(folder, "usb drivers", "FTDI", "driverPackage.txt"), {"x86=" & inf, "x64=" & inf})
+
+        startManager().DeviceManager.DriverPackages__setup.Refresh()
+
+        Assert.AreEqual(1, window.DeviceManager.DriverPackages__setup.Count)
+        Dim package = CType(window.DeviceManager.DriverPackages__setup, IList(Of IDriverPackage))(0)
+        Assert.AreEqual(New Version(2, 12, 26, 0), package.DriverVersion)
+        Assert.AreEqual(New Date(2017, 1, 20), package.DriverDate)
+    End Sub
+
+    <Test>
+    Public Sub SetupDriverPackageCache_EqualsItsPackage_WhenThePackagesInfFilesHaveDifferentVersions()
+        ' The FTDI bus and port drivers of one package carry versions of their own.
+        writeFtdiPackage()
+        Dim port = IO.Path.Combine(folder, "usb drivers", "FTDI", "ftdiport.inf")
+        IO.File.WriteAllText(port, IO.File.ReadAllText(port).Replace("2.12.26.0", "2.12.28.0"))
+        startManager().DeviceManager.DriverPackages__setup.Refresh()
+        Dim package = CType(window.DeviceManager.DriverPackages__setup, IList(Of IDriverPackage))(0)
+
+        Assert.IsTrue(New DriverPackageCache(package).EqualsT(package))
+    End Sub
+
+    <Test>
     Public Sub SetupPackageScan_EndsTheProgressItBegins()
         ' The scanning panel shows from the progress's begin to its completion.
         Dim inf = writeInf(IO.Path.Combine(folder, "usb drivers", "FTDI", "ftdiport.inf"), "FTDI", "6001")
