@@ -152,6 +152,23 @@ Public Class CoreTests
         Assert.Throws(Of Exception)(Sub() Lut.CalABCD(New Double() {1, 2, 3}, New Double() {4, 5, 6}, ka, kb, kc, kd, maxError))
     End Sub
 
+    <Test>
+    Public Sub Lut_FitLeavesOutARejectedPointInTheMiddle()
+        ' The same curve as above, with a point whose S equals its T between 800 and 1000: it is
+        ' rejected, and the fit runs on the five points of the curve.
+        Dim t As Double() = {600, 800, 900, 1000, 1200, 1400}
+        Dim sIn(t.Length - 1) As Double
+        For i As Integer = 0 To t.Length - 1
+            sIn(i) = 100000 / Math.Exp(5000 / (t(i) + 273))
+        Next
+        sIn(2) = 900
+        Dim ka, kb, kc, kd, maxError As Double
+        Assert.AreEqual(5, Lut.CalABCD(sIn, t, ka, kb, kc, kd, maxError))
+        Assert.AreEqual(5000, kb, 50)
+        Assert.AreEqual(273, kc, 5)
+        Assert.Less(Math.Abs(maxError), 1)
+    End Sub
+
 #End Region
 
 #Region "Math"
@@ -252,6 +269,18 @@ Public Class CoreTests
                 Assert.AreEqual(0.0, history.OsiChannel(1).Points(0, False, 0.0).X)
                 Assert.AreEqual(104.0F, history.OsiChannel(1).Points(4, False, 0.0).Y)
             End Using
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub OsiChannelPointCollection_ToArrayTakesReversedBoundsBeyondThePoints()
+        ' Ten points 0..9: (15, 5) is 5..15 swapped, then cut to 5..9; (3, -2) is -2..3, cut to 0..3.
+        Using points As New OsiChannelPointCollection()
+            For k As Integer = 0 To 9
+                points.Add(New OsiPointF(k, k * 10.0F))
+            Next
+            Assert.AreEqual({5.0, 6.0, 7.0, 8.0, 9.0}, points.ToArray(15, 5, False, False, 0).Select(Function(p) p.X).ToArray())
+            Assert.AreEqual({0.0F, 10.0F, 20.0F, 30.0F}, points.ToArray(3, -2, False, False, 0).Select(Function(p) p.Y).ToArray())
         End Using
     End Sub
 
