@@ -167,6 +167,11 @@ Public Class CoreTests
         Assert.AreEqual(5000, kb, 50)
         Assert.AreEqual(273, kc, 5)
         Assert.Less(Math.Abs(maxError), 1)
+        ' The table runs from the first to the last accepted point, 600 to 1400.
+        Dim sOut As Integer() = Nothing, tOut As Integer() = Nothing
+        Lut.CalLut(sIn, t, sOut, tOut, maxError, LutCalMode.SDepT)
+        Assert.AreEqual(600, tOut(0))
+        Assert.AreEqual(1400, tOut(tOut.Length - 1))
     End Sub
 
 #End Region
