@@ -162,7 +162,7 @@ Public Class PointStreamViewerDataLogger
                 uniqueStringMessageArray(channelIndex) = uniqueArray(channelIndex)
             End If
 
-            If flagArray Is Nothing OrElse flagArray(channelIndex) Is Nothing Then
+            If flagArray Is Nothing OrElse channelIndex >= flagArray.Length OrElse flagArray(channelIndex) Is Nothing Then
                 flagVisibleMessageArray(channelIndex) = ""
                 flagNameMessageArray(channelIndex) = ""
                 flagValueMessageArray(channelIndex) = ""
@@ -294,6 +294,7 @@ Public Class PointStreamViewerDataLogger
             ' ReadStreamSample throws on the number check.
             For sourceSampleNr = 1 To sampleCount
                 For channelNr = 1 To channelCount
+                    attachedValuesFromFileArray = Nothing
                     Me.ReadStreamSample(osiControl, channelNr, sourceSampleNr, sampleDateFromFile, sampleValueFromFile, attachedValuesFromFileArray)
                     'copies only if sample is inside range
                     If sourceSampleNr >= startSampleNr AndAlso sourceSampleNr <= endSampleNr Then
@@ -304,13 +305,10 @@ Public Class PointStreamViewerDataLogger
                         End If
                         ' The date of the first copied sample becomes the new start date, so its
                         ' offset is 0. If source sample 5 is at +2000 ms and 6 at +3000 ms, sample
-                        ' 6 is written as 1000.
-                        Select Case sourceSampleNr
-                            Case startSampleNr
-                                startDate = sampleDateFromFile
-                            Case endSampleNr
-                                endDate = sampleDateFromFile
-                        End Select
+                        ' 6 is written as 1000. When start and end are the same sample, both dates
+                        ' are taken from that sample.
+                        If sourceSampleNr = startSampleNr Then startDate = sampleDateFromFile
+                        If sourceSampleNr = endSampleNr Then endDate = sampleDateFromFile
                         Me.WriteStreamSample(osiControl, channelNr, targetSampleNr, (sampleDateFromFile - startDate).TotalMilliseconds, sampleValueFromFile, attachedValuesFromFileArray)
                     End If
                 Next
