@@ -54,15 +54,16 @@ Partial Public Class PointStreamViewerDataLogger
             rangeYarray(index) = New Structures.RangeF(CDbl(header(4)(index)), CDbl(header(5)(index)))
             rangeYunitArray(index) = header(6)(index)
             rangeYnameArray(index) = header(7)(index)
-            penArray(index) = New Pen(Color.FromArgb(CInt(header(8)(index))))
-            uniqueArray(index) = CType(CInt(header(9)(index)), Enums.UniqueState)
+            If header(8)(index) <> "" Then penArray(index) = New Pen(Color.FromArgb(CInt(header(8)(index))))
+            If header(9)(index) <> "" Then uniqueArray(index) = CType(CInt(header(9)(index)), Enums.UniqueState)
         Next
         _rangeXstartDate = startDate
         _readerSampleCount = samplesCount
 
         Dim last As Integer = header.Length - 1
-        ' Section 10 holds attached values when the last section's first entry has no ';'.
-        If header.Length > 10 AndAlso header(last).Length > 0 AndAlso Not header(last)(0).Contains(_splittChar) Then
+        ' Section 10 holds attached values when all fifteen sections are present, or when the
+        ' last section's first entry has no ';'.
+        If header.Length > 14 OrElse (header.Length > 10 AndAlso header(last).Length > 0 AndAlso Not header(last)(0).Contains(_splittChar)) Then
             Array.Resize(attachedValueArray, header(10).Length)
             For index As Integer = 0 To header(10).Length - 1
                 attachedValueArray(index) = header(10)(index)
@@ -70,8 +71,9 @@ Partial Public Class PointStreamViewerDataLogger
         End If
 
         ' The last four sections are the flags (names, values, texts, bar visible), joined by ';'
-        ' per channel.
-        If header.Length > 3 AndAlso header(last).Length > 0 AndAlso header(last)(0).Contains(_splittChar) AndAlso header(last - 1).Length > 0 AndAlso header(last - 1)(0).Contains(_splittChar) AndAlso header(last - 2).Length > 0 AndAlso header(last - 2)(0).Contains(_splittChar) AndAlso header(last - 3).Length > 0 AndAlso header(last - 3)(0).Contains(_splittChar) Then
+        ' per channel; recognised when at least the fourteen sections written without attached
+        ' values are present with a filled first flag entry, or by a ';' in their first entries.
+        If (header.Length > 13 AndAlso header(last).Length > 0 AndAlso header(last)(0) <> "") OrElse (header.Length > 3 AndAlso header(last).Length > 0 AndAlso header(last)(0).Contains(_splittChar) AndAlso header(last - 1).Length > 0 AndAlso header(last - 1)(0).Contains(_splittChar) AndAlso header(last - 2).Length > 0 AndAlso header(last - 2)(0).Contains(_splittChar) AndAlso header(last - 3).Length > 0 AndAlso header(last - 3)(0).Contains(_splittChar)) Then
             Dim flagList As New List(Of OsiFlagData())
             For channelIndex As Integer = 0 To channelCount - 1
                 Dim names As String() = header(last - 3)(channelIndex).Split(_splittChar)
@@ -79,9 +81,14 @@ Partial Public Class PointStreamViewerDataLogger
                 Dim texts As String() = header(last - 1)(channelIndex).Split(_splittChar)
                 Dim visibles As String() = header(last)(channelIndex).Split(_splittChar)
                 Dim flags As New List(Of OsiFlagData)
-                For flagIndex As Integer = 0 To names.Length - 1
-                    flags.Add(New OsiFlagData(names(flagIndex), CSng(values(flagIndex)), texts(flagIndex), Nothing, CBool(visibles(flagIndex)), Enums.OsiFlagParam.All))
-                Next
+                ' A channel stored without flags gets the temperature flags.
+                If names.Length > 1 OrElse names(0) <> "" Then
+                    For flagIndex As Integer = 0 To names.Length - 1
+                        flags.Add(New OsiFlagData(names(flagIndex), CSng(values(flagIndex)), texts(flagIndex), Nothing, CBool(visibles(flagIndex)), Enums.OsiFlagParam.All))
+                    Next
+                Else
+                    flags.AddRange(OsiFlagCollection.TemperaturFlags.ToArray)
+                End If
                 flagList.Add(flags.ToArray)
             Next
             flagArray = flagList.ToArray
