@@ -96,8 +96,8 @@ Implements IPointStreamDemo
     ThreadPool.QueueUserWorkItem(Sub() ProgressMethod())
   End Sub
   ''' <summary>
-  ''' success is set only when a close is requested from inside a _Progress handler. Only that path
-  ''' raises _End from this thread.
+  ''' success is set when a close is requested from inside a _Progress handler or before playback
+  ''' started, or after an error. Those paths raise _End from this thread.
   ''' </summary>
   Friend Sub ProgressMethod()
     Dim success As Boolean = False
@@ -184,8 +184,9 @@ Implements IPointStreamDemo
       If TypeOf e Is ThreadAbortException Then
         Exit Sub
       Else
-        ' Any other error stops playback without raising _End.
+        ' Any other error stops playback and raises _End, releasing the data.
         Basics.HandleException(Me, e)
+        success = True
         Exit Sub
       End If
     Finally
@@ -220,7 +221,8 @@ Implements IPointStreamDemo
     End If
   End Sub
   Private Sub abortThreadSync()
-    _progressThread.Abort()
+    Dim progressThread As Thread = _progressThread
+    If progressThread IsNot Nothing Then progressThread.Abort()
     ' Waits at most 1 s for the worker's Finally to run. If it has not run by then, _End is still
     ' raised.
     Dim timeout As DateTime = DateTime.Now.AddMilliseconds(1000)
