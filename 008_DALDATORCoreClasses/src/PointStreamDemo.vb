@@ -234,14 +234,20 @@ Public Class PointStreamDemo
                                 ' to not wait but progress
                             Else
                                 ' While waiting, progress events without a value are raised
-                                ' about every millisecond, and _progressing is False during
-                                ' them.
+                                ' about every millisecond, and _progressing is True during
+                                ' them, so a Close from their handlers is deferred as well.
                                 Dim neededTime As Date = Date.Now
 
                                 neededTime = neededTime.AddMilliseconds(ongoingProgressTime)
                                 While neededTime > Date.Now
                                     ' to note the progress:
+                                    Me._progressing = True
                                     RaiseEvent _Progress(Me, New PointStreamViewerDemoProgressEventArgs(j, i, thisTime))
+                                    Me._progressing = False
+                                    If Me._closeRquired Then
+                                        success = True
+                                        Return
+                                    End If
 
                                     ' to set relatively exact this thread to sleeping 
                                     Basics.Sleep(1, Me.DemoData.SleepMode)
@@ -473,8 +479,9 @@ Public Class PointStreamDemo
 
             yRange = Me._offlineData.RangeYarray(i - 1)
 
-            yRange.Max = yRange.Max + yRange.Diff * 0.1
-            yRange.Min = yRange.Min - yRange.Diff * 0.1
+            Dim widen As Double = yRange.Diff * 0.1
+            yRange.Max = yRange.Max + widen
+            yRange.Min = yRange.Min - widen
         Next i
 
         Return New OsiOnlineData(Me)
