@@ -43,6 +43,7 @@ Partial Class RoiDReader
 
         ' Uses the name stored by OpenStreamReader, which must run first. If the header check
         ' throws, this reader stays open until CloseStreamReader.
+        Me.CloseStreamReader()
         _StreamReader = New IO.StreamReader(_FullFilename)
 
         'check file format
@@ -191,9 +192,10 @@ Partial Class RoiDReader
             If samplesCount = 1 Then
                 'START READLINE
                 Me.analyseReadLine_Sample(endReadline, startDate, sampleValueArray)
+                ' With only one data line, endDate is set equal to startDate.
+                If _StreamReader.EndOfStream Then endDate = startDate
             Else
-                ' The last line sets endDate. With only one data line, the first branch takes it,
-                ' so endDate is left as passed in.
+                ' The last line sets endDate.
                 If _StreamReader.EndOfStream Then
                     'END READLINE
                     Me.analyseReadLine_Sample(endReadline, endDate, sampleValueArray)
@@ -315,6 +317,7 @@ Partial Class RoiDReader
 
     Protected Overridable Sub Dispose(disposing As Boolean)
         If Not _IsDisposed Then
+            If disposing Then Me.CloseStreamReader()
         End If
         _IsDisposed = True
     End Sub
