@@ -55,6 +55,7 @@ Protected _SampleValueArray() As Single
   Private Sub IPointStreamReader_ReadStreamHeader(sender As IOsiControl, ByRef channelCount As Integer, ByRef samplesCount As Integer, ByRef startDate As Date, ByRef endDate As Date, ByRef rangeYarray As RangeF(), ByRef rangeYunitArray As String(), ByRef rangeYnameArray As String(), ByRef penArray As Pen(), ByRef uniqueArray As Enums.UniqueState(), ByRef flagArray As DALDATOR.Core.Classes.OsiFlagData()(), ByRef attachedValueArray As Object()) Implements IPointStreamReader.ReadStreamHeader
 
     'read first line and check supported
+    IPointStreamReader_CloseStreamReader()
     _StreamReader = New System.IO.StreamReader(_FullFilename)
     analyseReadLine_checkSupported()
 
