@@ -96,10 +96,10 @@ Public Class SchmiedeReader
     ''' <summary>
     ''' Needs an open reader. samplesCount becomes the SampleNr of the last sample line, not a
     ''' count of lines. startDate is set only if some sample has number 1. An existing _Lines is
-    ''' appended to, not cleared.
+    ''' cleared, so a repeated call keeps only this file's text lines.
     ''' </summary>
     Public Sub ReadStreamHeader(sender As DALDATOR.Framework.Core.INTERFACEs.IOsiControl, ByRef channelCount As Integer, ByRef samplesCount As Integer, ByRef startDate As Date, ByRef endDate As Date, ByRef rangeYarray() As Structures.RangeF, ByRef rangeYunitArray() As String, ByRef rangeYnameArray() As String, ByRef penArray() As System.Drawing.Pen, ByRef uniqueArray() As UniqueState, ByRef flagArray()() As OsiFlagData, ByRef attachedValueArray() As Object) Implements INTERFACEs.IPointStreamReader.ReadStreamHeader
-        If _Lines Is Nothing Then _Lines = New List(Of String)
+        If _Lines Is Nothing Then _Lines = New List(Of String) Else _Lines.Clear()
 
         Dim data As SchmiedeSampleData
 
