@@ -67,6 +67,7 @@ Public Class i12Demo
 #Region "Methods"
     Public Overridable Sub Open(ByVal i12FullFilename As String)
         Me._i12Reader = New i12Reader(i12FullFilename)
+        Try
 
         Dim header As i12HeaderData = Me._i12Reader.ReadHeader
 
@@ -84,9 +85,11 @@ Public Class i12Demo
 
         RaiseEvent _Begin(Me, New OsiOnlineData(header.DevicesNrs, 5000, rangeX.ToArray, Nothing, Nothing, Nothing, uniqueArray.ToArray, Nothing, Nothing, Nothing, Nothing, False, Nothing, Nothing, 1, Nothing, 3, Integer.MaxValue, "{time}/{date}/{sw}", 1000))
 
-        ' This reader only serves the header. The worker opens its own reader from
-        ' _i12FullFilename.
+        Finally
+        ' This reader only serves the header, and is closed also when reading it or _Begin
+        ' fails. The worker opens its own reader from _i12FullFilename.
         Me._i12Reader.Close()
+        End Try
 
         ' The filename must be set before the work item is queued, because the worker reads it.
         Me._i12FullFilename = i12FullFilename
