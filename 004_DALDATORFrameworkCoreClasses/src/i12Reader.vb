@@ -320,7 +320,7 @@ Partial Public Class i12Reader
 
         If deviceNr = 3 Then
             If IsPI6000() Then
-                Return 10000
+                Return 0
             End If
         End If
 

@@ -284,8 +284,7 @@ Partial Public Class i12Reader
             ccPI6000 = 0
         End If
         If ccPI6000 Then
-            ' Channel 3 of PI6000 files has no stored settings. Minimum and maximum are both
-            ' 10000, so its range has zero span.
+            ' Channel 3 of PI6000 files has no stored settings. Its range is 0 to 10000.
             Return 10000
         Else
             Dim oValue As Single
@@ -306,7 +305,7 @@ Partial Public Class i12Reader
             ccPI6000 = 0
         End If
         If ccPI6000 Then
-            Return 10000
+            Return 0
         Else
             Dim oValue As Single
             Seek(_FileNr, 26 + 30 * (deviceNr - 1))
@@ -648,7 +647,7 @@ Partial Public Class i12Reader
                 range.Max = .Maximum(deviceNr)
                 range.Min = .Minimum(deviceNr)
                 _RangeArray(deviceNr - 1) = range
-                ' A zero span, as for PI6000 channel 3, is spread by a fixed 5. Otherwise the
+                ' A zero span, as for equal stored limits, is spread by a fixed 5. Otherwise the
                 ' spread is 10% of the span, so 0..1000 is spread by 100. _RangeArray keeps
                 ' the unspread values for the grid.
                 If range.Diff = 0 Then
