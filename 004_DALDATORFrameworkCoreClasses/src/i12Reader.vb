@@ -73,9 +73,9 @@ Partial Public Class i12Reader
 
 #Region "File"
     Public Sub Close()
-        ' Close acts only while IsOpend. Resetting the flag cache makes the next opened file
-        ' read its own channel-2 flag.
-        If Me.IsOpend Then
+        ' Close acts while a file number is held, also when the file no longer exists.
+        ' Resetting the flag cache makes the next opened file read its own channel-2 flag.
+        If _FileNr > 0 Then
             _ReadChannel2Flag_Initialized = False
             FileSystem.FileClose(_FileNr)
 

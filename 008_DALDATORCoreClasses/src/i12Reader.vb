@@ -85,7 +85,9 @@ Partial Public Class i12Reader
         _TempFullFilename = fullFilename
     End Sub
     Public Sub Close() Implements Ii12Reader.Close
-        If Not IsOpend Then Exit Sub
+        ' Only a missing file number returns early, so the file number is closed also when the
+        ' file no longer exists.
+        If _FileNr = -1 Then Exit Sub
         ' The channel-2 flag is cached per file. It must be reset here, or the next opened
         ' file would reuse it.
         _ReadChannel2Flag_Initialized = False
