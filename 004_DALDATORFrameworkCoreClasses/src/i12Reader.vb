@@ -357,7 +357,7 @@ Partial Public Class i12Reader
         FileSystem.Seek(_FileNr, pos)
         FileSystem.FileGet(_FileNr, Name, , False)
 
-        If Name = "E" Then Name = ""
+        If Trim(Name) = "E" Then Name = ""
         Return Trim(Name)
 
     End Function

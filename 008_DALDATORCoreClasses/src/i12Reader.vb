@@ -334,7 +334,7 @@ Partial Public Class i12Reader
         lngPos += 16 * (deviceNr - 1)
         Seek(_FileNr, lngPos)
         FileGet(_FileNr, Result)
-        If Result = "E" Then
+        If Trim(Result) = "E" Then
             Result = ""
         End If
         Result = Trim(Result)
