@@ -830,8 +830,8 @@ Partial Public Class i12Reader
             End If
 
             .Add("Emi", sEmi)
-            .Item("Min").Width = 60
-            .Item("Max").Width = 60
+            If index > -1 Then .Item("Min").Width = 60
+            If index > -1 Then .Item("Max").Width = 60
             .Item("Emi").Width = 60
 
 
@@ -844,8 +844,8 @@ Partial Public Class i12Reader
             For Each dataGridRow As DataGridViewRow In .Rows
                 With dataGridRow
                     .Cells.Item("Emi").Value = ""
-                    .Cells.Item("Min").Value = ""
-                    .Cells.Item("Max").Value = ""
+                    If dataGridView.Columns.Contains("Min") Then .Cells.Item("Min").Value = ""
+                    If dataGridView.Columns.Contains("Max") Then .Cells.Item("Max").Value = ""
                 End With
 
                 channelNr += 1
@@ -860,8 +860,8 @@ Partial Public Class i12Reader
             If Not samplePresented Then
                 With channelRow
                     .Cells("Emi").Value = "-"
-                    .Cells("Min").Value = "-"
-                    .Cells("Max").Value = "-"
+                    If dataGridView.Columns.Contains("Min") Then .Cells("Min").Value = "-"
+                    If dataGridView.Columns.Contains("Max") Then .Cells("Max").Value = "-"
                 End With
                 Exit Sub
             End If
@@ -869,8 +869,8 @@ Partial Public Class i12Reader
             Dim sample As i12SampleData = _SampleCollection(sampleData.ChannelNr - 1)(sampleData.SampleNr - 1)
             With channelRow
                 .Cells("Emi").Value = sample.EmissivityText
-                .Cells("Min").Value = _RangeArray(sampleData.ChannelNr - 1).Min.ToString("0.00")
-                .Cells("Max").Value = _RangeArray(sampleData.ChannelNr - 1).Max.ToString("0.00")
+                If dataGridView.Columns.Contains("Min") Then .Cells("Min").Value = _RangeArray(sampleData.ChannelNr - 1).Min.ToString("0.00")
+                If dataGridView.Columns.Contains("Max") Then .Cells("Max").Value = _RangeArray(sampleData.ChannelNr - 1).Max.ToString("0.00")
             End With
 
             sample = Nothing
