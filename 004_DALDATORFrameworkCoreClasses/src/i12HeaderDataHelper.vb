@@ -9,8 +9,8 @@ Imports System.ComponentModel
 Public Class i12HeaderDataHelper
 
     ''' <summary>
-    ''' This can be Nothing. IsNull guards only the per-device properties. The general
-    ''' properties read it directly, so they need a header.
+    ''' This can be Nothing. IsNull guards the per-device properties. The general properties
+    ''' return the default value of their type without a header.
     ''' </summary>
     Friend _i12HeaderData As i12HeaderData
 
@@ -25,6 +25,7 @@ Public Class i12HeaderDataHelper
     <CategoryAttribute(" ")>
     Public ReadOnly Property DevicesNrs As Integer
         Get
+            If _i12HeaderData Is Nothing Then Return Nothing
             Return _i12HeaderData.DevicesNrs
         End Get
     End Property
@@ -32,24 +33,28 @@ Public Class i12HeaderDataHelper
     <CategoryAttribute(" ")>
     Public ReadOnly Property Count As Long
         Get
+            If _i12HeaderData Is Nothing Then Return Nothing
             Return _i12HeaderData.Count
         End Get
     End Property
     <CategoryAttribute(" ")>
     Public ReadOnly Property StartDate As Date
         Get
+            If _i12HeaderData Is Nothing Then Return Nothing
             Return _i12HeaderData.StartDate
         End Get
     End Property
     <CategoryAttribute(" ")>
     Public ReadOnly Property EndDate As Date
         Get
+            If _i12HeaderData Is Nothing Then Return Nothing
             Return _i12HeaderData.EndDate
         End Get
     End Property
     <CategoryAttribute(" ")>
     Public ReadOnly Property Channel2Flag As i12Channel2Flag
         Get
+            If _i12HeaderData Is Nothing Then Return Nothing
             Return _i12HeaderData.Channel2Flag
         End Get
     End Property
@@ -57,6 +62,7 @@ Public Class i12HeaderDataHelper
     <CategoryAttribute(" ")>
     Public ReadOnly Property i12Format As FileFormat
         Get
+            If _i12HeaderData Is Nothing Then Return Nothing
             Return _i12HeaderData.i12Format
         End Get
     End Property
