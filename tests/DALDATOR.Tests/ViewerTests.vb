@@ -121,6 +121,61 @@ Public Class ViewerTests
     End Sub
 
     <Test>
+    Public Sub DataLog_HeaderReadAgainAfterASampleKeepsTheReadPosition()
+        Dim f As String = WriteDataLog()
+        Using dl As New DataLogger
+            dl.OpenStreamReader(Nothing, f)
+            Dim channelCount, samplesCount As Integer, start, [end] As Date
+            Dim ranges() As RangeF = Nothing, units() As String = Nothing, names() As String = Nothing
+            Dim pens() As Pen = Nothing, uniques() As UniqueState = Nothing
+            ReadHeader(dl, channelCount, samplesCount, start, [end], ranges, units, names, pens, uniques)
+            Dim sampleDate As Date, value As Single, attached() As Object = Nothing
+            dl.ReadStreamSample(Nothing, 1, 1, sampleDate, value, attached)
+            ' Read again, the header is whole and the next sample is the one after the sample read before.
+            ReadHeader(dl, channelCount, samplesCount, start, [end], ranges, units, names, pens, uniques)
+            Assert.AreEqual(3, samplesCount)
+            dl.ReadStreamSample(Nothing, 2, 1, sampleDate, value, attached)
+            Assert.AreEqual(12.0F, value)
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub DataLog_HeaderWrittenWithoutPensAndUniqueStatesReadsBack()
+        Dim f As String = TempFile(".dl.txt")
+        Using dl As New DataLogger
+            dl.OpenStreamWriter(Nothing, f)
+            dl.WriteStreamHeader(Nothing, 2, 0, StartDate, StartDate, {New RangeF(0, 100), New RangeF(-10, 10)}, {"C", "%"}, {"Temp", "Emis"}, Nothing, Nothing, Nothing)
+            dl.CloseStreamWriter()
+        End Using
+        Using dl As New DataLogger
+            dl.OpenStreamReader(Nothing, f)
+            Dim channelCount, samplesCount As Integer, start, [end] As Date
+            Dim ranges() As RangeF = Nothing, units() As String = Nothing, names() As String = Nothing
+            Dim pens() As Pen = Nothing, uniques() As UniqueState = Nothing
+            ReadHeader(dl, channelCount, samplesCount, start, [end], ranges, units, names, pens, uniques)
+            Assert.AreEqual(2, channelCount)
+            Assert.AreEqual({"Temp", "Emis"}, names)
+            Assert.IsNull(pens(1))
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub DataLog_OneFlagPerChannelReadsBackFromTheHeader()
+        Dim f As String = TempFile(".dl.txt")
+        WriteDataLogFile(f, 100, {New OsiFlagData() {New OsiFlagData("Over", 999, "over range")}, New OsiFlagData() {New OsiFlagData("Under", -5, "under range")}})
+        Using dl As New DataLogger
+            dl.OpenStreamReader(Nothing, f)
+            Dim channelCount, samplesCount As Integer, start, [end] As Date
+            Dim ranges() As RangeF = Nothing, units() As String = Nothing, names() As String = Nothing
+            Dim pens() As Pen = Nothing, uniques() As UniqueState = Nothing
+            Dim flags()() As OsiFlagData = Nothing, attached() As Object = Nothing
+            dl.ReadStreamHeader(Nothing, channelCount, samplesCount, start, [end], ranges, units, names, pens, uniques, flags, attached)
+            Assert.AreEqual({"Over"}, flags(0).Select(Function(flag) flag.Name).ToArray())
+            Assert.AreEqual({-5.0F}, flags(1).Select(Function(flag) flag.Value).ToArray())
+        End Using
+    End Sub
+
+    <Test>
     Public Sub DataLog_RangeExportRenumbersAndRebasesTheSamples()
         Dim source As String = WriteDataLog()
         Dim target As String = TempFile(".dl.txt")
