@@ -171,6 +171,50 @@ Public Class ChartTests
     End Sub
 
     <Test>
+    Public Sub GridsOnASmallRange_StepUnderOneEndsWithWholeNumbers()
+        ' Five grids on 0..2 ask for a step of 0.4; the whole-number loop must still end.
+        Dim renderer As New CarSystemRenderer()
+        Dim shift As Double
+        Dim grids As Double() = Nothing
+        Dim worker As New Threading.Thread(Sub() grids = renderer.GetGrids(Axis.YAchse, New RangeF(0, 2), 400, 20, False, 5, 0, False, Date.MinValue, shift))
+        worker.IsBackground = True
+        worker.Start()
+        Dim ended As Boolean = worker.Join(10000)
+        If Not ended Then worker.Abort()
+        Assert.IsTrue(ended)
+        Assert.IsNotNull(grids)
+        ' The grids inside the range, between the one added beyond each end.
+        Assert.AreEqual(New Double() {0, 1, 2}, grids.Skip(1).Take(grids.Length - 2).ToArray())
+    End Sub
+
+    <Test>
+    Public Sub CarSystem_KeepsAFractionalGridStep_ReportsAChangedIntegerRange()
+        Dim carSystem As New CarSystemClass()
+        carSystem.SetRangeXgridUserStep(0.5)
+        carSystem.SetRangeYgridUserStep(0.25)
+        Assert.AreEqual(0.5, carSystem.RangeXgridUserStep)
+        Assert.AreEqual(0.25, carSystem.RangeYgridUserStep)
+        Assert.IsFalse(carSystem.RangeYgridAuto)
+        Assert.IsTrue(carSystem.SetRangeX(New Range(0, 10)))
+        Assert.IsTrue(carSystem.SetRangeY(New Range(0, 50)))
+        Assert.AreEqual(New RangeF(0, 50), carSystem.RangeY)
+    End Sub
+
+    <Test>
+    Public Sub SelectChannel_ACancelledChangeKeepsTheSelectedChannel()
+        Dim form As Form = Nothing
+        Dim viewer = ShowLoadedViewer(form)
+        Using form
+            viewer.SelectChannel(viewer.OsiChannel(0))
+            Dim other As IOsiChannel = viewer.OsiChannel(1)
+            AddHandler viewer._SelectedChannelChanging, Sub(s, e) e.Cancel = True
+            viewer.SelectChannel(other)
+            Assert.AreSame(viewer.OsiChannel(0), viewer.SelectedChannel)
+            Assert.IsFalse(other.Selected)
+        End Using
+    End Sub
+
+    <Test>
     Public Sub SameScaling_PutsAllChannelsOnOneScale_OffAgain()
         Dim form As Form = Nothing
         Dim viewer = ShowLoadedViewer(form)
