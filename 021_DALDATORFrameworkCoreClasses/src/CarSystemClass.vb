@@ -404,7 +404,7 @@ Namespace DALDATOR.Framework.Core.Classes
     End Function
 
     Public Function DrawLogo(ByVal logo As Bitmap, ByVal textAlign As ContentAlignment) As Rectangle
-      Call _renderer.DrawLogo(g, CarSysBounds, logo, textAlign)
+      Return _renderer.DrawLogo(g, CarSysBounds, logo, textAlign)
     End Function
 
     ''' <summary>
@@ -527,8 +527,8 @@ Namespace DALDATOR.Framework.Core.Classes
         titleRect.Location = New Point(CInt(bounds.Left + (bounds.Width - textSize.Width) / 2), bounds.Bottom - textSize.Height)
         g.DrawString(RangeXtext, Font, textBrush, titleRect)
         textSize = Nothing
-        titleRect = Nothing
         bounds = Nothing
+        Return titleRect
       End Using
     End Function
 
@@ -546,8 +546,8 @@ Namespace DALDATOR.Framework.Core.Classes
         titleRect.Location = New Point(bounds.Left, CInt(bounds.Top + (bounds.Height - textSize.Width) / 2))
         DrawingEx.DrawRotatedString(g, RangeYtext, Font, titleRect.Location, textBrush, 270)
         textSize = Nothing
-        titleRect = Nothing
         bounds = Nothing
+        Return titleRect
       End Using
     End Function
 
@@ -709,7 +709,7 @@ Namespace DALDATOR.Framework.Core.Classes
       _rangeXgridCount = value
     End Sub
 
-    Private _rangeXgridUserStep As Integer
+    Private _rangeXgridUserStep As Double
 
     ''' <summary>
     ''' Gets the user-defined increment between the grid lines.
@@ -726,10 +726,9 @@ Namespace DALDATOR.Framework.Core.Classes
     End Property
 
     Public Overridable Sub SetRangeXgridUserStep(ByVal value As Double) Implements Interfaces.ICarSystem.SetRangeXgridUserStep
-      ' CInt rounds to the nearest whole number, half to even, so 2.5 is stored as 2, 3.5 as 4,
-      ' and any step below 0.5 as 0. A zero step together with a zero count turns the X axis back
-      ' to automatic grids. Values outside the Integer range throw OverflowException.
-      _rangeXgridUserStep = CInt(value)
+      ' The step is kept as given, fractions included. A zero step together with a zero count
+      ' turns the X axis back to automatic grids.
+      _rangeXgridUserStep = value
     End Sub
 
     ''' <summary>
@@ -882,7 +881,7 @@ Namespace DALDATOR.Framework.Core.Classes
       _rangeYgridCount = value
     End Sub
 
-    Private _rangeYgridUserStep As Integer
+    Private _rangeYgridUserStep As Double
     ''' <summary>
     ''' Gets the user-defined increment between the grid lines.
     ''' </summary><remarks></remarks>
@@ -897,9 +896,8 @@ Namespace DALDATOR.Framework.Core.Classes
     End Property
 
     Public Overridable Sub SetRangeYgridUserStep(ByVal value As Double) Implements Interfaces.ICarSystem.SetRangeYgridUserStep
-      ' Same rounding as for X: 0.4 is stored as 0, and with a zero count the Y axis becomes
-      ' automatic again.
-      _rangeYgridUserStep = CInt(value)
+      ' Kept as given, as for X. A zero step with a zero count makes the Y axis automatic again.
+      _rangeYgridUserStep = value
     End Sub
 
     ''' <summary>
@@ -1055,11 +1053,11 @@ Namespace DALDATOR.Framework.Core.Classes
     ''' taken off in the same way.
     ''' </summary>
     Public Overridable Function SetRangeX(ByVal value As DALDATOR.Framework.Core.Structures.Range) As Boolean Implements Interfaces.ICarSystem.SetRangeX
-      Call Me.SetRangeX(value.RoundF)
+      Return Me.SetRangeX(value.RoundF)
     End Function
 
     Public Overridable Function SetRangeY(ByVal value As DALDATOR.Framework.Core.Structures.Range) As Boolean Implements Interfaces.ICarSystem.SetRangeY
-      Call Me.SetRangeY(value.RoundF)
+      Return Me.SetRangeY(value.RoundF)
     End Function
 
     Private _rangeX As Structures.RangeF
