@@ -275,9 +275,9 @@ Namespace DALDATOR.Framework.Core.Classes
             Dim yValue As Double = y(x, xRange, yRange)
             If yRange.Diff() < 0 Then yRange.Reverse()
             If yValue > 0 Then
-                yValue += 1
+                yValue = Math.Ceiling(yValue)
             ElseIf yValue < 0 Then
-                yValue -= 1
+                yValue = Math.Floor(yValue)
             End If
             yRange.CC(yValue)
             yValue = Math.Truncate(yValue)
@@ -731,7 +731,7 @@ Namespace DALDATOR.Framework.Core.Classes
                 Select Case axis
                     Case Axis.X
                         For i As Integer = 0 To ticks.Count - 1
-                            ticks(i) = New Rectangle(carSystemBounds.Width - ticks(i).Location.X + 2,
+                            ticks(i) = New Rectangle(carSystemBounds.Left + carSystemBounds.Right - ticks(i).Location.X + 2,
                                                 ticks(i).Location.Y,
                                                 ticks(i).Width,
                                                 ticks(i).Height)
@@ -739,7 +739,7 @@ Namespace DALDATOR.Framework.Core.Classes
                     Case Axis.Y
                         For i As Integer = 0 To ticks.Count - 1
                             ticks(i) = New Rectangle(ticks(i).Location.X,
-                                                carSystemBounds.Height - ticks(i).Location.Y + 2,
+                                                carSystemBounds.Top + carSystemBounds.Bottom - ticks(i).Location.Y + 2,
                                                 ticks(i).Width,
                                                 ticks(i).Height)
                         Next
@@ -1180,7 +1180,7 @@ Namespace DALDATOR.Framework.Core.Classes
             If rect.Height < 1 Then Exit Sub
 
             Dim y As Integer = CInt(Me.GetPositionY(rect, yRangeCarSys, 0)) 'x-achse
-            If rect.Contains(New Point(y, rect.Top)) Then Me.DrawLine(g, pen, rect, xRangeCarSys, yRangeCarSys, xRangeCarSys.Min, 0, xRangeCarSys.Max, 0)
+            If rect.Contains(New Point(rect.Left, y)) Then Me.DrawLine(g, pen, rect, xRangeCarSys, yRangeCarSys, xRangeCarSys.Min, 0, xRangeCarSys.Max, 0)
         End Sub
         Public Overridable Sub DrawAxisY(g As Graphics, pen As Pen, rect As Rectangle, xRangeCarSys As RangeF, yRangeCarSys As RangeF)
             If g Is Nothing Then Exit Sub
@@ -1938,10 +1938,11 @@ Namespace DALDATOR.Framework.Core.Classes
                         If l < y2 Then l = y2 'größter y-wert hinzufügen
                     Next
 
+                    Dim y1Raw As Single = y1 : Dim sRaw As Single = s : Dim lRaw As Single = l
                     y1 = drawPoints_getPositionY(rect, yRangeCarSys, v, y1, yFlags, yFlagDetectValue, yFlagList_Part, iFlagList, yLastValue, nNaN)
-                    If s = y1 Then s = y1 Else s = drawPoints_getPositionY(rect, yRangeCarSys, v, s, yFlags, yFlagDetectValue, yFlagList_Part, iFlagList, yLastValue, nNaN)
-                    If l = s Then l = s Else l = drawPoints_getPositionY(rect, yRangeCarSys, v, l, yFlags, yFlagDetectValue, yFlagList_Part, iFlagList, yLastValue, nNaN)
-                    If y2 = l Then y2 = l Else y2 = drawPoints_getPositionY(rect, yRangeCarSys, v, y2, yFlags, yFlagDetectValue, yFlagList_Part, iFlagList, yLastValue, nNaN)
+                    If s = y1Raw Then s = y1 Else s = drawPoints_getPositionY(rect, yRangeCarSys, v, s, yFlags, yFlagDetectValue, yFlagList_Part, iFlagList, yLastValue, nNaN)
+                    If l = sRaw Then l = s Else l = drawPoints_getPositionY(rect, yRangeCarSys, v, l, yFlags, yFlagDetectValue, yFlagList_Part, iFlagList, yLastValue, nNaN)
+                    If y2 = lRaw Then y2 = l Else y2 = drawPoints_getPositionY(rect, yRangeCarSys, v, y2, yFlags, yFlagDetectValue, yFlagList_Part, iFlagList, yLastValue, nNaN)
 
                     ' Each column yields up to four points: first, minimum, maximum and last,
                     ' skipping any equal to the one before. Values 3, 9, 1, 5 give four points,
@@ -2261,7 +2262,7 @@ lbl1:
         ''' This places the logo by align inside rect and clips it to rect. DrawImage scales the
         ''' logo into the clipped rectangle.
         ''' </summary>
-        Public Overridable Sub DrawLogo(g As Graphics, rect As Rectangle, logo As Bitmap, align As ContentAlignment)
+        Public Overridable Function DrawLogo(g As Graphics, rect As Rectangle, logo As Bitmap, align As ContentAlignment) As Rectangle
             If Not BitmapEx.IsEmptyOrNull(logo) Then
                 Dim y As Integer
                 Select Case align
@@ -2270,7 +2271,7 @@ lbl1:
                     Case ContentAlignment.MiddleCenter, ContentAlignment.MiddleLeft, ContentAlignment.MiddleRight
                         ' For middle alignment, with Top 0, Height 300 and logo height 60, y is
                         ' 120.
-                        y = CInt(rect.Top + (rect.Height + logo.Height) / 3)
+                        y = CInt(rect.Top + (rect.Height - logo.Height) / 2)
                     Case ContentAlignment.BottomCenter, ContentAlignment.BottomLeft, ContentAlignment.BottomRight
                         y = rect.Bottom - logo.Height
                 End Select
@@ -2280,8 +2281,8 @@ lbl1:
                         x = rect.Left
                     Case ContentAlignment.TopCenter, ContentAlignment.MiddleCenter, ContentAlignment.BottomCenter
                         ' For centre alignment, with Left 0, Width 400 and logo width 80, x is
-                        ' 120.
-                        x = CInt(rect.Left + (rect.Width + logo.Width) / 4)
+                        ' 160.
+                        x = CInt(rect.Left + (rect.Width - logo.Width) / 2)
                     Case ContentAlignment.TopRight, ContentAlignment.MiddleRight, ContentAlignment.BottomRight
                         x = rect.Right - logo.Width
                 End Select
@@ -2299,8 +2300,10 @@ lbl1:
                 End If
 
                 g.DrawImage(logo, r)
+                Return r
             End If
-        End Sub
+            Return Rectangle.Empty
+        End Function
 
         Public Overridable Function DrawImage(g As Graphics, rect As Rectangle, xRangeCarSys As RangeF, yRangeCarSys As RangeF, xRange As RangeF, yRange As RangeF, image As Bitmap) As Rectangle
             If g Is Nothing Then Return Nothing
@@ -2440,15 +2443,11 @@ lbl1:
         End Sub
 
         Public Overridable Function DrawZoomPxl(g As Graphics, p1 As Point, p2 As Point, foreColor As Color, backColor As Color) As Rectangle
-            Me.DrawMouseRect(g, Nothing, Nothing, Nothing, New OsiPointF(p1.X, p1.Y), New OsiPointF(p2.X, p2.Y), foreColor, backColor, True)
-
-            Return Nothing
+            Return Me.DrawMouseRect(g, Nothing, Nothing, Nothing, New OsiPointF(p1.X, p1.Y), New OsiPointF(p2.X, p2.Y), foreColor, backColor, True)
         End Function
 
         Public Overridable Function DrawZoomNet(g As Graphics, rect As Rectangle, xRangeCarSys As RangeF, yRangeCarSys As RangeF, p1 As OsiPointF, p2 As OsiPointF, foreColor As Color, backColor As Color) As Rectangle
-            Me.DrawMouseRect(g, rect, xRangeCarSys, yRangeCarSys, p1, p2, foreColor, backColor, False)
-
-            Return Nothing
+            Return Me.DrawMouseRect(g, rect, xRangeCarSys, yRangeCarSys, p1, p2, foreColor, backColor, False)
         End Function
 
         Protected Overridable Function DrawMouseRect(g As Graphics, rect As Rectangle, xRangeCarSys As RangeF, yRangeCarSys As RangeF, p1 As OsiPointF, p2 As OsiPointF, foreColor As Color, backColor As Color, pointsUnitIsInPixel As Boolean) As Rectangle
@@ -2472,6 +2471,7 @@ lbl1:
 
             Dim r As Rectangle = Basics.GetNormalizedRectangle(pt1, pt2)
             ControlPaint.DrawFocusRectangle(g, r, foreColor, backColor)
+            Return r
         End Function
 
         Public Overridable Function MousePointToPosition(rect As Rectangle, xRangeCarSys As RangeF, yRangeCarSys As RangeF, pointF As OsiPointF) As Point
