@@ -51,12 +51,13 @@ Namespace DALDATOR.Framework.Core.Classes
         End Property
 
         ''' <summary>
-        ''' Needs the base checks and ZoomInPossible. Zoom - calls this through MyBase, so any
-        ''' change here affects it as well.
+        ''' Needs the base checks and ZoomInPossible. Zoom - calls this through MyBase and gets
+        ''' only the base checks here, then tests ZoomOutPossible itself.
         ''' </summary>
         Public Overrides ReadOnly Property FunctionEnabled() As Boolean
             Get
                 If Not MyBase.FunctionEnabled Then Return False
+                If TypeOf Me Is ToolMenuItemCarSystemZoomOut Then Return True
                 Return ZoomControl.ZoomInPossible
             End Get
         End Property
