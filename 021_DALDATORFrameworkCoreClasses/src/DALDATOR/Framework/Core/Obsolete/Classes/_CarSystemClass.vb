@@ -149,6 +149,8 @@ Namespace DALDATOR.Framework.Core.Obsolete.Classes
         End Function
 
         Private Sub ReleaseCurGraphics()
+            If _gBitmap IsNot Nothing Then _gBitmap.Dispose()
+            _gBitmap = Nothing
             BitmapEx.Delete(_BitmapToDraw)
         End Sub
 
