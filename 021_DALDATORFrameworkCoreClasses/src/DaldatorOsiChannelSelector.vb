@@ -173,10 +173,11 @@ Namespace DALDATOR.Framework.Core.Classes
                         End If
                         mItem = Nothing
                     Next
-                    ' The same-scaling entry is added only when there are at least two channels.
+                    ' The same-scaling entry is added only when there are at least two channels,
+                    ' and only in Unique mode or for one side, whose entry SelectChannel takes.
                     ' For example, 3 channels give 4 items with the same-scaling entry at index 0,
                     ' while 1 channel gives 1 item.
-                    If Me.Items.Count > 1 Then Me.Items.Insert(0, _osiControl.SameScalingChannel(Unique))
+                    If Me.Items.Count > 1 AndAlso (Unique = UniqueState.Unique OrElse Unique = UniqueState.UNIQUE_AFTER OrElse Unique = UniqueState.UNIQUE_BEFORE) Then Me.Items.Insert(0, _osiControl.SameScalingChannel(Unique))
                 Catch ex As Exception
                     HandleException(Me, ex)
                 End Try
@@ -188,6 +189,9 @@ Namespace DALDATOR.Framework.Core.Classes
                     Dim mChannel As IOsiChannel
 
                     mChannel = _osiControl.SelectedChannel(Unique)
+                    ' In Unique mode the entry chosen above is restored: the same-scaling entry
+                    ' while shared scaling is on, else the selected channel.
+                    If Unique = UniqueState.Unique Then mChannel = If(_osiControl.SameScalingForAllChannelsEnabled, mSameScalingChannel, mSelectedChannel)
                     ' Restored only when the channel survived the rebuild. Otherwise the list is
                     ' left with no selection.
                     If mChannel IsNot Nothing AndAlso (Me.Items.Contains(mChannel)) Then
