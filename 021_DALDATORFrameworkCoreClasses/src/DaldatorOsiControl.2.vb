@@ -156,7 +156,7 @@ Partial Public Class DaldatorOsiControl
 
       If osiChannel.RangeX.Diff() < 0 Then
 
-        osiChannel.RangeX.Reverse()
+        rangeX.Reverse()
       End If
 
       If rangeX.Min < minX Then
