@@ -50,7 +50,7 @@ Partial Public Class DaldatorOsiControl
         _history = CType(Me, IPointStreamViewerOffline)
 
         _channelSelectedEventEnabled = True
-        handleHistorySync(Nothing, _online, _history, CStr(_channelSelectedEventEnabled))
+        handleHistorySync(Nothing, _online, _history, _constEvent_xy)
 
         ' These calls push the online view's current settings onto the history view once, right
         ' after opening.
