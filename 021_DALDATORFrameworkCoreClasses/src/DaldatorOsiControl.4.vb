@@ -276,8 +276,8 @@ Namespace DALDATOR.Framework.Core.Classes
 
         ''' <summary>
         ''' Returns the common unit of the group's channels and String.Empty once two units differ.
-        ''' For example, V,V gives V and V,A gives an empty string. An empty group returns the
-        ''' marker "..ctr".
+        ''' For example, V,V gives V and V,A gives an empty string. An empty group also gives an
+        ''' empty string.
         ''' </summary>
         Public ReadOnly Property RangeYunit(ByVal unique As UniqueState) As String Implements ICsharpOsiControl.RangeYunit
             Get
@@ -289,6 +289,7 @@ Namespace DALDATOR.Framework.Core.Classes
                         Case Is <> channel.RangeYunit : RangeYunit = String.Empty
                     End Select
                 Next
+                If RangeYunit = DEFAULT_VALUE Then RangeYunit = String.Empty
             End Get
         End Property
         Private _defaultChannelForeColor As Color
