@@ -139,6 +139,7 @@ Partial Public Class DaldatorOsiControl
 		Dim ch As IOsiChannel : ch = value : If ch Is Nothing Then Exit Sub
 		Dim unique As UniqueState = ch.Unique
 		Dim DeselectingSelectedChannel As Boolean
+		Dim cancelled As Boolean
 
 		cnlLast = SelectedChannel(UniqueState.Different)
 		' Selecting the current channel again does nothing and raises no events.
@@ -168,7 +169,8 @@ Partial Public Class DaldatorOsiControl
 					DeselectingSelectedChannel = True
 
 					RemoveChannelsHandlers(unique)
-					Me.OnSelectedChannelChanging(New EventArgs.SelectedChannelChangingEventArgs(cnlLast, ch, CBool(unique)))
+					cancelled = Me.OnSelectedChannelChanging(New EventArgs.SelectedChannelChangingEventArgs(cnlLast, ch, CBool(unique)))
+					If cancelled Then Return
 					' Afterwards exactly one of the same-scaling channel or ch is selected in this
 					' state.
 					SameScalingChannel(unique).SetSelected(ch Is SameScalingChannel(unique))
@@ -202,14 +204,15 @@ Partial Public Class DaldatorOsiControl
 
 				End If
 			Finally
-				' Changed is raised and the cache updated even when an earlier step threw.
-				If _lastSelectedChannel IsNot ch Then
+				' Changed is raised and the cache updated even when an earlier step threw, but not
+				' when a Changing handler cancelled.
+				If Not cancelled AndAlso _lastSelectedChannel IsNot ch Then
 					_lastSelectedChannel = ch
 					selectedChanged = True
 					Me.OnSelectedChannelChanged(New EventArgs.SelectedChannelChangedEventArgs(ch))
 				End If
 				' ch is made visible even on failure.
-				If ch IsNot Nothing Then DirectCast(ch, Control).Visible = True
+				If Not cancelled AndAlso ch IsNot Nothing Then DirectCast(ch, Control).Visible = True
 			End Try
 
 			' Also raised when _lastSelectedChannel already equaled ch, so every call past the
