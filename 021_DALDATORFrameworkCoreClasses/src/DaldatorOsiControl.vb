@@ -88,6 +88,9 @@ Namespace DALDATOR.Framework.Core.Classes
         ''' not its argument.
         ''' </summary>
         Protected Overridable Function SetOnlineData(ByVal onlineData As OsiOnlineData) As OsiOfflineData
+            ' The same instance again must not be deleted.
+            If Me._onlineData Is onlineData Then Return OfflineData
+
             Dim oodOnlineDataError As OsiOnlineData = Me._onlineData
             Me._onlineData = onlineData
             deleteOpenData(oodOnlineDataError)
