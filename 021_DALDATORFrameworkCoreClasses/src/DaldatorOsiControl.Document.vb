@@ -24,9 +24,11 @@ Namespace DALDATOR.Framework.Core.Classes
             If Not IsOpen Then Return False
 
             Dim channelItem As OsiChannel
+            ' No backup is made when any channel already holds one.
             For Each channelItem In OsiChannels(Enums.UniqueState.HasUnique)
                 If channelItem.BackupCopyClipMousePointSampleAvailable Then Return False
-
+            Next
+            For Each channelItem In OsiChannels(Enums.UniqueState.HasUnique)
                 channelItem.BackupCopyClipMousePointSampleData()
             Next
             Return True
@@ -62,12 +64,15 @@ Namespace DALDATOR.Framework.Core.Classes
                     Ports.Add(channelItem._copyingClip)
                     channelItem._copyingClip = True
                 Next
-                CopyClip = MyBase.CopyClip(imageWidth, imageHeight, backGroundColor, userImage)
-                Dim I As Integer = 0
-                For Each channelItem In AllOsiChannels
-                    channelItem._copyingClip = Ports(I)
-                    I += 1
-                Next
+                Try
+                    CopyClip = MyBase.CopyClip(imageWidth, imageHeight, backGroundColor, userImage)
+                Finally
+                    Dim I As Integer = 0
+                    For Each channelItem In AllOsiChannels
+                        channelItem._copyingClip = Ports(I)
+                        I += 1
+                    Next
+                End Try
             Finally
                 ' Resets only backups that this call made. A backup that existed before is kept.
                 If flag Then ResetCopyClipMousePointSample()
