@@ -107,6 +107,10 @@ Partial Public Class DaldatorOsiControl
 
 #Region "X"
 
+    ' Zoom width per axis before the latest change, used to tell zoom in, zoom out and moved apart.
+    Private _zoomDiffBeforeX As Integer
+    Private _zoomDiffBeforeY As Integer
+
     <System.Obsolete("Accessing this property is invalid", True)> _
     <System.ComponentModel.DesignerSerializationVisibilityAttribute(System.ComponentModel.DesignerSerializationVisibility.Hidden)> _
     <System.ComponentModel.EditorBrowsable(System.ComponentModel.EditorBrowsableState.Never)> _
@@ -122,6 +126,7 @@ Partial Public Class DaldatorOsiControl
         ' The base setter may adjust the range, so the result is read back. If it ended up
         ' negative, the previous range is restored and the channels are not synced.
         Dim actualRange As RangeF = Me.RangeXzoom
+        _zoomDiffBeforeX = CInt(Math.Abs(actualRange.Diff))
         MyBase.SetRangeXzoom(value)
         value = Me.RangeXzoom
         If value.Min < 0 OrElse value.Max < 0 Then
@@ -235,6 +240,7 @@ Partial Public Class DaldatorOsiControl
         If value.Min < 0 OrElse value.Max < 0 Then Return False
 
         Dim actualRange As RangeF = Me.RangeYzoom
+        _zoomDiffBeforeY = CInt(Math.Abs(actualRange.Diff))
         MyBase.SetRangeYzoom(value)
         value = Me.RangeYzoom
         If value.Min < 0 OrElse value.Max < 0 Then
@@ -391,13 +397,14 @@ Partial Public Class DaldatorOsiControl
             rangeResult = Nothing
 
 
-            ' Widths are rounded to Integer before comparing with the current RangeXzoom width, so
-            ' changes under one unit count as a move. Exactly one of ZoomIn, ZoomOut or ZoomMoved
+            ' Widths are rounded to Integer before comparing with the width before the change on the
+            ' same axis, so changes under one unit count as a move. Exactly one of ZoomIn, ZoomOut or ZoomMoved
             ' fires, followed by ZoomRangeChanged.
             Dim rangeZoomX As Integer
             Dim rangeZoomY As Integer
             rangeZoomX = Math.Abs(rangeZoom.Diff)
-            rangeZoomY = Math.Abs(DirectCast(Me, IZoomControl).RangeXzoom.Diff)
+            rangeZoomY = If(axis = Axis.x, _zoomDiffBeforeX, _zoomDiffBeforeY)
+            If axis = Axis.x Then _zoomDiffBeforeX = rangeZoomX Else _zoomDiffBeforeY = rangeZoomX
 
             Dim zoomIn As Boolean = (rangeZoomX < rangeZoomY)
             Dim zoomOut As Boolean = (rangeZoomX > rangeZoomY)
