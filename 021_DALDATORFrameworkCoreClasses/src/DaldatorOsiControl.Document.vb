@@ -16,9 +16,8 @@ Namespace DALDATOR.Framework.Core.Classes
 
         ''' <summary>
         ''' Backs up the mouse point sample of each unique channel. It returns False if the control
-        ''' is not open, or when a channel already has a backup; channels visited before that point
-        ''' are already backed up. True means this call made the backups and the caller must reset
-        ''' them.
+        ''' is not open, or when a channel already has a backup, and then backs up none. True
+        ''' means this call made the backups and the caller must reset them.
         ''' </summary>
         Public Overridable Function BackupCopyClipMousePointSampleData() As Boolean
             If Not IsOpen Then Return False
