@@ -448,6 +448,7 @@ Namespace DALDATOR.Framework.Core.Classes
           If _osi.RangeYzoomed Then
             _startRange = _osi.RangeYzoom
           Else
+            If _osi.SelectedChannel(Unique) Is Nothing Then Exit Sub
             _startRange = _osi.SelectedChannel(Unique).RangeYzoom
           End If
 
@@ -647,9 +648,9 @@ Namespace DALDATOR.Framework.Core.Classes
             ' 80..100. Only a non-reversed total range is handled.
             If diffX >= 0 Then
               If newRange.Min < totalX.Min Then
-                shift = Math.Abs(newRange.Min) - Math.Abs(totalX.Min)
+                shift = totalX.Min - newRange.Min
               ElseIf newRange.Max > totalX.Max Then
-                shift = Math.Abs(totalX.Max) - Math.Abs(newRange.Max)
+                shift = totalX.Max - newRange.Max
               End If
             End If
 
