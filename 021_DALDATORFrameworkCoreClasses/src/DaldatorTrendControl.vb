@@ -52,7 +52,7 @@ Namespace DALDATOR.Framework.Core.Classes
         End Function
 
         Protected Overrides Sub releaseOsiChannel(ByVal osiChannel As IOsiChannel)
-            If TypeOf osiChannel Is TrendChannel Then DirectCast(osiChannel, TrendChannel).SetSelected(True)
+            If TypeOf osiChannel Is TrendChannel Then DirectCast(osiChannel, TrendChannel).SetSelected(False)
             MyBase.releaseOsiChannel(osiChannel)
         End Sub
 
