@@ -154,8 +154,10 @@ Namespace DALDATOR.Framework.Core.Classes
         Private _RangeYoverrided As Boolean
 
         Public Overridable Function SetRangeYoverrided(ByVal value As Boolean) As Boolean
+            ' Only the flag is switched; the result tells whether it changed.
+            If Me._RangeYoverrided = value Then Return False
             Me._RangeYoverrided = value 'Diese Property -beeinflusst-> RangeY-Property...
-            Return Nothing
+            Return True
         End Function
 
         Private _RangeYsyncRange As RangeF
@@ -467,7 +469,7 @@ Namespace DALDATOR.Framework.Core.Classes
                 If Not Me.RangeYzoomed Then Return False
 
                 'Check: RangeZoom can be increased (means: y-Value can be decreased:
-                Return Me.RangeYzoom.Max > Me.RangeY.Max
+                Return Math.Min(Me.RangeYzoom.Min, Me.RangeYzoom.Max) > Math.Min(Me.RangeY.Min, Me.RangeY.Max)
 
             End Get
         End Property
@@ -479,7 +481,7 @@ Namespace DALDATOR.Framework.Core.Classes
                 If Not Me.RangeYzoomed Then Return False
 
                 'Check: RangeZoom can be decreased (means: y-Value can be increased:
-                Return Me.RangeYzoom.Min < Me.RangeY.Min
+                Return Math.Max(Me.RangeYzoom.Min, Me.RangeYzoom.Max) < Math.Max(Me.RangeY.Min, Me.RangeY.Max)
 
             End Get
         End Property
@@ -738,7 +740,7 @@ Namespace DALDATOR.Framework.Core.Classes
 
 
             'check:
-            If value = Me.RangeYzoom Then Return False
+            If value = Me.RangeYzoom AndAlso Not Me._forceNextSetXXX Then Return False
 
             'check OutOfRange: (einklinken bei setRange erost)
             If value.Min = Constants.OutOfRange OrElse value.Max = Constants.OutOfRange Then Return False
@@ -896,7 +898,7 @@ Namespace DALDATOR.Framework.Core.Classes
         Public Overridable Function SetRangeXzoom(ByVal value As RangeF) As Boolean
 
             'check:
-            If value = Me.RangeXzoom Then Return False
+            If value = Me.RangeXzoom AndAlso Not Me._forceNextSetXXX Then Return False
 
             'check OutOfRange: (einklinken bei setRange erost)
             If value.Min = Constants.OutOfRange OrElse value.Max = Constants.OutOfRange Then Return False
