@@ -209,11 +209,11 @@ Public Class DaldatorZoomScrollBar
                 rangeZoom.Max = rangeTotal.Max
             End If
         Else
-            If rangeZoom.Min > rangeTotal.Min Then
-                rangeZoom.Min = rangeTotal.Min
+            If rangeZoom.Min < rangeTotal.Max Then
+                rangeZoom.Min = rangeTotal.Max
             End If
-            If rangeZoom.Max < rangeTotal.Max Then
-                rangeZoom.Max = rangeTotal.Max
+            If rangeZoom.Max > rangeTotal.Min Then
+                rangeZoom.Max = rangeTotal.Min
             End If
         End If
 
@@ -232,10 +232,11 @@ Public Class DaldatorZoomScrollBar
                         value = CInt(rangeZoom.Min)
                     Else
                         Dim vMin As Integer = scrollBar.Minimum
-                        ' A scroll bar's Value reaches at most Maximum - LargeChange + 1.
-                        ' Mirroring over Minimum..that limit: with Minimum 0, Maximum 100 and
-                        ' LargeChange 21 the limit is 80, so zoom.Min 10 becomes Value 70.
-                        Dim vMax As Integer = scrollBar.Maximum - scrollBar.LargeChange + 1
+                        ' A scroll bar's Value reaches at most Maximum - LargeChange + 1, with the
+                        ' LargeChange set below (the new span + 1). Mirroring over Minimum..that
+                        ' limit: with Minimum 0, Maximum 100 and LargeChange 21 the limit is 80, so
+                        ' zoom.Min 10 becomes Value 70.
+                        Dim vMax As Integer = scrollBar.Maximum - (largeChange + 1) + 1
                         value = CInt(New LinearEq().GetY(rangeZoom.Min, _
                                                             New RangeF(vMin, vMax), New RangeF(vMax, vMin)))
                     End If
@@ -250,7 +251,7 @@ Public Class DaldatorZoomScrollBar
                         value = CInt(rangeZoom.Min)
                     Else
                         Dim vMin As Integer = scrollBar.Minimum
-                        Dim vMax As Integer = scrollBar.Maximum - scrollBar.LargeChange + 1
+                        Dim vMax As Integer = scrollBar.Maximum - (largeChange + 1) + 1
                         value = CInt(New LinearEq().GetY(rangeZoom.Min, _
                          New RangeF(vMin, vMax), New RangeF(vMax, vMin)))
 
