@@ -290,8 +290,8 @@ Public Class DaldatorZoomViewer
                 End If
 
                 ' nur im ZoomMove modus die controlparameter ändern
-                Dim iOffsetX As Integer = CInt(pAct.X - Me._StartPoint.X - 1)
-                Dim iOffsetY As Integer = CInt(pAct.Y - Me._StartPoint.Y - 1)
+                Dim iOffsetX As Integer = CInt(pAct.X - Me._StartPoint.X)
+                Dim iOffsetY As Integer = CInt(pAct.Y - Me._StartPoint.Y)
 
                 Dim RangeXmove As RangeF = New RangeF(Me._RangeXzoom.Min, Me._RangeXzoom.Max).Add(iOffsetX)
                 Dim RangeYmove As RangeF = New RangeF(Me._RangeYzoom.Min, Me._RangeYzoom.Max).Add(iOffsetY)
