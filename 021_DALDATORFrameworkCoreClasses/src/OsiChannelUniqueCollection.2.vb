@@ -32,11 +32,12 @@ Namespace DALDATOR.Framework.Core.Classes
         Protected Overrides Sub Dispose(ByVal disposing As Boolean)
             If Me.IsDisposed Then Return
 
-            ' Clearing the WithEvents fields detaches all three handlers before the base disposes
-            ' the contained channels.
+            ' Clearing the WithEvents fields detaches all three handlers, and the list is then
+            ' emptied, so the base disposes none of the channels the source collection owns.
             Me._OsiControl = Nothing
             Me._OsiControlc = Nothing
             Me._OsiChannels = Nothing
+            Me.Clear()
 
             MyBase.Dispose(disposing)
         End Sub

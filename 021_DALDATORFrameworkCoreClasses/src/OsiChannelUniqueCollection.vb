@@ -110,6 +110,8 @@ Namespace DALDATOR.Framework.Core.Classes
             Me._OsiControl = Nothing
             Me._OsiControlc = Nothing
             Me._OsiChannels = Nothing
+            ' Emptied first, so the base disposes none of the channels the source collection owns.
+            Me.Clear()
 
             MyBase.Dispose(disposing)
 
