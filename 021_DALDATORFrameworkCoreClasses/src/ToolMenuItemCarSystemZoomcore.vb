@@ -43,6 +43,8 @@ Namespace DALDATOR.Framework.Core.Classes
 
             If TypeOf value Is IZoomControl Then
                 _ZoomControl = DirectCast(value, IZoomControl)
+            Else
+                _ZoomControl = Nothing
             End If
         End Sub
 
