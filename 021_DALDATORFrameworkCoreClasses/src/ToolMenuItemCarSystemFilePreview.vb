@@ -28,11 +28,11 @@ Namespace DALDATOR.Framework.Core.Classes
             End Get
         End Property
         ''' <summary>
-        ''' Ctrl+V is taken here, so it is not free for other commands in the same menu.
+        ''' No shortcut, so the usual paste shortcut stays with the text fields.
         ''' </summary>
         Public Overrides ReadOnly Property ItemShortCutKeys() As System.Windows.Forms.Keys
             Get
-                Return Keys.Control Or Keys.V
+                Return Keys.None
             End Get
         End Property
         Public Overrides ReadOnly Property ItemText() As String
