@@ -102,9 +102,9 @@ Namespace DALDATOR.Framework.Core.Classes
                     _extentions.Add(_ext)
                     ' get filename from viewers filename
                     _filename = System.IO.Path.GetFileName(Viewer.FullFilename)
-                    ' Replace removes every match of the extension text, not only a trailing one.
-                    ' "run.dat" with ".dat" gives "run".
-                    If Not String.IsNullOrEmpty(_filename) Then _filename = _filename.Replace(.Reader.FileExtention, String.Empty)
+                    ' Only a trailing extension is removed, in any letter case. "run.dat" with ".dat"
+                    ' gives "run".
+                    If Not String.IsNullOrEmpty(_filename) AndAlso _filename.EndsWith(.Reader.FileExtention, StringComparison.OrdinalIgnoreCase) Then _filename = _filename.Substring(0, _filename.Length - .Reader.FileExtention.Length)
                 Else
                     Dim _fileext As New Structures.FileExtention
                     ' The logger is created only to read its extension and is disposed right
