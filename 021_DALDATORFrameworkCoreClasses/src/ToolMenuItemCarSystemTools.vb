@@ -555,8 +555,10 @@ Namespace DALDATOR.Framework.Core.Classes
 
             Me._CommentLabel = Me.createToolMenuItemCarSystemCommentLabel
             Me._CommentPoint = Me.createToolMenuItemCarSystemCommentPoint
+            Me._CommentLine = Me.createToolMenuItemCarSystemCommentLine
             Me._CommentRectangle = Me.createToolMenuItemCarSystemCommentRectangle
             Me._CommentEllipse = Me.createToolMenuItemCarSystemCommentEllipse
+            Me._CommentPolygon = Me.createToolMenuItemCarSystemCommentPolygon
 
             Me._CommentDeleteAll = Me.createToolMenuItemCarSystemCommentDeleteAll
             Me._CommentDeleteSelected = Me.createToolMenuItemCarSystemCommentDeleteSelected
