@@ -27,6 +27,7 @@ Public MustInherit Class ToolMenuItemCarSystemcore
             _timer.Enabled = False
             _timer.Dispose()
             _timer = Nothing
+            Exit Sub
         End If
 
         invokeSetState()
@@ -114,6 +115,8 @@ Public MustInherit Class ToolMenuItemCarSystemcore
         _carSystem = Nothing
         _fileManager = Nothing
         _explorer = Nothing
+        _viewer = Nothing
+        _drawArea = Nothing
         MyBase.Dispose(disposing)
     End Sub
 
