@@ -114,7 +114,7 @@ Partial Public Class DaldatorOsiControl
     ''' </summary>
     <Browsable(False), EditorBrowsable(EditorBrowsableState.Never), Obsolete("Accessing this property is invalid"), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
     Public Overrides Function SetRangeXzoom(ByVal value As DALDATOR.Core.Structures.RangeF) As Boolean
-        If value = DirectCast(Me, IZoomControl).RangeXzoom Then
+        If value = DirectCast(Me, IZoomControl).RangeXzoom AndAlso Me._forceNextSetXXX = False Then
             Return False
         End If
         If value.Diff = 0 Then
@@ -231,7 +231,7 @@ Partial Public Class DaldatorOsiControl
 
     <Browsable(False), EditorBrowsable(EditorBrowsableState.Never), Obsolete("Accessing this property is invalid"), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)>
     Public Overrides Function SetRangeYzoom(ByVal value As DALDATOR.Core.Structures.RangeF) As Boolean
-        If value = DirectCast(Me, IZoomControl).RangeYzoom Then
+        If value = DirectCast(Me, IZoomControl).RangeYzoom AndAlso Me._forceNextSetXXX = False Then
             Return False
         End If
         If value.Diff = 0 Then
