@@ -118,7 +118,7 @@ Partial Public Class DaldatorOsiControl
     Public Overrides Function SetRangeXzoom(ByVal value As Structures.RangeF) As Boolean
         ' Requests equal to the current zoom, of zero width, or with a negative end are refused
         ' before anything changes. ccSetRangeXzoom_value may then widen value in place.
-        If value = DirectCast(Me, IZoomControl).RangeXzoom Then Return False
+        If value = DirectCast(Me, IZoomControl).RangeXzoom AndAlso Not Me._forceNextSetXXX Then Return False
         If value.Diff = 0 Then Return False
         If value.Min < 0 OrElse value.Max < 0 Then Return False
         If Not ccSetRangeXzoom_value(value) Then Return False
@@ -235,7 +235,7 @@ Partial Public Class DaldatorOsiControl
     <System.ComponentModel.EditorBrowsable(System.ComponentModel.EditorBrowsableState.Never)> _
     Public Overrides Function SetRangeYzoom(ByVal value As Structures.RangeF) As Boolean
         ' Same checks and rollback as for X, but without the minimum-width widening.
-        If value = DirectCast(Me, IZoomControl).RangeYzoom Then Return False
+        If value = DirectCast(Me, IZoomControl).RangeYzoom AndAlso Not Me._forceNextSetXXX Then Return False
         If value.Diff = 0 Then Return False
         If value.Min < 0 OrElse value.Max < 0 Then Return False
 
