@@ -116,7 +116,7 @@ Partial Public Class DaldatorOsiControl
     <System.ComponentModel.EditorBrowsable(System.ComponentModel.EditorBrowsableState.Never)> _
     <System.ComponentModel.Browsable(False)> _
     Public Overrides Function SetRangeXzoom(ByVal value As Structures.RangeF) As Boolean
-        ' Requests equal to the current zoom, of zero width, or with a negative end are refused
+        ' Requests equal to the current zoom (unless forced), of zero width, or with a negative end are refused
         ' before anything changes. ccSetRangeXzoom_value may then widen value in place.
         If value = DirectCast(Me, IZoomControl).RangeXzoom AndAlso Not Me._forceNextSetXXX Then Return False
         If value.Diff = 0 Then Return False
