@@ -225,6 +225,9 @@ Namespace Classes
         Friend Shared Sub ApplicationEx_OnThreadException(sender As Object, e As Threading.ThreadExceptionEventArgs)
             _vIsError = True
             Debug.WriteLine(sender, Reflection.MethodBase.GetCurrentMethod.Name)
+            Using vDialog As New Windows.Forms.ThreadExceptionDialog(e.Exception)
+                If vDialog.ShowDialog() = Windows.Forms.DialogResult.Abort Then Windows.Forms.Application.Exit()
+            End Using
         End Sub
 
         Friend Shared Sub ApplicationEx_OnThreadExit(sender As Object, e As EventArgs)
