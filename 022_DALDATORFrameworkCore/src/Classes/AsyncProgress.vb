@@ -23,6 +23,7 @@ Namespace Classes
         Private _status As CurStatus = CurStatus.Stopped
         Private _e As ProgressEventArgs
         Private _waitTime As Integer
+        Private ReadOnly _syncRoot As New Object
 
 #End Region
 
@@ -201,10 +202,13 @@ Namespace Classes
                 ' Stop can run before the pool picks up this item and reset the status to Stopped,
                 ' which skips the work. Exit Sub still runs the Finally block, so Completed is
                 ' still raised.
-                If _status <> CurStatus.StartPending Then Exit Sub
-                setStateVar(CurStatus.Running)
-                _thread = System.Threading.Thread.CurrentThread
-                _thread.Name = Me.GetType().Name & Me.GetHashCode
+                SyncLock _syncRoot
+                    If _status <> CurStatus.StartPending Then Exit Sub
+                    setStateVar(CurStatus.Running)
+                    _thread = System.Threading.Thread.CurrentThread
+                End SyncLock
+                ' A pool thread keeps a name once set, so only an unnamed thread is named.
+                If _thread.Name Is Nothing Then _thread.Name = Me.GetType().Name & Me.GetHashCode
                 ' Cancelling on the worker thread also goes through Finally, so Completed follows.
                 If Me.OnProgressBegin(New System.ComponentModel.CancelEventArgs()).Cancel Then Exit Sub
                 _method.Invoke()
@@ -236,14 +240,18 @@ Namespace Classes
         Public Sub [Stop]()
             ' With no worker thread yet, marking Stopped makes the queued item exit without
             ' running the method.
-            If _thread Is Nothing Then
-                setStateVar(CurStatus.Stopped)
-            Else
-                ' The status stays StopPending until the worker's Finally block sets it to
-                ' Stopped.
-                setStateVar(CurStatus.StopPending)
-                Me._thread.Abort()
-            End If
+            Dim t As Thread
+            SyncLock _syncRoot
+                t = _thread
+                If t Is Nothing Then
+                    setStateVar(CurStatus.Stopped)
+                Else
+                    ' The status stays StopPending until the worker's Finally block sets it to
+                    ' Stopped.
+                    setStateVar(CurStatus.StopPending)
+                End If
+            End SyncLock
+            If t IsNot Nothing Then t.Abort()
         End Sub
 
         ''' <summary>
