@@ -34,8 +34,8 @@ Namespace Classes
         End Function
 
         ''' <summary>
-        ''' Each branch shows the two largest units, taken from the span's components. Spans of one
-        ''' second or less, and negative spans, give "0ms".
+        ''' Each branch shows the two largest units, taken from the span's components. Spans under one
+        ''' second, and negative spans, give "0ms".
         ''' </summary>
         Public Shared Function EstimatedTimeToString(span As TimeSpan) As String
             If span.TotalDays >= 1 Then
@@ -44,7 +44,7 @@ Namespace Classes
                 Return String.Format("{0} hrs {1} min", span.Hours.ToString("0"), span.Minutes.ToString("0"))
             ElseIf span.TotalMinutes >= 1 Then
                 Return String.Format("{0} min {1} sec", span.Minutes.ToString("0"), span.Seconds.ToString("0"))
-            ElseIf span.TotalSeconds > 1 Then
+            ElseIf span.TotalSeconds >= 1 Then
                 Return String.Format("{0} sec", span.Seconds.ToString("0"))
             End If
             Return "0ms"
