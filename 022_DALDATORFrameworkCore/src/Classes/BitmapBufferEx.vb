@@ -38,6 +38,7 @@ Namespace Classes
 				' The whole bitmap is locked in its own pixel format and stays locked until Close.
 				_vBitmapData = vBitmap.LockBits(New Rectangle(0, 0, vBitmap.Width, vBitmap.Height), ImageLockMode.ReadWrite, vBitmap.PixelFormat)
 				_vBitmap = vBitmap
+				If Not _vGraphics Is Nothing Then _vGraphics.Dispose()
 				_vGraphics = GraphicsEx.Create(vBitmap)
 				BitmapEx.Resize(_vBuffer, vBitmap)
 				_vIsOpen = True
@@ -87,12 +88,12 @@ Namespace Classes
 					If vPixelsPath.Length Then
 						_vIsBusy = True
 						For X As Integer = 0 To vPixelsPath.Length - 1
-							' Writes R, G, B at each pixel's Index into _vBuffer only. The bitmap
+							' Writes B, G, R at each pixel's Index into _vBuffer only. The bitmap
 							' sees the change only after the buffer is passed to Write. Each Index
 							' must leave room for three bytes.
-							_vBuffer(vPixelsPath(X).Index + 0) = vColor.R
+							_vBuffer(vPixelsPath(X).Index + 0) = vColor.B
 							_vBuffer(vPixelsPath(X).Index + 1) = vColor.G
-							_vBuffer(vPixelsPath(X).Index + 2) = vColor.B
+							_vBuffer(vPixelsPath(X).Index + 2) = vColor.R
 						Next
 						_vIsBusy = False
 					End If
