@@ -118,7 +118,8 @@ Partial Public Class BitmapEx
 
     ''' <summary>
     ''' Returns silently while Locked, leaving vByteArray as it was. Otherwise the array is replaced
-    ''' by one sized Width x Height x bytes per pixel and filled from the start of the pixel data.
+    ''' by one sized Height x the row stride (rows padded to 4 bytes) and filled from the start of
+    ''' the pixel data.
     ''' </summary>
     Public Overridable Sub GetBimapByteArray(ByRef vByteArray() As Byte) Implements IBitmapEx.GetBimapByteArray
         Dim vBitmapData As BitmapData
@@ -169,12 +170,13 @@ Partial Public Class BitmapEx
 
     ''' <summary>
     ''' Remaps in place, so the caller's array changes too. Each pixel is read as three bytes in
-    ''' blue, green, red order, the GDI+ memory layout for 24bpp. Each byte indexes its own table,
-    ''' so every table needs 256 entries. Example: a green byte of 10 becomes vGreenArray(10), and
+    ''' blue, green, red order, the GDI+ memory layout for 24bpp; each row is padded to a multiple
+    ''' of 4 bytes. Each byte indexes its own table, so every table needs 256 entries. Example: a green byte of 10 becomes vGreenArray(10), and
     ''' identity tables leave the image unchanged.
     ''' </summary>
     Public Overridable Sub SetBitmapByteArray(ByRef vByteArray() As Byte, ByRef vRedArray() As Byte, ByRef vGreenArray() As Byte, ByRef vBlueArray() As Byte, ByVal vBottomTop As Boolean) Implements IBitmapEx.SetBitmapByteArray
         Dim vCounter, vWidthCounter, vHeightCounter As Integer
+        Dim vStride As Integer = ((_vWidth * 3 + 3) \ 4) * 4
 
         'Reassign the values Red, Green, Blu of Each pixel of the Current image
         For vHeightCounter = 0 To (_vHeight - 1)
@@ -186,6 +188,7 @@ Partial Public Class BitmapEx
                 vByteArray(vCounter) = vRedArray(vByteArray(vCounter))
                 vCounter = vCounter + 1
             Next
+            vCounter = (vHeightCounter + 1) * vStride
         Next
         DoSetBitmapByteArray(vByteArray, vBottomTop)
 
