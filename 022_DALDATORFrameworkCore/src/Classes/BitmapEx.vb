@@ -141,8 +141,8 @@ Namespace Classes
         DoClearBitmapByteArray(Color.Black)
     End Sub
     ''' <summary>
-    ''' The array is replaced with a new one of width*height*bytes-per-pixel, so any previous
-    ''' contents are lost. For example, 400x300 at 24 bits gives 360000 bytes.
+    ''' The array is replaced with a new one of height*stride (each row padded to 4 bytes), so any
+    ''' previous contents are lost. For example, 400x300 at 24 bits gives 360000 bytes.
     ''' </summary>
     Public Overridable Sub GetBimapByteArray(ByRef vByteArray() As Byte) Implements IBitmapEx.GetBitmapByteArray
         ' While locked, this returns silently and the caller's array is left unchanged.
@@ -168,8 +168,11 @@ Namespace Classes
         If Locked Then Return False
 
         _vLocked = True
-        _vBitmap.Save(vFullFilename, vFormat)
-        _vLocked = False
+        Try
+            _vBitmap.Save(vFullFilename, vFormat)
+        Finally
+            _vLocked = False
+        End Try
 
         Return True
     End Function
@@ -178,7 +181,8 @@ Namespace Classes
     End Sub
     ''' <summary>
     ''' Each byte is mapped in place through per-channel lookup tables, so the caller's array is
-    ''' modified. This assumes 3 bytes per pixel in blue, green, red order. Each table needs 256
+    ''' modified. This assumes 3 bytes per pixel in blue, green, red order, each row padded to a
+    ''' multiple of 4 bytes. Each table needs 256
     ''' entries so that any byte value can index it.
     ''' </summary>
     Public Overridable Sub SetBitmapByteArray(ByRef vByteArray() As Byte,
@@ -186,6 +190,7 @@ Namespace Classes
                                               vBottomTop As Boolean) _
                             Implements IBitmapEx.SetBitmapByteArray
         Dim nIndex As Integer = 0
+        Dim nStride As Integer = ((_vWidth * 3 + 3) \ 4) * 4
 
         For nY As Integer = 0 To _vHeight - 1
             For nX As Integer = 0 To _vWidth - 1
@@ -196,6 +201,7 @@ Namespace Classes
                 vByteArray(nIndex) = vRedArray(vByteArray(nIndex))
                 nIndex += 1
             Next
+            nIndex = (nY + 1) * nStride
         Next
 
         DoSetBitmapByteArray(vByteArray, vBottomTop)
@@ -379,12 +385,14 @@ Namespace Classes
         g = Nothing
     End Sub
     Public Shared Function ToBitmap(vByteArray As Byte()) As Bitmap
-        Dim vStream As New IO.MemoryStream(vByteArray)
-        Dim vImage As Image = Image.FromStream(vStream)
-        ' Copying into a new Bitmap gives a result that does not depend on the stream.
-        Dim vBitmap As New Bitmap(vImage)
+        Using vStream As New IO.MemoryStream(vByteArray)
+            Using vImage As Image = Image.FromStream(vStream)
+                ' Copying into a new Bitmap gives a result that does not depend on the stream.
+                Dim vBitmap As New Bitmap(vImage)
 
-        Return vBitmap
+                Return vBitmap
+            End Using
+        End Using
     End Function
     ''' <summary>
     ''' Any target size works, including enlargement. The original is left untouched and the caller
@@ -446,6 +454,10 @@ Namespace Classes
                     Using vBufferCopy As New BitmapBufferEx
                         'Open the destination bitmaýp for writing
                         vBufferCopy.Open(vDestBitmap)
+                        ' A smaller destination takes only as many bytes as it holds.
+                        If vBuffer IsNot Nothing AndAlso vBufferCopy.Buffer IsNot Nothing AndAlso vBuffer.Length > vBufferCopy.Buffer.Length Then
+                            Array.Resize(vBuffer, vBufferCopy.Buffer.Length)
+                        End If
                         'Write the pixels into the bitmap
                         vBufferCopy.Write(vBuffer)
                         'Close the color buffer
@@ -531,8 +543,8 @@ Namespace Classes
         Dim nBytesPerPixel As Integer = 3
         If vBitmap.Width > 0 Then nBytesPerPixel = CInt(Image.GetPixelFormatSize(vBitmap.PixelFormat) / 8)
 
-        Dim vTotalPixels As Integer = CInt(vBitmap.Width * vBitmap.Height)
-        Dim vTotalBytes As Integer = CInt(vTotalPixels * nBytesPerPixel)
+        ' Each row is padded to a multiple of 4 bytes, as in the locked bitmap data.
+        Dim vTotalBytes As Integer = CInt((((vBitmap.Width * nBytesPerPixel) + 3) \ 4) * 4 * vBitmap.Height)
 
         'RedimPreserve the buffer to the right size
         Array.Resize(vBuffer, vTotalBytes)
