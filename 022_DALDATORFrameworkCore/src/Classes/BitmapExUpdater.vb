@@ -104,9 +104,9 @@ Public Class BitmapExUpdater : Inherits BitmapEx : Implements IBitmapExUpdater
         End If
         ' The flags are cleared only after drawing succeeds. If drawing throws, they stay set and
         ' new buffers are dropped until the 210 ms recovery.
-        _vSetChanged = False
         _vSetBitmapByteArray_Byte = False
         _vSetBitmapByteArray_BRGB = False
+        _vSetChanged = False
 
         _vMyBaseEventsEnabled = True
         OnBitmapAvailable(New EventArgs.BitmapAvailableEventArgs(Bitmap))
@@ -122,6 +122,7 @@ Public Class BitmapExUpdater : Inherits BitmapEx : Implements IBitmapExUpdater
         _vThreadDoFPSUpdateEnabled = True
         _vThreadFPSUpdate.Priority = _vLiveVideoThreadPriority
         _vThreadFPSUpdate.Name = "ThreadFPSUpdate"
+        _vThreadDoFPSUpdateRunning = True
         _vThreadFPSUpdate.Start()
     End Sub
 
