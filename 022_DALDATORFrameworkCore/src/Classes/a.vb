@@ -260,7 +260,7 @@ Namespace Classes
             SetRange(liste)
         End Sub
         ''' <summary>
-        ''' Disposes each IDisposable element and removes it. Removing an element inside For Each
+        ''' Disposes each IDisposable element when disposing is True, and removes it. Removing an element inside For Each
         ''' would break the enumerator, so whenever Count changes the scan restarts from the top via
         ''' Continue Do.
         ''' </summary>
@@ -269,7 +269,7 @@ Namespace Classes
                 For Each Item As Object In Me
 
                     Dim c As Integer = Count
-                    If TypeOf Item Is IDisposable Then
+                    If disposing AndAlso TypeOf Item Is IDisposable Then
                         Item.Dispose()
                     End If
                     ' Contains and Remove use the same Equals, so one removal also drops every
