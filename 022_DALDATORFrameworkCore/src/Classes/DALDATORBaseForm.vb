@@ -445,8 +445,11 @@ Partial Public Class DALDATORBaseForm
         Try
             ' The base call runs first, so FormClosed handlers still run with the splash screen
             ' visible.
-            MyBase.OnFormClosed(e)
-            BaseClass.CloseSplashScreen(Me, "OnFormClosed")
+            Try
+                MyBase.OnFormClosed(e)
+            Finally
+                BaseClass.CloseSplashScreen(Me, "OnFormClosed")
+            End Try
         Catch ex As Exception
             BaseClass.SetError(ex, False)
         End Try

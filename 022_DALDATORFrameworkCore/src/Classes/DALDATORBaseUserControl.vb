@@ -140,6 +140,10 @@ Namespace Classes
 		Protected Overrides Sub OnHandleDestroyed(ByVal e As System.EventArgs)
 			Try
 				BaseClass.ShowSplashScreen(Me, "OnHandleDestroying")
+			Catch ex As Exception
+				BaseClass.SetError(ex, False)
+			End Try
+			Try
 				MyBase.OnHandleDestroyed(e)
 			Catch ex As Exception
 				BaseClass.SetError(ex, False)
