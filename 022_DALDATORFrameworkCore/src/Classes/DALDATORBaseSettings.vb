@@ -102,8 +102,7 @@ Namespace Classes
             End If
 
             ' SetCache replaces the reference, gives the same instance to every child and raises
-            ' SettingsLoaded.
-            _vNameValueCollectionEx.Clear()
+            ' SettingsLoaded. The old collection stays as it is for any others that hold it.
             SetCache(sCache)
         End Sub
 
@@ -238,7 +237,7 @@ Namespace Classes
 
         Private Sub CheckIfKeyInUse(ByVal vList As List(Of String), ByVal vKey As String, ByVal vSettingsBaseClass As INTERFACEs.IBaseClass)
             If vList.Contains(vKey) = True Then
-                Throw New ExSettingsKeyInUse(vKey, _vBaseClass)
+                Throw New ExSettingsKeyInUse(vKey, vSettingsBaseClass)
             End If
         End Sub
 
