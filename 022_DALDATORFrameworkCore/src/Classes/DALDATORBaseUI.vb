@@ -663,11 +663,16 @@ Namespace Classes
           Exit Sub
         End If
 
-        ' Serializes update requests made on this object. With an async request the lock covers
-        ' only the posting, not the update itself.
-        SyncLock Me
+        ' Serializes update requests made on the control's thread. With an async request the
+        ' lock covers only the posting, not the update itself. A request from another thread is
+        ' passed on to the UI thread without holding this lock.
+        If Basics.InvokableBase(BaseControl) Then
           OnGuiUpdating(New DALDATOR.Framework.Core.EventArgs.GuiUpdatingEventArgs(vCauser, e, vAsync))
-        End SyncLock
+        Else
+          SyncLock Me
+            OnGuiUpdating(New DALDATOR.Framework.Core.EventArgs.GuiUpdatingEventArgs(vCauser, e, vAsync))
+          End SyncLock
+        End If
 
       Catch ex As Exception
         ' Any failure in an update request stops the timer through DisableGuiUpdateTimer. This
