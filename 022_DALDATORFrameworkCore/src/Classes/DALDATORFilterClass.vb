@@ -65,7 +65,7 @@ Namespace Classes
         Public Sub SetOrdnung(value As FilterOrdnung) Implements IFilter.SetOrdnung
             ' Selecting the current order again keeps the buffer, its history and the pointer as
             ' they are.
-            If _filterOrdnung = value Then Exit Sub
+            If _filterOrdnung = value AndAlso _factorsArray IsNot Nothing Then Exit Sub
             Do
                 _filterOrdnung = value
                 Select Case _filterOrdnung
