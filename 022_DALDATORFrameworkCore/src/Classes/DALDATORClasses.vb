@@ -112,11 +112,23 @@ Namespace Classes
         End Sub
 
         Public Overridable Overloads Sub AddRange(ByVal collection As System.Collections.Generic.IEnumerable(Of INTERFACEs.ISwitchContact))
-            MyBase.AddRange(collection)
+            For Each vItem As INTERFACEs.ISwitchContact In collection
+                Me.Add(vItem)
+            Next
         End Sub
 
         Public Overridable Overloads Sub SetRange(ByVal collection As System.Collections.Generic.IEnumerable(Of INTERFACEs.ISwitchContact))
+            For Each vOldItem As INTERFACEs.ISwitchContact In Me
+                RemoveHandler vOldItem._EThresholdChanged, AddressOf SwitchContact_ThresholdChanged
+                RemoveHandler vOldItem._ENameChanged, AddressOf SwitchContact_NameChanged
+                RemoveHandler vOldItem._EColorChanged, AddressOf SwitchContact_ColorChanged
+            Next
             MyBase.SetRange(collection)
+            For Each vNewItem As INTERFACEs.ISwitchContact In Me
+                AddHandler vNewItem._EThresholdChanged, AddressOf SwitchContact_ThresholdChanged
+                AddHandler vNewItem._ENameChanged, AddressOf SwitchContact_NameChanged
+                AddHandler vNewItem._EColorChanged, AddressOf SwitchContact_ColorChanged
+            Next
         End Sub
 
         Public Overridable Shadows Function Contains(ByVal vItem As INTERFACEs.ISwitchContact) As Boolean

@@ -108,11 +108,23 @@ Namespace Classes
         End Sub
 
         Public Overridable Overloads Sub AddRange(collection As IEnumerable(Of ISwitchContact)) Implements ISwitchContactCollection.AddRange
-            MyBase.AddRange(collection)
+            For Each vItem As ISwitchContact In collection
+                Me.Add(vItem)
+            Next
         End Sub
 
         Public Overridable Overloads Sub SetRange(collection As IEnumerable(Of ISwitchContact)) Implements ISwitchContactCollection.SetRange
+            For Each vOldItem As ISwitchContact In Me
+                RemoveHandler vOldItem._EThresholdChanged, AddressOf SwitchContact_ThresholdChanged
+                RemoveHandler vOldItem._ENameChanged, AddressOf SwitchContact_NameChanged
+                RemoveHandler vOldItem._EColorChanged, AddressOf SwitchContact_ColorChanged
+            Next
             MyBase.SetRange(collection)
+            For Each vNewItem As ISwitchContact In Me
+                AddHandler vNewItem._EThresholdChanged, AddressOf SwitchContact_ThresholdChanged
+                AddHandler vNewItem._ENameChanged, AddressOf SwitchContact_NameChanged
+                AddHandler vNewItem._EColorChanged, AddressOf SwitchContact_ColorChanged
+            Next
         End Sub
 
         Public Overridable Overloads Function Contains(vItem As ISwitchContact) As Boolean Implements ISwitchContactCollection.Contains

@@ -126,10 +126,22 @@ Namespace Classes
             RemoveHandler DirectCast(vItem, ISwitchContact)._EColorChanged, AddressOf SwitchContact_ColorChanged
         End Sub
         Overridable Overloads Sub AddRange(collection As IEnumerable(Of ISwitchContact))
-            MyBase.AddRange(collection)
+            For Each vItem As ISwitchContact In collection
+                Me.Add(vItem)
+            Next
         End Sub
         Overridable Overloads Sub SetRange(collection As IEnumerable(Of ISwitchContact))
+            For Each vOldItem As ISwitchContact In Me
+                RemoveHandler vOldItem._EThresholdChanged, AddressOf SwitchContact_ThresholdChanged
+                RemoveHandler vOldItem._ENameChanged, AddressOf SwitchContact_NameChanged
+                RemoveHandler vOldItem._EColorChanged, AddressOf SwitchContact_ColorChanged
+            Next
             MyBase.SetRange(collection)
+            For Each vNewItem As ISwitchContact In Me
+                AddHandler vNewItem._EThresholdChanged, AddressOf SwitchContact_ThresholdChanged
+                AddHandler vNewItem._ENameChanged, AddressOf SwitchContact_NameChanged
+                AddHandler vNewItem._EColorChanged, AddressOf SwitchContact_ColorChanged
+            Next
         End Sub
 
         Overridable Overloads Function Contains(vItem As ISwitchContact) As Boolean
