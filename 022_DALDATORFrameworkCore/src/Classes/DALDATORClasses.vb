@@ -212,20 +212,25 @@ Namespace Classes
         ''' with the same Name also count once.
         ''' </summary>
         Private Sub ThreadEx__EDoWorkEndAutoReset(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
-            If vLocalResetList Is Nothing Then vLocalResetList = New List(Of String)
+            ' Threads end at the same time on different threads, so the list is used under a lock.
+            SyncLock _vDoWorkEndLock
+                If vLocalResetList Is Nothing Then vLocalResetList = New List(Of String)
 
-            If Not vLocalResetList.Contains(DirectCast(sender, INTERFACEs.IThreadEx).Name) Then
-                vLocalResetList.Add(DirectCast(sender, INTERFACEs.IThreadEx).Name)
-            End If
+                If Not vLocalResetList.Contains(DirectCast(sender, INTERFACEs.IThreadEx).Name) Then
+                    vLocalResetList.Add(DirectCast(sender, INTERFACEs.IThreadEx).Name)
+                End If
 
-            If vLocalResetList.Count = Count Then
-                vLocalResetList.Clear()
+                If vLocalResetList.Count = Count Then
+                    vLocalResetList.Clear()
 
-                'All Thread(s) into the Inner-Collection were completed.
+                    'All Thread(s) into the Inner-Collection were completed.
 
-                _vDoWorkEndAutoReset.Set()
-            End If
+                    _vDoWorkEndAutoReset.Set()
+                End If
+            End SyncLock
         End Sub
+
+        Private ReadOnly _vDoWorkEndLock As New Object
 
         ''' <summary>
         ''' Runs once for each thread. The collection-level completion is raised only when no thread
@@ -310,7 +315,13 @@ Namespace Classes
                     ' Waits only if some thread is still busy. An AutoResetEvent that was set
                     ' before WaitOne stays signalled, so a thread that finishes after the loop
                     ' does not leave this wait hanging.
-                    If IsBusy Then _vDoWorkEndAutoReset.WaitOne()
+                    ' When every thread already stopped during the loop, the wait is skipped and
+                    ' the signal is cleared so that the next CancelSync waits again.
+                    If IsBusy Then
+                        _vDoWorkEndAutoReset.WaitOne()
+                    Else
+                        _vDoWorkEndAutoReset.Reset()
+                    End If
                 End If
             Else
                 '<NothingToCancel>
@@ -466,10 +477,18 @@ Namespace Classes
 
         Public Overridable Overloads Sub AddRange(ByVal collection As System.Collections.Generic.IEnumerable(Of INTERFACEs.IThreadEx))
             MyBase.AddRange(collection)
+
+            For Each vThreadEx As INTERFACEs.IThreadEx In collection
+                [AddHandler](vThreadEx)
+            Next
         End Sub
 
         Public Overridable Overloads Sub SetRange(ByVal collection As System.Collections.Generic.IEnumerable(Of INTERFACEs.IThreadEx))
             MyBase.SetRange(collection)
+
+            For Each vThreadEx As INTERFACEs.IThreadEx In collection
+                [AddHandler](vThreadEx)
+            Next
         End Sub
 
         Public Overridable Overloads Function Contains(ByVal vItem As INTERFACEs.IThreadEx) As Boolean
@@ -566,6 +585,7 @@ Namespace Classes
 
             _vBaseClass = Nothing
 
+            _vDoWorkEndAutoReset.Close()
             _vDoWorkEndAutoReset = Nothing
 
             MyBase.Dispose()
