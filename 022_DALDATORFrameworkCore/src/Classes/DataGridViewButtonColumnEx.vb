@@ -34,12 +34,13 @@ Namespace Classes
             End If
         End Function
         Protected Overrides Sub Paint(ByVal graphics As System.Drawing.Graphics, ByVal clipBounds As System.Drawing.Rectangle, ByVal cellBounds As System.Drawing.Rectangle, ByVal rowIndex As Integer, ByVal elementState As System.Windows.Forms.DataGridViewElementStates, ByVal value As Object, ByVal formattedValue As Object, ByVal errorText As String, ByVal cellStyle As System.Windows.Forms.DataGridViewCellStyle, ByVal advancedBorderStyle As System.Windows.Forms.DataGridViewAdvancedBorderStyle, ByVal paintParts As System.Windows.Forms.DataGridViewPaintParts)
-            ' The incoming paintParts is always replaced, whatever Enabled is. Only the
-            ' background, border and error icon are drawn; the button face, text and focus are
-            ' not.
-            paintParts = DataGridViewPaintParts.Background Or _
-                 DataGridViewPaintParts.Border Or _
-                 DataGridViewPaintParts.ErrorIcon
+            ' While disabled, the incoming paintParts is replaced. Only the background, border
+            ' and error icon are drawn; the button face, text and focus are not.
+            If Not Enabled Then
+                paintParts = DataGridViewPaintParts.Background Or _
+                     DataGridViewPaintParts.Border Or _
+                     DataGridViewPaintParts.ErrorIcon
+            End If
             MyBase.Paint(graphics, clipBounds, cellBounds, rowIndex, elementState, value, formattedValue, errorText, cellStyle, advancedBorderStyle, paintParts)
         End Sub
 
