@@ -31,7 +31,7 @@ Namespace Classes
         Public Shared Function ElapsedTimeToString(ByVal timeSpan As TimeSpan) As String
             ' Without a start date, Date.MinValue serves as the start, so years and months are
             ' counted on the calendar from there.
-            Return ElapsedTimeToString(timeSpan, Nothing, -1)
+            Return ElapsedTimeToString(If(timeSpan < TimeSpan.Zero, TimeSpan.Zero, timeSpan), Nothing, -1)
         End Function
         Public Shared Function ElapsedTimeToString(ByVal startDate As Date, ByVal curDate As Date, ByVal grid As Double) As String
             Return ElapsedTimeToString(curDate - startDate, startDate, grid)
