@@ -26,7 +26,7 @@ Namespace Classes
         ''' Carries the type of the current message from the Write methods into DoWriteLine. It is
         ''' set just before each call.
         ''' </summary>
-        Private Shared DebugMsgType1 As DebugMsgType
+        <ThreadStatic> Private Shared DebugMsgType1 As DebugMsgType
         Private Shared _vUniqueSenderType As Type
 
 #Region " Delegate "
@@ -139,7 +139,7 @@ Namespace Classes
                         vS = DirectCast(sender, IBaseClass).ClassName
                     Else
                         If TypeOf sender Is IBaseClassEx Then
-                            vS = DirectCast(sender, IBaseClass).ClassName
+                            vS = DirectCast(sender, IBaseClassEx).BaseClass.ClassName
                         Else
                             vS = sender.ToString
                         End If
