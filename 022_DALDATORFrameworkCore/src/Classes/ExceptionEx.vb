@@ -224,45 +224,50 @@ Public Class ExceptionEx
         If _vShowErrNumberByThrowing Then
             Return "Error " & CInt(vEnumEx)
         Else
+            Dim str As String
             Select Case vEnumEx
                 Case Enums.Ex.NoIDIsSet
-                    Return "Please determine the type of device by setting it's value"
+                    str = "Please determine the type of device by setting it's value"
 
                 Case Enums.Ex.IgnoreSaveHandle
-                    Return "Please set ""vIgnoreSaveHandle = False"""
+                    str = "Please set ""vIgnoreSaveHandle = False"""
 
                 Case Enums.Ex.[Nothing]
-                    Return "Value is empty"
+                    str = "Value is empty"
 
                 Case Enums.Ex.ObjectNotInitialized
-                    Return "Object is not initialized"
+                    str = "Object is not initialized"
 
                 Case Enums.Ex.ObjectNotPresented
-                    Return "Object is not presented"
+                    str = "Object is not presented"
 
                 Case Enums.Ex.MinMaxEqually
-                    Return "Min=Max!"
+                    str = "Min=Max!"
 
                 Case Enums.Ex.VALUE_Not_Readed
-                    Return "Please load value"
+                    str = "Please load value"
 
                 Case Enums.Ex.ObjectDisposed
-                    Return "Object is Disposed"
+                    str = "Object is Disposed"
 
                 Case Enums.Ex.ObjectNotRunning
-                    Return "Object is not running"
+                    str = "Object is not running"
 
                 Case Enums.Ex.ParentNotSet
-                    Return "Object has no parent"
+                    str = "Object has no parent"
 
                 Case Enums.Ex.InCompatible
-                    Return "This parameter is incompatible with this used device"
+                    str = "This parameter is incompatible with this used device"
 
                 ' Any value not listed here, including values added to Enums.Ex later, gets this
                 ' generic text.
                 Case Else
-                    Return "Err programming"
+                    str = "Err programming"
             End Select
+            If Not String.IsNullOrEmpty(vMessage) Then
+                str = str & ": " & vMessage
+            End If
+            Return str
         End If
     End Function
 
