@@ -99,6 +99,7 @@ Namespace Classes
 			End Get
 			Set(ByVal value As String)
 				_openDialogData.Filter = value
+				_saveDialogData.Filter = value
 			End Set
 		End Property
 
@@ -108,6 +109,7 @@ Namespace Classes
 			End Get
 			Set(ByVal value As String)
 				_openDialogData.InitialDirectory = value
+				_saveDialogData.InitialDirectory = value
 			End Set
 		End Property
 
