@@ -93,7 +93,12 @@ Namespace Classes
 			Dim vByteIndex As Integer
 
 
-			vByteIndex = MyBase.FrameType.BytePerPixel * (X + (Y * MyBase.FrameType.Width))
+			' Offsets follow the same layout as GetPixel, including BottomTop and row padding.
+			If BottomTop = True Then
+				vByteIndex = (MyBase.FrameType.BytesPerLine * (MyBase.FrameType.Height - Y - 1)) + (X * MyBase.FrameType.BytePerPixel)
+			Else
+				vByteIndex = MyBase.FrameType.BytePerPixel * (X + (Y * MyBase.FrameType.Width))
+			End If
 
 			ByteArray(vByteIndex + 0) = Value.R
 			ByteArray(vByteIndex + 1) = Value.G
