@@ -295,10 +295,20 @@ Namespace Classes
 
         Private Sub DoLost()
 
-            _vStatusFlags.EventSource = "_ELost"
-            OnLost(New System.EventArgs)
-            _vStatusFlags.EventSource = Nothing
-            _vThread = Nothing
+            Try
+                _vStatusFlags.EventSource = "_ELost"
+                OnLost(New System.EventArgs)
+                _vStatusFlags.EventSource = Nothing
+            Catch ex As Exception
+                ' This runs on its own thread, where a throw would end the process: the error is
+                ' recorded and not thrown on.
+                Try
+                    BaseClass.SetError(ex, False)
+                Catch
+                End Try
+            Finally
+                _vThread = Nothing
+            End Try
 
         End Sub
 
