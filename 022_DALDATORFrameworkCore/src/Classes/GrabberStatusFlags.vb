@@ -85,7 +85,7 @@ Namespace Classes
             Set(ByVal value As Boolean)
                 _vIsFound = value
                 If value Then
-                    SetStatusMessage("{1} grabber found")
+                    SetStatusMessage("Grabber found")
                 Else
                     SetStatusMessage("No grabber found")
                 End If
