@@ -40,13 +40,13 @@ Public Class GraphicsEx
         Create = vControl.CreateGraphics
     End Function
     Public Shared Sub Delete(ByRef vGraphics As Graphics)
-        If IsNullOrEmpty(vGraphics) Then Exit Sub
+        If vGraphics Is Nothing Then Exit Sub
         vGraphics.Dispose()
         vGraphics = Nothing
     End Sub
     ''' <summary>
-    ''' A Graphics with an empty clip region counts as empty, so the methods above throw for it and
-    ''' Delete leaves it undisposed.
+    ''' A Graphics with an empty clip region counts as empty, so the methods above throw for it.
+    ''' Delete still disposes it.
     ''' </summary>
     Public Shared Function IsNullOrEmpty(ByRef vGraphics As Graphics) As Boolean
         If vGraphics Is Nothing Then Return True
