@@ -177,7 +177,7 @@ Public Class DALDATORClassInfo : Inherits DALDATORDisposableEx : Implements ICla
     Private _vReTyped As Boolean
     Protected Friend Overridable Sub SetClassType(ByVal value As System.Type) Implements IClassInfoFunction.SetClassType
         If value Is Nothing Then Exit Sub
-        If ClassType IsNot Nothing AndAlso ClassType.Name = value.GetType.Name Then
+        If ClassType IsNot Nothing AndAlso ClassType.Name = value.Name Then
             Exit Sub
         End If
 
