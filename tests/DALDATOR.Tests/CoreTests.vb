@@ -77,6 +77,14 @@ Public Class CoreTests
         Assert.AreEqual("0ms", Rate.EstimatedTimeToString(100, 0, 0))
     End Sub
 
+    <Test>
+    Public Sub Rate_ExactlyOneMinuteHourOrDayShowsThatUnit()
+        ' At 1 B/s, 60, 3600 and 86400 bytes left are exactly one minute, hour and day.
+        Assert.AreEqual("1 min 0 sec", Rate.EstimatedTimeToString(60, 0, 1))
+        Assert.AreEqual("1 hrs 0 min", Rate.EstimatedTimeToString(3600, 0, 1))
+        Assert.AreEqual("1 day 0 hrs", Rate.EstimatedTimeToString(86400, 0, 1))
+    End Sub
+
 #End Region
 
 #Region "Pyrometry: temperature flags, unit, emissivity"
