@@ -317,6 +317,20 @@ Public Class CoreTests
         End Using
     End Sub
 
+    <Test>
+    Public Sub BitmapEx_RowsOfAnOddWidthKeepTheirPadding()
+        ' 3 pixels of 3 bytes make 9 bytes a row, padded to a stride of 12.
+        Using bmp As New BitmapEx(3, 2, Imaging.PixelFormat.Format24bppRgb)
+            Dim bytes(12 * 2 - 1) As Byte
+            bytes(12) = 30 : bytes(13) = 20 : bytes(14) = 10
+            bmp.SetBitmapByteArray(bytes, False)
+            Assert.AreEqual(Color.FromArgb(10, 20, 30).ToArgb, bmp.Bitmap.GetPixel(0, 1).ToArgb)
+            Dim back() As Byte = Nothing
+            bmp.GetBimapByteArray(back)
+            Assert.AreEqual(bytes, back)
+        End Using
+    End Sub
+
 #End Region
 
 #Region "Languages"
