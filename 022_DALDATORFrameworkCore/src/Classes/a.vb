@@ -272,9 +272,9 @@ Namespace Classes
             SetRange(liste)
         End Sub
         ''' <summary>
-        ''' Disposes each IDisposable element when disposing is True, and removes it. Removing an element inside For Each
-        ''' would break the enumerator, so whenever Count changes the scan restarts from the top via
-        ''' Continue Do.
+        ''' Disposes each IDisposable element when disposing is True, and removes it. Removing an
+        ''' element inside For Each would break the enumerator, so whenever Count changes the scan
+        ''' restarts from the top via Continue Do.
         ''' </summary>
         Overridable Overloads Sub Clear(disposing As Boolean) Implements ICollectionExFunction.Clear
             Do
