@@ -20,6 +20,10 @@ Partial Public Class DALDATORBaseForm
     Protected Overrides Sub OnFormClosing(e As FormClosingEventArgs)
         Try
             BaseClass.ShowSplashScreen(Me, "OnFormClosing")
+        Catch ex As Exception
+            BaseClass.SetError(ex, False)
+        End Try
+        Try
             MyBase.OnFormClosing(e)
             ' If a handler cancelled the close, the splash is closed here. Otherwise OnFormClosed
             ' closes it. Exceptions from handlers go to SetError and are not rethrown.
