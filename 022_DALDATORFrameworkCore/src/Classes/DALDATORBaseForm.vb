@@ -434,6 +434,10 @@ Partial Public Class DALDATORBaseForm
             ' it is visible. A cancel leaves the form open, so the splash is closed here.
             ' Otherwise OnFormClosed closes it. Exceptions go to SetError and are not rethrown.
             BaseClass.ShowSplashScreen(Me, "OnFormClosing")
+        Catch ex As Exception
+            BaseClass.SetError(ex, False)
+        End Try
+        Try
             MyBase.OnFormClosing(e)
             If e.Cancel Then BaseClass.CloseSplashScreen(Me, "OnFormClosing <Canceled>")
         Catch ex As Exception
