@@ -60,7 +60,7 @@ Partial Public Class DaldatorPointStreamTrendViewerSchmiede
         Public Shared Sub UnregisterClass(ByVal key As String)
             ' Registryschlüssel, der das Objekt identifiziert, das gerade deinstalliert wird.
             Dim keyCLSID As RegistryKey
-            ' Both deletions pass False, so an absent subkey is ignored and unregistering twice
+            ' Both deletions pass False, so an absent subkey or value is ignored and unregistering twice
             ' does not throw. The CLSID key itself must still exist.
             Dim keyProgID As RegistryKey
 
@@ -76,9 +76,12 @@ Partial Public Class DaldatorPointStreamTrendViewerSchmiede
             ' Brechen Sie die verknüpfung des Kindsteuerelementes mit dem CLSID zurück.
             keyCLSID.DeleteSubKey("Control", False)
 
-            ' Löschen von untergeordneten CodeBase-Schlüsseln des Steuerelements.
+            ' Löschen des CodeBase-Werts unter InprocServer32 des Steuerelements.
             keyProgID = keyCLSID.OpenSubKey("InprocServer32", True)
-            keyCLSID.DeleteSubKey("CodeBase", False)
+            If Not (keyProgID Is Nothing) Then
+                keyProgID.DeleteValue("CodeBase", False)
+                keyProgID.Close()
+            End If
 
             keyCLSID.Close()
         End Sub
