@@ -1255,12 +1255,11 @@ Public Class DaldatorCarSystemControl
     Public Overridable ReadOnly Property RangeXdata() As ScalingData Implements INTERFACEs.IScaling.RangeXdata
         Get
             If IsCritical() Then Return Nothing
-            ' CInt rounds half to even, so a grid user step of 2.5 becomes 2, 3.5 becomes 4
-            ' and 0.4 becomes 0. Fractional steps are not preserved in ScalingData. RangeX is
+            ' The grid user step is passed as it is, fractional steps included. RangeX is
             ' passed for both range arguments.
             Dim data = New ScalingData(0, RangeX, RangeX, RangeXunit, _
                                                 RangeXgridCount, _
-                                                CInt(RangeXgridUserStep), _
+                                                RangeXgridUserStep, _
                                                 RangeXforeColor, _
                                                 RangeXbackColor, _
                                                 RangeXstartDate, _
@@ -1287,9 +1286,8 @@ Public Class DaldatorCarSystemControl
     Public Overridable ReadOnly Property RangeYdata() As ScalingData Implements INTERFACEs.IScaling.RangeYdata
         Get
             If IsCritical() Then Return Nothing
-            ' The same CInt rounding applies to RangeYgridUserStep as in RangeXdata.
             Dim data = New ScalingData(0, _
-                                             RangeY, RangeY, RangeYunit, RangeYgridCount, CInt(RangeYgridUserStep), RangeYforeColor, RangeYbackColor, RangeYstartDate, RangeYreversed, RangeYtextAlign, RangeYticksOption, RangeYtext, RangeYdisplayFormat, False)
+                                             RangeY, RangeY, RangeYunit, RangeYgridCount, RangeYgridUserStep, RangeYforeColor, RangeYbackColor, RangeYstartDate, RangeYreversed, RangeYtextAlign, RangeYticksOption, RangeYtext, RangeYdisplayFormat, False)
             Return data
         End Get
     End Property

@@ -9,7 +9,7 @@ Public Structure ScalingData
     Public RangeZoom As RangeF
     Public Unit As String
     Public GridCount As Integer
-    Public GridUserStep As Integer
+    Public GridUserStep As Double
     Public ForeColor As Color
     Public BackColor As Color
     Public StartDate As Date
@@ -28,7 +28,7 @@ Public Structure ScalingData
     ''' rangeXdisplayFormat comes before counted here, unlike the field order, so positional callers
     ''' must follow this order.
     ''' </summary>
-    Sub New(shift As Double, range As RangeF, rangeZoom As RangeF, unit As String, gridCount As Integer, gridUserStep As Integer, foreColor As Color, backColor As Color, startDate As Date, reversed As Boolean, textAlign As ContentAlignment, ticksOption As Enums.ScalingTickOption, text As String, rangeXdisplayFormat As String, counted As Boolean)
+    Sub New(shift As Double, range As RangeF, rangeZoom As RangeF, unit As String, gridCount As Integer, gridUserStep As Double, foreColor As Color, backColor As Color, startDate As Date, reversed As Boolean, textAlign As ContentAlignment, ticksOption As Enums.ScalingTickOption, text As String, rangeXdisplayFormat As String, counted As Boolean)
         Me.Shift = shift
         Me.Range = range
         Me.RangeZoom = rangeZoom
