@@ -38,10 +38,16 @@ Namespace Classes
 
         Public Overridable Overloads Sub AddRange(ByVal collection As IEnumerable(Of IThreadEx)) Implements IThreadExCollection.AddRange
             MyBase.AddRange(collection)
+            For Each vThreadEx As IThreadEx In collection
+                [AddHandler](vThreadEx)
+            Next
         End Sub
 
         Public Overridable Overloads Sub SetRange(ByVal collection As IEnumerable(Of IThreadEx)) Implements IThreadExCollection.SetRange
             MyBase.SetRange(collection)
+            For Each vThreadEx As IThreadEx In collection
+                [AddHandler](vThreadEx)
+            Next
         End Sub
 
         Public Overridable Overloads Function Contains(ByVal vItem As IThreadEx) As Boolean Implements IThreadExCollection.Contains
@@ -146,6 +152,7 @@ Namespace Classes
             WriteLine(Me.ToString & " Deleted")
 
             _vBaseClass = Nothing
+            _vDoWorkEndAutoReset.Close()
             _vDoWorkEndAutoReset = Nothing
 
             MyBase.Dispose()
@@ -164,26 +171,29 @@ Namespace Classes
         Private al As List(Of String)
 
         Private _vDoWorkEndAutoReset As New AutoResetEvent(False)
+        Private ReadOnly _vDoWorkEndLock As New Object
         ''' <summary>
         ''' Collects the names of workers whose DoWork has ended. Once every item has reported, it
         ''' releases the single waiter in CancelSync. Workers are counted by Name, so each one needs
         ''' a distinct name for the count to reach Count.
         ''' </summary>
         Private Sub ThreadEx__EDoWorkEndAutoReset(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
-            If al Is Nothing Then
-                al = New List(Of String)
-            End If
+            SyncLock _vDoWorkEndLock
+                If al Is Nothing Then
+                    al = New List(Of String)
+                End If
 
-            If Not al.Contains(CType(sender, IThreadEx).Name) Then
-                al.Add(CType(sender, IThreadEx).Name)
-            End If
+                If Not al.Contains(CType(sender, IThreadEx).Name) Then
+                    al.Add(CType(sender, IThreadEx).Name)
+                End If
 
-            If (al.Count = Me.Count) Then
-                ' The list is reset so the next cancellation starts counting from zero.
-                al.Clear()
+                If (al.Count = Me.Count) Then
+                    ' The list is reset so the next cancellation starts counting from zero.
+                    al.Clear()
 
-                _vDoWorkEndAutoReset.Set()
-            End If
+                    _vDoWorkEndAutoReset.Set()
+                End If
+            End SyncLock
         End Sub
 
         ''' <summary>
@@ -264,6 +274,8 @@ Namespace Classes
                     ' Re-checked, so the wait is skipped if every worker finished while
                     ' cancellation was being requested.
                     _vDoWorkEndAutoReset.WaitOne()
+                Else
+                    _vDoWorkEndAutoReset.Reset()
                 End If
             End If
         End Sub
