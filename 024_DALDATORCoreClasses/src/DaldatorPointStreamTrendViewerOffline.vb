@@ -197,12 +197,12 @@ Public Class DaldatorPointStreamTrendViewerOffline
         Dim textSize As Size = System.Windows.Forms.TextRenderer.MeasureText(Me._errorMessage, Me.Font)
 
         ' Centers the error image horizontally and places it above the text block. Its top is half
-        ' the clip height minus the image height minus the text height.
-        e.Graphics.DrawImage(Me._ErrorImage, New Point((e.ClipRectangle.Width - Me._ErrorImage.Width) / 2, e.ClipRectangle.Height / 2 - Me._ErrorImage.Height - textSize.Height))
+        ' the client height minus the image height minus the text height.
+        e.Graphics.DrawImage(Me._ErrorImage, New Point((Me.ClientSize.Width - Me._ErrorImage.Width) / 2, Me.ClientSize.Height / 2 - Me._ErrorImage.Height - textSize.Height))
 
         Dim textFormat As TextFormatFlags = TextFormatFlags.HorizontalCenter Or TextFormatFlags.VerticalCenter Or TextFormatFlags.WordBreak
 
-        System.Windows.Forms.TextRenderer.DrawText(e.Graphics, Me._errorMessage, Me.Font, e.ClipRectangle, Color.Red, textFormat)
+        System.Windows.Forms.TextRenderer.DrawText(e.Graphics, Me._errorMessage, Me.Font, Me.ClientRectangle, Color.Red, textFormat)
     End Sub
 
     Private Sub DaldatorPointStreamTrendViewerOffline__OpenBegin(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase._OpenBegin

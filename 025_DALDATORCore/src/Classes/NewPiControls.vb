@@ -345,8 +345,8 @@ Public Class pi6000IOUTBar
 
     FillRectangle(RangeX, New RangeF(0, ldoubleY), Brushes.Green)
 
-    ' Subtracting 1 keeps the right and bottom border lines inside the clip area.
-    e.Graphics.DrawRectangle(Pens.DarkGreen, 0, 0, e.ClipRectangle.Width - 1, e.ClipRectangle.Height - 1)
+    ' Subtracting 1 keeps the right and bottom border lines inside the control.
+    e.Graphics.DrawRectangle(Pens.DarkGreen, 0, 0, Me.Width - 1, Me.Height - 1)
 
     DrawScalingY(Color.DarkGreen, Color.Transparent, Nothing, ScalingTickOption.Max0Min, ContentAlignment.MiddleCenter)
   End Sub

@@ -74,7 +74,7 @@ Public Class pi6000ManualOperating
     ''' </summary>
     Private Sub _carSystem_Paint(ByVal sender As Object, ByVal e As System.Windows.Forms.PaintEventArgs) Handles _carSystem.Paint
         Me._carSystem.FillRectangle(Me._carSystem.RangeX, New RangeF(0, Me._pi6000.Ycur), Brushes.Green)
-        e.Graphics.DrawRectangle(Pens.DarkGreen, New Rectangle(0, 0, e.ClipRectangle.Width - 1, e.ClipRectangle.Height - 1))
+        e.Graphics.DrawRectangle(Pens.DarkGreen, New Rectangle(0, 0, Me._carSystem.Width - 1, Me._carSystem.Height - 1))
         Me._carSystem.DrawScalingY(Color.DarkGreen, Color.Transparent, Nothing, ScalingTickOption.MEDIUM, ContentAlignment.MiddleCenter)
     End Sub
     Private Sub Button1_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Button30.Click, Button29.Click, Button28.Click, Button27.Click, Button26.Click, Button25.Click, Button24.Click, Button23.Click, Button22.Click, Button21.Click, Button20.Click, Button19.Click, Button18.Click, Button17.Click, Button16.Click, Button15.Click, Button14.Click, Button13.Click, Button12.Click, Button11.Click, Button10.Click, Button9.Click, Button8.Click, Button7.Click, Button6.Click, Button5.Click, Button4.Click, Button3.Click, Button2.Click, Button1.Click, Button31.Click, Button46.Click, Button45.Click, Button44.Click
