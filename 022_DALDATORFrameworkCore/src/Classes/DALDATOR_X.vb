@@ -230,7 +230,7 @@ Namespace Classes
 
             Try
                 _vFileSystemWatcher1 = New IO.FileSystemWatcher
-                _vFileSystemWatcher1.Path = _vDirectoryName
+                _vFileSystemWatcher1.Path = IO.Path.GetDirectoryName(IO.Path.GetFullPath(_vFilePath))
                 _vFileSystemWatcher1.Filter = _vFiler
                 _vFileSystemWatcher1.IncludeSubdirectories = False
                 _vFileSystemWatcher1.EnableRaisingEvents = True
@@ -261,7 +261,7 @@ Namespace Classes
                         If vPasswordPI6000 Is Nothing Then vPasswordPI6000 = String.Empty
                     End Using
                 Catch ex As Exception
-
+                    Exit Sub
                 End Try
             End If
 
