@@ -47,12 +47,12 @@ Public Class i12HeaderData
         Dim endDate As Date = tmp.EndDate
         Dim count As Integer = CInt(tmp.Count)
 
-        ' A single-sample range, or one that spans the whole file, keeps the header's own dates
-        ' and Count.
-        If sampleBounds.Diff > 0 Then
+        ' A range that spans the whole file keeps the header's own dates and Count; a single
+        ' sample gets its own date and a Count of 1.
+        If sampleBounds.Diff >= 0 Then
             If sampleBounds.Diff < indexBounds.Diff Then
-                startDate = i12Reader.FromMeasuringtimeToDate(tmp, i12Reader.ReadSample(tmp.DevicesNrs, 1, startSampleNr, True))
-                endDate = i12Reader.FromMeasuringtimeToDate(tmp, i12Reader.ReadSample(tmp.DevicesNrs, tmp.DevicesNrs, endSampleNr, True))
+                startDate = i12Reader.FromMeasuringtimeToDate(tmp, i12Reader.ReadSample(tmp.DevicesNrs, 1, Math.Min(startSampleNr, endSampleNr), True))
+                endDate = i12Reader.FromMeasuringtimeToDate(tmp, i12Reader.ReadSample(tmp.DevicesNrs, tmp.DevicesNrs, Math.Max(startSampleNr, endSampleNr), True))
                 ' The +1 counts both end samples.
                 count = Math.Abs(sampleBounds.Diff) + 1
             End If
