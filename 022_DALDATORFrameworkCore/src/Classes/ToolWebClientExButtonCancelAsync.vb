@@ -45,7 +45,7 @@ Namespace Classes
         Protected Overrides Sub Clicked(sender As Object, e As EventArgs)
             ' Enabled is checked again at click time, because the busy state may have changed
             ' since SetState.
-            If Not Enabled Then Exit Sub
+            If Not Enabled OrElse Me._WebClientEx Is Nothing Then Exit Sub
             Me._WebClientEx.CancelAsync()
         End Sub
 
