@@ -122,7 +122,8 @@ Public Class ValueTextBox
       ' The handler is detached so that setting Text here does not start the correction again.
       RemoveHandler TextChanged, AddressOf TextBox_TextChanged
       If Digits < 0 Then
-        Text = TempValue.ToString
+        ' Text mode keeps the typed text as it is.
+        Return
       Else
         Text = TempValue.ToString(DblFormat)
       End If
@@ -153,7 +154,7 @@ Public Class ValueTextBox
       End If
 
       ' Corrige if "-" or "" or "value" 
-      If Not MinusAllowed AndAlso tempVal.StartsWith("-") Then GoTo Corrige_Char
+      If Not MinusAllowed AndAlso tempVal.StartsWith("-") Then tempVal = tempVal.TrimStart("-"c)
 
 ' This loop drops the last character and checks again until the text passes. It always ends,
 ' because an empty string passes.
