@@ -135,8 +135,9 @@ Public Class WebClientEx : Inherits WebClient
     End Sub
 
     Private Sub WebClientEx_DownloadFileCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs) Handles Me.DownloadFileCompleted
-        ' Success is judged only by the byte counts from the last progress event.
-        _DownloadFileSucceed = _TotalBytesToReceive = _BytesReceived
+        ' Success means no error or cancellation and the byte counts from the last progress event
+        ' match.
+        _DownloadFileSucceed = e.Error Is Nothing AndAlso Not e.Cancelled AndAlso _TotalBytesToReceive = _BytesReceived
         SetState
     End Sub
 
@@ -152,13 +153,13 @@ Public Class WebClientEx : Inherits WebClient
 
     ''' <summary>
     ''' Up to 1023 the unit is Byte, up to 1048576 it is KB, above that MB. Each value is rounded to
-    ''' a whole number. Example: 2,500,000 becomes 2.38, then "2.4", then 2, giving "2 MB/Sec".
+    ''' one decimal for KB and MB. Example: 2,500,000 becomes 2.38, then "2.4", giving "2.4 MB/Sec".
     ''' </summary>
     Public ReadOnly Property TransferRateText As String
         Get
             ' Nothing while idle. The WAIT text is shown until the first rate is measured.
             If IsBusy = False Then Return Nothing
-            Dim vValue = _TransferRate
+            Dim vValue As String = _TransferRate.ToString
             Dim T As String
             Select Case _TransferRate
                 Case -1
@@ -167,10 +168,10 @@ Public Class WebClientEx : Inherits WebClient
                     T = "Byte"
                 Case Is <= 1048576
                     T = "KB"
-                    vValue = CLng(CDbl(vValue / 1024).ToString ( "0.0"))
+                    vValue = (_TransferRate / 1024).ToString("0.0")
                 Case Else
                     T = "MB"
-                    vValue = CLng(CDbl(vValue / 1048576).ToString ( "0.0"))
+                    vValue = (_TransferRate / 1048576).ToString("0.0")
             End Select
             Return String.Format("{0} {1}/Sec", vValue, T)
         End Get
