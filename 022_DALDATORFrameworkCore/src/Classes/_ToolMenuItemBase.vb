@@ -237,10 +237,11 @@ Namespace Classes
             End If
         Next
         ' The new array's element type follows the first element: _ToolMenuItemBase gives a
-        ' _ToolMenuItemBase array, any other ToolStripItem gives a ToolStripItem array. Otherwise
+        ' _ToolMenuItemBase array when every kept element is one, else and for any other
+        ' ToolStripItem a ToolStripItem array. Otherwise
         ' vArray keeps every element, disposed ones included. Example: [label, item, label] with
         ' labels selected becomes a one-element ToolStripItem array.
-        If TypeOf vSTpoint Is _ToolMenuItemBase Then
+        If TypeOf vSTpoint Is _ToolMenuItemBase AndAlso vList.TrueForAll(Function(o) TypeOf o Is _ToolMenuItemBase) Then
             Dim vReturn As New List(Of DALDATOR.Framework.Core.Classes._ToolMenuItemBase)
             For Each vItem In vList
                 vReturn.Add(vItem)
