@@ -89,9 +89,8 @@ Namespace EventArgs
 
     Public Overrides Function ToString() As String
       Dim strCausername = "null"
-      ' Causer must be a String or a value convertible to one. CType throws for other objects, and
-      ' the debugger display uses this method.
-      If (Causer IsNot Nothing) Then strCausername = CType(Causer, String)
+      ' Any Causer is shown through its own ToString; the debugger display uses this method.
+      If (Causer IsNot Nothing) Then strCausername = Causer.ToString
 
       Dim strE = "null"
       If (e IsNot Nothing) Then strE = e.ToString
