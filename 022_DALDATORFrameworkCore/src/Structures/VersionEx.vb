@@ -19,8 +19,8 @@ Public Structure VersionEx
     Public ReadOnly IsValid As Boolean
 
     Public Overrides Function ToString() As String
-        ' This needs a constructed instance, because Version is Nothing in a default one.
-        Return String.Format("{0}.{1}cc", Version.ToString, CC)
+        ' A default instance has no Version and shows as ".0cc".
+        Return String.Format("{0}.{1}cc", Version, CC)
     End Function
 
     Public Shared Function FromAnswer(ByVal answer As String) As VersionEx
@@ -34,8 +34,8 @@ Public Structure VersionEx
             answer = Right$(answer, 5)
             parts = answer.Split("."c)
             If Not parts.Length = 2 Then Exit Try
-            For Each s As Char In parts
-                If Not IsNumeric(s) Then Exit Try
+            For Each s As String In parts
+                If Not Int32.TryParse(s, System.Globalization.NumberStyles.None, Nothing, 0) Then Exit Try
             Next
             v = String.Format("{0}.{1}.0.0", parts(0), parts(1))
         Finally
@@ -45,8 +45,8 @@ Public Structure VersionEx
 
     ''' <summary>
     ''' Only four or five dot-separated parts are accepted. With five parts the fifth is dropped
-    ''' from the version, and only its first character feeds CC. Non-numeric parts make the Version
-    ''' constructor throw.
+    ''' from the version, and only its first character feeds CC. Non-numeric parts give a default
+    ''' instance whose IsValid is False.
     ''' </summary>
     Public Shared Function TryParse(ByVal version As String) As VersionEx
         If String.IsNullOrEmpty(version) Then
@@ -70,9 +70,11 @@ Public Structure VersionEx
                 ' This returns a default instance whose IsValid is False; Parse relies on that.
                 Return Nothing
             End If
+            Return New VersionEx(New Version(version), build)
+        Catch ex As FormatException
+            Return Nothing
         Finally
         End Try
-        Return New VersionEx(New Version(version), build)
     End Function
 
     Public Shared Function Parse(ByVal version As String) As VersionEx
