@@ -62,12 +62,22 @@ Public Class RangeConverter
     End Function
 
     ''' <summary>
-    ''' Integer values pass through unchanged; everything else, strings included, goes to the base
-    ''' converter.
+    ''' Integer values pass through unchanged; a string is read as Range.ToString writes it, e.g.
+    ''' "Min=1, Max=5, diff=4" (diff is ignored); everything else goes to the base converter.
     ''' </summary>
     Public Overrides Function ConvertFrom([context] As System.ComponentModel.ITypeDescriptorContext, [culture] As System.Globalization.CultureInfo, [value] As Object) As Object
         If TypeOf value Is Integer Then
             Return value
+        End If
+        If TypeOf value Is String Then
+            Dim r As New Range
+            For Each part As String In DirectCast(value, String).Split(","c)
+                Dim kv() As String = part.Split("="c)
+                If kv.Length <> 2 Then Throw New FormatException(CStr(value))
+                If String.Equals(kv(0).Trim, "Min", StringComparison.OrdinalIgnoreCase) Then r.Min = Integer.Parse(kv(1).Trim, culture)
+                If String.Equals(kv(0).Trim, "Max", StringComparison.OrdinalIgnoreCase) Then r.Max = Integer.Parse(kv(1).Trim, culture)
+            Next
+            Return r
         End If
         Return MyBase.ConvertFrom([context], [culture], [value])
     End Function
