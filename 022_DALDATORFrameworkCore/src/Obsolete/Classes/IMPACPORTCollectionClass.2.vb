@@ -28,7 +28,7 @@ Public Class IMPACPORTCollectionClass
     ''' Construct a new class
     ''' </summary>
     Public Sub New(ByVal vCollection As ICollection(Of IPORT))
-        MyBase.New(vCollection, GetType(IMPACPORTCollectionClass))
+        MyBase.New(If(vCollection Is Nothing, Nothing, New System.Collections.Generic.List(Of Object)(vCollection)))
     End Sub
 
 
@@ -38,7 +38,9 @@ Public Class IMPACPORTCollectionClass
 
 
     Public Overloads Sub AddRange(ByVal collection() As IEnumerable(Of IPORT))
-        MyBase.AddRange(collection)
+        For Each vItems As IEnumerable(Of IPORT) In collection
+            MyBase.AddRange(vItems)
+        Next
     End Sub
 
 

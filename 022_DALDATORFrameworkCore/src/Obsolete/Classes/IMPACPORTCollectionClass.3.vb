@@ -22,11 +22,13 @@ Namespace Obsolete.Classes
       MyBase.New()
     End Sub
     Public Sub New(ByVal vCollection As ICollection(Of INTERFACEs.IPORT))
-      MyBase.New(vCollection, GetType(IMPACPORTCollectionClass))
+      MyBase.New(If(vCollection Is Nothing, Nothing, New System.Collections.Generic.List(Of Object)(vCollection)))
     End Sub
 
     Public Sub AddRange(ByVal collection As System.Collections.Generic.IEnumerable(Of INTERFACEs.IPORT)()) Implements INTERFACEs.IPORTCollection.AddRange
-      MyBase.AddRange(collection)
+      For Each vItems As System.Collections.Generic.IEnumerable(Of INTERFACEs.IPORT) In collection
+        MyBase.AddRange(vItems)
+      Next
     End Sub
 
     ''' <summary>

@@ -33,7 +33,7 @@ Namespace Obsolete.Classes
         ''' <remarks>
         ''' </remarks>
         Public Sub New(ByVal vCollection As ICollection(Of IPORT))
-            MyBase.New(vCollection, GetType(IMPACPORTCollectionClass))
+            MyBase.New(If(vCollection Is Nothing, Nothing, New System.Collections.Generic.List(Of Object)(vCollection)))
         End Sub
 
 #End Region
@@ -46,7 +46,9 @@ Namespace Obsolete.Classes
         ''' <param name="collection"></param>
         ''' <remarks>Assign standard values to the parameter</remarks>
         Public Overloads Sub AddRange(ByVal collection() As IEnumerable(Of IPORT))
-            MyBase.AddRange(collection)
+            For Each vItems As IEnumerable(Of IPORT) In collection
+                MyBase.AddRange(vItems)
+            Next
         End Sub
 
         ''' <summary>

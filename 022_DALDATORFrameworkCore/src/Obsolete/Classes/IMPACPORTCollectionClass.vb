@@ -20,11 +20,13 @@ Namespace Obsolete.Classes
         End Sub
 
         Public Sub New(ByVal vCollection As ICollection(Of IPORT))
-            MyBase.New(vCollection, GetType(IMPACPORTCollectionClass))
+            MyBase.New(If(vCollection Is Nothing, Nothing, New System.Collections.Generic.List(Of Object)(vCollection)))
         End Sub
 
         Public Overloads Sub AddRange(ByVal collection() As IEnumerable(Of IPORT)) Implements IPORTCollection.AddRange
-            MyBase.AddRange(collection)
+            For Each vItems As IEnumerable(Of IPORT) In collection
+                MyBase.AddRange(vItems)
+            Next
         End Sub
 
         ''' <summary>
