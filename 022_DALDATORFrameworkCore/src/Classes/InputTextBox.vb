@@ -53,10 +53,10 @@ Namespace Classes
         End Function
 
         Public Overridable Sub SetValue(value As Single)
-            ' An equal value returns early without touching TempValue, so a pending typed value is
-            ' kept.
-            If _value = value Then Return
+            ' TempValue is always set, so a pending typed value is replaced even when the value is
+            ' equal; an equal value then returns without a _ValueChanged.
             SetTempValue(value)
+            If _value = value Then Return
             ' Storing TempValue rather than the argument leaves Value equal to TempValue, so
             ' AcceptRequired is false right after.
             _value = TempValue
