@@ -114,6 +114,7 @@ Namespace Classes
             _NameValueCollectionEx.Clear()
             _Name = Nothing
             _Culture = Nothing
+            _CultureInfo = Nothing
             _IsLoading = True
 
             Dim basepath As String = Nothing
@@ -209,9 +210,14 @@ Namespace Classes
                 End Select
 
                 ' The image file name is resolved against basepath. The bitmap is loaded only if
-                ' that file exists, and GDI+ keeps the file locked while the Bitmap lives.
+                ' that file exists, as a copy, so the file is not kept locked; else there is none.
                 Dim imgpath As String = DirectoryEx.CcDir(basepath) & [Get](Translate.LanguageImage, "")
-                If My.Computer.FileSystem.FileExists(imgpath) Then _Image = New Bitmap(imgpath)
+                _Image = Nothing
+                If My.Computer.FileSystem.FileExists(imgpath) Then
+                    Using src As New Bitmap(imgpath)
+                        _Image = New Bitmap(src)
+                    End Using
+                End If
 
             End Try
 
