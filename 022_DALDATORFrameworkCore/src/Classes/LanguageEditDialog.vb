@@ -50,10 +50,10 @@ Public Class LanguageEditDialog
 #Region "LanguageManager"
 
     ''' <summary>
-    ''' A language manager must be set before a file is loaded, because this handler uses it without
-    ''' a Nothing check.
+    ''' Without a language manager the load is canceled.
     ''' </summary>
     Private Sub _FileManager__FileLoad(ByVal sender As Object, ByVal e As EventArgs.FileCancelEventArgs) Handles _FileManager._FileLoad
+        If Me._LangaugeManager Is Nothing Then e.Cancel = True : Exit Sub
         Me._LangaugeManager.Close()
         Me._LangaugeManager.Load(e.FullFilename)
         Me._LangaugeManager.SelectLanguage()
@@ -77,6 +77,7 @@ Public Class LanguageEditDialog
     ''' </summary>
     Private Sub _FileManager__FileSave(ByVal sender As Object, ByVal e As EventArgs.FileCancelEventArgs) Handles _FileManager._FileSave
         Dim name, value As String
+        If Me._LangaugeManager Is Nothing OrElse Me._LangaugeManager.SelectedLanguage Is Nothing Then e.Cancel = True : Exit Sub
         For Each row As DataGridViewRow In Me._DataGridView.Rows
             name = CStr(row.Cells(0).Value)
             value = CStr(row.Cells(1).Value)
