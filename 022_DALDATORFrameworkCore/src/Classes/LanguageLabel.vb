@@ -46,7 +46,7 @@ Public Class LanguageLabel
     End Sub
 
     Public Sub SetLanguage(ByVal value As INTERFACEs.ILanguage)
-        If Me._Language Is value Then Exit Sub
+        If value IsNot Nothing AndAlso Me._Language Is value Then Exit Sub
         Me._Language = value
         If value Is Nothing Then
             Me.Text = String.Empty
