@@ -21,7 +21,7 @@ Public NotInheritable Class MemoryEx
 #End Region
 
 #Region "Kernel32.dll Members"
-    Private Declare Function SetProcessWorkingSetSize Lib "kernel32.dll" (process As IntPtr, minimumWorkingSetSize As Integer, maximumWorkingSetSize As Integer) As Integer
+    Private Declare Function SetProcessWorkingSetSize Lib "kernel32.dll" (process As IntPtr, minimumWorkingSetSize As IntPtr, maximumWorkingSetSize As IntPtr) As Integer
 #End Region
 
 #Region "Working with memory"
@@ -256,7 +256,7 @@ Public NotInheritable Class MemoryEx
         Collect()
         WaitForPendingFinalizers()
         If Environment.OSVersion.Platform = PlatformID.Win32NT Then
-            SetProcessWorkingSetSize(System.Diagnostics.Process.GetCurrentProcess().Handle, -1, -1)
+            SetProcessWorkingSetSize(System.Diagnostics.Process.GetCurrentProcess().Handle, New IntPtr(-1), New IntPtr(-1))
         End If
     End Sub
 
