@@ -40,11 +40,12 @@ Namespace Classes
         End Sub
 
         ''' <summary>
-        ''' Scans every key in turn, so each Add and Set costs time in proportion to Count.
+        ''' Scans every key in turn, ignoring letter case as the base collection does, so each Add
+        ''' and Set costs time in proportion to Count.
         ''' </summary>
         Public Function Contains(name As String) As Boolean
             For Each key As String In Keys
-                If key = name Then
+                If String.Equals(key, name, StringComparison.InvariantCultureIgnoreCase) Then
                     Return True
                 End If
             Next key
