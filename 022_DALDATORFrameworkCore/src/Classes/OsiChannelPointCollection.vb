@@ -96,15 +96,14 @@ Namespace Classes
         ''' is returned, uncached and without X renumbering.
         ''' </summary>
         Public Shadows Function ToArray(ByVal iStart As Integer, ByVal iEnd As Integer, ByVal rangeXstepped As Boolean, ByVal rangeXcounted As Boolean, ByVal rangeXshift As Double) As Structures.OsiPointF()
-            If iStart < 0 Then iStart = 0
-            If iEnd > Me.Count - 1 Then iEnd = Me.Count - 1
-
             If iStart > iEnd Then
                 Dim itemp As Integer = iStart
                 iStart = iEnd
                 iEnd = itemp
             ElseIf iStart = iEnd Then
             End If
+            If iStart < 0 Then iStart = 0
+            If iEnd > Me.Count - 1 Then iEnd = Me.Count - 1
 
             If Me.Count > 1 Then
 
