@@ -115,6 +115,7 @@ Namespace Classes
             _penArray = penArray
             _uniqueArray = uniqueArray
             _sampleCount = sampleCount
+            _pointMarked = pointMarked
             _tabpageSettings = tabpageSettings
             _rangeXgridCount = rangeXgridCount
             _rangeXgridHistoryBoardCount = rangeXgridHistoryBoardCount
