@@ -31,8 +31,9 @@ Namespace Classes
    Me.New(fullFilename, Color.Empty)
   End Sub
   Public Sub New(fullFilename As String, textEndColor As Color)
-   ' Wraps the icon in a new Bitmap, so each instance holds a bitmap of its own.
-   Me.New(fullFilename, textEndColor, New Bitmap(My.Resources.Viewer_16))
+   ' The Viewer_16 resource returns a new Bitmap on each access, so each instance holds a bitmap
+   ' of its own.
+   Me.New(fullFilename, textEndColor, My.Resources.Viewer_16)
   End Sub
   Public Sub New(fullFilename As String, textEndColor As Color, image As Bitmap)
    Me.New(fullFilename, textEndColor, image, True)
