@@ -64,7 +64,10 @@ Public Class Pause
 
                 ' Checked again because Paused or PauseChanged handlers may already have resumed.
                 If (PauseRequired) Then
-                    _autoResetEvent.WaitOne()
+                    ' When SetPaused(False) already dropped the event, there is nothing to wait for
+                    ' and the resume events follow.
+                    Dim waitEvent As AutoResetEvent = _autoResetEvent
+                    If waitEvent IsNot Nothing Then waitEvent.WaitOne()
                     _pauseEnabled = False
                     OnPauseChanged(EventArgs.Empty)
                     OnPauseEnd(EventArgs.Empty)
