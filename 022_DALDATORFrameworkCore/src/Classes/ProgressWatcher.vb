@@ -129,7 +129,9 @@ Public Class ProgressWatcher
             If (_MaxFolderSize = Nothing) Then
                 percentage = 0
             Else
-                percentage = ((DirectoryEx.GetDirSize(_Watchfolder.Path, 0) / _MaxFolderSize) * 100)
+                Dim watcher As System.IO.FileSystemWatcher = _Watchfolder
+                If watcher Is Nothing Then Return False
+                percentage = ((DirectoryEx.GetDirSize(watcher.Path, 0) / _MaxFolderSize) * 100)
             End If
 
         ElseIf (_MaxFilesCount > -1) Then
