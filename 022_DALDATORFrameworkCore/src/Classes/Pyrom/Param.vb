@@ -418,6 +418,8 @@ Namespace Classes.Pyrom
             Catch ex As Exception : BaseClass.SetError(ex, True)
             End Try
 
+            _vDeviceImpl = Nothing
+
             BaseClass.Dispose()
         End Sub
 #End Region
