@@ -16,7 +16,7 @@ Namespace Classes.Pyrom
 
         Sub New(vDeviceImpl As IDevice)
             MyBase.New(vDeviceImpl, ParamName.TemperatureSubRange, ParamGroup.PyromFunc)
-            BaseClass.SetClassType(GetType(TemperatureRange))
+            BaseClass.SetClassType(GetType(TemperatureSubRange))
         End Sub
 
         Protected Overrides ReadOnly Property DoAvailable As Boolean
