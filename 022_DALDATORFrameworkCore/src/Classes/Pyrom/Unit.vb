@@ -11,7 +11,7 @@ Namespace Classes.Pyrom
 
         Sub New(vDeviceImpl As IDevice)
             MyBase.New(vDeviceImpl, ParamName.Unit, ParamGroup.PyromFunc)
-            Me.BaseClass.SetClassType(GetType(Temperature))
+            Me.BaseClass.SetClassType(GetType(Unit))
         End Sub
 
         Protected Overrides ReadOnly Property DoAvailable As Boolean
