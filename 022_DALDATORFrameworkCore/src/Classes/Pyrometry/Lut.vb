@@ -60,12 +60,18 @@ Namespace Classes.Pyrometry
                                  ByRef vKa As Double, ByRef vKb As Double, ByRef vKc As Double, ByRef vKd As Double, _
                                  ByRef vMaxError As Double, ByVal vMode As Enums.LutCalMode)
             Dim Tmp As Integer = CalABCD(vSIn, vTIn, vKa, vKb, vKc, vKd, vMaxError)
+            ' The table ends at the last point CalABCD accepted: rejected points after it are
+            ' skipped, so a rejected point in the middle does not cut the table short.
+            Dim Last As Integer = vSIn.Length - 1
+            Do While Last > 0 AndAlso (vSIn(Last) = vTIn(Last) OrElse vTIn(Last) <= vTIn(Last - 1))
+                Last -= 1
+            Loop
 
             Dim UpperBound As Integer
             If vMode = Enums.LutCalMode.SDepT Then
-                UpperBound = vTIn(Tmp - 1) 'Max Temp
+                UpperBound = vTIn(Last) 'Max Temp
             Else
-                UpperBound = vSIn(Tmp - 1) 'Max Signal
+                UpperBound = vSIn(Last) 'Max Signal
             End If
 
 
@@ -139,8 +145,8 @@ Namespace Classes.Pyrometry
 
             Dim L As Integer = 0
 
-            ' This loop only counts pairs whose signal differs from the temperature and whose
-            ' temperature exceeds the previous entry.
+            ' This loop counts pairs whose signal differs from the temperature and whose
+            ' temperature exceeds the previous entry; only these pairs are fitted below.
             For I = 0 To N - 1
                 If vSIn(I) <> vTIn(I) Then
                     ' Skip over any data points for which SIn = TIn 
@@ -159,10 +165,14 @@ Namespace Classes.Pyrometry
             ReDim U(N), S(N), T(N)
 
 
-            ' U holds signals and S holds temperatures.
-            For I = 1 To N ' Reduce arrays U, S and T, starting at 1 so code agrees with notes. 
-                U(I) = vSIn(I - 1)
-                S(I) = vTIn(I - 1)
+            ' U holds signals and S holds temperatures of the accepted pairs.
+            L = 0
+            For I = 0 To vSIn.Length - 1 ' Reduce arrays U, S and T, starting at 1 so code agrees with notes. 
+                If vSIn(I) <> vTIn(I) AndAlso (I = 0 OrElse vTIn(I) > vTIn(I - 1)) Then
+                    L += 1
+                    U(L) = vSIn(I)
+                    S(L) = vTIn(I)
+                End If
             Next
 
             ' :::::: Initialize Variables. ::::::
@@ -245,8 +255,8 @@ Namespace Classes.Pyrometry
 
             Loop  ' ::::::::::::::: END OF OUTER do loop :::::::::::::
 
-            ' The signed comparison picks one error, which is then made absolute and scaled by 10.
-            If E1 > E2 Then
+            ' The larger error by magnitude is made absolute and scaled by 10.
+            If Math.Abs(E1) > Math.Abs(E2) Then
                 vMaxError = Math.Abs(E1) * 10
             Else
                 vMaxError = Math.Abs(E2) * 10
