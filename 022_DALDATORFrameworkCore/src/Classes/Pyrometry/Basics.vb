@@ -127,6 +127,8 @@ Public Class Basics
 
     ''' <summary>
     ''' The coefficients and vMaxError come back through the ByRef arguments filled by Lut.CalABCD.
+    ''' Lut.CalABCD returns the accepted point count (it throws on bad samples), which maps to 1 for
+    ''' valid coefficients.
     ''' </summary>
     Public Shared Function CalABCD(ByVal vSIn() As Double, ByVal vTIn() As Double,
                                     ByRef vKa As Double,
@@ -134,7 +136,7 @@ Public Class Basics
                                     ByRef vKc As Double,
                                     ByRef vKd As Double,
                                     ByRef vMaxError As Double) As Integer
-        Lut.CalABCD(vSIn, vTIn, vKa, vKb, vKc, vKd, vMaxError)
+        Return If(Lut.CalABCD(vSIn, vTIn, vKa, vKb, vKc, vKd, vMaxError) > 0, 1, 0)
     End Function
 
 
