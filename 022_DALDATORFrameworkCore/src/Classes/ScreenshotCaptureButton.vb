@@ -121,6 +121,7 @@ Public Class ScreenshotCaptureButton
 
 						CType(vCaptureImg, Bitmap).Dispose()
 						h.Dispose()
+						cursorImg.Dispose()
 					End If
 				End With
 
