@@ -61,13 +61,14 @@ Namespace Classes
 
 #Region " Private methods "
         Private Sub StartTask()
-            ' IsRunning is False before Start and after DoTask returns. It stays True if DoTask
-            ' throws.
+            ' IsRunning is False before Start and after DoTask ends, also when DoTask throws.
             _IsRunning = True
 
-            DoTask()
-
-            _IsRunning = False
+            Try
+                DoTask()
+            Finally
+                _IsRunning = False
+            End Try
         End Sub
 #End Region
 
