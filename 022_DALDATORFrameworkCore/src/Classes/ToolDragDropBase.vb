@@ -17,7 +17,8 @@ Namespace Classes
     ''' </summary>
     Friend WithEvents _container As Control
     ''' <summary>
-    ''' The AllowDrop value the container had before the constructor set it to True.
+    ''' The AllowDrop value the container had before the constructor set it to True; Dispose
+    ''' restores it.
     ''' </summary>
     Friend _AllowDrop_Backup As Boolean
 
@@ -48,6 +49,7 @@ Namespace Classes
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
       If Not _IsDisposed Then
         If disposing Then
+          If _container IsNot Nothing Then _container.AllowDrop = _AllowDrop_Backup
           _container = Nothing
         End If
       End If
