@@ -30,7 +30,7 @@ Public Class ToolKeyboardFile
                 Me.FileManager.SaveFile(Nothing)
 
             Case Keys.Control Or Keys.Shift Or Keys.S
-                Me.FileManager.SaveFile(Nothing)
+                Me.FileManager.SaveFileAs(CType(Nothing, IWin32Window))
 
             Case Keys.Control Or Keys.N
                 Me.FileManager.NewFile(Nothing, True)
