@@ -8,18 +8,18 @@ Namespace Classes
     Inherits ToolStripSeparator
 
     ''' <summary>
-    ''' MyBase.OnPaint is not called, so only this drawing shows: a line along the top of the clip
-    ''' rectangle and a 23-pixel-wide strip at its left edge.
+    ''' MyBase.OnPaint is not called, so only this drawing shows: a line along the top of the item
+    ''' and a 23-pixel-wide strip at its left edge.
     ''' </summary>
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
-      Dim vLeft As Integer = e.ClipRectangle.Left
-      Dim vTop As Integer = e.ClipRectangle.Top
-      Dim vRight As Integer = e.ClipRectangle.Right
+      Dim vLeft As Integer = 0
+      Dim vTop As Integer = 0
+      Dim vRight As Integer = Me.Width
       Dim vBottom As Integer = vTop
 
       e.Graphics.DrawLine(Pens.LightBlue, vLeft, vTop, vRight, vBottom)
 
-      e.Graphics.FillRectangle(Brushes.LightBlue, New Rectangle(vLeft, vTop, 23, e.ClipRectangle.Height))
+      e.Graphics.FillRectangle(Brushes.LightBlue, New Rectangle(vLeft, vTop, 23, Me.Height))
     End Sub
 
   End Class
