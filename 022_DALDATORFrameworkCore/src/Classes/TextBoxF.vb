@@ -202,7 +202,7 @@ Public Class TextBoxInput
     ''' AcceptButton Is Me check stops the call from bouncing back.
     ''' </summary>
     Public Overloads Sub SetAcceptButton(ByVal value As TextBoxInputAcceptButton)
-        If _AcceptButton IsNot Nothing AndAlso value Is Nothing Then _AcceptButton.SetTextBoxInput(Nothing)
+        If _AcceptButton IsNot Nothing AndAlso _AcceptButton IsNot value Then _AcceptButton.SetTextBoxInput(Nothing)
         _AcceptButton = value
         If value Is Nothing Then Exit Sub
         _AcceptButton.SetTextBoxInput(Me)
@@ -210,7 +210,7 @@ Public Class TextBoxInput
 
     
     Public Overloads Sub SetCancelButton(ByVal value As TextBoxInputCancelButton)
-        If _CancelButton IsNot Nothing AndAlso value Is Nothing Then _CancelButton.SetTextBoxInput(Nothing)
+        If _CancelButton IsNot Nothing AndAlso _CancelButton IsNot value Then _CancelButton.SetTextBoxInput(Nothing)
         _CancelButton = value
         If value Is Nothing Then Exit Sub
         _CancelButton.SetTextBoxInput(Me)
@@ -222,7 +222,7 @@ Public Class TextBoxInput
     ''' </summary>
     Public Overloads Sub SetFocusControl(ByVal value As Control)
         If TypeOf _FocusControl Is TextBoxInputFocusButton Then
-            If _FocusControl IsNot Nothing AndAlso value Is Nothing Then
+            If _FocusControl IsNot Nothing AndAlso _FocusControl IsNot value Then
                 DirectCast(_FocusControl, TextBoxInputFocusButton).SetTextBoxInput(Nothing)
             End If
         End If
