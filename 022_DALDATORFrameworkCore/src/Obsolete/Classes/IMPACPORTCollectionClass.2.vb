@@ -90,11 +90,11 @@ Public Class IMPACPORTCollectionClass
     ''' </summary>
     Public Overloads Sub Remove(ByVal vPORT As IPORT) Implements IPORTCollection.Remove
 
-        ' An empty collection raises no event, and SelectedPORT is left as is even if that port is
-        ' removed.
+        ' An empty collection raises no event; removing the selected port clears SelectedPORT.
         If Not IsEmpty Then
 
             MyBase.Remove(vPORT)
+            If _vSelectedPORT Is vPORT Then _vSelectedPORT = Nothing
 
             OnPORTRemoved(New PORTEventArgs(vPORT))
 

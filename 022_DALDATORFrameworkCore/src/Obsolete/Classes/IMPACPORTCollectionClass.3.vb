@@ -59,6 +59,7 @@ Namespace Obsolete.Classes
       ' An empty collection is left alone and raises no event.
       If IsEmpty Then Exit Sub
       MyBase.Remove(vPORT)
+      If _vSelectedPORT Is vPORT Then _vSelectedPORT = Nothing
       OnPORTRemoved(New EventArgs.PORTEventArgs(vPORT))
     End Sub
 

@@ -94,9 +94,10 @@ Namespace Obsolete.Classes
         ''' <param name="vPORT">PORT object to be removed</param>
         Public Overloads Sub Remove(ByVal vPORT As IPORT) Implements IPORTCollection.Remove
             ' On an empty collection no removed event is raised. Otherwise the event is raised
-            ' after the base removal. SelectedPORT is left unchanged here.
+            ' after the base removal. Removing the selected port clears SelectedPORT.
             If IsEmpty Then Exit Sub
             MyBase.Remove(vPORT)
+            If _vSelectedPORT Is vPORT Then _vSelectedPORT = Nothing
             OnPORTRemoved(New PORTEventArgs(vPORT))
         End Sub
 

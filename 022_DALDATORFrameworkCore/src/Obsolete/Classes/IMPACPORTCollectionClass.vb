@@ -59,6 +59,7 @@ Namespace Obsolete.Classes
             If Me.IsEmpty = True Then Exit Sub
 
             MyBase.Remove(vPORT)
+            If _vSelectedPORT Is vPORT Then _vSelectedPORT = Nothing
             Me.OnPORTRemoved(New PORTEventArgs(vPORT))
         End Sub
 
