@@ -994,7 +994,7 @@ Namespace DALDATOR.Framework.Core.Classes
         ' automatic.
         Return New Structures.ScalingData( _
                 0, Me.RangeX, Me.RangeX, Me.RangeXunit, Me.RangeXgridCount, _
-                CInt(Me.RangeXgridUserStep), Me.RangeXforeColor, Me.RangeXbackColor, Me.RangeXstartDate, _
+                Me.RangeXgridUserStep, Me.RangeXforeColor, Me.RangeXbackColor, Me.RangeXstartDate, _
                 Me.RangeXreversed, Me.RangeXtextAlign, Me.RangeXticksOption, Me.RangeXtext, _
                 RangeXdisplayFormat, False)
 
@@ -1014,7 +1014,7 @@ Namespace DALDATOR.Framework.Core.Classes
       Get
         ' Grid count and step read as 0 here while the Y axis is automatic, and the range is
         ' already reversed if the flag is set.
-        Return New Structures.ScalingData(0, Me.RangeY, Me.RangeY, Me.RangeYunit, Me.RangeYgridCount, CInt(Me.RangeYgridUserStep), _
+        Return New Structures.ScalingData(0, Me.RangeY, Me.RangeY, Me.RangeYunit, Me.RangeYgridCount, Me.RangeYgridUserStep, _
                 Me.RangeYforeColor, Me.RangeYbackColor, Me.RangeYstartDate, Me.RangeYreversed, _
                 Me.RangeYtextAlign, Me.RangeYticksOption, Me.RangeYtext, Me.RangeYdisplayFormat, False)
       End Get

@@ -10,7 +10,7 @@ Public Structure ScalingData
     ''' text and rangeXdisplayFormat are adjacent String parameters, so swapping them compiles
     ''' without error. Check the argument order at call sites.
     ''' </summary>
-    Public Sub New(ByVal shift As Double, ByVal range As RangeF, ByVal rangeZoom As RangeF, ByVal unit As String, ByVal gridCount As Integer, ByVal gridUserStep As Integer, ByVal foreColor As Color, ByVal backColor As Color, ByVal startDate As Date, ByVal reversed As Boolean, ByVal textAlign As ContentAlignment, ByVal ticksOption As DALDATOR.Framework.Core.Enums.ScalingTickOption, ByVal text As String, ByVal rangeXdisplayFormat As String, ByVal counted As Boolean)
+    Public Sub New(ByVal shift As Double, ByVal range As RangeF, ByVal rangeZoom As RangeF, ByVal unit As String, ByVal gridCount As Integer, ByVal gridUserStep As Double, ByVal foreColor As Color, ByVal backColor As Color, ByVal startDate As Date, ByVal reversed As Boolean, ByVal textAlign As ContentAlignment, ByVal ticksOption As DALDATOR.Framework.Core.Enums.ScalingTickOption, ByVal text As String, ByVal rangeXdisplayFormat As String, ByVal counted As Boolean)
         Me.Shift = shift
         Me.Range = range
         Me.RangeZoom = rangeZoom
@@ -33,7 +33,7 @@ Public Structure ScalingData
     Public RangeZoom As RangeF
     Public Unit As String
     Public GridCount As Integer
-    Public GridUserStep As Integer
+    Public GridUserStep As Double
     Public ForeColor As Color
     Public BackColor As Color
     Public StartDate As Date
