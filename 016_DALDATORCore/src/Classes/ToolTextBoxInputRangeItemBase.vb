@@ -37,24 +37,22 @@ Public MustInherit Class ToolTextBoxInputRangeItemBase
 
     Public Overrides Function Accept() As Boolean
         If ToolTextBoxInputRangeItemBase._ForceRangeAccept Then Return MyBase.Accept
-        Dim vMin As ToolTextBoxInputRangeItemBase = Me.Get_Min()
-        Dim vMax As ToolTextBoxInputRangeItemBase = Me.Get_Max()
-        ' As in the base, True only when a pending edit is taken; a min above the max cancels both.
-        Dim committed As Boolean = Not (vMin.BackgroundValue > vMax.BackgroundValue) AndAlso (vMin.AcceptRequired OrElse vMax.AcceptRequired)
-        ToolTextBoxInputRangeItemBase.HandleRangeAccept(vMin, vMax)
-        Return committed
+        Return ToolTextBoxInputRangeItemBase.HandleRangeAccept(Me.Get_Min(), Me.Get_Max())
     End Function
-    Friend Shared Sub HandleRangeAccept(ByVal vMin As ToolTextBoxInputRangeItemBase, ByVal vMax As ToolTextBoxInputRangeItemBase)
+    ''' <summary>
+    ''' As the base Accept, True only when a pending edit is taken; a min above the max cancels both.
+    ''' </summary>
+    Friend Shared Function HandleRangeAccept(ByVal vMin As ToolTextBoxInputRangeItemBase, ByVal vMax As ToolTextBoxInputRangeItemBase) As Boolean
         ToolTextBoxInputRangeItemBase._ForceRangeAccept = True
         Try
             ' A pending min above the pending max cancels both edits.
             If vMin.BackgroundValue > vMax.BackgroundValue Then
                 vMin.Cancel()
                 vMax.Cancel()
-                Return
+                Return False
             End If
 
-            If vMin.AcceptRequired = False AndAlso vMax.AcceptRequired = False Then Return
+            If vMin.AcceptRequired = False AndAlso vMax.AcceptRequired = False Then Return False
 
             'only one is changed
 
@@ -63,13 +61,13 @@ Public MustInherit Class ToolTextBoxInputRangeItemBase
                 ' range depends on max.
                 vMax.Accept()
                 vMin.SetState_Range()
-                Return
+                Return True
             End If
 
             If vMax.AcceptRequired = False Then
                 vMin.Accept()
                 vMax.SetState_Range()
-                Return
+                Return True
             End If
 
             'both are changed
@@ -82,7 +80,7 @@ Public MustInherit Class ToolTextBoxInputRangeItemBase
                 vMax.SetState_Range() 'set x.min minor equally x.max
                 vMax.Accept() 'accept  x.max with uncheck-able x.min
                 vMin.SetState_Range() 'set x.max greater equally x.min
-                Return
+                Return True
             End If
 
             'MIN is between MAX.RANGE
@@ -93,13 +91,14 @@ Public MustInherit Class ToolTextBoxInputRangeItemBase
                 vMin.SetState_Range() 'set x.max greater equally x.min
                 vMin.Accept() 'accept  x.min with uncheck-able x.max
                 vMax.SetState_Range() 'set x.min minor equally x.max
-                Return
+                Return True
             End If
             'none is 
             vMin.Accept()
             vMax.Accept()
             vMin.SetState_Range()
             vMax.SetState_Range()
+            Return True
         Catch ex As Exception
             Throw ex
         Finally
@@ -107,7 +106,7 @@ Public MustInherit Class ToolTextBoxInputRangeItemBase
             ToolTextBoxInputRangeItemBase._ForceRangeAccept = False
         End Try
 
-    End Sub
+    End Function
 #End Region 'FUNCTIONEs
 
 End Class 'ToolTextBoxInputRangeItemBase
