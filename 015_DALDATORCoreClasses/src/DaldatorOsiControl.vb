@@ -130,8 +130,6 @@ Partial Public Class DaldatorOsiControl
 
         OsiOpenData.Delete(_offlineData)
         OsiOpenData.Delete(_onlineData)
-        _offlineData = Nothing
-        _onlineData = Nothing
     End Sub
 
     ''<summary>
