@@ -92,24 +92,13 @@ Partial Public Class Basics : Inherits DALDATOR.Core.Classes.Pyrometry.Basics
     End Function
 
     Public Shared Sub Sleepµs(ByVal µs As Integer)
-        Dim microWatch As Stopwatch
-        Dim microTicks As Long
-        Dim lastMicroseconds As Integer
         If µs <= 0 Then Return
-        If microWatch Is Nothing Then
-            microWatch = New Stopwatch()
-        End If
 
-        ' The tick count is computed for the requested duration. The stopwatch and cache are
-        ' local to each call.
-        If lastMicroseconds <> µs Then
-            lastMicroseconds = µs
-            ' Example: with a frequency of 10,000,000 ticks per second, 250 µs gives 2500 ticks.
-            microTicks = CLng(µs * Stopwatch.Frequency / 1000000.0)
-        End If
-
-        microWatch.Reset()
-        microWatch.Start()
+        ' The stopwatch and the tick count are local to each call, so concurrent callers each
+        ' wait their own time. Example: with a frequency of 10,000,000 ticks per second, 250 µs
+        ' gives 2500 ticks.
+        Dim microTicks As Long = CLng(µs * Stopwatch.Frequency / 1000000.0)
+        Dim microWatch As Stopwatch = Stopwatch.StartNew()
         ' This loop spins on the calling thread and keeps a CPU core busy for the whole wait
         ' instead of yielding.
         While microWatch.ElapsedTicks < microTicks
@@ -118,22 +107,11 @@ Partial Public Class Basics : Inherits DALDATOR.Core.Classes.Pyrometry.Basics
     End Sub
 
     Public Shared Function Sleep(ByVal ms As Integer) As Long
-        Dim milliWatch As Stopwatch
-        Dim milliTicks As Long
-        Dim lastMilliseconds As Integer
         ' A zero or negative duration returns 0 without starting the stopwatch.
         If ms <= 0 Then Return 0
-        If milliWatch Is Nothing Then
-            milliWatch = New Stopwatch()
-        End If
 
-        If lastMilliseconds <> ms Then
-            lastMilliseconds = ms
-            milliTicks = CLng(ms * Stopwatch.Frequency / 1000)
-        End If
-
-        milliWatch.Reset()
-        milliWatch.Start()
+        Dim milliTicks As Long = CLng(ms * Stopwatch.Frequency / 1000)
+        Dim milliWatch As Stopwatch = Stopwatch.StartNew()
         While milliWatch.ElapsedTicks < milliTicks
         End While
         milliWatch.Stop()
