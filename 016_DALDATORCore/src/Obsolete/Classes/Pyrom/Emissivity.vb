@@ -19,8 +19,7 @@ Namespace Obsolete.Classes.Pyrom
         ''' DoWriteRange stores here, not into the base range.
         ''' </summary>
         Private _vRange As Structures.Range
-        Private _value As Integer
-        Private _lastValue As Object
+        Private _value As Object
 
 #End Region
 
@@ -59,14 +58,14 @@ Namespace Obsolete.Classes.Pyrom
             Select Case vResult.Result
                 Case Core.Enums.CHECKRESULT.Ok
                     ' The answer is divided by 10, so an answer of "950" gives 95.
-                    _lastValue = Val(vResult.Answer / 10)
-                    Return _lastValue
+                    _value = Val(vResult.Answer / 10)
+                    Return _value
                 Case Core.Enums.CHECKRESULT.Err
                     ' -1 is returned as a value, so the base caches it and raises a change event.
-                    _lastValue = -1
+                    _value = -1
                     Return -1
                 Case Else 'Enums.CHECKRESULT.Undefined
-                    Return _lastValue
+                    Return _value
             End Select
         End Function
 
@@ -87,7 +86,7 @@ Namespace Obsolete.Classes.Pyrom
                 Case Core.Enums.CHECKRESULT.Err
                     Throw New Exception("Error writting value")
             End Select
-            _lastValue = vWritten
+            _value = vWritten
         End Sub
 
 #End Region
