@@ -69,13 +69,14 @@ Namespace Shell32
                 Using zip = ZipFile.Open(_path, ZipArchiveMode.Update)
                     If Directory.Exists(itemPath) Then
                         Dim root = IO.Path.GetFileName(itemPath.TrimEnd(IO.Path.DirectorySeparatorChar))
+                        Dim entryName = Function(p As String) root & "/" & p.Substring(itemPath.TrimEnd(IO.Path.DirectorySeparatorChar).Length + 1).Replace(IO.Path.DirectorySeparatorChar, "/"c)
                         For Each f In Directory.GetFiles(itemPath, "*", SearchOption.AllDirectories)
-                            zip.CreateEntryFromFile(f, root & "/" & f.Substring(itemPath.TrimEnd(IO.Path.DirectorySeparatorChar).Length + 1).Replace(IO.Path.DirectorySeparatorChar, "/"c))
+                            zip.CreateEntryFromFile(f, entryName(f))
                         Next
                         ' Empty folders are kept as folder entries, as the shell keeps them.
                         For Each d In Directory.GetDirectories(itemPath, "*", SearchOption.AllDirectories)
                             If Directory.GetFileSystemEntries(d).Length = 0 Then
-                                zip.CreateEntry(root & "/" & d.Substring(itemPath.TrimEnd(IO.Path.DirectorySeparatorChar).Length + 1).Replace(IO.Path.DirectorySeparatorChar, "/"c) & "/")
+                                zip.CreateEntry(entryName(d) & "/")
                             End If
                         Next
                     Else
