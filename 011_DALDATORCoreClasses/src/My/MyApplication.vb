@@ -44,30 +44,24 @@ Namespace My
     ''' created and its embedded libraries are first needed.
     ''' </summary>
     Private WithEvents MyDomain As AppDomain = AppDomain.CurrentDomain
-    Private coreAssembly As Reflection.Assembly
-    Private deviceManagerAssembly As Reflection.Assembly
-    Private shell32Assembly As Reflection.Assembly
-    Private wuApiLibAssembly As Reflection.Assembly
+    Private ReadOnly loadedAssemblies As New Dictionary(Of String, Reflection.Assembly)(StringComparer.OrdinalIgnoreCase)
     ''' <summary>
     ''' Raised only when normal probing fails. The requested name is matched by simple name and loaded
     ''' once from embedded bytes; any other name returns Nothing and the load fails as usual.
     ''' </summary>
     Private Function MyDomain_AssemblyResolve(sender As Object, args As System.ResolveEventArgs) As Reflection.Assembly Handles MyDomain.AssemblyResolve
-      If String.Equals(New AssemblyName(args.Name).Name, "DALDATOR.Core", StringComparison.OrdinalIgnoreCase) Then
-        If coreAssembly Is Nothing Then coreAssembly = [Assembly].Load(My.Resources.Resources.DALDATOR_Core)
-        Return coreAssembly
-      ElseIf String.Equals(New AssemblyName(args.Name).Name, "Interop.Shell32", StringComparison.OrdinalIgnoreCase) Then
-        If shell32Assembly Is Nothing Then shell32Assembly = [Assembly].Load(My.Resources.Resources.Interop_Shell32)
-        Return shell32Assembly
-      ElseIf String.Equals(New AssemblyName(args.Name).Name, "Interop.WUApiLib", StringComparison.OrdinalIgnoreCase) Then
-        If wuApiLibAssembly Is Nothing Then wuApiLibAssembly = [Assembly].Load(My.Resources.Resources.Interop_WUApiLib)
-        Return wuApiLibAssembly
-      ElseIf String.Equals(New AssemblyName(args.Name).Name, "DALDATOR.DeviceManager", StringComparison.OrdinalIgnoreCase) Then
-        If deviceManagerAssembly Is Nothing Then deviceManagerAssembly = [Assembly].Load(My.Resources.Resources.DALDATOR_DeviceManager)
-        Return deviceManagerAssembly
-      Else
-        Return Nothing
-      End If
+      Dim name As String = New AssemblyName(args.Name).Name
+      Dim loaded As Reflection.Assembly = Nothing
+      If loadedAssemblies.TryGetValue(name, loaded) Then Return loaded
+      Select Case name.ToUpperInvariant()
+        Case "DALDATOR.CORE" : loaded = [Assembly].Load(My.Resources.Resources.DALDATOR_Core)
+        Case "INTEROP.SHELL32" : loaded = [Assembly].Load(My.Resources.Resources.Interop_Shell32)
+        Case "INTEROP.WUAPILIB" : loaded = [Assembly].Load(My.Resources.Resources.Interop_WUApiLib)
+        Case "DALDATOR.DEVICEMANAGER" : loaded = [Assembly].Load(My.Resources.Resources.DALDATOR_DeviceManager)
+        Case Else : Return Nothing
+      End Select
+      loadedAssemblies(name) = loaded
+      Return loaded
     End Function
 
   End Class
