@@ -187,6 +187,7 @@ Partial Public MustInherit Class ExeWrapper
         If Me._runCommandIsRunning Then Return Nothing
 
         Me._runCommandIsRunning = True
+        Try
 
         If Common.DeviceManager.Properties.DeviceManger.IsDesignMode Then
             Return Nothing
@@ -205,7 +206,10 @@ Partial Public MustInherit Class ExeWrapper
             Me._isBusy = True
             ' A positive timeout bounds the wait in milliseconds.
             If timeOut > 0 Then
-                Me.WaitForExit(timeOut)
+                If Not Me.WaitForExit(timeOut) Then
+                    Me.Kill()
+                    Me.WaitForExit()
+                End If
             Else
                 Me.WaitForExit()
             End If
@@ -223,14 +227,14 @@ Partial Public MustInherit Class ExeWrapper
         Common.DeviceManager.Functions.DeviceManger.WriteLine(Common.DeviceManager.Functions.DeviceManger.StudySubject.wrapperCommands, s)
 
         Me.OnProcessCompleted(New EventArgs.ExeWrapperProcessCompletedEventArgs(Me._T, wrapperCommand, argument, Me.Response))
-        Me._runCommandIsRunning = False
-
-
         ' Cleared after the completed event, so a later call that sets no device does not report
         ' this one as sender.
         Me._T = Nothing
 
         Return Me.Response
+        Finally
+            Me._runCommandIsRunning = False
+        End Try
     End Function
 
     ''' <summary>
