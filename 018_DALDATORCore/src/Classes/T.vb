@@ -21,12 +21,12 @@ Partial Public MustInherit Class T
 	Public Event _FindSolutionEnd As INTERFACEs.IT._FindSolutionEndEventHandler Implements INTERFACEs.IT._FindSolutionEnd
 	Protected Overridable Sub OnFindSolutionEnd(ByVal sender As Object, ByVal e As EventArgs.TFindSolutionEventArgs)
 		If Me.IsDisposed Then Return
-		_isBusy__findSolution = False
+		' The args are compared by ID (DeviceManager.FindSolution ends its run with new args of the
+		' same ID), so ending a nested run leaves the outer run busy and its args in place.
+		If _findSolutionBegin__e Is Nothing OrElse _findSolutionBegin__e.ID = e.ID Then _isBusy__findSolution = False
 		CType(Me.DeviceManager, Classes.DeviceManager).setStateThread__end(e.ID)
 
-		' The args are compared by reference, so ending a nested run leaves the outer run's args
-		' in place.
-		If _findSolutionBegin__e Is e Then _findSolutionBegin__e = Nothing
+		If _findSolutionBegin__e IsNot Nothing AndAlso _findSolutionBegin__e.ID = e.ID Then _findSolutionBegin__e = Nothing
 		RaiseEvent _FindSolutionEnd(Me, e)
 	End Sub
 
@@ -91,7 +91,7 @@ Partial Public MustInherit Class T
 				End If
 			Next
 		Catch ex As Exception
-
+			Return Enums.FindSolutionResult.Cancel
 		End Try
 		Return Enums.FindSolutionResult.NextStep
 	End Function
@@ -333,6 +333,8 @@ restartDispose:
 					invoke(AddressOf item.Dispose)
 					If itemCount <> CType(ContextMenu, System.Windows.Forms.ToolStrip).Items.Count Then GoTo restartDispose
 				Next
+				invoke(AddressOf _contextMenu.Dispose)
+				_contextMenu = Nothing
 			End If
 			' Clearing the WithEvents field also detaches the LanguageChanged and Refreshed
 			' handlers.
