@@ -217,6 +217,9 @@ Namespace Classes
                                 Exit While
 NEXTMENUITEM:
                             End While
+
+                            ObjectEx.Dispose(_contextMenu)
+                            _contextMenu = Nothing
                         End If
 
                         disposeNotification()
@@ -311,8 +314,8 @@ NEXTMENUITEM:
         Public ReadOnly Property IsBusy As Boolean Implements INTERFACEs.ITCollection.IsBusy
             Get
                 If _isBusy__refreshing Then Return True
-                ' Requires NotificationsObject to be set. Dispose sets it to Nothing.
-                If NotificationsObject.IsBusy Then Return True
+                ' NotificationsObject is skipped when it is Nothing. Dispose sets it to Nothing.
+                If Not NotificationsObject Is Nothing AndAlso NotificationsObject.IsBusy Then Return True
 
                 ' Enumerates the list itself, not a Copy.
                 For Each oItem As T In Me
