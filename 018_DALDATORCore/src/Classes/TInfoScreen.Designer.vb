@@ -4,8 +4,6 @@ Namespace Classes
 
 #Region "Dispose"
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
-      MyBase.Dispose(disposing)
-
       For Each ctrl As Control In Me.Controls()
         If TypeOf ctrl Is Label Then
           '3.Release resources for all imaged labels
@@ -15,6 +13,8 @@ Namespace Classes
       ''2. Release resources for the tooltip
       ObjectEx.Dispose(Me._toolTip)
       Me._toolTip = Nothing
+
+      MyBase.Dispose(disposing)
     End Sub
 #End Region 'Dispose
 
