@@ -121,6 +121,11 @@ Namespace Classes
                 Me._m01__driverRegistry = Nothing
             End If
 
+            If Not Me._usb__driverRegistry Is Nothing Then
+                Me._usb__driverRegistry.Dispose()
+                Me._usb__driverRegistry = Nothing
+            End If
+
         End Sub
 
         Protected Overrides Function createRegistries(ByVal hkey_usb As String, ByVal hkeyExists As Boolean) As UsbRegistries
