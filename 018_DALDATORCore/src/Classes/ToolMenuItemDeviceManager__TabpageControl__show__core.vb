@@ -11,13 +11,13 @@ Public MustInherit Class ToolMenuItemDeviceManager__TabpageControl__show__core
         MyBase.New(tabPageControl)
     End Sub
     Protected Overrides Sub OnLanguageChanged(ByVal e As DALDATOR.Core.EventArgs.LanguageChangedEventArgs)
+        MyBase.OnLanguageChanged(e)
         If e.Language Is Nothing Then
             Me.Text = ItemText
         Else
             ' ItemText is the fallback text when no translation exists.
-            Me.Text = e.Language.Get(CStr(-1), ItemText)
+            Me.Text = e.Language.Get(ItemText, ItemText)
         End If
-        MyBase.OnLanguageChanged(e)
     End Sub
     Protected Overrides Sub SetState()
         MyBase.SetState()
