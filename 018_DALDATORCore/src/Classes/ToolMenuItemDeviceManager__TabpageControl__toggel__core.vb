@@ -81,7 +81,7 @@ Public MustInherit Class ToolMenuItemDeviceManager__TabpageControl__toggel__core
         Get
             If TabPageControl Is Nothing Then Return False
             ' While the device manager reports busy, tab items are disabled.
-            If CType(TabPageControl.DeviceManager, IT).IsBusy Then Return False
+            If TabPageControl.DeviceManager IsNot Nothing AndAlso CType(TabPageControl.DeviceManager, IT).IsBusy Then Return False
             Return True
         End Get
     End Property
