@@ -114,6 +114,7 @@ Namespace Classes
         If Not Me.Parent Is Nothing Then
             If _parent_brush_backColor Is Nothing OrElse _
             _parent_brush_backColor.Color <> Me.Parent.BackColor Then
+                ObjectEx.Dispose(_parent_brush_backColor)
                 _parent_brush_backColor = New SolidBrush(Me.Parent.BackColor)
             End If
         End If
@@ -127,9 +128,11 @@ Namespace Classes
         End If
 
         If _brush_backColor Is Nothing OrElse _brush_backColor.Color <> Me.BackColor Then
+            ObjectEx.Dispose(_brush_backColor)
             _brush_backColor = New SolidBrush(Me.BackColor)
         End If
         If _brush_foreColor Is Nothing OrElse _brush_foreColor.Color <> Me.ForeColor Then
+            ObjectEx.Dispose(_brush_foreColor)
             _brush_foreColor = New SolidBrush(Me.ForeColor)
         End If
 
