@@ -81,7 +81,7 @@ Public Class UsbLabelDataBinder_DRIVER
                 Hardware = usb.DeviceManager.Language.Get(Core.Enums.TranslateDeviceManager.Driver, Hardware).ToUpper
             End If
             ' With the fallbacks this yields "PART /DRIVER".
-            Return String.Format("{0} /{1}", part, Hardware)
+            Return String.Format("{0} /{1}", part, Hardware.ToUpper)
         End Get
     End Property
 
