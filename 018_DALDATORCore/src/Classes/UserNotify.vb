@@ -58,7 +58,7 @@ Partial Public MustInherit Class UserNotify
       Return _tag
     End Get
     Set(ByVal value As Object)
-      _tag = Nothing
+      _tag = value
     End Set
   End Property
 
