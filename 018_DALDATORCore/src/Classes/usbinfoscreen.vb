@@ -43,6 +43,7 @@ Namespace Classes
                 Me._labelEx_inf1.Is270DegreeTickVisible = True
             End If
 
+            Me._labelEx_param1.Title = param1_title
             If String.IsNullOrEmpty(param1_title) Then
                 Me._labelEx_param1.Visible = False
                 ' The id row's 270-degree tick follows the same rule and is shown only when param1
