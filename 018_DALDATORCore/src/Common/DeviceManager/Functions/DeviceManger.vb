@@ -421,9 +421,9 @@ Namespace Common.DeviceManager.Functions
 
         Public Function ListEqual(ByVal obj1 As IList, ByVal obj2 As IList) As Boolean
             If obj1 Is Nothing AndAlso obj2 Is Nothing Then
-                Return False
-            ElseIf obj1 Is Nothing OrElse obj2 Is Nothing Then
                 Return True
+            ElseIf obj1 Is Nothing OrElse obj2 Is Nothing Then
+                Return False
             Else
                 If obj1.Count <> obj2.Count Then
                     Return False
