@@ -73,8 +73,13 @@ Namespace Common.DeviceManager.Notify.DriverPackage
         ''' </summary>
         Public MustInherit Class DriverPackageMissingInfFilePart : Inherits DriverPackageNotFound
 
+            Dim _isSetupPackage As Boolean
+            Dim _isOemPackage As Boolean
+
             Sub New(isSetupPackage As Boolean, isOemPackage As Boolean, type As TNotifyType, owner As TNotifyOwner, notify As TNotify, influencedNodeArray As TNotifyOwner(), canFindSolution As Boolean)
                 MyBase.New(isSetupPackage, isOemPackage, type, owner, notify, influencedNodeArray, canFindSolution)
+                _isOemPackage = isOemPackage
+                _isSetupPackage = isSetupPackage
             End Sub
 
             Overrides Function NotifyEnabled(sender As Object) As Boolean
@@ -90,6 +95,9 @@ Namespace Common.DeviceManager.Notify.DriverPackage
                         Return False
                     End If
                     Dim drv As IDriverPackage = sender
+                    If (_isOemPackage AndAlso drv.IsOemPackage = False) OrElse (_isOemPackage = False AndAlso _isSetupPackage AndAlso drv.IsSetupPackage = False) Then
+                        Return False
+                    End If
                     If drv.DriverFiles.Count <> drv.ExpectedDriverFileCount Then
                         Return True
                     End If
