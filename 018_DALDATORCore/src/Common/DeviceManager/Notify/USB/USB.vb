@@ -481,19 +481,21 @@ EndFunction:
                     End If
                 End Function
 
+                Private _hint As String
+
                 Public Overrides ReadOnly Property Message As String
                     Get
-                        Return String.Format("{0}{1}{1}{2}", MyBase.Message, vbNewLine, Me._message)
+                        Return String.Format("{0}{1}{1}{2}", MyBase.Message, vbNewLine, Me._hint)
                     End Get
                 End Property
 
                 Protected Overrides Sub OnLanguageChanged(ByVal e As DALDATOR.Core.EventArgs.LanguageChangedEventArgs)
                     MyBase.OnLanguageChanged(e)
 
-                    Me._message = "Start troubleshooting to uninstall this USB device"
+                    Me._hint = "Start troubleshooting to uninstall this USB device"
 
                     If Me.Language IsNot Nothing Then
-                        Me._message = Me.Language.Get(TranslateDeviceManager.notify_Connect2Uninstall, Me._message)
+                        Me._hint = Me.Language.Get(TranslateDeviceManager.notify_Connect2Uninstall, Me._hint)
                     End If
                 End Sub
 
@@ -938,19 +940,21 @@ iExit:
                     End If
                 End Function
 
+                Private _hint As String
+
                 Public Overrides ReadOnly Property Message As String
                     Get
-                        Return String.Format("{0}{1}{1}{2}", MyBase.Message, vbNewLine, Me._message)
+                        Return String.Format("{0}{1}{1}{2}", MyBase.Message, vbNewLine, Me._hint)
                     End Get
                 End Property
 
                 Protected Overrides Sub OnLanguageChanged(ByVal e As DALDATOR.Core.EventArgs.LanguageChangedEventArgs)
                     MyBase.OnLanguageChanged(e)
 
-                    Me._message = "Connect USB device to start troubleshooting"
+                    Me._hint = "Connect USB device to start troubleshooting"
 
                     If Me.Language IsNot Nothing Then
-                        Me._message = Me.Language.Get(TranslateDeviceManager.notify_Connect2TroubleShoot, Me._message)
+                        Me._hint = Me.Language.Get(TranslateDeviceManager.notify_Connect2TroubleShoot, Me._hint)
                     End If
                 End Sub
 
