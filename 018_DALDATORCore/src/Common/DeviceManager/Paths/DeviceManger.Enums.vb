@@ -29,7 +29,7 @@ Namespace Common.DeviceManager.Paths
                     ' XP and Vista switch to the 2.2 setup and install folder by rewriting the 2.4
                     ' names; this must match the uninstall key chosen in HKey.DeviceManger.
                     iccapture_setup_EN = iccapture_setup_EN.Replace("setup_iccapture_2.4_en_us.exe", "setup_iccapture_2.2_en_us.exe")
-                    iccapture_setup_DE = iccapture_setup_DE.Replace("setup_iccapture_2.4_en_us.exe", "setup_iccapture_2.2_en_us.exe")
+                    iccapture_setup_DE = iccapture_setup_DE.Replace("setup_iccapture_2.4_de_DE.exe", "setup_iccapture_2.2_de_DE.exe")
                     iccapture_app = iccapture_app.Replace("IC Capture 2.4\IC Capture.exe", "IC Capture 2.2\IC Capture.exe")
             End Select
 
