@@ -19,7 +19,7 @@ Namespace Structures
 #Region "Constructor"
         ''' <summary>
         ''' Decodes a DPInst exit code. args only decides whether a failure counts as an uninstall
-        ''' (prefix "/U") or an install (prefix "/PATH"), ignoring case.
+        ''' (prefix "/U") or an install (prefix "/PATH" or anything else), ignoring case.
         ''' </summary>
         Public Sub New(ByVal args As String, ByVal exitCode As Integer)
             Dim s As String = Hex(exitCode)
@@ -31,9 +31,10 @@ Namespace Structures
 
             Dim ExitCodeDWORD As Long = CLng("&H" & s)
             Dim criticalError As Long = CLng("&H80000000")
-            Dim restartRequired As Long = CLng("&H04000000")
+            Dim restartRequired As Long = CLng("&H40000000")
             ' Because Not binds looser than <>, this branch runs exactly when bit 31 is set.
             If Not (ExitCodeDWORD And criticalError) <> criticalError Then
+                ExitError = ExeDPInstExitError.FailedInstalling
                 If Not args Is Nothing Then
                     If args.ToUpper.StartsWith("/U") Then
                         ' uninstallation
