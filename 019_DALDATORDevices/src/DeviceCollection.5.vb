@@ -316,7 +316,7 @@ Partial Public Class DeviceCollection : Inherits PyCollection(Of Device) : Imple
                     nProgresses += 1
                     ' The total is the full array length but only newly selected headers advance
                     ' the count. With 4 headers, 1 already selected, progress ends at 3 of 4.
-                    _selectparameters_eprog = New SelectParametersProgressed(nProgresses, padt_array.Length, False)
+                    _selectparameters_eprog = New SelectParametersProgressed(nProgresses, padt_array.Length, nProgresses > 1 AndAlso _selectparameters_eprog.Cancel)
                     pardurt.SelectedNumber = LastSelectedNumber
                     ' Exit Sub leaves through Finally, so the running flag is reset on cancel too.
                     ' Headers already numbered stay selected.
