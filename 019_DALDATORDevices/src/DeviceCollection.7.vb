@@ -26,6 +26,7 @@ Partial Public Class DeviceCollection
         ' The count is kept as a string and converted implicitly wherever it is used in
         ' arithmetic. It is declared outside the Try so the Finally block can report it.
         Dim deviceCount As String = 0
+        Dim connectOnFound As Boolean = Me.ConnectOnDiscoverFound
 
         Try
 
@@ -38,7 +39,7 @@ Partial Public Class DeviceCollection
             Me.StopAllDoEvents()
 
             ' This is forced on while devices are re-discovered. The stored value replaces it
-            ' near the end of a load that is not cancelled.
+            ' near the end of a load that is not cancelled; otherwise the earlier value comes back.
             Me.ConnectOnDiscoverFound = True
 
             ' When ports are kept open, they are closed and reopened before any device is
@@ -125,10 +126,10 @@ Partial Public Class DeviceCollection
 
                 End If
 
-                ' The stored firmware version has its "." swapped for the UI culture's decimal
+                ' The stored firmware version has its "." swapped for the current culture's decimal
                 ' separator before CSng. For example, "1.5" becomes "1,5" when that separator
                 ' is ",".
-                Dim header = New DiscoverModule.header(hname, hid, CSng(hvs.Replace(".", Thread.CurrentThread.CurrentUICulture.NumberFormat.NumberDecimalSeparator)), hst, hsu, hsc, CInt([Enum].Parse(GetType(DiscoverModule.in_type), hin)), hsn, hbn)
+                Dim header = New DiscoverModule.header(hname, hid, CSng(hvs.Replace(".", Thread.CurrentThread.CurrentCulture.NumberFormat.NumberDecimalSeparator)), hst, hsu, hsc, CInt([Enum].Parse(GetType(DiscoverModule.in_type), hin)), hsn, hbn)
                 Dim header_sen As New DiscoverModule.senset
 
                 Dim dset As New DiscoverModule.devset(port, adr, baud, b7, no, sencnt, header)
@@ -150,6 +151,7 @@ Partial Public Class DeviceCollection
                     currentDevice = Me(dev)
                 End If
                 Me.UpdatePyHeader(currentDevice)
+                If currentDevice Is Nothing Then Continue For
 
                 Dim count As Integer
                 ' Files without a "pahd_cnt" key restore no selected numbers for this device.
@@ -214,7 +216,7 @@ Partial Public Class DeviceCollection
                     hbn = info.GetString($"dev{dev}_sen{sen}_header_bn")
                     If hbn = "" Then hbn = 0
 
-                    Dim sensor_header As New DiscoverModule.header(hname, hid, hvs, hst, hsu, hsc, CInt([Enum].Parse(GetType(DiscoverModule.in_type), hin)), hsn, hbn)
+                    Dim sensor_header As New DiscoverModule.header(hname, hid, CSng(hvs.Replace(".", Thread.CurrentThread.CurrentCulture.NumberFormat.NumberDecimalSeparator)), hst, hsu, hsc, CInt([Enum].Parse(GetType(DiscoverModule.in_type), hin)), hsn, hbn)
                     ' Sensor numbers are 1-based, matching the position the sensor is expected
                     ' to take in currentDevice.Sensors.
                     Dim sen_set As New DiscoverModule.senset(senadr, sen + 1, sensor_header)
@@ -229,6 +231,7 @@ Partial Public Class DeviceCollection
                     End If
 
                     UpdatePyHeader(sen_py)
+                    If sen_py Is Nothing Then Continue For
 
                     count = info.GetString($"dev{dev}_sen{sen}_pahd_cnt")
                     hdcol = sen_py.SupportedParameters
@@ -260,6 +263,7 @@ Partial Public Class DeviceCollection
                 Me.SelectedParameterName = info.GetString("devs_param")
                 Me.Masked = info.GetString("devs_masked")
                 Me.ConnectOnDiscoverFound = info.GetString("devs_connectondiscoverfound")
+                connectOnFound = Me.ConnectOnDiscoverFound
                 Me._lastusedpyrfile = info.GetString("devs_pyrlastusedfile")
 
             Catch ex As Exception
@@ -277,6 +281,7 @@ Partial Public Class DeviceCollection
             Me.HandleException(ex)
         Finally
             ' This runs after success, cancel, version mismatch or exception alike.
+            Me.ConnectOnDiscoverFound = connectOnFound
             Me.TryRunAllDoEvents()
             _loadfromstreamrunning = False
             ' The discover cancel is cleared so the next discovery is not aborted at once.
@@ -439,7 +444,7 @@ Partial Public Class DeviceCollection
             If dlg.ShowDialog = DialogResult.OK Then
                 file = dlg.FileName
                 savedfilename = file
-                savedirectory = dlg.InitialDirectory
+                savedirectory = IO.Path.GetDirectoryName(file)
             Else
                 Return False
             End If
