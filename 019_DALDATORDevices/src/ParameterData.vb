@@ -125,12 +125,13 @@ Public Class ParameterData : Inherits ParameterHeader
         ' _masked from the source object, and the next line then replaces it with the passed
         ' masked text.
         SetReadParameterValue(value, MyBase.SourceObject)
-        _masked = CBool(masked)
+        If Not Boolean.TryParse(masked, _masked) Then _masked = False
         _uni = unit
         _items = items
         ' If items is Nothing, ItemsToString is left untouched. Example: {"Off","On"} gives
         ' "(1) Off (2) On ", one-based and with a trailing space.
         If items IsNot Nothing Then
+            _itemstostring = ""
             For i = 0 To items.Length - 1
                 _itemstostring &= "(" & i + 1 & ") " & items(i) & " "
             Next
