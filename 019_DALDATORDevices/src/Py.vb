@@ -2051,10 +2051,10 @@ Partial Public MustInherit Class Py
         Exit Sub
       End If
 
-      ' ItemDp comes with a dot. It is changed to the current culture's currency decimal
+      ' ItemDp comes with a dot. It is changed to the current culture's number decimal
       ' separator so Single.TryParse, which uses the current culture, can read it: under a comma
       ' culture "0.1" becomes "0,1". If parsing fails TryParse sets p to 0.
-      readprevalue = readprevalue.Replace(".", Threading.Thread.CurrentThread.CurrentCulture.NumberFormat.CurrencyDecimalSeparator)
+      readprevalue = readprevalue.Replace(".", Threading.Thread.CurrentThread.CurrentCulture.NumberFormat.NumberDecimalSeparator)
       Dim p As Single = -1
       Single.TryParse(readprevalue, p)
 
@@ -2072,9 +2072,9 @@ Partial Public MustInherit Class Py
       Dim valarray As New List(Of String)
 
       Dim min, max As Single
-      ' The value list is built only when ItemMask is False and unmasked min, max and step all
-      ' parse. Otherwise valarray stays empty.
-      If Not CBool(readmask) AndAlso Single.TryParse(unmaskedmax, max) AndAlso Single.TryParse(unmaskedmin, min) AndAlso Single.TryParse(readprevalue, p) Then
+      ' The value list is built only when ItemMask is False, unmasked min, max and step all
+      ' parse and the step is not zero. Otherwise valarray stays empty.
+      If Not CBool(readmask) AndAlso Single.TryParse(unmaskedmax, max) AndAlso Single.TryParse(unmaskedmin, min) AndAlso Single.TryParse(readprevalue, p) AndAlso p <> 0 Then
 
         ' Steps from min to max by ItemDp. For example min 0, max 5 and step 1 give 0, 1, 2, 3,
         ' 4, 5, six entries. With fractional steps, Single rounding adds up over the loop.
@@ -2261,6 +2261,7 @@ Partial Public MustInherit Class Py
     If Not _supportedparameters Is Nothing Then
       Array.Clear(_supportedparameters, 0, _supportedparameters.Length)
       _supportedparameters = Nothing
+      _measurableparameters.Clear()
       OnDisconnected(New DisconnectedEventArgs(Me))
 
     End If
