@@ -360,20 +360,23 @@ Public MustInherit Class PyCollection(Of T)
         Me.OnRemoveAllBegin(EventArgs.Empty)
 
         Dim restart As Boolean
+        Dim skip As Integer = 0
         Do
             restart = False
-            ' Each pass handles only the first item and then restarts the For Each, because
+            ' Each pass handles only the first item not yet examined and then restarts the For Each, because
             ' removing from the list during enumeration would make the enumerator throw.
+            Dim seen As Integer = 0
             For Each item As T In Me
-                If TypeOf item Is Interfaces.IDisposable Then
+                seen += 1
+                If seen <= skip Then Continue For
+                Dim taken As Boolean = match Is Nothing OrElse match(item)
+                If disposeitems AndAlso taken AndAlso TypeOf item Is Interfaces.IDisposable Then
                     DirectCast(item, Interfaces.IDisposable).Dispose()
                 End If
-                If match Is Nothing Then
-                    If Me.Remove(item) Then
-                        removed += 1
-                    End If
-                ElseIf match(item) AndAlso Me.Remove(item) Then
+                If taken AndAlso Me.Remove(item) Then
                     removed += 1
+                ElseIf Not taken Then
+                    skip += 1
                 End If
                 progressed += 1
                 ' The percentage is progressed out of the starting count, e.g. 3 of 4 items
