@@ -140,7 +140,7 @@ Public Class SensorCollection
             added = MyBase.Add(sen, andTryToConnectIt, throwExceptionOnFailedConnection)
             ' A cancelled add goes through this class's Remove, so SensorRemoved is raised for it.
             If added AndAlso OnSensorAdded(New SensorAddedEventArgs(sen, False)).Cancel Then
-                Remove(sen)
+                added = Not Remove(sen)
             End If
         End If
         Return added
