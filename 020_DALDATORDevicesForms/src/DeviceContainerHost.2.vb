@@ -173,8 +173,10 @@ Namespace DALDATOR.Devices.Forms
     ''' </summary>
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
       MyBase.Dispose(disposing)
-      dispose_grid()
-      dispose_live()
+      If disposing Then
+        dispose_grid()
+        dispose_live()
+      End If
     End Sub
 #End Region
 #Region "devices insert"
@@ -249,6 +251,7 @@ Namespace DALDATOR.Devices.Forms
       If __keeplive Then
         collec.RemoveAt(0)
       Else
+        __childs.Remove(collec.Item(0))
         collec.Item(0).Dispose()
       End If
 
@@ -262,10 +265,19 @@ Namespace DALDATOR.Devices.Forms
         Exit Sub
       End If
 
-      ' When the grid panel is the first child, the host's own collection is left alone and only
-      ' the grid's contents are removed below.
-      If Me.Controls.Count > 0 AndAlso Not Me.Controls.Item(0) Is TableLayoutPanel1 Then
-        RemoveChildren(Me.Controls)
+      ' The grid panel and the menu stay in the host's own collection; every other child of the
+      ' host is removed here, and the grid's contents are removed below.
+      If Me.Controls.Count > 0 Then
+        For i As Integer = Me.Controls.Count - 1 To 0 Step -1
+          Dim ch As Control = Me.Controls.Item(i)
+          If ch Is TableLayoutPanel1 OrElse ch Is _menu Then Continue For
+          If __keeplive Then
+            Me.Controls.Remove(ch)
+          Else
+            __childs.Remove(ch)
+            ch.Dispose()
+          End If
+        Next
       End If
 
       ' The grid is torn down only when it holds controls. The matrix, row and column counts and
@@ -350,7 +362,7 @@ Namespace DALDATOR.Devices.Forms
                   TableLayoutPanel1.ColumnStyles.Add(New ColumnStyle(SizeType.Percent, TableLayoutPanel1.Width / row_count))
                 End If
 
-                If TableLayoutPanel1.RowCount <> x Then
+                If TableLayoutPanel1.RowCount < x Then
                   TableLayoutPanel1.RowCount = x
                   TableLayoutPanel1.RowStyles.Add(New RowStyle(SizeType.Percent, TableLayoutPanel1.Height / 2.0))
                 End If
