@@ -302,6 +302,7 @@ Namespace DALDATOR.Devices.Forms
             Dim keeplive = __keeplive
             __keeplive = False
             RemoveChildren()
+            If Not __childs Is Nothing Then __childs.RemoveAll(Function(x) x.IsDisposed)
             __keeplive = keeplive
         End Sub
 #End Region
@@ -427,7 +428,7 @@ Namespace DALDATOR.Devices.Forms
                                     TableLayoutPanel1.ColumnCount = clm
                                     TableLayoutPanel1.ColumnStyles.Add(New ColumnStyle(SizeType.Percent, TableLayoutPanel1.Width / rowcount))
                                 End If
-                                If Not TableLayoutPanel1.RowCount = row Then
+                                If TableLayoutPanel1.RowCount < row Then
                                     TableLayoutPanel1.RowCount = row
                                     TableLayoutPanel1.RowStyles.Add(New RowStyle(SizeType.Percent, TableLayoutPanel1.Height / 2))
                                 End If
