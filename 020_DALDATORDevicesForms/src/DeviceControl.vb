@@ -95,6 +95,7 @@ Namespace DALDATOR.Devices.Forms
         End Sub
 
         Private Sub DeviceControl_HandleCreated(sender As Object, e As EventArgs) Handles Me.HandleCreated
+            If _form Is Nothing Then _form = TryCast(TopLevelControl, Form)
             LoadSettingsFromMySettings()
         End Sub
 
@@ -107,7 +108,7 @@ Namespace DALDATOR.Devices.Forms
         ''' </summary>
         Private Sub DeviceControl_ParentChanged(sender As Object, e As EventArgs) Handles Me.ParentChanged
             _parent = Parent
-            _form = TopLevelControl
+            _form = TryCast(TopLevelControl, Form)
             BindControls()
         End Sub
 
@@ -433,13 +434,12 @@ Namespace DALDATOR.Devices.Forms
 
             ' String.Compare with True ignores case, so "standard.cfg" counts as the default name
             ' and does not replace CfgFile before the save.
-            If String.Compare(Me.Presentation.SaveFileName, "STANDARD.CFG", True) <> 0 Then
+            If Not String.IsNullOrEmpty(Me.Presentation.SaveFileName) AndAlso String.Compare(Me.Presentation.SaveFileName, "STANDARD.CFG", True) <> 0 Then
                 If String.Compare(Me.Presentation.SaveFileName, Settings.CfgFile, True) <> 0 Then
                     Settings.CfgFile = Presentation.SaveFileName
                 End If
             End If
             Presentation.DeviceCollection.SaveToFile(Settings.CfgFile)
-            Settings.CfgFile = Presentation.SaveFileName
 
             ' Window bounds are stored only when a form is known; Global.My.Settings.Save runs in either
             ' case.
