@@ -38,7 +38,7 @@ Namespace DALDATOR.Devices.Forms
             Set(value As Control)
                 ' Assigning the control that is already the parent does nothing.
                 If Not Parent Is value Then
-                    If TypeOf value Is DeviceParameterComboBox Then
+                    If TypeOf value Is DeviceParameterComboBox AndAlso Debugger.IsAttached Then
                         Debugger.Break()
                     End If
                     MyBase.Parent = value
