@@ -2,7 +2,7 @@ Imports DALDATOR.Devices.Forms.Settings
 
 Namespace DALDATOR.Devices.Forms
 <System.ComponentModel.ToolboxItem(True)> _
-Public Class DeviceListTabControl
+Partial Public Class DeviceListTabControl
     Inherits DALDATOR.Devices.Forms.DeviceTabControlHost
 
     ''' <summary>
