@@ -133,8 +133,22 @@ Partial Public Class DeviceListTreeView
     End Sub
 
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
-        RemoveHandler Me.AfterSelect, AddressOf _presentation._parent_SelectedItemChanged
+        If _presentation IsNot Nothing Then
+            RemoveHandler Me.AfterSelect, AddressOf _presentation._parent_SelectedItemChanged
+        End If
+        If disposing Then
+            Me.DisposeComboBoxes(MyBase.Nodes)
+        End If
         MyBase.Dispose(disposing)
+    End Sub
+
+    Private Sub DisposeComboBoxes(ByVal treenodes As System.Windows.Forms.TreeNodeCollection)
+        For Each tn As TreeNode In treenodes
+            If TypeOf tn Is TreeNodeEx AndAlso CType(tn, TreeNodeEx).m_ComboBox IsNot Nothing Then
+                CType(tn, TreeNodeEx).m_ComboBox.Dispose()
+            End If
+            Me.DisposeComboBoxes(tn.Nodes)
+        Next
     End Sub
 
     ''' <summary>
@@ -854,6 +868,9 @@ Partial Public Class DeviceListTreeView
             _pahd_py = Nothing
             _padt = Nothing
             _parenttreeview = Nothing
+            If m_ComboBox IsNot Nothing Then
+                m_ComboBox.Dispose()
+            End If
         End Sub
 
         Private Sub ITreeNodeEx_Release() Implements DeviceListPresentation.ITreeNodeEx.Release
