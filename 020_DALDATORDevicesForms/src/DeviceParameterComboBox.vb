@@ -20,7 +20,7 @@ Namespace DALDATOR.Devices.Forms
         Implements IDeviceParameterPresentationTool
 
         Overrides Function ToString() As String
-            Return String.Format("{0}", Me.Name, Presentation.ToString())
+            Return String.Format("{0} {1}", Me.Name, If(Presentation Is Nothing, "", Presentation.ToString()))
         End Function
 
 #Region "Constructors"
@@ -105,6 +105,7 @@ Namespace DALDATOR.Devices.Forms
             End If
             ' Text and items are cleared first, so nothing from the previous parameter stays
             ' visible while the new data loads.
+            _presenting = True
             Me.Text = ""
             Me.Items.Clear()
             Me.Enabled = True
@@ -124,6 +125,7 @@ Namespace DALDATOR.Devices.Forms
             ' text that matches an item, and the list is now empty.
             Me.DropDownStyle = ComboBoxStyle.DropDown
             Me.Text = "WAIT ..."
+            _presenting = False
         End Sub
 
         ''' <summary>
@@ -135,6 +137,7 @@ Namespace DALDATOR.Devices.Forms
         ''' </summary>
         Public AfterPresentingData As AfterPresentingDataDelegate
         Private _paramsupported As Boolean
+        Private _presenting As Boolean
         Private Sub _presentation_PresentingDataComboBox(e As PresentingDataEventArgs) Handles _presentation.PresentingDataComboBox
             ' The same marshalling as in the preparing handler. Controls may only be touched on
             ' their owning thread.
@@ -167,12 +170,14 @@ Namespace DALDATOR.Devices.Forms
                     End Select
                     ' Items are added before Text is set, so the current value can match an entry
                     ' in the list.
+                    _presenting = True
                     Me.Items.Clear()
                     Me.Items.AddRange(si)
                     Me.Text = e.ParameterData.Text
                     ' The box can only be edited when the data is enabled and not read-only.
                     Me.Enabled = e.ParameterData.Enabled AndAlso Not e.ParameterData.ReadOnly
-                    If e.ParameterData.EditRequired Then Me.DropDownStyle = ComboBoxStyle.DropDown Else Me.DropDownStyle = ComboBoxStyle.DropDown
+                    If e.ParameterData.EditRequired Then Me.DropDownStyle = ComboBoxStyle.DropDown Else Me.DropDownStyle = ComboBoxStyle.DropDownList
+                    _presenting = False
                     ' Moves focus forward through the form's tab order, wrapping at the end. This
                     ' only happens when the box is enabled and placed on a form.
                     If Me.Enabled AndAlso Not Me.TopLevelControl Is Nothing Then Me.TopLevelControl.SelectNextControl(Me.TopLevelControl, True, True, True, True)
@@ -191,6 +196,7 @@ Namespace DALDATOR.Devices.Forms
         Private Sub DeviceParameterSingleComboBox_SelectedIndexChanged(sender As Object, e As EventArgs) Handles Me.SelectedIndexChanged
             ' A selection is submitted at once. Text already holds the selected item's text when
             ' this event fires.
+            If _presenting Then Exit Sub
             _presentation.Accept(Me.Text)
         End Sub
 
