@@ -8,12 +8,15 @@ Public Class DeviceParameterDisplay
 #Region "CTR"
     Public Sub New()
         MyBase.New()
+        InitializeComponent()
     End Sub
     Public Sub New(padt As ParameterData)
         MyBase.New(padt)
+        InitializeComponent()
     End Sub
     Public Sub New(py As Py, presentedparameter As String)
         MyBase.New(py, presentedparameter)
+        InitializeComponent()
     End Sub
 
     Protected Overrides Function CreateContextMenuStrip() As System.Windows.Forms.ContextMenuStrip
