@@ -611,6 +611,7 @@ go2:
                 _rect_size = Rect.Size
                 _font_name = displayfont.FontFamily.Name
                 _txtmax = TextMaximum
+                If _font IsNot Nothing Then _font.Dispose()
                 _font = NewFont(TextMaximum, displayfont, Rect.Size)
 
             End If
@@ -1075,7 +1076,7 @@ go1:
                             ' hysteresis 5 gives a band of 75 to 85. A reading of 82 that was good
                             ' stays good until it passes 85, and the reading must also be below
                             ' ThresholdMaximum.
-                            If Not threshold_digital_low_high AndAlso _lastusedcolor <> Color.Empty AndAlso ThresholdUserCldValMax <> ThresholdUserCldValMin AndAlso threshold_read_value <= ThresholdUserHotValMax AndAlso threshold_read_value >= ThresholdUserHotValMin AndAlso threshold_read_value < ThresholdMaximum Then
+                            If Not threshold_digital_low_high AndAlso _lastusedcolor <> Color.Empty AndAlso ThresholdUserHotValMax <> ThresholdUserHotValMin AndAlso threshold_read_value <= ThresholdUserHotValMax AndAlso threshold_read_value >= ThresholdUserHotValMin AndAlso threshold_read_value < ThresholdMaximum Then
 
                                 Return _lastusedcolor
                             Else
@@ -1095,7 +1096,7 @@ go1:
                             ' Between the two thresholds the last colour is kept while the reading
                             ' is still inside either band. Example: cold 20 with hysteresis 3: a
                             ' reading of 22 after cold stays cold, and 24 turns good.
-                            If Not threshold_digital_low_high AndAlso _lastusedcolor <> Color.Empty AndAlso ThresholdUserCldValMax <> ThresholdUserCldValMin Then
+                            If Not threshold_digital_low_high AndAlso _lastusedcolor <> Color.Empty Then
                                 If threshold_read_value <= ThresholdUserCldValMax OrElse threshold_read_value >= ThresholdUserHotValMin Then
                                     'le and ge
                                     Return _lastusedcolor
