@@ -336,7 +336,7 @@ Partial Public Class DeviceParameterDisplayWithThresholds
 
     Protected Overrides Sub OnPaint(e As System.Windows.Forms.PaintEventArgs)
         MyBase.OnPaint(e)
-        OnPrint_DALDATOR(e.Graphics, e.ClipRectangle)
+        OnPrint_DALDATOR(e.Graphics, ClientRectangle)
     End Sub
 
     Protected Overridable Sub OnPrint_DALDATOR(g As Graphics, rect As Rectangle)
@@ -840,10 +840,15 @@ Partial Public Class DeviceParameterDisplayWithThresholds
         End Sub
 
         ''' <summary>
-        ''' Only clears the back-reference, so a second call, first from the control's Disposed
-        ''' event and then from the control's Dispose, does nothing more.
+        ''' Releases the auto-sized font and the string format and clears the back-reference. A
+        ''' second call, first from the control's Disposed event and then from the control's
+        ''' Dispose, releases nothing more.
         ''' </summary>
         Protected Overridable Sub Dispose(disposing As Boolean)
+            If disposing Then
+                Reset()
+                _stringformat.Dispose()
+            End If
             _tool = Nothing
         End Sub
 
