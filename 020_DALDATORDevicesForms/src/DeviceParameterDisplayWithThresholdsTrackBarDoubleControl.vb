@@ -259,10 +259,10 @@ Partial Friend Class DeviceParameterDisplayWithThresholdsTrackBarDoubleControl
         If Me.Display.DisposedOrDisposing Then
             Exit Sub
         End If
-        Me.Button_SwitchContactCld.Text = String.Format("SP={0}", Me.Display.Settings.To.ToDeviceParameterThresholdSettings.ThresholdUserCldValue, Me.Display._eP.ParameterData.Unit)
-        Me.Button_SwitchContactHot.Text = String.Format("SP={0}", Me.Display.Settings.To.ToDeviceParameterThresholdSettings.ThresholdUserHotValue, Me.Display._eP.ParameterData.Unit)
-        Me.Button_SwitchContactCldHys.Text = String.Format("Hyst={0}", Me.Display.Settings.To.ToDeviceParameterThresholdSettings.ThresholdUserCldHyst, Me.Display._eP.ParameterData.Unit)
-        Me.Button_SwitchContactHotHys.Text = String.Format("Hyst={0}", Me.Display.Settings.To.ToDeviceParameterThresholdSettings.ThresholdUserHotHyst, Me.Display._eP.ParameterData.Unit)
+        Me.Button_SwitchContactCld.Text = String.Format("SP={0}{1}", Me.Display.Settings.To.ToDeviceParameterThresholdSettings.ThresholdUserCldValue, Me.Display._eP.ParameterData.Unit)
+        Me.Button_SwitchContactHot.Text = String.Format("SP={0}{1}", Me.Display.Settings.To.ToDeviceParameterThresholdSettings.ThresholdUserHotValue, Me.Display._eP.ParameterData.Unit)
+        Me.Button_SwitchContactCldHys.Text = String.Format("Hyst={0}{1}", Me.Display.Settings.To.ToDeviceParameterThresholdSettings.ThresholdUserCldHyst, Me.Display._eP.ParameterData.Unit)
+        Me.Button_SwitchContactHotHys.Text = String.Format("Hyst={0}{1}", Me.Display.Settings.To.ToDeviceParameterThresholdSettings.ThresholdUserHotHyst, Me.Display._eP.ParameterData.Unit)
 
     End Sub
 
@@ -412,7 +412,7 @@ Partial Friend Class DeviceParameterDisplayWithThresholdsTrackBarDoubleControl
         Me.UpdateButtonHystVisible()
     End Sub
     Public Overridable Sub UpdateButtonHystVisible()
-        If Me.Display.DisposedOrDisposing Then Return
+        If Me.Display Is Nothing OrElse Me.Display.DisposedOrDisposing Then Return
         ' Guards against nested calls while Enabled and Visible are being changed, since selector
         ' events call back into this method.
         If Me._updatebuttonhystvisible_busy Then Return
