@@ -203,9 +203,10 @@ Namespace DALDATOR.Devices.Forms
                     ' to the current items.
                     UpdatePresentation()
                     LoadFromStream(CType(e.e, FileStreamLoadEventArgs))
-                Case Enums.EventName.FileStream_StreamSave,
-                     Enums.EventName.FileStream_StreamLoad
+                Case Enums.EventName.FileStream_StreamSave
                     SaveToStream(CType(e.e, FileStreamSaveEventArgs))
+                Case Enums.EventName.FileStream_StreamLoad
+                    LoadFromStream(CType(e.e, FileStreamLoadEventArgs))
                 Case Else
                     ' All other events are handled only when they concern this control's presented
                     ' device collection.
@@ -311,7 +312,9 @@ Namespace DALDATOR.Devices.Forms
                         ' This is reassigned for every match, so the last matching item's text
                         ' decides the width. For example, text measuring 120 px gives a
                         ' DropDownWidth of 180.
-                        DropDownWidth = CInt(Me.CreateGraphics.MeasureString(item.ToString, Me.Font).Width * 1.5)
+                        Using _g As System.Drawing.Graphics = Me.CreateGraphics
+                            DropDownWidth = CInt(_g.MeasureString(item.ToString, Me.Font).Width * 1.5)
+                        End Using
                     End If
                 Next
                 ParameterHeader.ToStringCommand = ""
@@ -430,13 +433,14 @@ Namespace DALDATOR.Devices.Forms
                 Invoke(New System.Threading.WaitCallback(AddressOf LoadFromStream), New Object() {e})
                 Exit Sub
             End If
+            ' Restored before the index, and the list is rebuilt, so the index applies to the list
+            ' built for the restored function.
+            PresentedFunction = e.Load(String.Format("{0}_PresentedFunction", Presentation.ToolSettings.StreamingKey), PresentedFunction)
+            UpdatePresentation()
             Dim _idx As Integer = CInt(e.Load(String.Format("{0}_selectedindex", Presentation.ToolSettings.StreamingKey), SelectedIndex))
             ' A saved index at or beyond Items.Count is ignored. For example, 7 with 5 items keeps
             ' the current selection. -1 clears it.
             If (_idx = -1) OrElse (_idx < Items.Count) Then SelectedIndex = _idx
-            ' Restored after the index, so the index was applied to the list built for the
-            ' previous function.
-            PresentedFunction = e.Load(String.Format("{0}_PresentedFunction", Presentation.ToolSettings.StreamingKey), PresentedFunction)
         End Sub
         ''' <summary>
         ''' Xxx - Sichert die Parameter in einem Stream.
