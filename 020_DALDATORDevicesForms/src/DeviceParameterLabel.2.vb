@@ -318,7 +318,6 @@ Namespace DALDATOR.Devices.Forms
             ' The presentation is assigned before the context menu is built, and the menu receives
             ' this label.
             Presentation = CreatePresention(py, presentedparameter, presentedparameterproperty)
-            CreateDeviceParameterMenuStripContext()
             Me.ContextMenuStrip = CreateDeviceParameterMenuStripContext()
             ' AutoSize lets the label grow to fit whatever text the presentation writes.
             Me.AutoSize = True
