@@ -108,6 +108,7 @@ Public Class DeviceParameterNumericUpDown
     If e.ParameterSupported AndAlso ti AndAlso mi AndAlso ai Then
       ' Widen the range first so that the new bounds and value are never rejected or clamped by
       ' the previous parameter's range.
+      _presenting = True
       Me.Maximum = Int32.MaxValue
       Me.Minimum = Int32.MinValue
       ' Start from a known value inside the widened range.
@@ -115,8 +116,8 @@ Public Class DeviceParameterNumericUpDown
       Dim t As Single
       Single.TryParse(text, t)
       Me.Increment = e.ParameterData.Factor
-      ' Only step sizes of exactly 1, 0.1 or 0.01 are presented. Any other factor leaves the
-      ' method here, with the range still widened, Increment already set and visibility unchanged.
+      ' Only step sizes of exactly 1, 0.1 or 0.01 are presented. Any other factor hides the control
+      ' and leaves the method here, with the range still widened and Increment already set.
       Select Case e.ParameterData.Factor
         Case 1.0F
           Me.DecimalPlaces = 0
@@ -125,6 +126,8 @@ Public Class DeviceParameterNumericUpDown
         Case 0.01F
           Me.DecimalPlaces = 2
         Case Else
+          _presenting = False
+          Me.Visible = False
           Exit Sub
       End Select
 
@@ -164,6 +167,7 @@ Public Class DeviceParameterNumericUpDown
       Catch ex As Exception
         Presentation.HandleException(ex)
       End Try
+      _presenting = False
     Else
       Me.Visible = False
     End If
@@ -179,10 +183,11 @@ Public Class DeviceParameterNumericUpDown
   End Sub
 
   ''' <summary>
-  ''' This runs on every change of Value, including the assignments made while presenting data, not
-  ''' only on user edits.
+  ''' This runs on every change of Value. Assignments made while presenting data are not passed on;
+  ''' other changes, such as user edits, are.
   ''' </summary>
   Private Sub DeviceParameterSingleNumericUpDown_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.ValueChanged
+    If _presenting Then Exit Sub
     _presentation.Accept(CStr(Me.Value))
   End Sub
 
@@ -228,6 +233,8 @@ Public Class DeviceParameterNumericUpDown
   End Property
 
   Friend WithEvents _presentation As DeviceParameterPresentationComboBox
+
+  Private _presenting As Boolean
 
 #End Region 'Presentation
 
