@@ -29,6 +29,10 @@ Namespace DALDATOR.Devices.Forms
         End Function
 
         Protected Overrides Sub Dispose(disposing As Boolean)
+            If disposing Then
+                _tooltip.Dispose()
+                _errorprovider.Dispose()
+            End If
             MyBase.Dispose(disposing)
         End Sub
 
@@ -339,7 +343,10 @@ Namespace DALDATOR.Devices.Forms
                 _tooltip.Show(msg, Parent, 0)
                 ' ToSize truncates the measured size, e.g. 120.6 x 15.2 pixels gives an offset of
                 ' (120, 15) from Parent's corner. The tooltip then stays for 2000 ms.
-                Dim sz = Parent.CreateGraphics.MeasureString(msg, Parent.Font)
+                Dim sz As SizeF
+                Using g = Parent.CreateGraphics
+                    sz = g.MeasureString(msg, Parent.Font)
+                End Using
                 _tooltip.Show(msg, Parent, sz.ToSize, 2000)
                 _errorprovider.SetIconAlignment(Parent, ErrorIconAlignment.MiddleLeft)
                 _errorprovider.SetError(Parent, msg)
