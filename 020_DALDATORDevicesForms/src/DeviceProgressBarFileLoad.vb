@@ -99,9 +99,12 @@ Public Class DeviceProgressBarFileLoad
     End Sub
 
     Protected Overrides Function ProgressText() As String
-        ' Shows Value itself as the percentage. For example, Value 50 with Maximum 200 reads
-        ' "50%".
-        Return String.Format("{0} {1}%", IO.Path.GetFileName(_file), Value)
+        ' Shows the position of Value within Minimum..Maximum as the percentage. For example,
+        ' Value 50 with Minimum 0 and Maximum 200 reads "25%".
+        Dim range As Integer = Maximum - Minimum
+        Dim percent As Integer = 0
+        If range > 0 Then percent = CInt((CLng(Value) - Minimum) * 100L \ range)
+        Return String.Format("{0} {1}%", IO.Path.GetFileName(_file), percent)
     End Function
 
     Private Sub DeviceProgressBarFileLoad_VisibleChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.VisibleChanged
