@@ -142,8 +142,8 @@ Public Class DevicePyrControl
                 Return Nothing
             Else
                 ' Returns Nothing when there is no presentation or its ToolSettings is not a
-                ' settings object.
-                If TypeOf Me.Presentation.ToolSettings Is Settings.DevicePresentationSettings = False Then
+                ' pyr settings object.
+                If TypeOf Me.Presentation.ToolSettings Is Settings.DevicePyrSettings = False Then
                     Return Nothing
                 Else
                     Return CType(Me.Presentation.ToolSettings, Settings.DevicePyrSettings)
