@@ -91,6 +91,7 @@ Namespace DALDATOR.Devices.Forms
 
 					' The current value is the default, so a missing entry keeps it.
 					Me.Settings.bExpandTheList = args.Load(String.Format("{0}.Form.ExpandtheList", key), Me.Settings.bExpandTheList.ToString)
+					Me.Settings.bDontShowMsgBoxAgain = args.Load(String.Format("{0}.Form.DontShowMsgBoxAgain", key), Me.Settings.bDontShowMsgBoxAgain.ToString)
 				Case EventName.FileStreamSaving
 					Dim args As FileStreamSavingEventArgs = e.e
 
