@@ -77,6 +77,7 @@ Public Class DevicePyrTaskButton
                         Settings.DialogBounds = New Rectangle(x, y, w, h)
                     End If
                     Settings.bExpandTheList = CBool(.Load(String.Format("{0}.Form.ExpandtheList", prefix), Settings.bExpandTheList.ToString))
+                    Settings.bDontShowMsgBoxAgain = CBool(.Load(String.Format("{0}.Form.DontShowMsgBoxAgain", prefix), Settings.bDontShowMsgBoxAgain.ToString))
                 End With
             Case Enums.EventName.FileStreamSaving
                 With CType(e.e, FileStreamSavingEventArgs)
