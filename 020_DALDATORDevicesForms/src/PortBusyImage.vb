@@ -246,13 +246,17 @@ Public Class PortBusyImage
             End If
         Else
             ' With no presentation or no busy event received yet, every port is drawn as free.
+            ' Without settings there is no port type, so nothing is drawn here.
             Dim r As Integer = 0
-            For Each portbusy As String In DALDATOR.MySettings.DllDeviceSettings.AvailablePorts(Settings.DiscPortType)
-                'Mimo návrh vykresluju neobsazený port
-                DrawPortBusy(pe, Nothing, portbusy, False, _
-                             New Drawing.Rectangle(0, r * _on.Height + 0, _on.Width, _on.Height))
-                r += 1
-            Next
+            Dim s As DevicePresentationSettings = Settings
+            If s IsNot Nothing Then
+                For Each portbusy As String In DALDATOR.MySettings.DllDeviceSettings.AvailablePorts(s.DiscPortType)
+                    'Mimo návrh vykresluju neobsazený port
+                    DrawPortBusy(pe, Nothing, portbusy, False, _
+                                 New Drawing.Rectangle(0, r * _on.Height + 0, _on.Width, _on.Height))
+                    r += 1
+                Next
+            End If
         End If
 
         ' Base painting runs after the port images, so the Image property and Paint handlers draw
