@@ -34,9 +34,10 @@ Namespace DALDATOR.Devices.Forms
 			' (0,0) becomes (17,1), 16 plus text width wide.
 			rect.Size += New Size(CInt(pe.Graphics.MeasureString(text, font).Width), 0)
 
-			Dim stringFormat As New StringFormat()
-			stringFormat.Alignment = StringAlignment.Center
-			pe.Graphics.DrawString(text, font, brush, rect)
+			Using stringFormat As New StringFormat()
+				stringFormat.Alignment = StringAlignment.Center
+				pe.Graphics.DrawString(text, font, brush, rect)
+			End Using
 		End Sub
 	End Class
 End Namespace
