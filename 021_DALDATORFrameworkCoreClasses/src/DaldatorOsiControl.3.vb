@@ -54,14 +54,18 @@ Partial Public Class DaldatorOsiControl
 
         ' These calls push the online view's current settings onto the history view once, right
         ' after opening.
-        handleHistorySync(Nothing, _online, _history, _constEvent_PenChanged)
-        handleHistorySync(Nothing, _online, _history, _constEvent_PenColorChanged)
-        handleHistorySync(Nothing, _online, _history, _constEvent_PointMarkedChanged)
-        handleHistorySync(Nothing, _online, _history, _constEvent_RangeYtextChanged)
+        If _online IsNot Nothing Then
+            For Each onlineChannel As IOsiChannel In _online.AllOsiChannels
+                handleHistorySync(onlineChannel, _online, _history, _constEvent_PenChanged)
+                handleHistorySync(onlineChannel, _online, _history, _constEvent_PenColorChanged)
+                handleHistorySync(onlineChannel, _online, _history, _constEvent_PointMarkedChanged)
+                handleHistorySync(onlineChannel, _online, _history, _constEvent_RangeYtextChanged)
+                handleHistorySync(onlineChannel, _online, _history, _constEvent_SteppedChanged)
+            Next
+        End If
         handleHistorySync(Nothing, _online, _history, _constEvent_SameScalingForAllChannelsEnabled)
         handleHistorySync(Nothing, _online, _history, _constEvent_SelectedChannelChanged)
         handleHistorySync(Nothing, _online, _history, _constEvent_SelectedChannelFocusedChanged)
-        handleHistorySync(Nothing, _online, _history, _constEvent_SteppedChanged)
         handleHistorySync(Nothing, _online, _history, _constEvent_x)
         handleHistorySync(Nothing, _online, _history, _constEvent_y)
         handleHistorySync(Nothing, _online, _history, _constEvent_ShowCursorsChanged)
