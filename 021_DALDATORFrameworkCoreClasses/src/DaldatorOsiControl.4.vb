@@ -249,7 +249,8 @@ Namespace DALDATOR.Framework.Core.Classes
 
         ''' <summary>
         ''' This fills in defaults for omitted arrays. Missing or empty names become "#" plus the
-        ''' 1-based position, and missing pens copy the color of _penArray at the same index.
+        ''' 1-based position, and missing pens copy the color of _penArray at the same index, or
+        ''' use DefaultChannelForeColor past its end.
         ''' </summary>
         Private Sub ccOpenInputParam(ByVal channelCount As Integer, ByRef rangeYunitArray As String(), ByRef rangeYnameArray As String(), ByRef penArray As Pen(), ByRef uniqueArray As UniqueState())
             If rangeYnameArray Is Nothing Then
@@ -267,7 +268,7 @@ Namespace DALDATOR.Framework.Core.Classes
                 For i As Integer = 1 To _penArray.Length : penArray(i - 1) = New Pen(_penArray(i - 1).Color) : Next
             Else
                 For i As Integer = 1 To penArray.Length
-                    If penArray(i - 1) Is Nothing Then penArray(i - 1) = New Pen(_penArray(i - 1).Color)
+                    If penArray(i - 1) Is Nothing Then penArray(i - 1) = New Pen(If(i <= _penArray.Length, _penArray(i - 1).Color, DefaultChannelForeColor))
                 Next
             End If
             ' A new uniqueArray has channelCount elements, each holding the enum's default value.
