@@ -504,11 +504,11 @@ Namespace DALDATOR.Framework.Core.Classes
         ' reversed TL
         If chilData.RangeX.Diff < 0 AndAlso _
            newChilData.RangeX.Diff > 0 Then
-          newChilData.RangeX.Reverse()
+          newChilData.RangeX = newChilData.RangeX.Reverse
         End If
         If chilData.RangeXzoom.Diff < 0 AndAlso _
            newChilData.RangeXzoom.Diff > 0 Then
-          newChilData.RangeXzoom.Reverse()
+          newChilData.RangeXzoom = newChilData.RangeXzoom.Reverse
         End If
 
         ' The copied values are checked again. A zoom that does not fit stops the sync before this
