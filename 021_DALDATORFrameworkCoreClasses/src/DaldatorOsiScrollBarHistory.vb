@@ -88,11 +88,12 @@ Namespace DALDATOR.Framework.Core.Classes
                         Try
 
                             ' While the left button is held over the bar, the bounds stay put so a
-                            ' drag is not disturbed. The Return still runs the Finally block, so
-                            ' setStateScrollBarMaximum runs anyway.
+                            ' drag is not disturbed. The Return still runs the Finally block, which
+                            ' skips setStateScrollBarMaximum in this case.
                             If _mouseButtons_left_detected _
                                OrElse System.Windows.Forms.Control.MouseButtons = System.Windows.Forms.MouseButtons.Left AndAlso HScrollBarFocused Then
                                 _mouseButtons_left_detected = ValueEnabled
+                                setLargeChangeMaximum = False
                                 Return
                             End If
 
