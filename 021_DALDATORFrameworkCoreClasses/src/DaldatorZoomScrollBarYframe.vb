@@ -19,8 +19,8 @@ Public Class DaldatorZoomScrollBarYframe
         CreateInstance(vZoomControl)
     End Sub
     Private Sub CreateInstance(Optional ByVal value As INTERFACEs.IZoomControl = Nothing)
-        SetZoomControl(value)
         _ZoomScrollBarY = New DaldatorZoomScrollBarY()
+        SetZoomControl(value)
         _ZoomScrollBarY.Location = New System.Drawing.Point(1, 1)
         ' Inset (1,1) and shrunk by (1,2). A 20x100 frame gives a 19x98 bar, leaving one black
         ' pixel on the left, top and bottom. The anchors keep these margins when the frame is
