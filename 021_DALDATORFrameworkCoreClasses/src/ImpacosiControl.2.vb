@@ -342,6 +342,9 @@ Namespace DALDATOR.Framework.Core.Classes
             Catch ex As Exception
                 ' Any failure while opening is rethrown as ArgumentException, carrying only the
                 ' original message.
+                Dim failedLogger As IPointStreamDataLogger = _dataLogger
+                _dataLogger = Nothing
+                CType(failedLogger, IDisposable).Dispose()
                 Throw New ArgumentException("Data logger can not be started. Reason:" & ex.Message)
             End Try
             onOpened_DataLogger_writeHeader()
