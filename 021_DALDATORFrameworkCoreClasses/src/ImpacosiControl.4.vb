@@ -490,6 +490,9 @@ Namespace DALDATOR.Framework.Core.Classes
 
 #Region "RangeZoom"
 
+    Private _lastZoomDiffX As Integer?
+    Private _lastZoomDiffY As Integer?
+
     Private Sub setState_channels_RangeZoom_XY(ByVal e As ControlEventArgs)
       ' X is synchronized before Y.
       sync_channels_RangeZoom_X()
@@ -556,7 +559,12 @@ Namespace DALDATOR.Framework.Core.Classes
         ' The zoom event is chosen by comparing span widths. A narrower span is zoom-in, a wider
         ' one is zoom-out, and an equal one is a move. OnZoomRangeChanged is always raised.
         Dim newDiff As Integer = CInt(Math.Abs(rangeZoom.Diff))
-        Dim zoomDiff As Integer = CInt(Math.Abs(DirectCast(Me, IZoomControl).RangeXzoom.Diff))
+        Dim zoomDiff As Integer = If(axis = DALDATOR.Core.Enums.Axis.X, _lastZoomDiffX, _lastZoomDiffY).GetValueOrDefault(newDiff)
+        If axis = DALDATOR.Core.Enums.Axis.X Then
+          _lastZoomDiffX = newDiff
+        Else
+          _lastZoomDiffY = newDiff
+        End If
         Dim isZoomIn As Boolean = newDiff < zoomDiff
         Dim isZoomOut As Boolean = newDiff > zoomDiff
         Dim isMoved As Boolean = newDiff = zoomDiff
