@@ -184,7 +184,7 @@ Namespace DALDATOR.Framework.Core.Classes
 
       For Each channel As IOsiChannel In Me.OsiChannels
         Dim rng As RangeF = CType(channel, ICarSystem).RangeX
-        If CType(channel, ICarSystem).RangeX.Diff < 0 Then CType(channel, ICarSystem).RangeX.Reverse()
+        If rng.Diff < 0 Then rng.Reverse()
         ' The union is built from the lowest Min and highest Max over all channels.
         If rng.Min < rangeMin Then
           rangeMin = rng.Min
