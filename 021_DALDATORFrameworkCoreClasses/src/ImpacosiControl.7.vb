@@ -302,7 +302,7 @@ Partial Public Class ImpacosiControl
         Else
             For a As Integer = 1 To penArray.Length
                 If penArray(a - 1) Is Nothing Then
-                    penArray(a - 1) = New Pen(_penArray(a - 1).Color)
+                    penArray(a - 1) = New Pen(If(a <= _penArray.Length, _penArray(a - 1).Color, DefaultChannelForeColor))
                 End If
             Next
         End If
