@@ -232,13 +232,15 @@ Partial Public Class ImpacosiControl
     '''  Copy the point under the cursor for all the channels.
     ''' </summary>
     Overridable Function BackupCopyClipMousePointSampleData() As Boolean Implements IOsiControl.BackupCopyClipMousePointSampleData
-        ' Returns False at the first selected channel that already holds a backup. Channels
-        ' earlier in the loop keep the backup just made, and CopyClip then skips the reset.
+        ' Returns False at the first selected channel that already holds a backup. No channel
+        ' is backed up in that case.
         If Not IsOpen Then Return False
         For Each channel As OsiChannel In OsiChannels(UniqueState.Selected)
             If channel.BackupCopyClipMousePointSampleAvailable Then
                 Return False
             End If
+        Next
+        For Each channel As OsiChannel In OsiChannels(UniqueState.Selected)
             channel.BackupCopyClipMousePointSampleData()
         Next
         Return True
