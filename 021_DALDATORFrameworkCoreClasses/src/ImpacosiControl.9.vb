@@ -343,6 +343,9 @@ Namespace DALDATOR.Framework.Core.Classes
     End Sub
 
     Protected Overridable Function SetOnlineData(ByVal onlineData As OsiOnlineData) As OsiOfflineData
+      If _onlineData Is onlineData Then
+        Return OfflineData
+      End If
       Dim oldOnlineData As OsiOnlineData = _onlineData
       _onlineData = onlineData
       deleteOpenData(oldOnlineData)
