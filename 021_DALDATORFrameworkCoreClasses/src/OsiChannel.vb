@@ -33,7 +33,7 @@ Namespace DALDATOR.Framework.Core.Classes
       Name = Me.GetType.Name
       Text = ""
 
-      Pen = Pens.Black
+      Pen = New Pen(Color.Black)
 
       SetRangeY(New RangeF(-10, +10))
       SetRangeX(New RangeF(0, 100))
@@ -101,6 +101,7 @@ Namespace DALDATOR.Framework.Core.Classes
       ClearPointArray()
 
       If value IsNot Nothing Then _PointCollection.AddRange(value)
+      If value IsNot Nothing AndAlso value.Length > 0 Then _curSample = value(value.Length - 1)
 
       OnSampled(New OsiChannelSampleEventArgs(Me, New OsiPointF(xCur, yCur)))
 
@@ -627,6 +628,8 @@ Namespace DALDATOR.Framework.Core.Classes
 
     Private Sub setStateLightPen()
       If _LightPen IsNot Nothing Then _LightPen.Dispose()
+      _LightPen = Nothing
+      If _Pen Is Nothing Then Exit Sub
       ' Alpha 45 of 255 is about 18 % opaque with the same RGB. It is rebuilt on every pen or
       ' colour change, so the old pen is disposed first.
       _LightPen = New Pen(Color.FromArgb(45, Pen.Color))
@@ -985,10 +988,10 @@ Namespace DALDATOR.Framework.Core.Classes
               ' loop exits early.
               _PointCollection.Removing = Yes
 
-              ' When every point, or every point but one, is marked, the whole collection is
-              ' cleared in one call.
+              ' When every point, or without point history every point but one, is marked, the
+              ' whole collection is cleared in one call.
               If indicesToCheck.Count = _PointCollection.Count OrElse
-                               indicesToCheck.Count = _PointCollection.Count - 1 Then
+                               (Not pointHistoryVisible AndAlso indicesToCheck.Count = _PointCollection.Count - 1) Then
                 If _PointCollection.RemoveBlocked Then
                   My.Application.Log.WriteEntry("ShiftPoints is being ignored because Points are blocked !")
                   Exit Sub
@@ -1460,10 +1463,10 @@ Namespace DALDATOR.Framework.Core.Classes
 
       End If
 
-      If xCarsys = indexRange.Min Then
+      If xCarsys = _PointCollection(CType(indexRange.Min, Integer), RangeXcounted, RangeXshift).X Then
         Return indexRange.Min
       End If
-      If xCarsys = indexRange.Max Then
+      If xCarsys = _PointCollection(CType(indexRange.Max, Integer), RangeXcounted, RangeXshift).X Then
         Return indexRange.Max
       End If
       'nimmt die Zahl an der Mitte zwischen diesen zwei Bereichen
