@@ -160,7 +160,7 @@ Namespace DALDATOR.Framework.Core.Classes
       ' afterwards.
       If Me.TopLevelControl Is Nothing = False AndAlso Me.InvokeRequired Then
         Try
-          Me.Invoke(New System.Threading.WaitCallback(Sub() releaseChannels()))
+          Me.Invoke(New MethodInvoker(Sub() releaseChannels()))
         Catch ex As Exception
           HandleException(Me, ex)
         End Try
