@@ -203,8 +203,8 @@ Namespace DALDATOR.Framework.Core.Classes
                 If MyBase.CarSysBounds <> channel.CarSysBounds Then MyBase.SetCarSysBounds(channel.CarSysBounds)
                 If MyBase.CarSysPadding <> channel.CarSysPadding Then MyBase.SetCarSysPadding(channel.CarSysPadding)
                 If MyBase.ClipRectangle <> channel.ClipRectangle Then MyBase.SetClipRectangle(channel.ClipRectangle)
-                If MyBase.RangeX.Diff <> channel.RangeX.Diff Then MyBase.SetRangeX(channel.RangeX)
-                If MyBase.RangeXzoom.Diff <> channel.RangeXzoom.Diff Then MyBase.SetRangeXzoom(channel.RangeXzoom)
+                If MyBase.RangeX <> channel.RangeX Then MyBase.SetRangeX(channel.RangeX)
+                If MyBase.RangeXzoom <> channel.RangeXzoom Then MyBase.SetRangeXzoom(channel.RangeXzoom)
                 Return
             Next
 
@@ -212,7 +212,7 @@ Namespace DALDATOR.Framework.Core.Classes
 
         Friend Function syncChannels(ByVal channel As IOsiChannel) As Boolean
             If channel Is Nothing Then Return False
-            syncChannels(channel.Unique)
+            Return syncChannels(channel.Unique)
         End Function
 
         ''' <summary>
@@ -252,6 +252,7 @@ Namespace DALDATOR.Framework.Core.Classes
                 ' The change event is raised only when at least one channel really changed.
                 If myResult = False Then Return False
                 CType(Me.OsiControl, DaldatorOsiControl).OnRangeYoverridedChanged(New AxisEventArgs(Me.OsiControl, Axis.Y))
+                Return True
             Finally
                 c.Clear()
                 c = Nothing
