@@ -101,11 +101,11 @@ Namespace DALDATOR.Framework.Core.Classes
                     MyBase.SetClipRectangle(channel.ClipRectangle)
                 End If
 
-                If MyBase.RangeX.Diff <> channel.RangeX.Diff Then
+                If MyBase.RangeX <> channel.RangeX Then
                     MyBase.SetRangeX(channel.RangeX)
                 End If
 
-                If MyBase.RangeXzoom.Diff <> DirectCast(channel, IZoomControl).RangeXzoom.Diff Then
+                If MyBase.RangeXzoom <> DirectCast(channel, IZoomControl).RangeXzoom Then
                     MyBase.SetRangeXzoom(DirectCast(channel, IZoomControl).RangeXzoom)
                 End If
 
@@ -345,7 +345,7 @@ Namespace DALDATOR.Framework.Core.Classes
 
             If channel Is Nothing Then Return False
 
-            Me.syncChannels(channel.Unique)
+            Return Me.syncChannels(channel.Unique)
 
         End Function
 
