@@ -33,18 +33,23 @@ Public Class ToolMenuItemCarSystemFileViewHistoryForTemperatureCorrection
 
         Dim value As Single
         ' Repeats until the entry parses as a number above 0. Cancel returns an empty string,
-        ' which fails the parse, so the prompt repeats.
+        ' which ends the operation without changes.
+        Dim entry As String
         Do
+            entry = InputBox("Effective wavelength (>0):", Me.Text, defaultLambda.ToString)
+            If entry = "" Then Return
         Loop While Not _
-            Single.TryParse(InputBox("Effective wavelength (>0):", Me.Text, defaultLambda.ToString), value) _
+            Single.TryParse(entry, value) _
                 OrElse (value <= 0)
         defaultLambda = value
 
 
         Do
+            entry = InputBox("New emissivity (1..100):", Me.Text, defaultEmissivity.ToString)
+            If entry = "" Then Return
         Loop While Not _
-            Single.TryParse(InputBox("New emissivity (1..100):", Me.Text, defaultEmissivity.ToString), value) _
-                OrElse (value <= 0)
+            Single.TryParse(entry, value) _
+                OrElse (value < 1) OrElse (value > 100)
         defaultEmissivity = value
 
         ' The correction is stored before the base call reloads the history.
