@@ -56,8 +56,8 @@ Namespace DALDATOR.Framework.Core.Classes
         End Property
 
         ''' <summary>
-        ''' MyBase here is Zoom +, so this item is enabled only when both ZoomInPossible and
-        ''' ZoomOutPossible are True.
+        ''' MyBase here is Zoom +, whose check lets Zoom - pass without ZoomInPossible; this item
+        ''' is enabled only when ZoomOutPossible is True.
         ''' </summary>
         Public Overrides ReadOnly Property FunctionEnabled() As Boolean
             Get
