@@ -70,11 +70,13 @@ Namespace DALDATOR.Framework.Core.Classes
 
          MyBase.SetSample(vSampleDate, sampleValue)
 
-         tryClearTempPointListWhileSampling()
+         SyncLock Me
+            tryClearTempPointListWhileSampling()
 
-         _pListF.Add(New OsiPointF(xCur, yCur))
-         _sampling = True
-         Me._refreshImageRequired = True
+            _pListF.Add(New OsiPointF(xCur, yCur))
+            _sampling = True
+            Me._refreshImageRequired = True
+         End SyncLock
 
       End Sub
 
