@@ -36,11 +36,11 @@ Namespace Classes
             Dim vIndex As Integer = 0
             Select Case vBottomTop
                 Case False ' TopBottom
-                    ' The index grows by one per pixel, so a 4 x 2 bitmap yields entries 0 to 7.
+                    ' The index grows by three per pixel, so a 4 x 2 bitmap yields offsets 0 to 21.
                     For vY As Integer = 0 To vHeight - 1
                         For vX = 0 To vWidth - 1
                             Add(New BitmapByteIndex(vIndex))
-                            vIndex = vIndex + 1
+                            vIndex = vIndex + 3
                         Next
                     Next
                 ' vOFFSET is True, so this branch handles vBottomTop = True. Rows are added from
@@ -48,9 +48,10 @@ Namespace Classes
                 Case vOFFSET ' BottomTop
                     Dim vStep As Integer = 3
                     For vY As Integer = vHeight - 1 To 0 Step -1
-                        vIndex = ((vY + 1) * vStep) - vStep
+                        vIndex = vY * vWidth * vStep
                         For vX As Integer = 0 To vWidth - 1
                             Add(New BitmapByteIndex(vIndex))
+                            vIndex = vIndex + vStep
                         Next
                     Next
             End Select
