@@ -45,12 +45,12 @@ Namespace Classes
 
         Public Sub CreateBitmap(ByRef vSourceBitmap As Bitmap, ByRef vDestBitmap As Bitmap, ByVal vSize As Size)
             ' Rebuilds when no Graphics exists yet, when the caller passes Nothing, or when the
-            ' size changed. A negative width or height never triggers a rebuild on a size change.
+            ' size changed. A zero or negative width or height never triggers a rebuild on a size change.
             If _vGraphics Is Nothing Then
                 CreateMyGraphics(vDestBitmap, vSize)
             ElseIf vDestBitmap Is Nothing Then
                 CreateMyGraphics(vDestBitmap, vSize)
-            ElseIf vSize.Width >= 0 AndAlso vSize.Height >= 0 AndAlso vSize <> _vSavedSize Then
+            ElseIf vSize.Width > 0 AndAlso vSize.Height > 0 AndAlso vSize <> _vSavedSize Then
                 CreateMyGraphics(vDestBitmap, vSize)
             End If
             BitmapEx.Copy(vSourceBitmap, vDestBitmap, vSize, _vGraphics)
