@@ -905,9 +905,9 @@ Namespace Classes
 
             Select Case vBinding
                 Case "AddHandler"
-                    BindControlEvents(vObject)
+                    BindControlEvents(vObjectControl)
                 Case "RemoveHandler"
-                    ReleaseControlEvents(vObject)
+                    ReleaseControlEvents(vObjectControl)
             End Select
         End Sub
 
