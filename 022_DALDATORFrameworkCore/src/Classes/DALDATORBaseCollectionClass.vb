@@ -194,8 +194,8 @@ Namespace Classes
         ''' <remarks></remarks>
         Public Overrides Sub AddRange(ByVal collection As IEnumerable(Of Object))
             MyBase.AddRange(collection)
-            ' ClassChilds.AddRange gets this whole collection, not only the items passed in.
-            BaseClass.ClassChilds.AddRange(Me)
+            ' ClassChilds.AddRange gets only the items passed in.
+            BaseClass.ClassChilds.AddRange(collection)
         End Sub
 
 #End Region
