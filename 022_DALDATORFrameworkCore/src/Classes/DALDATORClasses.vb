@@ -336,6 +336,8 @@ Namespace Classes
         ''' IThreadExFunction, or the cast throws.
         ''' </summary>
         Public Overridable Sub RunWorkerAsync()
+            ' A signal left over from an earlier run must not release a later CancelSync.
+            _vDoWorkEndAutoReset.Reset()
             For Each vThreadEx As INTERFACEs.IThreadEx In Me
                 DirectCast(vThreadEx, INTERFACEs.IThreadExFunction).RunWorkerAsync(True)
             Next
