@@ -136,7 +136,7 @@ Public Class DALDATORErrorClass
             _vSourceError = .SourceError
             If Debug.Enabled_BaseClass Then Debug.WriteLine(Me, _
                     "Error copyed <&x1 --> &x2>".Replace("&x2", ClassName). _
-                    Replace("&x1", .SourceError.ClassName))
+                    Replace("&x1", If(.SourceError IsNot Nothing, .SourceError.ClassName, String.Empty)))
         End With
     End Sub
 
