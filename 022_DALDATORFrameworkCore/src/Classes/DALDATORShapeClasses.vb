@@ -60,8 +60,8 @@ Namespace Classes
         ''' <param name="vPixelY">Die y-Koordinate des zu prüfenden Punkts.</param>
         ''' <returns>True wenn Rechteck1 sich auf der Umrandung befidet, andernfalls False.</returns>
         Public Overridable Function IsEdge(ByVal vPixelX As Integer, ByVal vPixelY As Integer) As Boolean Implements INTERFACEs.ISpotFigure.IsEdge
-            If vPixelX = Left OrElse vPixelX = Right - 1 Then Return True
-            If vPixelY = Top OrElse vPixelY = Bottom - 1 Then Return True
+            If (vPixelX = Left OrElse vPixelX = Right - 1) AndAlso vPixelY >= Top AndAlso vPixelY < Bottom Then Return True
+            If (vPixelY = Top OrElse vPixelY = Bottom - 1) AndAlso vPixelX >= Left AndAlso vPixelX < Right Then Return True
             Return False
         End Function
 #End Region
@@ -178,8 +178,8 @@ Namespace Classes
 
             ' Aus der Formel x²+y²=r² (Kreis um Mittelpunkt) abgeleitet
             Dim vOK As Boolean = True
-            Dim vCenterX As Integer = (Height / 2) + X
-            Dim vCenterY As Integer = (Height / 2) + Y
+            Dim vCenterX As Integer = (Width / 2) + Me.X
+            Dim vCenterY As Integer = (Height / 2) + Me.Y
             Dim vRadius As Integer = Width / 2
             Dim vRest As Integer = Width Mod 2
             Dim vMulti As Integer = 0
