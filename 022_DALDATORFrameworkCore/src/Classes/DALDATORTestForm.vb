@@ -108,6 +108,7 @@ Public Class DALDATORTestForm
         ' passed as the default.
         Me.Button_TopMost.Checked = CBool(BaseSettings.Get(vClassName & ".TopMost", False))
         Me.Button_DebugIdle.Checked = CBool(BaseSettings.Get(vClassName & ".DebugIdle", False))
+        SetOnIdleEnabled(Me.Button_DebugIdle.Checked)
     End Sub
 
     Private Sub DALDATORTestForm__ESettingsSaving(sender As Object, e As EventArgs.SettingsEventArgs) Handles Me._ESettingsSaving
