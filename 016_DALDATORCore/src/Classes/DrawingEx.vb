@@ -110,10 +110,10 @@ Namespace Classes
             Dim sSize As SizeF = g.MeasureString(str, sFont)
             Dim dx As Integer = 0
             Dim dy As Integer = 0
-            ' Both are ratios in 0..1, not angles: r is |sin(angle)| and c is 1 - r. At 90 degrees
+            ' Both are ratios in 0..1, not angles: r is |sin(angle)| and c is |cos(angle)|. At 90 degrees
             ' r=1 and c=0.
             Dim rInDegrees As Double = Math.Abs(Math.Sin(sAngle * Math.PI / 180))
-            Dim cInDegrees As Double = 1 - rInDegrees
+            Dim cInDegrees As Double = Math.Abs(Math.Cos(sAngle * Math.PI / 180))
 
             '' Adjust Angle:
             Select Case sAngle
