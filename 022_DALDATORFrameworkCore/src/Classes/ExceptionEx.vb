@@ -62,7 +62,7 @@ Public Class ExceptionEx
         End If
 
         'Critical no Handle
-        ex = New Exception(String.Format("{0}", ex.Message))
+        ex = New Exception(String.Format("{0}", ex.Message), ex)
         ShowCriticalException(ex)
         Return DialogResult.None
 
@@ -220,6 +220,7 @@ Public Class ExceptionEx
 
     <Diagnostics.DebuggerNonUserCode()>
     Public Shared Function ThrowMsg(vEnumEx As Enums.Ex, Optional vMessage As String = Nothing) As String
+        If Not String.IsNullOrEmpty(vMessage) Then Return ThrowMsg(vEnumEx) & ": " & vMessage
         ' The number is CInt of the enum, so renumbering Enums.Ex changes the reported codes.
         If _vShowErrNumberByThrowing Then
             Return "Error " & CInt(vEnumEx)
