@@ -62,7 +62,7 @@ Namespace Classes
             End If
 
             ' get fileinfo
-            Dim fi As FileInfo = New FileInfo(vMaxCharacterLength)
+            Dim fi As FileInfo = New FileInfo(vFullFileName)
 
             ' check if file is within current directory
             If (fi.DirectoryName = System.IO.Directory.GetCurrentDirectory()) Then
@@ -253,13 +253,14 @@ Namespace Classes
         Public Shared Function GetFileNameAsDate() As String
             ' Produces yyyyMMdd_HHmmss with zero-padded 24-hour fields, so the names sort
             ' chronologically as plain strings.
+            Dim current As DateTime = DateTime.Now
             Return String.Format("{0}{1}{2}_{3}{4}{5}", _
-                                                        DateTime.Now.Year.ToString("0000"), _
-                                                        DateTime.Now.Month.ToString("00"), _
-                                                        DateTime.Now.Day.ToString("00"), _
-                                                        DateTime.Now.Hour.ToString("00"), _
-                                                        DateTime.Now.Minute.ToString("00"), _
-                                                        DateTime.Now.Second.ToString("00")
+                                                        current.Year.ToString("0000"), _
+                                                        current.Month.ToString("00"), _
+                                                        current.Day.ToString("00"), _
+                                                        current.Hour.ToString("00"), _
+                                                        current.Minute.ToString("00"), _
+                                                        current.Second.ToString("00")
                                                         )
         End Function
 
@@ -308,7 +309,7 @@ Namespace Classes
                     Dim fileExists As Boolean = System.IO.File.Exists(vFullFilename)
 
                     ' try open file with write access
-                    Using sWriter As IO.StreamWriter = New StreamWriter(vFullFilename)
+                    Using sWriter As IO.StreamWriter = New StreamWriter(vFullFilename, True)
                         sWriter.Close()
 
                         ' remove if file was created
@@ -353,9 +354,9 @@ Namespace Classes
                     Return CStr(vSize) & " Bytes"
                 Case 1024 To 1048575
                     Return Format(vSize / 1024, "###0.00") & " KB"
-                Case 1048576 To 1043741824
+                Case 1048576 To 1073741823
                     Return Format(vSize / 1048576, "###0.00") & " MB"
-                Case Is > 1043741824
+                Case Is > 1073741823
                     Return Format(vSize / 1073741824, "###0.00") & " GB"
                 ' Only negative sizes reach this branch.
                 Case Else
@@ -445,8 +446,8 @@ Namespace Classes
             Dim file1byte As Integer, file2byte As Integer
             ' This constructor opens with read/write access and read-only sharing, so a read-only
             ' file, or one another process has open for writing, throws here.
-            Dim fs1 As FileStream = New FileStream(file1, FileMode.Open)
-            Dim fs2 As FileStream = New FileStream(file2, FileMode.Open)
+            Using fs1 As FileStream = New FileStream(file1, FileMode.Open)
+            Using fs2 As FileStream = New FileStream(file2, FileMode.Open)
 
             ' check filesize
             If (Not fs1.Length = fs2.Length) Then
@@ -467,6 +468,8 @@ Namespace Classes
             ' cleanup
             fs1.Close()
             fs2.Close()
+            End Using
+            End Using
 
             ' return
             Return ((file1byte - file2byte) = 0)
