@@ -742,7 +742,7 @@ Namespace Classes
 
             If onFileCloseMethod(New FileCancelEventArgs(Me.FileManagerData.FullFileName)) = FileRequestResult.UserCanceled Then Return DALDATOR.Framework.Core.Enums.FileRequestResult.UserCanceled
 
-            Me.FileManagerData.SetFullFileName(Me.FileManagerData.FullFileName)
+            Me.FileManagerData.SetFullFileName("")
 
             Return DALDATOR.Framework.Core.Enums.FileRequestResult.Ok
 
@@ -995,6 +995,7 @@ Namespace Classes
                 Case NameOf(FileManager.PrintFile) : sharedFilePrintcore = _sharedFileManager.PrintFile
                 Case NameOf(FileManager.PreviewFile) : sharedFilePrintcore = _sharedFileManager.PreviewFile
             End Select
+            If _sharedReleaseImageArrayAtPrintEnd AndAlso taskName = NameOf(FileManager.PreviewFile) Then _sharedFileManager.ReleasePrintImageArray()
             _sharedImageArray = Nothing
 
         End Function
@@ -1005,8 +1006,9 @@ Namespace Classes
         End Sub
         Private Shared Sub _FileManager__FilePrintEnd(sender As Object, e As FilePrintEndEventArgs) Handles _sharedFileManager._FilePrintEnd
 
-            ' The one-argument overloads pass True.
-            If _sharedReleaseImageArrayAtPrintEnd Then
+            ' The one-argument overloads pass True. While the preview is open the images are kept,
+            ' and they are released once the preview closes.
+            If _sharedReleaseImageArrayAtPrintEnd AndAlso Not _sharedFileManager.FilePreviewed Then
                 e.ReleasePrintImageArray()
             End If
 
