@@ -181,6 +181,7 @@ Namespace Classes
 				Return
 			End If
 			_vName = Nothing
+			_vIsDisposed = True
 			MyBase.Dispose()
 		End Sub
 
