@@ -162,9 +162,9 @@ Namespace Classes
                             Dim idx As Integer = -1
                             For Each lstFiles As List(Of String) In lstLanguages
                                 For Each fileFound As String In lstFiles
-                                    ' A file joins the first group holding a path that ends with
-                                    ' its name, and this comparison is case-sensitive.
-                                    If (fileFound.EndsWith(fileName)) Then
+                                    ' A file joins the first group holding a path with the same
+                                    ' file name, and this comparison is case-sensitive.
+                                    If (System.IO.Path.GetFileName(fileFound) = fileName) Then
                                         idx = i
                                         Exit For
                                     End If
