@@ -36,6 +36,11 @@ Public Class LanguageSelectDialog
         If language IsNot Nothing Then toolTipText = language.Get(Enums.Translate.Close, toolTipText)
         Me._ToolTip.SetToolTip(Me.Button_Close, toolTipText)
 
+        ' Labels from an earlier call are disposed, which also removes them from the panel.
+        For j As Integer = Me.Panel1.Controls.Count - 1 To 0 Step -1
+            If TypeOf Me.Panel1.Controls(j) Is LanguageLabel Then Me.Panel1.Controls(j).Dispose()
+        Next
+
         ' Top-docked controls stack with the last added at the top. Adding in reverse therefore
         ' shows Languages(0) first.
         For i As Integer = languageManager.Languages.Count - 1 To 0 Step -1
