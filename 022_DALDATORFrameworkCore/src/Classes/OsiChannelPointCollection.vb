@@ -103,7 +103,9 @@ Namespace Classes
             ElseIf iStart = iEnd Then
             End If
             If iStart < 0 Then iStart = 0
+            If iStart > Me.Count - 1 Then iStart = Me.Count - 1
             If iEnd > Me.Count - 1 Then iEnd = Me.Count - 1
+            If iEnd < 0 Then iEnd = 0
 
             If Me.Count > 1 Then
 
