@@ -181,7 +181,7 @@ Public Class ProgressWatcher
             'Prüfe die aktuellen gegen die alten Dateianzahl 
             'Hat sich Anzahl geändert dann aktualisieren und melden
             If (_CurFilesCount = count) Then
-                Return True
+                Return False
             Else
                 _CurFilesCount = count
                 Return True
