@@ -54,10 +54,10 @@ Namespace Classes.Pyrom
                     ' The device reports the value times 10. An answer of "950" gives 95.
                     Return Val(CDbl(vProtocol.Answer) / 10)
                 Case CHECKRESULT.Err
-                    ' Err is reported as -1. Other non-Ok results return the stored _value.
+                    ' Err and other non-Ok results are reported as -1.
                     Return -1
                 Case Else
-                    Return _value
+                    Return -1
             End Select
         End Function
 
