@@ -79,7 +79,7 @@ Namespace Classes.Pyrometry
           TemperatureFlag.PILT,
           TemperatureFlag.WAIT,
           TemperatureFlag.WAIT2
-                    Return CStr(flag)
+                    Return flag.ToString()
 
             End Select
 
@@ -201,6 +201,7 @@ Namespace Classes.Pyrometry
                 Case 8000 : Return TemperatureFlag.PILT
                 Case 7777 : Return TemperatureFlag.WAIT
                 Case 9999 : Return TemperatureFlag.WAIT2
+                Case 10003 : Return TemperatureFlag.Pause
                 Case Is > range.Max
                     ' When the range is ignored this case still matches, does nothing, and falls
                     ' through to -1.
