@@ -52,11 +52,13 @@ Public Class RegistryEx
 
         'add first path
         MyHKey_Classes_Root.SetValue("", vDescription)
+        MyHKey_Classes_Root.Close()
 
         'add second file extention
         MyHKey_Classes_Root = My.Computer.Registry.ClassesRoot.CreateSubKey(vDescription)
         ' The key named vDescription is also the parent of shell\open\command and DefaultIcon.
         MyHKey_Classes_Root.SetValue("", vDescription)
+        MyHKey_Classes_Root.Close()
     End Sub
 
     ''' <summary>
@@ -77,7 +79,8 @@ Public Class RegistryEx
         MyHKey_Classes_Root = My.Computer.Registry.ClassesRoot.CreateSubKey(vDescription + "\shell\open\command")
         ' The clicked file arrives as %1, quoted so that a path with spaces stays one argument,
         ' e.g. app.exe "C:\My Files\a.ext".
-        MyHKey_Classes_Root.SetValue("", vStartAppPath & " " & Chr(34) & "%1" & Chr(34))
+        MyHKey_Classes_Root.SetValue("", Chr(34) & vStartAppPath & Chr(34) & " " & Chr(34) & "%1" & Chr(34))
+        MyHKey_Classes_Root.Close()
     End Sub
 
     ''' <summary>
@@ -99,6 +102,7 @@ Public Class RegistryEx
         'add root icon
         MyHKey_Classes_Root = My.Computer.Registry.ClassesRoot.CreateSubKey(vDescription + "\" + "DefaultIcon")
         MyHKey_Classes_Root.SetValue("", Chr(34) & vFileIconPath & Chr(34))
+        MyHKey_Classes_Root.Close()
         MyHKey_Classes_Root = Nothing
     End Sub
 
@@ -207,11 +211,11 @@ Public Class RegistryEx
         ' returns Nothing. A Nothing hkey throws here. Example: "HKEY_CURRENT_USER\Software\X"
         ' opens "Software\X" under CurrentUser.
         If (hkey.Contains(cHKEY_LOCAL_MACHINE)) OrElse (hkey.Contains(cHKEY_LOCAL_MACHINE.ToLower)) Then
-            hkey = hkey.Replace(cHKEY_LOCAL_MACHINE + "\", String.Empty).Replace(cHKEY_LOCAL_MACHINE + "\".ToLower, String.Empty)
+            hkey = hkey.Replace(cHKEY_LOCAL_MACHINE + "\", String.Empty).Replace((cHKEY_LOCAL_MACHINE + "\").ToLower, String.Empty)
             Return My.Computer.Registry.LocalMachine.OpenSubKey(hkey, writable)
 
         ElseIf (hkey.Contains(cHKEY_CURRENT_USER)) OrElse (hkey.Contains(cHKEY_CURRENT_USER.ToLower)) Then
-            hkey = hkey.Replace(cHKEY_CURRENT_USER + "\", String.Empty).Replace(cHKEY_CURRENT_USER + "\".ToLower, String.Empty)
+            hkey = hkey.Replace(cHKEY_CURRENT_USER + "\", String.Empty).Replace((cHKEY_CURRENT_USER + "\").ToLower, String.Empty)
             Return My.Computer.Registry.CurrentUser.OpenSubKey(hkey, writable)
 
         Else
@@ -309,6 +313,7 @@ Public Class RegistryEx
             Catch ex As Exception
             End Try
 
+            If reg IsNot Nothing Then reg.Close()
             Return Nothing
         End Get
 
