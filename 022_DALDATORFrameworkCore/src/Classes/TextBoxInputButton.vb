@@ -22,6 +22,7 @@ Public MustInherit Class TextBoxInputButton
 
     Friend WithEvents _TextBoxInput As TextBoxInput
     Private _ButtonMode As TextBoxInputButtonMode
+    Private _Text As String
 
     Protected MustOverride Sub FunctionToDo()
 
@@ -80,7 +81,6 @@ Public MustInherit Class TextBoxInputButton
     <System.ComponentModel.DesignerSerializationVisibilityAttribute(System.ComponentModel.DesignerSerializationVisibility.Hidden)> _
     Public Overridable Shadows ReadOnly Property Enabled() As Boolean Implements IToolEnabledProperty.Enabled
         Get
-            If Not CurDir.ToLower.EndsWith("framework\thermostreamcontrol") Then Return True
 
             ' An unlinked button is disabled. With EnableByDifferentInput it is enabled only while
             ' input is pending. All other modes stay enabled.
@@ -118,10 +118,12 @@ Public MustInherit Class TextBoxInputButton
     Public Overrides Property Text() As String
         Get
             ' A trailing "*" marks an unlinked button, e.g. "Ok*".
-            If _TextBoxInput Is Nothing Then Return String.Format("{0}*", MyBase.Text)
-            Return MyBase.Text
+            If _Text Is Nothing Then _Text = MyBase.Text
+            If _TextBoxInput Is Nothing Then Return String.Format("{0}*", _Text)
+            Return _Text
         End Get
         Set(ByVal value As String)
+            _Text = value
             MyBase.Text = value
         End Set
     End Property
