@@ -33,13 +33,18 @@ Public Class TextBoxInputCollection
 
 #Region "CORE"
 	''' <summary>
-	''' Repeat calls return early. Only the list is cleared; RemoveTextBoxInput is what detaches a
-	''' child's handlers.
+	''' Repeat calls return early. Each child's handlers are detached before the list is cleared.
 	''' </summary>
 	Protected Overrides Sub Dispose(disposing As Boolean)
 		If Me.IsDisposed Then Return
 
 		' Lese die Referenzen frei
+		For Each item As TextBoxInput In Me._List
+			RemoveHandler item._EAccepting, AddressOf Me._TextBoxInput__EAccepting
+			RemoveHandler item._EvalueChanged, AddressOf Me._TextBoxInput__EvalueChanged
+			RemoveHandler item.TextChanged, AddressOf Me._TextBoxInput_TextChanged
+			RemoveHandler item.KeyDown, AddressOf Me._TextBoxInput_KeyDown
+		Next
 		Me._List.Clear()
 
 		MyBase.Dispose(disposing)
