@@ -100,6 +100,7 @@ Namespace Classes
             Me._vDoWorkDelegate = Nothing
             Me._vDoProgressDelegate = Nothing
             Me._vBackgroundWorker.Dispose()
+            Me._vDoWorkEndAutoReset.Close()
             Me._vDoWorkEndAutoReset = Nothing
             _vIDCounter -= 1
             MyBase.Dispose()
@@ -146,6 +147,7 @@ Namespace Classes
                 Me._vBackgroundWorker.WorkerReportsProgress = vProgressSupported
                 ' Always enabled, because DoCancel and Sleep depend on CancellationPending.
                 Me._vBackgroundWorker.WorkerSupportsCancellation = True
+                Me._vDoWorkEndAutoReset.Reset()
                 Me._vBackgroundWorker.RunWorkerAsync(vObject)
             End If
         End Sub
@@ -237,8 +239,8 @@ Namespace Classes
             ' Fixed value; the priority level is never read from the thread.
             Me._vPriorityLevel = Diagnostics.ThreadPriorityLevel.Normal
             Me._vIsBackground = Thread.CurrentThread.IsBackground
-            ' A thread querying itself is always alive, so this is True after any handler has run.
-            Me._vIsAlive = Thread.CurrentThread.IsAlive
+            ' Alive only while the worker is busy; the end of DoWork and the completion store False.
+            Me._vIsAlive = Me.IsBusy
         End Sub
 
         Private Sub _vBackgroundWorker_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles _vBackgroundWorker.DoWork
@@ -265,6 +267,7 @@ Namespace Classes
                 ' resume before those handlers run.
                 Me._vDoWorkEndAutoReset.Set()
                 Me.UpdateThreadExInfo()
+                Me._vIsAlive = False
                 RaiseEvent _EDoWorkEndAutoReset(Me, e)
             End Try
         End Sub
