@@ -28,10 +28,11 @@ Public MustInherit Class ToolContextMenuBase : Inherits ContextMenuStrip : Imple
     Protected Overrides Sub OnOpening(ByVal e As System.ComponentModel.CancelEventArgs)
         ' Item state is refreshed each time, right before the menu shows.
         SetState()
+        MyBase.OnOpening(e)
     End Sub
 
     Protected Overrides Sub OnClosed(ByVal e As System.Windows.Forms.ToolStripDropDownClosedEventArgs)
-
+        MyBase.OnClosed(e)
     End Sub
 
 '##################################################################################################################################################################################################################################################################
