@@ -32,7 +32,7 @@ Namespace Classes
             MyBase.New()
             Me._menuItemLanguageEdit = menuItemLanguageEdit
             Me.SetLanguageManager(languageManager)
-            Me.SetStateText()
+            Me.createDropDownItems()
         End Sub
 
         Protected Overrides Sub Dispose(ByVal disposing As Boolean)
@@ -88,8 +88,7 @@ Namespace Classes
 
         Protected Overridable Sub createDropDownItems()
             Me.deleteDropDownItems()
-            If (_LangaugeManager Is Nothing) Then Return
-            If (_LangaugeManager.Count > 0) Then
+            If (_LangaugeManager IsNot Nothing AndAlso _LangaugeManager.Count > 0) Then
                 For Each item As ILanguage In _LangaugeManager.Languages
                     Dim toolMenuItem As New ToolStripMenuItem()
                     AddHandler toolMenuItem.Click, AddressOf Me.Clicked
