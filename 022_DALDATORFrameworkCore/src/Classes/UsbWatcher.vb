@@ -63,14 +63,16 @@ Namespace Classes
 
             _usbRemovedWatcherObj = New ManagementEventWatcher(_EventUsbRemoved)
 
-            ' If WMI refuses either subscription, the error is swallowed and Monitoring stays
-            ' False. The add watcher may already be running when the remove watcher fails.
+            ' If WMI refuses either subscription, the error is traced, both watchers are stopped
+            ' and Monitoring stays False.
             Try
                 _usbAddWatcherObj.Start()
                 _usbRemovedWatcherObj.Start()
                 _monitoring = True
             Catch ex As Exception
-
+                System.Diagnostics.Trace.TraceError(ex.ToString())
+                _usbAddWatcherObj.Stop()
+                _usbRemovedWatcherObj.Stop()
             End Try
 
         End Sub
