@@ -37,7 +37,7 @@ Namespace EventArgs
     <System.Diagnostics.DebuggerNonUserCodeAttribute()>
     Public Class OsiControlEventArgs
         Inherits System.EventArgs
-        Public _osiControl As INTERFACEs.IOsiChannel
+        Public _osiControl As INTERFACEs.IOsiControl
 
         Public Sub New(osiControl As INTERFACEs.IOsiControl)
             _osiControl = osiControl
@@ -1135,7 +1135,7 @@ Namespace EventArgs
                 Return _failed
             End Get
             Set
-                _failed = True
+                _failed = value
             End Set
         End Property
 
