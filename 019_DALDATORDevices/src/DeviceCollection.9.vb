@@ -221,7 +221,7 @@ Partial Public Class DeviceCollection
             ' A handler can cancel the add; the device is then taken out through the base class,
             ' so no DeviceRemoved event is raised for it.
             If added AndAlso OnDeviceAdded(New DeviceAddedEventArgs(dev, False)).Cancel Then
-                MyBase.Remove(dev)
+                added = Not MyBase.Remove(dev)
             End If
         End If
         Return added
