@@ -993,7 +993,7 @@ Partial Public MustInherit Class Py
           iteration += 1
           ' iteration counts only unselected entries while the total is the array length, so
           ' with 4 of 10 unselected, progress ends at 4 of 10.
-          _selectparameters_eprog = New SelectParametersProgressed(iteration, padt_array.Length, False)
+          _selectparameters_eprog = New SelectParametersProgressed(iteration, padt_array.Length, iteration > 1 AndAlso _selectparameters_eprog.Cancel)
           padt.SelectedNumber = lastselectednumber
 
           If _selectparameters_eprog.Cancel Then
