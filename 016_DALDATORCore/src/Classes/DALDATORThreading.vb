@@ -75,6 +75,7 @@ Public Class DALDATORThreading
             ' before RunWorkerCompleted.
             _vDoWorkEndAutoReset.Set()
             UpdateThreadExInfo()
+            _vIsAlive = False
             RaiseEvent _EDoWorkEndAutoReset(Me, e)
         End Try
     End Sub
@@ -276,7 +277,7 @@ Public Class DALDATORThreading
         ' Always reported as Normal and never read from the thread.
         _vPriorityLevel = System.Diagnostics.ThreadPriorityLevel.Normal
         _vIsBackground = System.Threading.Thread.CurrentThread.IsBackground
-        _vIsAlive = System.Threading.Thread.CurrentThread.IsAlive
+        _vIsAlive = IsBusy
     End Sub
 
     Public Overridable ReadOnly Property ThreadEx() As INTERFACEs.IThreadEx
