@@ -324,6 +324,7 @@ Public Class ThreadExCollection : Inherits ObjectCollection
             ' BaseClass.
             Call WriteLine(Me.ToString & " Deleted")
             _vBaseClass = Nothing
+            _vDoWorkEndAutoReset.Close()
             _vDoWorkEndAutoReset = Nothing
             MyBase.Dispose()
         End If
