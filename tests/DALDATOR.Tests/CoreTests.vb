@@ -747,6 +747,18 @@ Public Class CoreTests
 
 
     <Test>
+    Public Sub FileEx_CheckingWriteAccessKeepsTheContentOfTheFile()
+        Dim file As String = IO.Path.GetTempFileName()
+        Try
+            IO.File.WriteAllText(file, "measured")
+            FileEx.CheckFile(file, IO.FileAccess.Write)
+            Assert.AreEqual("measured", IO.File.ReadAllText(file))
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Sub
+
+    <Test>
     Public Sub UsbWatcher_WithoutWmiDoesNotMonitor()
         ' Mono has no WMI: the watchers cannot be made, so the watcher reports that it is not
         ' monitoring and still disposes cleanly.
