@@ -411,6 +411,37 @@ Public Class CoreTests
 
 
     <Test>
+    Public Sub ThreadEx_CancelSyncWaitsForTheEndOfASecondRun()
+        Dim owner As New DALDATORBaseClass(False)
+        Dim done As New Threading.ManualResetEvent(False), started As New Threading.ManualResetEvent(False)
+        Dim ended As Boolean = False
+        Using worker As New ThreadEx(owner,
+                                     Sub(sender, e)
+                                         If Not CBool(e.Argument) Then Return
+                                         started.Set()
+                                         Do Until DirectCast(sender, ThreadEx).CancellationPending
+                                             Threading.Thread.Sleep(5)
+                                         Loop
+                                         Threading.Thread.Sleep(300)
+                                         ended = True
+                                     End Sub,
+                                     Sub(sender, e) done.Set(),
+                                     Nothing)
+            ' The first run ends with nobody waiting for it.
+            worker.RunWorkerAsync(False)
+            Assert.IsTrue(done.WaitOne(10000))
+            Dim idle As DateTime = DateTime.Now.AddSeconds(10)
+            Do While worker.IsBusy AndAlso DateTime.Now < idle
+                Threading.Thread.Sleep(10)
+            Loop
+            worker.RunWorkerAsync(True)
+            Assert.IsTrue(started.WaitOne(10000))
+            worker.CancelSync()
+            Assert.IsTrue(ended)
+        End Using
+    End Sub
+
+    <Test>
     Public Sub ProgressWatcher_ReportsTheFolderFillingUp()
         Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "daldator-watch-" & Guid.NewGuid.ToString("N"))
         IO.Directory.CreateDirectory(dir)
