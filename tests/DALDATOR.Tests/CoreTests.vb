@@ -364,6 +364,23 @@ Public Class CoreTests
 
 
     <Test>
+    Public Sub LanguageManager_KeepsApartTheLanguagesOfFilesWhoseNamesEndAlike()
+        Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "daldator-lang-" & Guid.NewGuid.ToString("N"))
+        Dim first As String = IO.Path.Combine(dir, "a"), second As String = IO.Path.Combine(dir, "b")
+        IO.Directory.CreateDirectory(first)
+        IO.Directory.CreateDirectory(second)
+        Try
+            IO.File.WriteAllText(IO.Path.Combine(first, "OldLanguage.txt"), "LanguageName" & vbTab & "Deutsch" & vbLf & "File" & vbTab & "Datei" & vbLf)
+            IO.File.WriteAllText(IO.Path.Combine(second, "Language.txt"), "LanguageName" & vbTab & "English" & vbLf & "File" & vbTab & "File" & vbLf)
+            Using manager As New LanguageManager(New String() {first, second})
+                Assert.AreEqual(2, manager.Count)
+            End Using
+        Finally
+            IO.Directory.Delete(dir, True)
+        End Try
+    End Sub
+
+    <Test>
     Public Sub LanguageEditDialog_ListsTheKeysAndALanguageSavesItsEdits()
         Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "daldator-lang-" & Guid.NewGuid.ToString("N"))
         IO.Directory.CreateDirectory(dir)
