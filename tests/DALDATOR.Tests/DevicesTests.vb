@@ -85,6 +85,25 @@ Public Class DevicesTests
     End Sub
 
     <Test>
+    Public Sub RemoveAll_TakesOutTheMatchingDevicesWithoutDisposingThemAndKeepsTheOthers()
+        Dim found As Device() = OnComPorts(_devs.Discover())
+        Dim kept As Device = found.Single(Function(d) d.Settings.PortName = "COM2")
+        Dim removed As Device() = _devs.Where(Function(d) d IsNot kept).ToArray()
+        Try
+            Dim removing = Threading.Tasks.Task.Run(Function() _devs.RemoveAll(Function(d) d IsNot kept))
+            Assert.IsTrue(removing.Wait(30000))
+            Assert.AreEqual(removed.Length, removing.Result)
+            CollectionAssert.AreEqual({kept}, _devs.ToArray())
+            Assert.IsFalse(kept.IsDisposed)
+            Assert.IsFalse(removed.Any(Function(d) d.IsDisposed))
+        Finally
+            For Each dev As Device In removed
+                dev.Dispose()
+            Next
+        End Try
+    End Sub
+
+    <Test>
     Public Sub Discover_AddsTheRedLabBoardsAsDevicesWithTheirInputsAndLinesAsSensors()
         Dim port As String = DALDATOR.AP3.RedLab.MySettings.LNG_REDLAB_PORT_NAME
         Dim boards As Device() = _devs.Discover().Where(Function(d) d.Settings.PortName = port).ToArray()
