@@ -569,6 +569,32 @@ Public Class DeviceManagerTests
     End Sub
 
     ''' <summary>
+    ''' The manager's troubleshooting run holds the runs of its lists: it stays busy while theirs
+    ''' end, and is idle once its own has ended.
+    ''' </summary>
+    <Test>
+    Public Sub FindSolution_KeepsTheManagerBusyUntilItsOwnRunEnds()
+        ' A manager on a plain control: no window of the tab control asks before the run.
+        Using host As New Control
+            host.CreateControl()
+            Dim manager As New DeviceManager(host) With {.Monitored = False}
+            Try
+                installStandIns(manager)
+                Dim busyAtEachEnd As New List(Of Boolean)
+                AddHandler manager._FindSolutionEnd, Sub() busyAtEachEnd.Add(manager.IsBusyFindSolution)
+
+                manager.FindSolution()
+
+                Assert.Greater(busyAtEachEnd.Count, 1)
+                CollectionAssert.DoesNotContain(busyAtEachEnd.Take(busyAtEachEnd.Count - 1).ToList, False, "a list's run ended the manager's")
+                Assert.IsFalse(manager.IsBusyFindSolution)
+            Finally
+                manager.Dispose()
+            End Try
+        End Using
+    End Sub
+
+    ''' <summary>
     ''' Shows a message from a worker thread and answers it with the named button once the panel
     ''' shows it, after checking that a click on the button reaches it; returns the button's place.
     ''' </summary>
