@@ -629,19 +629,21 @@ EndFunction:
                     End If
                 End Function
 
+                Private _hint As String
+
                 Public Overrides ReadOnly Property Message As String
                     Get
-                        Return String.Format("{0}{1}{1}{2}", MyBase.Message, vbNewLine, Me._message)
+                        Return String.Format("{0}{1}{1}{2}", MyBase.Message, vbNewLine, Me._hint)
                     End Get
                 End Property
 
                 Protected Overrides Sub OnLanguageChanged(ByVal e As DALDATOR.Core.EventArgs.LanguageChangedEventArgs)
                     MyBase.OnLanguageChanged(e)
 
-                    Me._message = "Connect USB device to start troubleshooting"
+                    Me._hint = "Connect USB device to start troubleshooting"
 
                     If Me.Language IsNot Nothing Then
-                        Me._message = Me.Language.Get(TranslateDeviceManager.notify_Connect2TroubleShoot, Me._message)
+                        Me._hint = Me.Language.Get(TranslateDeviceManager.notify_Connect2TroubleShoot, Me._hint)
                     End If
                 End Sub
 
@@ -762,19 +764,21 @@ EndFunction:
 
                 End Sub
 
+                Private _hint As String
+
                 Public Overrides ReadOnly Property Message As String
                     Get
-                        Return String.Format("{0}{1}{1}{2}", MyBase.Message, vbNewLine, Me._message)
+                        Return String.Format("{0}{1}{1}{2}", MyBase.Message, vbNewLine, Me._hint)
                     End Get
                 End Property
 
                 Protected Overrides Sub OnLanguageChanged(ByVal e As DALDATOR.Core.EventArgs.LanguageChangedEventArgs)
                     MyBase.OnLanguageChanged(e)
 
-                    Me._message = "Connect USB device to start troubleshooting"
+                    Me._hint = "Connect USB device to start troubleshooting"
 
                     If Me.Language IsNot Nothing Then
-                        Me._message = Me.Language.Get(TranslateDeviceManager.notify_Connect2TroubleShoot, Me._message)
+                        Me._hint = Me.Language.Get(TranslateDeviceManager.notify_Connect2TroubleShoot, Me._hint)
                     End If
                 End Sub
 
@@ -1119,19 +1123,21 @@ iExit:
 
                 End Sub
 
+                Private _hint As String
+
                 Public Overrides ReadOnly Property Message As String
                     Get
-                        Return String.Format("{0}{1}{1}{2}", MyBase.Message, vbNewLine, Me._message)
+                        Return String.Format("{0}{1}{1}{2}", MyBase.Message, vbNewLine, Me._hint)
                     End Get
                 End Property
 
                 Protected Overrides Sub OnLanguageChanged(ByVal e As DALDATOR.Core.EventArgs.LanguageChangedEventArgs)
                     MyBase.OnLanguageChanged(e)
 
-                    Me._message = "Connect USB device to start troubleshooting"
+                    Me._hint = "Connect USB device to start troubleshooting"
 
                     If Me.Language IsNot Nothing Then
-                        Me._message = Me.Language.Get(TranslateDeviceManager.notify_Connect2TroubleShoot, Me._message)
+                        Me._hint = Me.Language.Get(TranslateDeviceManager.notify_Connect2TroubleShoot, Me._hint)
                     End If
                 End Sub
 
