@@ -594,6 +594,14 @@ Public Class DeviceManagerTests
         End Using
     End Sub
 
+    <Test>
+    Public Sub PartNotInstalledWarning_ShowsItsHeadlineThenTheHint()
+        Dim notify As New DALDATOR.Core.Common.DeviceManager.Notify.USB.USB.UsbPartNotInstalled.Warning()
+
+        StringAssert.StartsWith("USB device part not installed: ", notify.Message)
+        StringAssert.EndsWith(vbNewLine & vbNewLine & "Start troubleshooting to uninstall this USB device", notify.Message)
+    End Sub
+
     ''' <summary>
     ''' Shows a message from a worker thread and answers it with the named button once the panel
     ''' shows it, after checking that a click on the button reaches it; returns the button's place.
