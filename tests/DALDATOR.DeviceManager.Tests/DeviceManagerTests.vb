@@ -602,6 +602,16 @@ Public Class DeviceManagerTests
         StringAssert.EndsWith(vbNewLine & vbNewLine & "Start troubleshooting to uninstall this USB device", notify.Message)
     End Sub
 
+    <Test>
+    Public Sub DPInstExitCodeWithItsRestartFlag_AsksForAReboot()
+        ' DPInst's exit code: bit 30 asks for a restart, the low byte counts the installed packages.
+        Dim response As New ExeDPInstResponse("/PATH ""usb drivers\FTDI"" /SW", &H40000001)
+
+        Assert.IsTrue(response.IsRebootRequired)
+        Assert.IsFalse(response.IsSuccess)
+        Assert.AreEqual(1, response.InstalledDriverCount_AndCopiedToDIFxDriverStore)
+    End Sub
+
     ''' <summary>
     ''' Shows a message from a worker thread and answers it with the named button once the panel
     ''' shows it, after checking that a click on the button reaches it; returns the button's place.
