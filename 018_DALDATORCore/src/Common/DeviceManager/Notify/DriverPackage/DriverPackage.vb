@@ -73,8 +73,8 @@ Namespace Common.DeviceManager.Notify.DriverPackage
         ''' </summary>
         Public MustInherit Class DriverPackageMissingInfFilePart : Inherits DriverPackageNotFound
 
-            Dim _isSetupPackage As Boolean
-            Dim _isOemPackage As Boolean
+            Protected _isSetupPackage As Boolean
+            Protected _isOemPackage As Boolean
 
             Sub New(isSetupPackage As Boolean, isOemPackage As Boolean, type As TNotifyType, owner As TNotifyOwner, notify As TNotify, influencedNodeArray As TNotifyOwner(), canFindSolution As Boolean)
                 MyBase.New(isSetupPackage, isOemPackage, type, owner, notify, influencedNodeArray, canFindSolution)
@@ -133,6 +133,10 @@ Namespace Common.DeviceManager.Notify.DriverPackage
 
                 Try
                     If TypeOf sender Is IDriverPackage = False Then
+                        Return False
+                    End If
+                    Dim drv As IDriverPackage = sender
+                    If (_isOemPackage AndAlso drv.IsOemPackage = False) OrElse (_isOemPackage = False AndAlso _isSetupPackage AndAlso drv.IsSetupPackage = False) Then
                         Return False
                     End If
                     If DirectCast(sender, IDriverPackage).ProviderOrVersionOrDateMismatched Then
