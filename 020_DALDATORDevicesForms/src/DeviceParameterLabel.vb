@@ -308,7 +308,6 @@ Public Class DeviceParameterLabel
         ' constructor. An override in a derived class therefore runs before that class's own field
         ' initializers and constructor body.
         Me.Presentation = CreatePresention(py, presentedparameter, presentedparameterproperty)
-        CreateDeviceParameterMenuStripContext()
 
         ' Subclasses can supply their own menu by overriding the factory.
         ContextMenuStrip = CreateDeviceParameterMenuStripContext()
