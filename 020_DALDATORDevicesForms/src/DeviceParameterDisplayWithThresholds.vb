@@ -723,9 +723,9 @@ Partial Public Class DeviceParameterDisplayWithThresholds
                     Select Case readvalue
                         Case Is >= hot
                             ' The previous colour is held only when it is not Empty, the range is
-                            ' not 0..1, the cold hysteresis is non-zero and the reading is below
+                            ' not 0..1, the hot hysteresis is non-zero and the reading is below
                             ' ThresholdMaximum. A reading at the maximum always shows hot.
-                            If Not digital AndAlso _lastusedcolor <> Color.Empty AndAlso ThresholdUserCldValMax <> ThresholdUserCldValMin AndAlso readvalue <= ThresholdUserHotValMax AndAlso readvalue >= ThresholdUserHotValMin AndAlso readvalue < ThresholdMaximum Then
+                            If Not digital AndAlso _lastusedcolor <> Color.Empty AndAlso ThresholdUserHotValMax <> ThresholdUserHotValMin AndAlso readvalue <= ThresholdUserHotValMax AndAlso readvalue >= ThresholdUserHotValMin AndAlso readvalue < ThresholdMaximum Then
                                 clr = _lastusedcolor
                             Else
                                 clr = DoubleTrackbar1.Thresholds.SelectedColorPalette.ColorHot
@@ -743,7 +743,7 @@ Partial Public Class DeviceParameterDisplayWithThresholds
                             ' Between the thresholds the previous colour is held anywhere inside
                             ' either band, so a reading that was cold stays cold up to cold plus
                             ' its hysteresis.
-                            If Not digital AndAlso _lastusedcolor <> Color.Empty AndAlso ThresholdUserCldValMax <> ThresholdUserCldValMin AndAlso (readvalue <= ThresholdUserCldValMax OrElse readvalue >= ThresholdUserHotValMin) Then
+                            If Not digital AndAlso _lastusedcolor <> Color.Empty AndAlso (readvalue <= ThresholdUserCldValMax OrElse readvalue >= ThresholdUserHotValMin) Then
                                 clr = _lastusedcolor
                             Else
                                 clr = DoubleTrackbar1.Thresholds.SelectedColorPalette.ColorGood
@@ -913,6 +913,7 @@ Partial Public Class DeviceParameterDisplayWithThresholds
                     _rect_size = Rect.Size
                     _font_name = displayfont.FontFamily.Name
                     _txtmax = TextMaximum
+                    If _font IsNot Nothing Then _font.Dispose()
                     _font = NewFont(TextMaximum, displayfont, Rect.Size)
                 End If
             End If
