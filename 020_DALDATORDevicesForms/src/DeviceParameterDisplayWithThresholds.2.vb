@@ -363,7 +363,7 @@ go0:
     Protected Overrides Sub OnPaint(ByVal e As System.Windows.Forms.PaintEventArgs)
 
         MyBase.OnPaint(e)
-        OnPrint_DALDATOR(e.Graphics, e.ClipRectangle)
+        OnPrint_DALDATOR(e.Graphics, ClientRectangle)
     End Sub
     Protected Overridable Sub OnPrint_DALDATOR(ByVal g As Graphics, ByVal rect As Rectangle)
         Try
@@ -527,7 +527,10 @@ go2:
             GC.SuppressFinalize(Me)
         End Sub
         Protected Overridable Sub Dispose(ByVal disposing As Boolean)
-
+            If disposing Then
+                Reset()
+                _stringformat.Dispose()
+            End If
             _tool = Nothing
         End Sub
 
