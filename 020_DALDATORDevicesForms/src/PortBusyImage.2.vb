@@ -208,12 +208,15 @@ Partial Public Class PortBusyImage
             End If
         Else
             ' Before any Open event, or without a presentation, every available port is drawn
-            ' idle.
+            ' idle. Without settings there is no port type, so nothing is drawn here.
             Dim row As Integer = 0
-            For Each devp As String In MySettings.DllDeviceSettings.AvailablePorts(Settings.DiscPortType)
-                DrawPortBusy(pe, Nothing, devp, False, New Rectangle(0, row * _on.Height + 0, _on.Width, _on.Height))
-                row += 1
-            Next
+            Dim s As Settings.DevicePresentationSettings = Settings
+            If s IsNot Nothing Then
+                For Each devp As String In MySettings.DllDeviceSettings.AvailablePorts(s.DiscPortType)
+                    DrawPortBusy(pe, Nothing, devp, False, New Rectangle(0, row * _on.Height + 0, _on.Width, _on.Height))
+                    row += 1
+                Next
+            End If
         End If
         ' The base paint runs after the rows, so anything it draws lands on top of them.
         MyBase.OnPaint(pe)
