@@ -35,9 +35,10 @@ Namespace DALDATOR.Devices.Forms
 			' The text starts one pixel right of and below the image. For example, a 16-wide image
 			' at X=0 puts the text at X=17, and the width grows by the measured text width.
 			rect.Size += New Size(pe.Graphics.MeasureString(text, labelFont).Width, 0)
-			Dim strformat As New StringFormat
-			strformat.Alignment = StringAlignment.Center
-			pe.Graphics.DrawString(text, labelFont, brush, rect)
+			Using strformat As New StringFormat
+				strformat.Alignment = StringAlignment.Center
+				pe.Graphics.DrawString(text, labelFont, brush, rect)
+			End Using
 		End Sub
 
 	End Class
