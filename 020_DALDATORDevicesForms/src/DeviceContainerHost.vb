@@ -206,8 +206,10 @@ Namespace DALDATOR.Devices.Forms
             ' dispose_live then handle the table, whether parented or not, and the controls kept
             ' in __childs.
             MyBase.Dispose(disposing)
-            dispose_grid()
-            dispose_live()
+            If disposing Then
+                dispose_grid()
+                dispose_live()
+            End If
         End Sub
 #End Region
 
