@@ -191,16 +191,21 @@ Partial Public Class ImpacosiControl
             '//Ende geändert
             handleHistorySync(Nothing, _online, _history, _channelSelectedEventEnabled) '<--907 ReadWrite??
             '//Geändert dd. 25.07.2013
-            handleHistorySync(Nothing, _online, _history, _constEvent_PenChanged)
-            ' These calls copy each state once from the live view to the history view, with no
-            ' channel given, so the history view starts in step before any change event arrives.
-            handleHistorySync(Nothing, _online, _history, _constEvent_PenColorChanged)
-            handleHistorySync(Nothing, _online, _history, _constEvent_PointMarkedChanged)
-            handleHistorySync(Nothing, _online, _history, _constEvent_RangeYtextChanged)
+            ' These calls copy each state once from the live view to the history view, so the
+            ' history view starts in step before any change event arrives. The channel settings
+            ' are copied channel by channel.
+            If _online IsNot Nothing Then
+                For Each onlineChannel As IOsiChannel In _online.AllOsiChannels
+                    handleHistorySync(onlineChannel, _online, _history, _constEvent_PenChanged)
+                    handleHistorySync(onlineChannel, _online, _history, _constEvent_PenColorChanged)
+                    handleHistorySync(onlineChannel, _online, _history, _constEvent_PointMarkedChanged)
+                    handleHistorySync(onlineChannel, _online, _history, _constEvent_RangeYtextChanged)
+                    handleHistorySync(onlineChannel, _online, _history, _constEvent_SteppedChanged)
+                Next
+            End If
             handleHistorySync(Nothing, _online, _history, _constEvent_SameScalingForAllChannelsEnabled)
             handleHistorySync(Nothing, _online, _history, _constEvent_SelectedChannelChanged)
             handleHistorySync(Nothing, _online, _history, _constEvent_SelectedChannelFocusedChanged)
-            handleHistorySync(Nothing, _online, _history, _constEvent_SteppedChanged)
             handleHistorySync(Nothing, _online, _history, _constEvent_x)
             handleHistorySync(Nothing, _online, _history, _constEvent_y) '<--906
             handleHistorySync(Nothing, _online, _history, _constEvent_ShowCursorsChanged) '<--905
