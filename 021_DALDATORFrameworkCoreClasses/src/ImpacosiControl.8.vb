@@ -289,14 +289,16 @@ Partial Public Class ImpacosiControl
                 restore.Add(channel._copyingClip)
                 channel._copyingClip = True
             Next
-            Dim result As System.Drawing.Bitmap = MyBase.CopyClip(imageWidth, imageHeight, backGroundColor, userImage)
-            'Restore the original status
-            Dim i As Integer = 0
-            For Each channel As OsiChannel In Me.AllOsiChannels
-                channel._copyingClip = restore(i)
-                i += 1
-            Next
-            Return result
+            Try
+                Return MyBase.CopyClip(imageWidth, imageHeight, backGroundColor, userImage)
+            Finally
+                'Restore the original status
+                Dim i As Integer = 0
+                For Each channel As OsiChannel In Me.AllOsiChannels
+                    channel._copyingClip = restore(i)
+                    i += 1
+                Next
+            End Try
         Finally
             If successfull Then
                 Me.ResetCopyClipMousePointSample()
