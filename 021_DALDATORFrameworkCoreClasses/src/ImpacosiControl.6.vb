@@ -42,6 +42,7 @@ Namespace DALDATOR.Framework.Core.Classes
                   Dim savedRangeYzoom As RangeF = CType(IIf(isZoomed, DirectCast(Me, IZoomControl).RangeYzoom, Nothing), RangeF)
                   Dim selectionChanged As Boolean = False
                   Dim selectionChangedXzoom As Boolean = False
+                  Dim cancelled As Boolean = False
                   Try
                      Try
                         ' Total clip is shown only for a channel other than the last selected one,
@@ -58,7 +59,8 @@ Namespace DALDATOR.Framework.Core.Classes
                            ' reattaches them even if a step throws.
                            RemoveChannelsHandlers(unique)
                            ' CBool turns any nonzero UniqueState into True.
-                           OnSelectedChannelChanging(New SelectedChannelChangingEventArgs(previousChannel, channel, CBool(unique)))
+                           cancelled = OnSelectedChannelChanging(New SelectedChannelChangingEventArgs(previousChannel, channel, CBool(unique)))
+                           If cancelled Then Return
 
                            ' The group's shared-scaling channel is selected only when it is the
                            ' target. Each listed channel is selected only if it is the target.
@@ -89,14 +91,14 @@ Namespace DALDATOR.Framework.Core.Classes
                      Finally
                         ' The last-selected channel is updated and the changed event raised in
                         ' Finally, so listeners hear of the switch even when a selection step
-                        ' throws.
-                        If _lastSelectedChannel Is channel = False Then
+                        ' throws, but not when a Changing handler cancelled.
+                        If Not cancelled AndAlso _lastSelectedChannel Is channel = False Then
                            _lastSelectedChannel = channel
                            selectionChangedXzoom = True
                            OnSelectedChannelChanged(New SelectedChannelChangedEventArgs(channel))
                         End If
 
-                        If channel Is Nothing = False Then
+                        If Not cancelled AndAlso channel Is Nothing = False Then
                            CType(channel, Control).Visible = True ' control still hidden sometimes!
                         End If
 
