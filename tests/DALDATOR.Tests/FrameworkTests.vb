@@ -440,4 +440,26 @@ Public Class FrameworkTests
         End Using
     End Sub
 
+    ''' <summary>Close called from a worker thread while the control sits in a form runs the release on the form's thread.</summary>
+    <Test>
+    Public Sub ImpacosiControl_ClosedFromAWorkerThreadReleasesItsChannels()
+        Using f As New Windows.Forms.Form(), c As New DALDATOR.Framework.Core.Classes.ImpacosiControl()
+            f.Controls.Add(c)
+            Dim handle As IntPtr = c.Handle
+            Using data As New DALDATOR.Core.Classes.OsiOnlineData(1, 1000, {New DALDATOR.Core.Structures.RangeF(0, 100)})
+                c.Open(data)
+                Dim closed As Boolean = False
+                Dim worker As New Threading.Thread(Sub() closed = c.Close()) With {.IsBackground = True}
+                worker.Start()
+                Dim watch As Diagnostics.Stopwatch = Diagnostics.Stopwatch.StartNew()
+                While worker.IsAlive AndAlso watch.ElapsedMilliseconds < 10000
+                    Windows.Forms.Application.DoEvents()
+                    Threading.Thread.Sleep(5)
+                End While
+                Assert.IsTrue(closed)
+                Assert.AreEqual(0, c.OsiChannelCount)
+            End Using
+        End Using
+    End Sub
+
 End Class
