@@ -462,4 +462,16 @@ Public Class FrameworkTests
         End Using
     End Sub
 
+    ''' <summary>A save file that cannot be opened leaves no data logger behind: logging is not reported as running.</summary>
+    <Test>
+    Public Sub ImpacosiControl_DropsTheDataLoggerWhenItsSaveFileCannotBeOpened()
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid().ToString(), "log.txt")
+        Using c As New DALDATOR.Framework.Core.Classes.ImpacosiControl()
+            Using data As New DALDATOR.Core.Classes.OsiOnlineData(1, 1000, {New DALDATOR.Core.Structures.RangeF(0, 100)}, saveFullFilename:=file)
+                Assert.Throws(Of ArgumentException)(Sub() c.Open(data))
+                Assert.IsFalse(c.DataLoggingRunning)
+            End Using
+        End Using
+    End Sub
+
 End Class
