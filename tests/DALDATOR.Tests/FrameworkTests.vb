@@ -474,4 +474,23 @@ Public Class FrameworkTests
         End Using
     End Sub
 
+    ''' <summary>A narrower X zoom is a zoom in: the channel sync does not report it as a move as well.</summary>
+    <Test>
+    Public Sub ImpacosiControl_ReportsANarrowerXzoomAsZoomInOnly()
+        Dim start As Date = Date.Now
+        Using c As New DALDATOR.Framework.Core.Classes.ImpacosiControl() With {.Size = New Drawing.Size(300, 200)}
+            Using data As New DALDATOR.Core.Classes.OsiOfflineData("", 1, 0, start, start.AddSeconds(5), {New DALDATOR.Core.Structures.RangeF(0, 100)})
+                c.Open(data)
+                Dim zoom As DALDATOR.Core.INTERFACEs.IZoomControl = c
+                Dim raised As New List(Of String)
+                AddHandler zoom._ZoomIn, Sub(s, e) raised.Add("in")
+                AddHandler zoom._ZoomOut, Sub(s, e) raised.Add("out")
+                AddHandler zoom._ZoomMoved, Sub(s, e) raised.Add("moved")
+                zoom.SetRangeXzoom(New DALDATOR.Core.Structures.RangeF(0, zoom.RangeXzoom.Max / 2))
+                CollectionAssert.Contains(raised, "in")
+                CollectionAssert.DoesNotContain(raised, "moved")
+            End Using
+        End Using
+    End Sub
+
 End Class
