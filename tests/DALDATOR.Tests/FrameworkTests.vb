@@ -493,4 +493,23 @@ Public Class FrameworkTests
         End Using
     End Sub
 
+    ''' <summary>A SelectedChannelChanging handler that sets Cancel keeps the selection as it was.</summary>
+    <Test>
+    Public Sub ImpacosiControl_KeepsTheSelectionWhenAChangingHandlerCancels()
+        Dim ranges As DALDATOR.Core.Structures.RangeF() = {New DALDATOR.Core.Structures.RangeF(0, 100), New DALDATOR.Core.Structures.RangeF(0, 100)}
+        Using c As New DALDATOR.Framework.Core.Classes.ImpacosiControl() With {.Size = New Drawing.Size(300, 200)}
+            Using data As New DALDATOR.Core.Classes.OsiOnlineData(2, 1000, ranges)
+                c.Open(data)
+                Dim before As DALDATOR.Core.INTERFACEs.IOsiChannel = c.SelectedChannel
+                Dim changed As Integer = 0
+                AddHandler c._SelectedChannelChanging, Sub(s, e) e.Cancel = True
+                AddHandler c._SelectedChannelChanged, Sub(s, e) changed += 1
+                c.SelectChannel(c.OsiChannel(1))
+                Assert.AreSame(before, c.SelectedChannel)
+                Assert.IsFalse(c.OsiChannel(1).Selected)
+                Assert.AreEqual(0, changed)
+            End Using
+        End Using
+    End Sub
+
 End Class
