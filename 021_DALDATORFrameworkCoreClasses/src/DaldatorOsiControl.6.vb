@@ -597,6 +597,9 @@ Namespace DALDATOR.Framework.Core.Classes
       Catch ex As Exception
         ' Any failure opening the stream surfaces as ArgumentException. Only the original message
         ' is kept.
+        Dim failedLogger As IPointStreamDataLogger = _dataLogger
+        _dataLogger = Nothing
+        failedLogger.Dispose()
         Throw New ArgumentException("Data logger can not be started. Reason:" & ex.Message)
       End Try
 
