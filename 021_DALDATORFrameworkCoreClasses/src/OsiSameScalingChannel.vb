@@ -398,6 +398,7 @@ Namespace DALDATOR.Framework.Core.Classes
                 If result = False Then Return False
 
                 DirectCast(Me.OsiControl, ImpacosiControl).OnRangeYoverridedChanged(New AxisEventArgs(DirectCast(Me.OsiControl, IZoomControl), Axis.YAxis))
+                Return True
 
             Finally
                 channels.Clear()
