@@ -1064,9 +1064,9 @@ Namespace DALDATOR.Framework.Core.Classes
 
     Public Overridable Function SetRangeX(ByVal value As Structures.RangeF) As Boolean Implements Interfaces.ICarSystem.SetRangeX
 
-      ' The early return compares the incoming value with the stored one, and the stored one
-      ' already has the spread taken off.
-      If _rangeX = value Then Return False
+      ' The early return compares the incoming value, with the spread taken off, against the
+      ' stored one.
+      If _rangeX = value - Me.RangeXspread Then Return False
 
       ' The spread is taken off before storing, and the RangeX getter adds it back, so reading
       ' RangeX right after this call returns the value passed in as long as the spread has not
