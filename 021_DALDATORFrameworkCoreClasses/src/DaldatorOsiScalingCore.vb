@@ -311,9 +311,9 @@ Namespace DALDATOR.Framework.Core.Classes
                 If rMouse OrElse rMouseWithCtrl Then
                   ' When the axis is zoomed, only the move hint is shown, because spreading is not
                   ' offered on a zoomed axis.
-                  If rMouseWithCtrl AndAlso _axis = Axis.x AndAlso _osi.RangeXzoomed Then
+                  If rMouseWithCtrl AndAlso _axis = Axis.x AndAlso _osi IsNot Nothing AndAlso _osi.RangeXzoomed Then
                     _toolTip.Show(_msgMouseScaleMove, Me)
-                  ElseIf rMouseWithCtrl AndAlso _axis = Axis.y AndAlso _osi.RangeYzoomed Then
+                  ElseIf rMouseWithCtrl AndAlso _axis = Axis.y AndAlso _osi IsNot Nothing AndAlso _osi.RangeYzoomed Then
                     _toolTip.Show(_msgMouseScaleMove, Me)
                   ElseIf Not rMouse Then
                     _toolTip.Show(String.Empty, Me)
@@ -683,7 +683,7 @@ Namespace DALDATOR.Framework.Core.Classes
 
             ' Values below 0 are clamped only when moving down, and values above max always are.
             ' Anything still outside min..max is dropped without changing the bar.
-            If moveDiff < 0 AndAlso value < 0 Then
+            If moveDiff > 0 AndAlso value < 0 Then
               value = 0
             End If
 
