@@ -225,7 +225,7 @@ Namespace DALDATOR.Framework.Core.Classes
             End If
 
             'call handled SetRangeY:
-            Me.SetRangeY(value)
+            Return Me.SetRangeY(value)
 
         End Function
 
