@@ -123,6 +123,8 @@ Public Class BitmapExUpdater : Inherits BitmapEx : Implements IBitmapExUpdater
         _vThreadFPSUpdate.Priority = _vLiveVideoThreadPriority
         _vThreadFPSUpdate.Name = "ThreadFPSUpdate"
         _vThreadDoFPSUpdateRunning = True
+        ' A stop signal left by an earlier thread must not release the next Stop early.
+        _vAutoResetEvent_Stop.Reset()
         _vThreadFPSUpdate.Start()
     End Sub
 
@@ -347,6 +349,13 @@ Public Class BitmapExUpdater : Inherits BitmapEx : Implements IBitmapExUpdater
     Overrides Sub Dispose()
         ' The update thread is stopped before the base class is disposed.
         If IsRunning Then [Stop]()
+        ' After a Stop time-out the thread may still signal, so the handles are closed only once
+        ' it has left its loop.
+        If Not IsRunning Then
+            _vAutoResetEvent_Update.Close()
+            _vAutoResetEvent_Stop.Close()
+            _vAutoResetEvent_Pause.Close()
+        End If
         MyBase.Dispose()
         ' Opens the gate so OnBitmapDisposed reaches the base class.
         _vMyBaseEventsEnabled = True
