@@ -308,6 +308,7 @@ Namespace Classes
     Public Sub ShowWaitCursor(value As System.Windows.Forms.Cursor) Implements IBaseUIFunction.ShowWaitCursor
       ' The control is disabled for any cursor other than Default. DoEvents lets queued messages,
       ' including user input, run before returning.
+      BaseControl.Cursor = value
       BaseControl.Enabled = value = System.Windows.Forms.Cursors.Default
       System.Windows.Forms.Application.DoEvents()
     End Sub
