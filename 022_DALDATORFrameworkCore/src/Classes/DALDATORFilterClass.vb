@@ -16,8 +16,8 @@ Namespace Classes
         Implements IFilter
 
         ''' <summary>
-        ''' Weights for the current order. Each weight multiplies the buffer slot with the same
-        ''' index.
+        ''' Weights for the current order. Weight k multiplies the sample written k calls
+        ''' before the newest one.
         ''' </summary>
         Private _factorsArray() As Double
         ''' <summary>
@@ -159,9 +159,9 @@ Namespace Classes
             If _pointer >= _inputArray.Length Then _pointer = 0
 
             Dim vAverage = 0.0#
-            ' Weights are paired with buffer slots by index, not by how old each sample is.
+            ' Weights are paired with samples by age: weight 0 goes with the newest sample.
             For x = 0 To _factorsArray.Length - 1
-                vAverage += _factorsArray(x) * _inputArray(x)
+                vAverage += _factorsArray(x) * _inputArray((_pointer - 1 - x + _inputArray.Length) Mod _inputArray.Length)
             Next
 
             ' Filter11Stnrd uses weights of 1, so dividing by the count gives a plain mean: 12
