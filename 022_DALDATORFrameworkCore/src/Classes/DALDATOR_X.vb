@@ -60,7 +60,7 @@ Namespace Classes
         End Function
 
         Public Shadows Function GetEnumerator() As IEnumerator(Of Object) Implements IEnumerable(Of Object).GetEnumerator
-            Return MyBase.GetEnumerator()
+            Return InnerList.Cast(Of Object)().GetEnumerator()
         End Function
         Public Function IndexOf(item As Object) As Integer Implements IList(Of Object).IndexOf
             Return -1
@@ -162,19 +162,19 @@ Namespace Classes
         Public Event _ERecordBegin(sender As Object, e As DALDATOR.Core.EventArgs.RecordEventArgs) Implements IRecordEvent._ERecordBegin
 
         Public Sub OnRecordBegin(e As DALDATOR.Core.EventArgs.RecordEventArgs) Implements IRecordEvent.OnRecordBegin
-            RaiseEvent _ERecordBegin(Me, _vRecordProtocolEventArgs)
+            RaiseEvent _ERecordBegin(Me, e)
         End Sub
 
         Public Event _ERecordEnd(sender As Object, e As DALDATOR.Core.EventArgs.RecordEventArgs) Implements IRecordEvent._ERecordEnd
 
         Public Sub OnRecordEnd(e As DALDATOR.Core.EventArgs.RecordEventArgs) Implements IRecordEvent.OnRecordEnd
-            RaiseEvent _ERecordEnd(Me, _vRecordProtocolEventArgs)
+            RaiseEvent _ERecordEnd(Me, e)
         End Sub
 
         Public Event _ERecordProgress(sender As Object, e As DALDATOR.Core.EventArgs.RecordEventArgs) Implements IRecordEvent._ERecordProgress
 
         Public Sub OnRecordProgress(e As DALDATOR.Core.EventArgs.RecordEventArgs) Implements IRecordEvent.OnRecordProgress
-            RaiseEvent _ERecordProgress(Me, _vRecordProtocolEventArgs)
+            RaiseEvent _ERecordProgress(Me, e)
         End Sub
 
 #End Region
