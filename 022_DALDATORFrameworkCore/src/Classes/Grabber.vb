@@ -268,7 +268,7 @@ Namespace Classes
                 ' IsInitialized and IsFound are cleared only after DoUnplug succeeds.
                 _vStatusFlags.IsInitialized = False
                 _vStatusFlags.IsFound = False
-                _vStatusFlags.EventSource = "_EUnplug"
+                _vStatusFlags.EventSource = "_EUnpluged"
                 Me.OnUnpluged(New System.EventArgs)
                 _vStatusFlags.EventSource = Nothing
             Catch ex As Exception
