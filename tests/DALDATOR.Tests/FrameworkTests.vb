@@ -512,4 +512,13 @@ Public Class FrameworkTests
         End Using
     End Sub
 
+    ''' <summary>Each pixel takes three bytes (B, G, R), so the offsets step by three in both row orders.</summary>
+    <Test>
+    Public Sub BitmapPixelIndArray_StepsThreeBytesPerPixelInBothRowOrders()
+        Dim topDown As New DALDATOR.Framework.Core.Classes.BitmapPixelIndArray(2, 2, False)
+        Dim bottomUp As New DALDATOR.Framework.Core.Classes.BitmapPixelIndArray(2, 2, True)
+        CollectionAssert.AreEqual(New Integer() {0, 3, 6, 9}, topDown.Cast(Of DALDATOR.Framework.Core.Classes.BitmapByteIndex)().Select(Function(i) i.Index).ToArray())
+        CollectionAssert.AreEqual(New Integer() {6, 9, 0, 3}, bottomUp.Cast(Of DALDATOR.Framework.Core.Classes.BitmapByteIndex)().Select(Function(i) i.Index).ToArray())
+    End Sub
+
 End Class
