@@ -521,4 +521,16 @@ Public Class FrameworkTests
         CollectionAssert.AreEqual(New Integer() {6, 9, 0, 3}, bottomUp.Cast(Of DALDATOR.Framework.Core.Classes.BitmapByteIndex)().Select(Function(i) i.Index).ToArray())
     End Sub
 
+    ''' <summary>The record protocol enumerates its items through IEnumerable(Of Object).</summary>
+    <Test>
+    Public Sub RecordProtocol_EnumeratesItsItemsAsObjects()
+        Dim p As New DALDATOR.Framework.Core.Classes.DALDATORRecordProtocolClass()
+        CType(p, System.Collections.IList).Add("a")
+        Dim seen As New List(Of Object)
+        For Each o As Object In CType(p, IEnumerable(Of Object))
+            seen.Add(o)
+        Next
+        CollectionAssert.AreEqual(New Object() {"a"}, seen)
+    End Sub
+
 End Class
