@@ -230,13 +230,14 @@ Namespace Classes
 
         ''' <summary>
         ''' With a control attached, the stored array is overwritten in place from each channel and
-        ''' then returned. This assumes its length still equals OsiChannelCount, as set when the
-        ''' control was attached. The four array properties below follow the same pattern.
+        ''' then returned. It is first resized to the current OsiChannelCount, so channels added
+        ''' after attaching are covered. The four array properties below follow the same pattern.
         ''' </summary>
         Public Overridable ReadOnly Property RangeYarray As RangeF()
             Get
                 If _osiControl Is Nothing Then
                 Else
+                    Array.Resize(Me._rangeYarray, Me._osiControl.OsiChannelCount)
                     For index As Integer = 0 To Me._osiControl.OsiChannelCount - 1
                         Me._rangeYarray(index) = Me._osiControl.OsiChannel(index).RangeY
                     Next
@@ -249,6 +250,7 @@ Namespace Classes
             Get
                 If _osiControl Is Nothing Then
                 Else
+                    Array.Resize(Me._rangeYunitArray, Me._osiControl.OsiChannelCount)
                     For index As Integer = 0 To Me._osiControl.OsiChannelCount - 1
                         Me._rangeYunitArray(index) = Me._osiControl.OsiChannel(index).RangeYunit
                     Next
@@ -261,6 +263,7 @@ Namespace Classes
             Get
                 If _osiControl Is Nothing Then
                 Else
+                    Array.Resize(Me._rangeYnameArray, Me._osiControl.OsiChannelCount)
                     For index As Integer = 0 To Me._osiControl.OsiChannelCount - 1
                         Me._rangeYnameArray(index) = Me._osiControl.OsiChannel(index).RangeYtext
                     Next
@@ -273,6 +276,7 @@ Namespace Classes
             Get
                 If _osiControl Is Nothing Then
                 Else
+                    Array.Resize(Me._penArray, Me._osiControl.OsiChannelCount)
                     For index As Integer = 0 To Me._osiControl.OsiChannelCount - 1
                         Me._penArray(index) = Me._osiControl.OsiChannel(index).Pen
                     Next
@@ -285,6 +289,7 @@ Namespace Classes
             Get
                 If _osiControl Is Nothing Then
                 Else
+                    Array.Resize(Me._uniqueArray, Me._osiControl.OsiChannelCount)
                     For index As Integer = 0 To Me._osiControl.OsiChannelCount - 1
                         Me._uniqueArray(index) = Me._osiControl.OsiChannel(index).Unique
                     Next
