@@ -96,7 +96,7 @@ Namespace Classes.Pyrometry
                     Case Enums.LutCalMode.SDepT
                         ' Fitted signal for temperature R: S = A / exp(B / (T + C)) - D, rounded
                         ' to an integer.
-                        Sout(I) = 0.5 + ((vKa / Math.Exp(vKb / (R + vKc))) - vKd)
+                        Sout(I) = ((vKa / Math.Exp(vKb / (R + vKc))) - vKd)
                         Tout(I) = R
                     Case Enums.LutCalMode.TDepS
                         Sout(I) = R
