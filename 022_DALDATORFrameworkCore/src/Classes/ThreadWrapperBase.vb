@@ -41,8 +41,8 @@ Namespace Classes
         ''' Stops running DoTask() by killing the background thread.
         ''' </summary>
         Public Overridable Sub [Stop]()
-            ' Abort raises ThreadAbortException inside DoTask. Because StartTask has no Finally,
-            ' IsRunning then stays True.
+            ' Abort raises ThreadAbortException inside DoTask. StartTask resets IsRunning in its
+            ' Finally block.
             Thread.Abort()
         End Sub
 
