@@ -207,7 +207,7 @@ Paste_Text:
 
         Else
           Dim highlatedkeys As Boolean = False
-          SelectionStart = tempVal.Length
+          SelectionStart = Math.Min(sellengt, tempVal.Length)
         End If
       End If
 
@@ -284,7 +284,7 @@ Paste_Text:
     OnTempValueChanged(EventArgs.Empty)
   End Sub
   Public Overridable Sub SetDigits(value As Integer)
-    If _digits = value Then Return
+    If _digits = value AndAlso Digits = value Then Return
     ' Digits above 2 throw. Negative means text, 0 means integer and positive means decimal.
     If value > 2 Then Throw New Exception("The function Single.ToParse(string, out) returns maximum 2 digits")
     _digits = value
