@@ -109,14 +109,14 @@ Public Class WebClientEx : Inherits WebClient
     End Sub
 
     ''' <summary>
-    ''' Nothing for a TimeSpan is TimeSpan.Zero, which is what an idle client or an unknown rate
+    ''' Nothing for a TimeSpan is TimeSpan.Zero, which is what an idle client or an unknown rate or length
     ''' reports.
     ''' </summary>
     Friend Sub SetStateEstimatedTimeLeft
         If IsBusy = False Then
             _EstimatedTimeLeft = Nothing
         Else
-           If _Transferrate = -1 Then
+           If _Transferrate = -1 OrElse _TotalBytesToReceive < 0 Then
                 _EstimatedTimeLeft = Nothing
             Else
                 _EstimatedTimeLeft = New TimeSpan(CDbl(_TotalBytesToReceive - _BytesReceived) / _Transferrate * 10000000)
@@ -135,9 +135,9 @@ Public Class WebClientEx : Inherits WebClient
     End Sub
 
     Private Sub WebClientEx_DownloadFileCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs) Handles Me.DownloadFileCompleted
-        ' Success means no error or cancellation and the byte counts from the last progress event
-        ' match.
-        _DownloadFileSucceed = e.Error Is Nothing AndAlso Not e.Cancelled AndAlso _TotalBytesToReceive = _BytesReceived
+        ' Success means no error or cancellation and, when the length is known, the byte counts
+        ' from the last progress event match.
+        _DownloadFileSucceed = e.Error Is Nothing AndAlso Not e.Cancelled AndAlso (_TotalBytesToReceive < 0 OrElse _TotalBytesToReceive = _BytesReceived)
         SetState
     End Sub
 
