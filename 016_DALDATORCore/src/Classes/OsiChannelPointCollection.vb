@@ -107,7 +107,9 @@ Public Class OsiChannelPointCollection
             iStart = iEnd : iEnd = i
         End If
         If iStart < 0 Then iStart = 0
+        If iStart > Me.Count - 1 Then iStart = Me.Count - 1
         If iEnd > Me.Count - 1 Then iEnd = Me.Count - 1
+        If iEnd < 0 Then iEnd = 0
 
         ' With zero or one point, a fresh array of all points is returned, ignoring the range and
         ' the X rewrite.
