@@ -231,9 +231,10 @@ Public Class OsiOpenData : Implements INTERFACEs.IDisposableEx
     Public Overridable ReadOnly Property RangeYarray As Structures.RangeF()
         Get
             If Me._osiControl IsNot Nothing Then
-                ' The loop needs the array to still hold OsiChannelCount elements, as sized when
-                ' OsiControl was assigned. The returned array is the stored one and is overwritten
-                ' in place on the next read.
+                ' The array is first resized to the current OsiChannelCount, so channels added after
+                ' OsiControl was assigned are covered. The returned array is the stored one and is
+                ' overwritten in place on the next read.
+                Array.Resize(Me._rangeYarray, Me._osiControl.OsiChannelCount)
                 For i As Integer = 0 To Me._osiControl.OsiChannelCount - 1
                     Me._rangeYarray(i) = Me._osiControl.OsiChannel(i).RangeY
                 Next
@@ -245,6 +246,7 @@ Public Class OsiOpenData : Implements INTERFACEs.IDisposableEx
     Public Overridable ReadOnly Property RangeYunitarray As String()
         Get
             If Me._osiControl IsNot Nothing Then
+                Array.Resize(Me._rangeYunitArray, Me._osiControl.OsiChannelCount)
                 For i As Integer = 0 To Me._osiControl.OsiChannelCount - 1
                     Me._rangeYunitArray(i) = Me._osiControl.OsiChannel(i).RangeYunit
                 Next
@@ -256,6 +258,7 @@ Public Class OsiOpenData : Implements INTERFACEs.IDisposableEx
     Public Overridable ReadOnly Property RangeYnamearray As String()
         Get
             If Me._osiControl IsNot Nothing Then
+                Array.Resize(Me._rangeYnameArray, Me._osiControl.OsiChannelCount)
                 For i As Integer = 0 To Me._osiControl.OsiChannelCount - 1
                     Me._rangeYnameArray(i) = Me._osiControl.OsiChannel(i).RangeYtext
                 Next
@@ -267,6 +270,7 @@ Public Class OsiOpenData : Implements INTERFACEs.IDisposableEx
     Public Overridable ReadOnly Property PenArray As Pen()
         Get
             If Me._osiControl IsNot Nothing Then
+                Array.Resize(Me._penArray, Me._osiControl.OsiChannelCount)
                 For i As Integer = 0 To Me._osiControl.OsiChannelCount - 1
                     Me._penArray(i) = Me._osiControl.OsiChannel(i).Pen
                 Next
@@ -278,6 +282,7 @@ Public Class OsiOpenData : Implements INTERFACEs.IDisposableEx
     Public Overridable ReadOnly Property UniqueArray As Enums.UniqueState()
         Get
             If Me._osiControl IsNot Nothing Then
+                Array.Resize(Me._uniqueArray, Me._osiControl.OsiChannelCount)
                 For i As Integer = 0 To Me._osiControl.OsiChannelCount - 1
                     Me._uniqueArray(i) = Me._osiControl.OsiChannel(i).Unique
                 Next
