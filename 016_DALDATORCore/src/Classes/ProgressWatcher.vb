@@ -140,8 +140,8 @@ Namespace Classes
         End Function
 
         ''' <summary>
-        ''' Returns True whenever the folder exists, even if the count did not change. In that case
-        ''' _FileChanged is raised on every size change.
+        ''' Returns True only when the folder exists and its file count changed, so _FileChanged is
+        ''' raised for a new or removed file, not for every size change.
         ''' </summary>
         Public Function SetState_FilesCount(ByVal e As System.IO.FileSystemEventArgs) As Boolean
             Dim int_TEMP As Integer = 0
@@ -153,7 +153,7 @@ Namespace Classes
             Else
                 int_TEMP = System.IO.Directory.GetFiles(Me._Watchfolder.Path).Length
 
-                If int_TEMP = Me._CurFilesCount Then Return True
+                If int_TEMP = Me._CurFilesCount Then Return False
 
                 Me._CurFilesCount = int_TEMP
 
