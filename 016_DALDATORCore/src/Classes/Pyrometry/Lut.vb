@@ -105,7 +105,7 @@ Namespace Classes.Pyrometry
                 Select Case vMode
                     Case Enums.LutCalMode.SDepT
                         ' S from T: S = Ka / e^(Kb/(T+Kc)) - Kd.
-                        vSOutTmp(intPointCnt) = 0.5 + (vKa / Math.Exp(vKb / (e + vKc)) - vKd)
+                        vSOutTmp(intPointCnt) = (vKa / Math.Exp(vKb / (e + vKc)) - vKd)
                         vTOutTmp(intPointCnt) = e
                     Case Enums.LutCalMode.TDepS
                         vSOutTmp(intPointCnt) = e
