@@ -112,7 +112,7 @@ Public Class CoreTests
     <Test>
     Public Sub Temperature_FromTemperatureToText_FormatsTheReadingAndKeepsCodes()
         Assert.AreEqual("523.0°C", Temperature.FromTemperatureToText("523", "°C"))
-        Assert.AreEqual(CStr(TemperatureFlag.OVER), Temperature.FromTemperatureToText("8888", "°C"))
+        Assert.AreEqual("OVER", Temperature.FromTemperatureToText("8888", "°C"))
     End Sub
 
     <Test>

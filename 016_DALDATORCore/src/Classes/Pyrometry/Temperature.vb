@@ -12,7 +12,7 @@ Public Class Temperature
 
   ''' <summary>
   ''' This is the shared table of known codes, each with its name, number, display text and optional
-  ''' icon. Pause, Threshold and LOST are listed here, but only the Select in
+  ''' icon. Threshold and LOST are listed here, but only the Select in
   ''' GetTemperatureFlagMethod decides what IsFlag recognises.
   ''' </summary>
   Public Shared FlagData As New OsiFlagCollection(New OsiFlagData() {OsiFlagData.NaN,
@@ -69,7 +69,7 @@ Public Class Temperature
 
   ''' <summary>
   ''' This uses the lookup without a range, so readings outside any range are still formatted as
-  ''' numbers. CStr on the flag gives its underlying number as text, not its name.
+  ''' numbers. A flagged reading gives the flag's name, such as OVER.
   ''' </summary>
   Public Shared Function FromTemperatureToText(temperature As String, unit As String, Optional format As String = "0.0") As String
     Dim mmode As TemperatureFlag = GetTemperatureFlag(temperature)
@@ -83,7 +83,7 @@ Public Class Temperature
            TemperatureFlag.PILT,
            TemperatureFlag.WAIT,
            TemperatureFlag.WAIT2
-        Return CStr(mmode)
+        Return mmode.ToString()
       Case Else
         Return $"{Strings.Format(CDbl(temperature), format)}{unit}"
     End Select
@@ -123,6 +123,7 @@ Public Class Temperature
       Case TemperatureFlag.PILT : Return msgPILOT
       Case TemperatureFlag.WAIT : Return msgWAIT
       Case TemperatureFlag.WAIT2 : Return msgWAIT
+      Case TemperatureFlag.Pause : Return msgPause
       Case Else
         ' With an empty format the input text comes back unchanged. "0" rounds through CInt, so
         ' "24.5" gives "24".
@@ -216,6 +217,7 @@ Public Class Temperature
       Case 8000 : Return TemperatureFlag.PILT
       Case 7777 : Return TemperatureFlag.WAIT
       Case 9999 : Return TemperatureFlag.WAIT2
+      Case 10003 : Return TemperatureFlag.Pause
       Case Else
         ' Range limits apply only to values that are not fixed codes, so 8888 is OVER even inside
         ' the range. With ignoreRange True, values outside the range fall through to Unknown.
