@@ -30,8 +30,10 @@ Public Class RegistryEx
         ' DefaultIcon subkeys. For example, .def points to "Export definition file".
         Dim vRegistryKey As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey(vFileExtention)
         vRegistryKey.SetValue("", vDescription)
+        vRegistryKey.Close()
         vRegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey(vDescription)
         vRegistryKey.SetValue("", vDescription)
+        vRegistryKey.Close()
     End Sub
 
     Public Shared Sub CreateFileRootStartApp(vFileExtention As String, vDescription As String, vStartAppPath As String)
@@ -43,9 +45,10 @@ Public Class RegistryEx
         If String.IsNullOrEmpty(vStartAppPath) Then Return
 
         Dim vRegistryKey As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey(vDescription + "\shell\open\command")
-        ' The result looks like C:\Windows\notepad.exe "%1". The quotes keep paths with spaces as
+        ' The result looks like "C:\Windows\notepad.exe" "%1". The quotes keep paths with spaces as
         ' one argument.
-        vRegistryKey.SetValue("", vStartAppPath + " " + Chr(34) + "%1" + Chr(34))
+        vRegistryKey.SetValue("", Chr(34) + vStartAppPath + Chr(34) + " " + Chr(34) + "%1" + Chr(34))
+        vRegistryKey.Close()
     End Sub
 
     ''' <summary>
@@ -66,6 +69,7 @@ Public Class RegistryEx
         '' Create the icon, example: def_auto_file\DefaultIcon
         Dim vRegistryKey As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey(vDescription + "\DefaultIcon")
         vRegistryKey.SetValue("", Chr(34) + vFileIconPath + Chr(34))
+        vRegistryKey.Close()
         vRegistryKey = Nothing
     End Sub
 
@@ -136,10 +140,10 @@ Public Class RegistryEx
         ' hive or casing gives Nothing. For example, "HKEY_CURRENT_USER\Software\X" opens
         ' "Software\X" under CurrentUser.
         If hkey.Contains(HKEY_LOCAL_MACHINE) OrElse hkey.Contains(HKEY_LOCAL_MACHINE.ToLower) Then
-            hkey = hkey.Replace(HKEY_LOCAL_MACHINE + "\", String.Empty).Replace(HKEY_LOCAL_MACHINE + "\".ToLower, String.Empty)
+            hkey = hkey.Replace(HKEY_LOCAL_MACHINE + "\", String.Empty).Replace((HKEY_LOCAL_MACHINE + "\").ToLower, String.Empty)
             reg = My.Computer.Registry.LocalMachine.OpenSubKey(hkey, writable)
         ElseIf hkey.Contains(HKEY_CURRENT_USER) OrElse hkey.Contains(HKEY_CURRENT_USER.ToLower) Then
-            hkey = hkey.Replace(HKEY_CURRENT_USER + "\", String.Empty).Replace(HKEY_CURRENT_USER + "\".ToLower, String.Empty)
+            hkey = hkey.Replace(HKEY_CURRENT_USER + "\", String.Empty).Replace((HKEY_CURRENT_USER + "\").ToLower, String.Empty)
             reg = My.Computer.Registry.CurrentUser.OpenSubKey(hkey, writable)
         Else
             reg = Nothing
@@ -218,6 +222,7 @@ Public Class RegistryEx
                 Catch ex As Exception
                 End Try
                 ' Reached for an unknown hive, a missing key, WORK.None, or any caught exception.
+                If reg IsNot Nothing Then reg.Close()
                 Return Nothing
             End SyncLock
         End Get
