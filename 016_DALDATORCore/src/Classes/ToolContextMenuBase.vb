@@ -143,8 +143,8 @@ SearchStart:
 #Region "OBSOLETE"
 
   ''' <summary>
-  ''' Neither OnOpening nor OnClosed calls the base method, so Opening and Closed handlers are not
-  ''' raised for this menu.
+  ''' OnOpening refreshes the items and OnClosed adds nothing; both call the base method, so
+  ''' Opening and Closed handlers are raised for this menu.
   ''' </summary>
   Public MustInherit Class ToolContextMenuBase
     Inherits System.Windows.Forms.ContextMenuStrip
@@ -161,10 +161,11 @@ SearchStart:
 
     Protected Overrides Sub OnOpening(ByVal e As System.ComponentModel.CancelEventArgs)
       SetState()
+      MyBase.OnOpening(e)
     End Sub
 
     Protected Overrides Sub OnClosed(ByVal e As System.Windows.Forms.ToolStripDropDownClosedEventArgs)
-
+      MyBase.OnClosed(e)
     End Sub
 
     ''' <summary>
