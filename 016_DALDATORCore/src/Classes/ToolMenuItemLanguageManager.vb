@@ -31,7 +31,7 @@ Public Class ToolMenuItemLanguageManager
         MyBase.New()
         _menuItemLanguageEdit = menuItemLanguageEdit
         Me.SetLanguageManager(languageManager)
-        Me.SetStateText()
+        Me.createDropDownItems()
     End Sub
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         ' Guards against disposing the edit entry twice.
@@ -80,9 +80,8 @@ Public Class ToolMenuItemLanguageManager
     Protected Overridable Sub createDropDownItems()
         ' Rebuilds the whole list on every call, so a language added later also gets an entry.
         Me.deleteDropDownItems()
-        If _LangaugeManager Is Nothing Then Return
         Dim _menuItem As ToolStripMenuItem
-        If Me._LangaugeManager.Count > 0 Then
+        If Me._LangaugeManager IsNot Nothing AndAlso Me._LangaugeManager.Count > 0 Then
             For Each languageItem As INTERFACEs.ILanguage In Me._LangaugeManager.Languages
                 _menuItem = New ToolStripMenuItem()
                 AddHandler _menuItem.Click, AddressOf Me.Clicked
