@@ -43,8 +43,7 @@ Namespace Classes
 
         Public Sub New()
             ' If a watcher cannot be made (no WMI, as under Mono) or either Start throws, the
-            ' exception is swallowed and Monitoring stays False, even though the add watcher may
-            ' already be running.
+            ' exception is traced, the watchers made so far are stopped and Monitoring stays False.
             Try
                 _EventUsbAdd = New EventQuery(ABFRAGEAdd)
                 _EventUsbRemoved = New EventQuery(ABFRAGERemoved)
@@ -54,7 +53,9 @@ Namespace Classes
                 _usbRemovedWatcherObj.Start()
                 _monitoring = True
             Catch ex As Exception
-
+                System.Diagnostics.Trace.TraceError(ex.ToString())
+                _usbAddWatcherObj?.Stop()
+                _usbRemovedWatcherObj?.Stop()
             End Try
         End Sub
 
