@@ -296,7 +296,7 @@ Ok:
         End Sub
 
         Public Overridable Sub SetDigits(value As Integer)
-            If (_digits = value) Then Return
+            If (_digits = value AndAlso Digits = value) Then Return
             ' Values above 2 are rejected with an exception. Negative values select text mode.
             If (value > 2) Then Throw New Exception("The function Single.ToParse(string, out) returns maximum 2 digits")
             _digits = value
