@@ -106,13 +106,13 @@ Namespace Classes
         End Sub
 
         ''' <summary>
-        ''' Time left at the current rate; zero while idle or while the rate is unknown.
+        ''' Time left at the current rate; zero while idle or while the rate or length is unknown.
         ''' </summary>
         Friend Sub SetStateEstimatedTimeLeft()
             If IsBusy = False Then
                 _EstimatedTimeLeft = Nothing
             Else
-                If _TransferRate = -1 Then
+                If _TransferRate = -1 OrElse _TotalBytesToReceive < 0 Then
                     _EstimatedTimeLeft = Nothing
                 Else
                     _EstimatedTimeLeft = New TimeSpan(CDbl(_TotalBytesToReceive - _BytesReceived) / _TransferRate * 10000000)
@@ -135,10 +135,10 @@ Namespace Classes
         End Sub
 
         Private Sub WebClientEx_DownloadFileCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.AsyncCompletedEventArgs) Handles Me.DownloadFileCompleted
-            ' Success means no error or cancellation and the received count equals the reported
-            ' total. An unknown length reports -1, which never matches. If no progress event
+            ' Success means no error or cancellation and, when the length is known, the received
+            ' count equals the reported total. An unknown length reports -1. If no progress event
             ' arrived, both are 0 and this yields True.
-            Me._DownloadFileSucceed = (e.Error Is Nothing AndAlso Not e.Cancelled AndAlso Me._TotalBytesToReceive = Me._BytesReceived)
+            Me._DownloadFileSucceed = (e.Error Is Nothing AndAlso Not e.Cancelled AndAlso (Me._TotalBytesToReceive < 0 OrElse Me._TotalBytesToReceive = Me._BytesReceived))
             Me.SetState()
         End Sub
 
