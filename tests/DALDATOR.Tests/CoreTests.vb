@@ -110,6 +110,12 @@ Public Class CoreTests
     End Sub
 
     <Test>
+    Public Sub Temperature_EmissivityCorrectionLeavesThePauseCode()
+        ' 10003 marks a pause in the recording (FlagData); it is a code, not a temperature.
+        Assert.AreEqual(10003.0F, Temperature.CorrectEmissivity(10003.0F, 2.35F, 50.0F))
+    End Sub
+
+    <Test>
     Public Sub Temperature_FromTemperatureToText_FormatsTheReadingAndKeepsCodes()
         Assert.AreEqual("523.0°C", Temperature.FromTemperatureToText("523", "°C"))
         Assert.AreEqual("OVER", Temperature.FromTemperatureToText("8888", "°C"))
@@ -180,6 +186,21 @@ Public Class CoreTests
         Lut.CalLut(sIn, t, sOut, tOut, maxError, LutCalMode.SDepT)
         Assert.AreEqual(600, tOut(0))
         Assert.AreEqual(1400, tOut(tOut.Length - 1))
+    End Sub
+
+    <Test>
+    Public Sub Lut_TableHoldsTheFittedSignalRoundedToTheNearestWhole()
+        Dim t As Double() = {600, 800, 1000, 1200, 1400}
+        Dim sIn(t.Length - 1) As Double
+        For i As Integer = 0 To t.Length - 1
+            sIn(i) = 100000 / Math.Exp(5000 / (t(i) + 273))
+        Next
+        Dim ka, kb, kc, kd, maxError As Double
+        Dim sOut As Integer() = Nothing, tOut As Integer() = Nothing
+        Lut.CalLut(sIn, t, sOut, tOut, ka, kb, kc, kd, maxError, LutCalMode.SDepT)
+        For i As Integer = 0 To tOut.Length - 1 Step 50
+            Assert.AreEqual(Math.Round(ka / Math.Exp(kb / (tOut(i) + kc)) - kd), sOut(i), "T " & tOut(i))
+        Next
     End Sub
 
 #End Region
@@ -294,6 +315,17 @@ Public Class CoreTests
             Next
             Assert.AreEqual({5.0, 6.0, 7.0, 8.0, 9.0}, points.ToArray(15, 5, False, False, 0).Select(Function(p) p.X).ToArray())
             Assert.AreEqual({0.0F, 10.0F, 20.0F, 30.0F}, points.ToArray(3, -2, False, False, 0).Select(Function(p) p.Y).ToArray())
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub OsiChannelPointCollection_ToArrayTakesARangeWhollyPastTheEnd()
+        ' Ten points 0..9: (12, 15) lies past the last point and is cut to the last point.
+        Using points As New OsiChannelPointCollection()
+            For k As Integer = 0 To 9
+                points.Add(New OsiPointF(k, k * 10.0F))
+            Next
+            Assert.AreEqual({9.0}, points.ToArray(12, 15, False, False, 0).Select(Function(p) p.X).ToArray())
         End Using
     End Sub
 
