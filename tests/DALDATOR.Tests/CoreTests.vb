@@ -307,6 +307,24 @@ Public Class CoreTests
     End Sub
 
     <Test>
+    Public Sub OsiHistoryData_ReadsTheRangesOfItsSourceAfterTheSourceGainedChannels()
+        ' A RAM history stays attached to its online source; the source is then reopened with three channels.
+        Using online As New DaldatorOsiControl(), data As New OsiOnlineData(2, 1000, {New RangeF(0, 100), New RangeF(0, 500)})
+            online.Open(data)
+            online.BlockPointArrays() ' as CopyHistory does while it takes the snapshot
+            Dim history As New OsiHistoryData(online)
+            online.UnBlockPointArrays()
+            Using history
+                Using data3 As New OsiOnlineData(3, 1000, {New RangeF(0, 100), New RangeF(0, 500), New RangeF(0, 900)})
+                    online.Close()
+                    online.Open(data3)
+                    Assert.AreEqual(New RangeF(0, 900), history.RangeYarray(2))
+                End Using
+            End Using
+        End Using
+    End Sub
+
+    <Test>
     Public Sub OsiChannelPointCollection_ToArrayTakesReversedBoundsBeyondThePoints()
         ' Ten points 0..9: (15, 5) is 5..15 swapped, then cut to 5..9; (3, -2) is -2..3, cut to 0..3.
         Using points As New OsiChannelPointCollection()
