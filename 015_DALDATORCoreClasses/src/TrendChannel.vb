@@ -75,12 +75,14 @@ Public Class TrendChannel : Inherits OsiChannel : Implements ITrendChannel
 
     Public Overrides Sub SetSample(ByVal vSampleDate As Date, ByVal sampleValue As Single) Implements INTERFACEs.ITrendChannel.SetSample
         MyBase.SetSample(vSampleDate, sampleValue)
-        'Clear Points Temporary
-        Me.tryClearTempPointListWhileSampling()
-        'handle TempPointList
-        Me._pListF.Add(New OsiPointF(Me.xCur, Me.yCur))
-        Me._sampling = True
-        _refreshImageRequired = True
+        SyncLock Me
+            'Clear Points Temporary
+            Me.tryClearTempPointListWhileSampling()
+            'handle TempPointList
+            Me._pListF.Add(New OsiPointF(Me.xCur, Me.yCur))
+            Me._sampling = True
+            _refreshImageRequired = True
+        End SyncLock
     End Sub
 
     Public Overrides Sub Refresh() Implements INTERFACEs.ITrendChannel.Refresh
