@@ -79,6 +79,9 @@ Partial Public Class DaldatorOsiControl
         Catch ex As Exception
             ' Any open failure is rethrown as an ArgumentException that carries only the
             ' message text.
+            Dim failedLogger As IPointStreamDataLogger = _dataLogger
+            _dataLogger = Nothing
+            failedLogger.Dispose()
             Throw New ArgumentException("Data logger can not be started. Reason:" & ex.Message)
         End Try
 
