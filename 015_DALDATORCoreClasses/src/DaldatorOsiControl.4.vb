@@ -278,9 +278,9 @@ Partial Public Class DaldatorOsiControl
             Next
         Else
             For idx As Integer = 1 To penArray.Length
-                ' A missing pen is taken from _penArray at the same index, so _penArray must
-                ' be at least as long as the given array.
-                If penArray(idx - 1) Is Nothing Then penArray(idx - 1) = New Pen(_penArray(idx - 1).Color)
+                ' A missing pen is taken from _penArray at the same index, or uses
+                ' DefaultChannelForeColor past its end.
+                If penArray(idx - 1) Is Nothing Then penArray(idx - 1) = New Pen(If(idx <= _penArray.Length, _penArray(idx - 1).Color, DefaultChannelForeColor))
             Next
         End If
 
