@@ -172,15 +172,15 @@ Friend Class OsiSameScalingChannel : Inherits OsiChannel : Implements IOsiSameSc
       If CarSysBounds <> total.CarSysBounds Then Me.SetCarSysBounds(total.CarSysBounds)
       If CarSysPadding <> total.CarSysPadding Then Me.SetCarSysPadding(total.CarSysPadding)
       If ClipRectangle <> total.ClipRectangle Then Me.SetClipRectangle(total.ClipRectangle)
-      If Not RangeX.Diff = total.RangeX.Diff Then Me.SetRangeX(total.RangeX)
-      If Not RangeXzoom.Diff = total.RangeXzoom.Diff Then Me.SetRangeXzoom(total.RangeXzoom)
+      If Not RangeX = total.RangeX Then Me.SetRangeX(total.RangeX)
+      If Not RangeXzoom = total.RangeXzoom Then Me.SetRangeXzoom(total.RangeXzoom)
       Exit For
     Next
   End Sub
 
   Friend Function syncChannels(ByVal channel As IOsiChannel) As Boolean
     If channel Is Nothing Then Exit Function
-    Call syncChannels(channel.Unique)
+    Return syncChannels(channel.Unique)
   End Function
 
   Friend Function syncChannels(ByVal unique As UniqueState) As Boolean
@@ -220,6 +220,7 @@ Friend Class OsiSameScalingChannel : Inherits OsiChannel : Implements IOsiSameSc
       ' The control is notified only if at least one channel actually changed.
       If syncChannelRangeY = False Then Return False
       DirectCast(OsiControl, DaldatorZoomControl).OnRangeYoverridedChanged(New AxisEventArgs(OsiControl, Axis.Y))
+      Return True
     Finally
       resultChannels.Clear()
       resultChannels = Nothing
