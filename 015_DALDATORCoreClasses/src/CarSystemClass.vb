@@ -1032,9 +1032,9 @@ Public Class CarSystemClass : Inherits Classes.DALDATORBaseClassEx : Implements 
         Return Me.SetRangeY(value.RoundF)
     End Function
     Public Overridable Function SetRangeX(ByVal value As DALDATOR.Core.Structures.RangeF) As Boolean Implements INTERFACEs.ICarSystem.SetRangeX
-        ' This early return compares the incoming range with the stored field, which already has
-        ' the spread subtracted. It is not compared with what the RangeX getter reports.
-        If (Me._rangeX = value) Then Return False
+        ' This early return compares the incoming range, with the spread subtracted, against the
+        ' stored field.
+        If (Me._rangeX = value - Me.RangeXspread) Then Return False
         ' The incoming range is stored with RangeXspread subtracted, so the stored field is offset
         ' from the value passed in. The spread is read at this moment, so changing RangeXspread
         ' later does not re-shift a range that is already stored.
