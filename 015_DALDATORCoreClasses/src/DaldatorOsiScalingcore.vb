@@ -1179,14 +1179,14 @@ lb0:
             End If
 
             ' Scroll bar step. After the sign flip, move is the scroll bar value at drag start
-            ' plus the converted difference. It is capped at the bar's maximum, and values
-            ' outside the bar's range are dropped.
+            ' plus the converted difference. It is clamped to 0 and capped at the bar's maximum,
+            ' and values still outside the bar's range are dropped.
             moveDiff *= -1
             Dim val As Integer = ScrollbarEx.GetValueMax(Me.ScrollBarHistory)
             Dim valMin As Integer = ScrollbarEx.GetValueMin(Me.ScrollBarHistory)
             Dim move As Double = Me._startValue_scrollBarHistory - moveDiff
 
-            If moveDiff < 0 AndAlso move < 0 Then
+            If moveDiff > 0 AndAlso move < 0 Then
                move = 0
             End If
             If move > val Then
