@@ -28,7 +28,7 @@ Partial Public Class OsiChannel
 
         Name = Me.GetType().Name
         Text = ""
-        Pen = Pens.Black
+        Pen = New Pen(Color.Black)
         ' Later calls override earlier ones: the channel ends with history board count 2,
         ' start date now, a 5000 time span, and Text equal to the type name.
         SetRangeY(New RangeF(-10, 10))
@@ -80,7 +80,7 @@ Partial Public Class OsiChannel
         ClearPointArray()
         MemoryEx.FlushMemory()
         ' The light pen is created and disposed by the channel. The main pen is not disposed
-        ' here; the constructor assigns the shared Pens.Black.
+        ' here; SetPen may have been given a pen the caller still uses.
         If _LightPen IsNot Nothing Then _LightPen.Dispose()
         _LightPen = Nothing
         If _rate IsNot Nothing Then _rate.Dispose()
@@ -101,10 +101,11 @@ Partial Public Class OsiChannel
 
     Public Overridable Sub SetPointArray(value As OsiPointF()) Implements INTERFACEs.IOsiChannel.SetPointArray
         ' Replaces all points; a Nothing array just empties the channel. The Sampled event
-        ' carries xCur and yCur as they are after the clear, not the last added point.
+        ' carries the last added point, or xCur and yCur as they are after the clear.
         ClearPointArray()
         If value IsNot Nothing Then
             _PointCollection.AddRange(value)
+            If value.Length > 0 Then _curSample = value(value.Length - 1)
         End If
 
         OnSampled(New OsiChannelSampleEventArgs(Me, New OsiPointF(xCur, yCur)))
@@ -708,8 +709,8 @@ remvaAll:
 
         End If
 
-        If xCarsys = indexRange.Min Then Return indexRange.Min
-        If xCarsys = indexRange.Max Then Return indexRange.Max
+        If xCarsys = _PointCollection(CInt(indexRange.Min), RangeXcounted, RangeXshift).X Then Return indexRange.Min
+        If xCarsys = _PointCollection(CInt(indexRange.Max), RangeXcounted, RangeXshift).X Then Return indexRange.Max
 
         ' Binary search over indices, relying on X increasing with the index. Math.Round uses
         ' banker's rounding: 0..9 gives 4.5 → 4, 0..5 gives 2.5 → 2, 10..13 gives 1.5 → 2 + 10
@@ -854,6 +855,8 @@ remvaAll:
     End Function
     Private Sub setStateLightPen()
         If _LightPen IsNot Nothing Then _LightPen.Dispose()
+        _LightPen = Nothing
+        If _Pen Is Nothing Then Exit Sub
         ' Alpha 45 of 255, about 18% opacity. The old light pen is disposed and a new one
         ' built on every pen or colour change, so a LightPen reference is only valid until the
         ' next change.
@@ -1538,7 +1541,7 @@ Value As Double) Implements INTERFACEs.IOsiChannel.SetRangeYshift
                         'for elimination purposes always the last piont have to be omitted, else it would flicker the line
                         ' bei 30 punkten mit 12 nicht angezeigten wäre es nicht möglich 12 punkte zu löschen 18 waere maximum
                         If removePointAtIndex.Count = _PointCollection.Count _
-                           OrElse removePointAtIndex.Count = _PointCollection.Count - 1 Then
+                           OrElse (Not withHistory AndAlso removePointAtIndex.Count = _PointCollection.Count - 1) Then
                             If _PointCollection.RemoveBlocked Then
                                 My.Application.Log.WriteEntry("ShiftPoints is being ignored because Points are blocked !")
                                 Exit Sub
