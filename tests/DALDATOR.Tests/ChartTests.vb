@@ -400,4 +400,14 @@ Public Class ChartTests
         End Using
     End Sub
 
+    ''' <summary>Points 0, 100 .. 900 ms: the point nearest to 9 ms is the first, not the one whose index is 9.</summary>
+    <Test>
+    Public Sub OsiChannel_NeighbourPointOfAnXValueIsFoundByTheXOfThePoints()
+        Using channel As New OsiChannel()
+            channel.SetPointArray(Enumerable.Range(0, 10).Select(Function(i) New OsiPointF(i * 100, i)).ToArray())
+            Assert.AreEqual(0.0, channel.GetNeighborPointIndex(9))
+            Assert.AreEqual(9.0, channel.GetNeighborPointIndex(880))
+        End Using
+    End Sub
+
 End Class
