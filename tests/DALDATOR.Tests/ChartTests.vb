@@ -410,4 +410,13 @@ Public Class ChartTests
         End Using
     End Sub
 
+    <Test>
+    Public Sub OsiChannel_ANewChannelTakesAPenColour()
+        Using channel As New OsiChannel()
+            Assert.IsTrue(channel.SetPenColor(Color.Red))
+            Assert.AreEqual(Color.Red.ToArgb, channel.PenColor.ToArgb)
+            Assert.AreEqual(Color.Black.ToArgb, Pens.Black.Color.ToArgb)
+        End Using
+    End Sub
+
 End Class
