@@ -419,4 +419,15 @@ Public Class ChartTests
         End Using
     End Sub
 
+    ''' <summary>24 channels, more than the 23 default pens, none given a pen: the last one draws in the default channel colour.</summary>
+    <Test>
+    Public Sub OsiControl_OpensMoreChannelsThanDefaultPensWithoutGivenPens()
+        Dim ranges As RangeF() = Enumerable.Repeat(New RangeF(0, 100), 24).ToArray()
+        Using c As New DaldatorOsiControl(), data As New OsiOnlineData(24, 1000, ranges, penArray:=New Pen(23) {})
+            c.Open(data)
+            Assert.AreEqual(24, c.OsiChannelCount)
+            Assert.AreEqual(c.DefaultChannelForeColor.ToArgb, c.OsiChannel(23).PenColor.ToArgb)
+        End Using
+    End Sub
+
 End Class
