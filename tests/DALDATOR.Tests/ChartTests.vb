@@ -430,4 +430,14 @@ Public Class ChartTests
         End Using
     End Sub
 
+    ''' <summary>A save file that cannot be opened leaves no data logger behind: logging is not reported as running.</summary>
+    <Test>
+    Public Sub OsiControl_DropsTheDataLoggerWhenItsSaveFileCannotBeOpened()
+        Dim file As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString(), "log.txt")
+        Using c As New DaldatorOsiControl(), data As New OsiOnlineData(1, 1000, {New RangeF(0, 100)}, saveFullFilename:=file)
+            Assert.Throws(Of ArgumentException)(Sub() c.Open(data))
+            Assert.IsFalse(c.DataLoggingRunning)
+        End Using
+    End Sub
+
 End Class
