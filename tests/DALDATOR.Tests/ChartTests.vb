@@ -440,4 +440,23 @@ Public Class ChartTests
         End Using
     End Sub
 
+    ''' <summary>The shared scale of all channels follows their X window as it moves on with the samples.</summary>
+    <Test>
+    Public Sub SameScalingChannel_FollowsTheMovingXWindowOfAnOnlineViewer()
+        Dim viewer As New DaldatorPointStreamTrendViewerOnline With {.Dock = DockStyle.Fill}
+        Using form As New Form With {.Size = New Size(900, 700), .StartPosition = FormStartPosition.Manual, .Location = New Point(-2000, -2000)}
+            form.Controls.Add(viewer)
+            form.Show()
+            viewer.Open(New OpenOnlineData(1, 1000, {New RangeF(0, 100)}, {"C"}, pointHistoryInterval:=10000))
+            Dim channel As IOsiChannel = viewer.OsiChannel(0)
+            Dim start As Date = channel.RangeXstartDate
+            For i As Integer = 0 To 30
+                viewer.SetSample(0, start.AddMilliseconds(i * 100), CSng(i))
+                viewer.Refresh()
+            Next
+            Assert.AreEqual(New RangeF(2001, 3001), channel.RangeX)
+            Assert.AreEqual(channel.RangeX, viewer.SameScalingChannel(UniqueState.All).RangeX)
+        End Using
+    End Sub
+
 End Class
