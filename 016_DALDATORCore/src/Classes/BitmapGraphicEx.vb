@@ -53,9 +53,9 @@ Namespace Classes
       ElseIf vDestBitmap Is Nothing Then
         CreateMyGraphics(vDestBitmap, vSize)
       Else
-        ' A negative width or height keeps the old bitmap and Graphics.
-        If vSize.Width >= 0 Then
-          If vSize.Height >= 0 Then
+        ' A zero or negative width or height keeps the old bitmap and Graphics.
+        If vSize.Width > 0 Then
+          If vSize.Height > 0 Then
             If vSize <> _vSavedSize Then CreateMyGraphics(vDestBitmap, vSize)
           End If
         End If
