@@ -338,8 +338,8 @@ Public Class ThreadExCollection : Inherits ObjectCollection
     End Function
 
     ''' <summary>
-    ''' Starts unsignaled. After Set it stays signaled until one WaitOne consumes it, so a Set with
-    ''' no waiter makes the next wait return at once.
+    ''' Starts unsignaled. After Set it stays signaled until one WaitOne consumes it, so
+    ''' RunWorkerAsync resets it: a Set with no waiter must not release a later CancelSync.
     ''' </summary>
     Dim _vDoWorkEndAutoReset As New System.Threading.AutoResetEvent(False)
     Dim _vFinishedThreadNames As List(Of String)
@@ -447,6 +447,7 @@ Public Class ThreadExCollection : Inherits ObjectCollection
     End Sub
 
     Public Overridable Overloads Sub RunWorkerAsync() Implements IThreadExCollection.RunWorkerAsync
+        _vDoWorkEndAutoReset.Reset()
         For Each vThreadEx As IThreadEx In Me
             ' Every item must also implement IThreadExFunction, or CType throws.
             CType(vThreadEx, IThreadExFunction).RunWorkerAsync(True)
