@@ -224,6 +224,8 @@ Namespace Classes
         ''' </summary>
         Public Overridable Sub RunWorkerAsync() Implements INTERFACEs.IThreadExCollection.RunWorkerAsync
 
+            ' A signal left over from an earlier run must not release a later CancelSync.
+            Me._vDoWorkEndAutoReset.Reset()
             For Each vThreadEx As IThreadEx In Me
                 vThreadEx.RunWorkerAsync(True)
             Next
