@@ -287,6 +287,8 @@ Namespace Classes
         ''' Each worker is started on its own; this call does not wait for any of them.
         ''' </summary>
         Public Overridable Sub RunWorkerAsync() Implements INTERFACEs.IThreadExCollectionFunction.RunWorkerAsync
+            ' A signal left over from an earlier run must not release a later CancelSync.
+            _vDoWorkEndAutoReset.Reset()
             For Each vItem As IThreadEx In Me
                 vItem.RunWorkerAsync(True)
             Next
