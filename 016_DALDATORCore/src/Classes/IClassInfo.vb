@@ -574,7 +574,7 @@ Continue_:
 				_vErrorException = .ErrorException
 				_vSourceError = .SourceError
 				If Debug.Enabled_BaseClass Then
-					Debug.WriteLine(Me, "Error copyed <&x1 --> &x2>".Replace("&x2", Me.ClassName).Replace("&x1", .SourceError.ClassName))
+					Debug.WriteLine(Me, "Error copyed <&x1 --> &x2>".Replace("&x2", Me.ClassName).Replace("&x1", If(.SourceError IsNot Nothing, .SourceError.ClassName, String.Empty)))
 				End If
 			End With
 		End Sub
