@@ -74,7 +74,7 @@ Partial Class DALDATORTestForm
         Me.Button_Open.DisplayStyle = System.Windows.Forms.ToolStripItemDisplayStyle.Image
         Me.Button_Open.Name = "Button_Open"
         Me.Button_Open.Size = New System.Drawing.Size(12, 20)
-        Me.Button_Open.Text = "New"
+        Me.Button_Open.Text = "Open"
         '
         'Button_Save
         '
