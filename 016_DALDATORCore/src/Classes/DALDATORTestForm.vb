@@ -117,6 +117,7 @@ Public Class DALDATORTestForm
         ' keys written in _ESettingsSaving.
         Button_TopMost.Checked = BaseClass.BaseSettings.Get(s & ".TopMost", False)
         Button_DebugIdle.Checked = BaseClass.BaseSettings.Get(s & ".DebugIdle", False)
+        ApplicationEx.SetOnIdleEnabled(Button_DebugIdle.Checked)
     End Sub
 
     Private Sub DALDATORTestForm__ESettingsSaving(ByVal sender As Object, ByVal e As DALDATOR.Core.EventArgs.SettingsEventArgs) Handles MyBase._ESettingsSaving
