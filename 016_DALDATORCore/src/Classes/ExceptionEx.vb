@@ -336,9 +336,8 @@ Namespace Classes
             If rv <> DialogResult.None Then Return rv
 
             ' If we didn't catch it, at least give a dump...
-            ex = New Exception(String.Format("{0}", ex.Message))
-            ' Only the message is kept. The type, inner exceptions and stack trace are dropped
-            ' before display.
+            ex = New Exception(String.Format("{0}", ex.Message), ex)
+            ' The original goes along as inner exception, so its reason and location are shown.
             ShowCriticalException(ex)
 
             ' Returns None even though a box was shown, so callers cannot tell this fallback apart
