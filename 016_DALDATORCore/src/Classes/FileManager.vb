@@ -517,7 +517,7 @@ Namespace Classes
 			If Me.onFileCloseMethod(New FileCancelEventArgs(Me.FileManagerData.FullFileName)) = FileRequestResult.UserCanceled Then
 				Return FileRequestResult.UserCanceled
 			Else
-				Me.FileManagerData.SetFullFileName(Me.FileManagerData.FullFileName)
+				Me.FileManagerData.SetFullFileName("")
 				Return FileRequestResult.Ok
 			End If
 		End Function
