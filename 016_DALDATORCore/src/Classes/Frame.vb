@@ -522,6 +522,7 @@ Namespace Classes
                 Return
             End If
             Me._vName = Nothing
+            Me._vIsDisposed = True
             MyBase.Dispose()
         End Sub
 
