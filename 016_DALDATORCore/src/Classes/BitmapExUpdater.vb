@@ -162,6 +162,8 @@ Namespace Classes
             _vThreadFPSUpdate.Priority = _vLiveVideoThreadPriority
             _vThreadFPSUpdate.Name = "ThreadFPSUpdate"
             _vThreadDoFPSUpdateRunning = True
+            ' A stop signal left by an earlier thread must not release the next Stop early.
+            _vAutoResetEvent_Stop.Reset()
             _vThreadFPSUpdate.Start()
         End Sub
 
@@ -423,6 +425,13 @@ Namespace Classes
         Public Overrides Sub Dispose()
             If IsRunning Then
                 [Stop]()
+            End If
+            ' After a Stop time-out the thread may still signal, so the handles are closed only once
+            ' it has left its loop.
+            If Not IsRunning Then
+                _vAutoResetEvent_Update.Close()
+                _vAutoResetEvent_Stop.Close()
+                _vAutoResetEvent_Pause.Close()
             End If
             MyBase.Dispose()
             _vMyBaseEventsEnabled = True
