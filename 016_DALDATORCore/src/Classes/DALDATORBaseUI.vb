@@ -472,8 +472,9 @@ Namespace Classes
             Me.BaseClass.DisableErrorMessageBox()
         End Sub
         Public Sub ShowWaitCursor(ByVal value As System.Windows.Forms.Cursor) Implements INTERFACEs.IBaseUIFunction.ShowWaitCursor 'OK
-            ' No cursor is set. Any cursor other than Default disables the control, and Default
-            ' enables it again.
+            ' The control shows the given cursor. Any cursor other than Default disables the
+            ' control, and Default enables it again.
+            Me.BaseControl.Cursor = value
             Me.BaseControl.Enabled = (value = System.Windows.Forms.Cursors.Default)
             ' Handles queued messages now, so the new enabled state is painted. Queued handlers
             ' may also run inside this call.
