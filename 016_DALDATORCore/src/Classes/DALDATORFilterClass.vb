@@ -91,7 +91,8 @@ Start:
         If _pointer >= _inputArray.Length Then _pointer = 0
         Dim temp As Double = 0
         For i As Integer = 0 To _factorsArray.Length - 1
-            temp += _factorsArray(i) * _inputArray(i)
+            ' Weights go with samples by age: weight 0 with the newest sample.
+            temp += _factorsArray(i) * _inputArray((_pointer - 1 - i + _inputArray.Length) Mod _inputArray.Length)
         Next
 
         Select Case _filterOrdnung
