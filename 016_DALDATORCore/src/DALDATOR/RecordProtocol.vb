@@ -159,23 +159,22 @@ Public Class RecordProtocol : Inherits CollectionBase : Implements IRecordProtoc
   Public Event _ERecordBegin(sender As Object, e As RecordEventArgs) Implements IRecordEvent._ERecordBegin
 
   ''' <summary>
-  ''' The e argument is ignored. Handlers always get the shared args bound to this instance, with
-  ''' this object as sender.
+  ''' Handlers get the given e, with this object as sender.
   ''' </summary>
   Public Sub OnRecordBegin(e As RecordEventArgs) Implements IRecordEvent.OnRecordBegin
-    RaiseEvent _ERecordBegin(Me, _vRecordProtocolEventArgs)
+    RaiseEvent _ERecordBegin(Me, e)
   End Sub
 
   Public Event _ERecordEnd(sender As Object, e As RecordEventArgs) Implements IRecordEvent._ERecordEnd
 
   Public Sub OnRecordEnd(e As RecordEventArgs) Implements IRecordEvent.OnRecordEnd
-    RaiseEvent _ERecordEnd(Me, _vRecordProtocolEventArgs)
+    RaiseEvent _ERecordEnd(Me, e)
   End Sub
 
   Public Event _ERecordProgress(sender As Object, e As RecordEventArgs) Implements IRecordEvent._ERecordProgress
 
   Public Sub OnRecordProgress(e As RecordEventArgs) Implements IRecordEvent.OnRecordProgress
-    RaiseEvent _ERecordProgress(Me, _vRecordProtocolEventArgs)
+    RaiseEvent _ERecordProgress(Me, e)
   End Sub
 
   ''' <summary>
