@@ -342,7 +342,7 @@ ResetEventSource:
       Me._vStatusFlags.IsFound = False
 
       'event triggering
-      Me._vStatusFlags.EventSource = "_EUnplug"
+      Me._vStatusFlags.EventSource = "_EUnpluged"
       Me.OnUnpluged(New System.EventArgs)
       Me._vStatusFlags.EventSource = Nothing
 
