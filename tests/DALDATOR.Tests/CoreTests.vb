@@ -36,6 +36,18 @@ Public Class CoreTests
     End Sub
 
     <Test>
+    Public Sub AvgBuilder_WeightedFilterWeighsTheNewestSampleFirst()
+        ' Filter05nd weighs samples by age (0.0288, 0.1431, 0.3282, ...): a step from 0 to 1
+        ' climbs through the summed weights, newest first.
+        Using b As New AvgBuilder(AvgMode.Filter05nd, 210)
+            b.GetAvg(0.0)
+            Assert.AreEqual(0.0288, b.GetAvg(1.0), 0.000001)
+            Assert.AreEqual(0.1719, b.GetAvg(1.0), 0.000001)
+            Assert.AreEqual(0.5001, b.GetAvg(1.0), 0.000001)
+        End Using
+    End Sub
+
+    <Test>
     Public Sub AvgBuilder_TimedModeReturnsThePreviousWindowsMean()
         Using b As New AvgBuilder(AvgMode.AMtimed, 100000)
             ' The first call opens the window with its own value; later values are collected.
