@@ -521,6 +521,36 @@ Public Class CoreTests
     End Sub
 
     <Test>
+    Public Sub ThreadExCollection_CancelSyncWaitsForTheEndOfASecondRun()
+        Dim owner As New DALDATORBaseClass(False)
+        Dim started As New Threading.ManualResetEvent(False)
+        Dim runs As Integer = 0, ended As Boolean = False
+        Dim worker As New ThreadEx(owner,
+                                   Sub(sender, e)
+                                       If Threading.Interlocked.Increment(runs) = 1 Then Return
+                                       started.Set()
+                                       Do Until DirectCast(sender, ThreadEx).CancellationPending
+                                           Threading.Thread.Sleep(5)
+                                       Loop
+                                       Threading.Thread.Sleep(300)
+                                       ended = True
+                                   End Sub,
+                                   Nothing, Nothing)
+        Dim threads As New ThreadExCollection(owner)
+        threads.Add(worker)
+        ' The first run ends with nobody waiting for it.
+        threads.RunWorkerAsync()
+        Dim idle As DateTime = DateTime.Now.AddSeconds(10)
+        Do While (runs = 0 OrElse threads.IsBusy) AndAlso DateTime.Now < idle
+            Threading.Thread.Sleep(10)
+        Loop
+        threads.RunWorkerAsync()
+        Assert.IsTrue(started.WaitOne(10000))
+        threads.CancelSync()
+        Assert.IsTrue(ended)
+    End Sub
+
+    <Test>
     Public Sub ProgressWatcher_ReportsTheFolderFillingUp()
         Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "daldator-watch-" & Guid.NewGuid.ToString("N"))
         IO.Directory.CreateDirectory(dir)
