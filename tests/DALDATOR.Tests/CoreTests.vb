@@ -702,6 +702,17 @@ Public Class CoreTests
     End Sub
 
     <Test>
+    Public Sub FileManager_CloseFileLeavesNoCurrentFile()
+        ' With no current file, the next Save asks for a name instead of writing the closed file.
+        Using data As New FileManagerData("run.dl.txt", "DataLogger|*.dl.txt", "/tmp", New String() {}, False, 3UI),
+              manager As New FileManager(data)
+            data.SetFullFileName("/tmp/run.dl.txt")
+            Assert.AreEqual(FileRequestResult.Ok, manager.CloseFile(Nothing, False))
+            Assert.AreEqual("", data.FullFileName)
+        End Using
+    End Sub
+
+    <Test>
     Public Sub FileEx_SetsAndClearsTheReadOnlyProtection()
         Dim file As String = IO.Path.GetTempFileName()
         Try
