@@ -22,6 +22,14 @@ Namespace Common.DeviceManager.Notify.DriverPackage
                 _isSetupPackage = isSetupPackage
             End Sub
 
+            ''' <summary>
+            ''' True when the package is not of this notice's kind: not OEM for an OEM notice, else not
+            ''' a setup package for a setup notice.
+            ''' </summary>
+            Protected Function IsOtherKind(drv As IDriverPackage) As Boolean
+                Return (_isOemPackage AndAlso drv.IsOemPackage = False) OrElse (_isOemPackage = False AndAlso _isSetupPackage AndAlso drv.IsSetupPackage = False)
+            End Function
+
             Overrides Function NotifyEnabled(sender As Object) As Boolean
 
                 ' The return value is discarded; the check below reads _bGenericNotifyEnabled
@@ -73,13 +81,8 @@ Namespace Common.DeviceManager.Notify.DriverPackage
         ''' </summary>
         Public MustInherit Class DriverPackageMissingInfFilePart : Inherits DriverPackageNotFound
 
-            Protected _isSetupPackage As Boolean
-            Protected _isOemPackage As Boolean
-
             Sub New(isSetupPackage As Boolean, isOemPackage As Boolean, type As TNotifyType, owner As TNotifyOwner, notify As TNotify, influencedNodeArray As TNotifyOwner(), canFindSolution As Boolean)
                 MyBase.New(isSetupPackage, isOemPackage, type, owner, notify, influencedNodeArray, canFindSolution)
-                _isOemPackage = isOemPackage
-                _isSetupPackage = isSetupPackage
             End Sub
 
             Overrides Function NotifyEnabled(sender As Object) As Boolean
@@ -95,7 +98,7 @@ Namespace Common.DeviceManager.Notify.DriverPackage
                         Return False
                     End If
                     Dim drv As IDriverPackage = sender
-                    If (_isOemPackage AndAlso drv.IsOemPackage = False) OrElse (_isOemPackage = False AndAlso _isSetupPackage AndAlso drv.IsSetupPackage = False) Then
+                    If IsOtherKind(drv) Then
                         Return False
                     End If
                     If drv.DriverFiles.Count <> drv.ExpectedDriverFileCount Then
@@ -136,7 +139,7 @@ Namespace Common.DeviceManager.Notify.DriverPackage
                         Return False
                     End If
                     Dim drv As IDriverPackage = sender
-                    If (_isOemPackage AndAlso drv.IsOemPackage = False) OrElse (_isOemPackage = False AndAlso _isSetupPackage AndAlso drv.IsSetupPackage = False) Then
+                    If IsOtherKind(drv) Then
                         Return False
                     End If
                     If DirectCast(sender, IDriverPackage).ProviderOrVersionOrDateMismatched Then
