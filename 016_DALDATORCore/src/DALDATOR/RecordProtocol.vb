@@ -15,7 +15,6 @@ Public Class RecordProtocol : Inherits CollectionBase : Implements IRecordProtoc
   ''' This field is built in the field initializer from Me, so one args object wraps this instance
   ''' for its whole life.
   ''' </summary>
-  Private _vRecordProtocolEventArgs As New RecordProtocolEventArgs(Me)
   Private _vPath As String : Private _vIsRunning As Boolean : Private _vIsDisposed As Boolean
 
 #Region "IPORT Implement"

@@ -6,7 +6,6 @@ Namespace Classes
         Inherits CollectionBase
         Implements DALDATOR.Core.INTERFACEs.IRecordProtocol
 
-        Private _vRecordProtocolEventArgs As New DALDATOR.Core.EventArgs.RecordProtocolEventArgs(Me)
         Private _vPath As String
         Private _vIsRunning As Boolean
 

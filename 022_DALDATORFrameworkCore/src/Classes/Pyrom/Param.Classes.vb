@@ -17,7 +17,6 @@ Namespace Classes.Pyrom
         End Sub
 
         Private _vRange As Range
-        Private _value As Integer
 
         Protected Overrides ReadOnly Property DoAvailable As Boolean
             Get
