@@ -760,14 +760,11 @@ Partial Public MustInherit Class Py
   Public Overridable ReadOnly Property AnyConnecting As Boolean
     <System.Diagnostics.DebuggerNonUserCode()> _
     Get
-      Return If(Me.IsDevice,
-          If(ToDevice.DeviceCollection Is Nothing,
-             Me.Connecting, ToDevice.DeviceCollection.AnyConnecting),
-          If(Me.IsSensor AndAlso ToSensor.Device IsNot Nothing,
-             If(ToSensor.Device.DeviceCollection Is Nothing,
-                ToSensor.Device.Connecting,
-                ToSensor.Device.DeviceCollection.AnyConnecting),
-             Me.Connecting))
+      ' The device and its collection are read once: the DoEvents thread asks while a discovery
+      ' or a disposal on another thread removes the device and clears its sensors' Device.
+      Dim dev As Device = If(Me.IsDevice, ToDevice, If(Me.IsSensor, ToSensor.Device, Nothing))
+      Dim coll As DeviceCollection = If(dev Is Nothing, Nothing, dev.DeviceCollection)
+      Return If(dev Is Nothing, Me.Connecting, If(coll Is Nothing, dev.Connecting, coll.AnyConnecting))
     End Get
   End Property
   Public Overridable ReadOnly Property AllConnected As Boolean
