@@ -318,16 +318,18 @@ Namespace Helper
 
             Else
 
-                ProtocolAnswerStringBuilder = ProtocolAnswerStringBuilder.Replace("Protocol", "Protocol=" & vProtocol)
-                ProtocolAnswerStringBuilder = ProtocolAnswerStringBuilder.Replace("x1", "Length " & vProtocol.Length)
+                ProtocolAnswerStringBuilder = ProtocolAnswerStringBuilder.Replace("Protocol", "Protocol={0}")
+                ProtocolAnswerStringBuilder = ProtocolAnswerStringBuilder.Replace("x1", "Length {1}")
 
                 If String.IsNullOrEmpty(vAnswer) Then
                     ' An empty answer still appears, shown as "Answer= (Length 0)".
                     ProtocolAnswerStringBuilder = ProtocolAnswerStringBuilder.Replace("Answer (x2)", "Answer= (Length 0)")
                 Else
-                    ProtocolAnswerStringBuilder = ProtocolAnswerStringBuilder.Replace("Answer", "Answer=" & vAnswer)
-                    ProtocolAnswerStringBuilder = ProtocolAnswerStringBuilder.Replace("x2", "Length " & vAnswer.Length)
+                    ProtocolAnswerStringBuilder = ProtocolAnswerStringBuilder.Replace("Answer", "Answer={2}")
+                    ProtocolAnswerStringBuilder = ProtocolAnswerStringBuilder.Replace("x2", "Length {3}")
                 End If
+
+                ProtocolAnswerStringBuilder = String.Format(ProtocolAnswerStringBuilder, vProtocol, vProtocol.Length, vAnswer, Len(vAnswer))
 
                 ' Carriage returns are shown as ■ after the lengths are taken, so "ok" followed by
                 ' a CR counts as Length 3 and shows as "ok■".
