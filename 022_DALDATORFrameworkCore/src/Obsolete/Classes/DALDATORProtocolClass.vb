@@ -224,10 +224,10 @@ Public Class DALDATORProtocolClass
 
         If String.IsNullOrEmpty(vAddINF) Then
             SetSendData(vProtocol, -1)
-        ElseIf vProtocol.EndsWith(vAddINF) Then
-            SetSendData(vProtocol, vProtocol.IndexOf(vAddINF))
+        ElseIf vProtocol IsNot Nothing AndAlso vProtocol.TrimEnd(ControlChars.Cr).EndsWith(vAddINF) Then
+            SetSendData(vProtocol, vProtocol.TrimEnd(ControlChars.Cr).Length - vAddINF.Length)
         Else
-            SetSendData(vProtocol & vAddINF, vProtocol.Length)
+            SetSendData(vProtocol & vAddINF, Len(vProtocol))
         End If
 
     End Sub
