@@ -171,7 +171,7 @@ Namespace Obsolete.Classes
             Dim vNewPORT As IPORT = GetPORTByEnums(vType)
 
             ' Selecting the type that is already active does nothing: no close and no event.
-            If SelectedPORT Is Nothing OrElse vNewPORT.Type <> SelectedPORT.Type Then
+            If SelectedPORT Is Nothing OrElse vNewPORT IsNot SelectedPORT Then
                 If IsNotNullOrEmpty(SelectedPORT) Then
                     ' The old port is closed before it is replaced, so at most one port is left
                     ' open by switching.
