@@ -507,7 +507,7 @@ Namespace Obsolete.INTERFACEs
         ''' The single-protocol Send overloads return a DALDATORProtocolClass, DoSend returns a
         ''' String, and the collection overload returns nothing.
         ''' </summary>
-        Function Send(ByVal vProtocol As String) As Classes.DALDATORProtocolClass
+        Overloads Function Send(ByVal vProtocol As String) As Classes.DALDATORProtocolClass
         Overloads Function Send(ByVal vProtocol As IProtocol) As Classes.DALDATORProtocolClass
         Overloads Sub Send(ByVal vProtocolCollection As IProtocolCollection)
         Sub Cancel()
