@@ -50,12 +50,16 @@ Public Class RangeConverter
     End Function
 
     ''' <summary>
-    ''' The result always comes from the base converter.
+    ''' A Range value asked for as a Range is returned as is; otherwise the result comes from the base converter.
     ''' </summary>
     Public Overrides Function ConvertTo([context] As System.ComponentModel.ITypeDescriptorContext, [culture] As System.Globalization.CultureInfo, [value] As Object, destinationType As System.Type) As Object
 
         If destinationType Is GetType(Integer) AndAlso TypeOf value Is Range Then
             Dim sizeStr As String = DirectCast(value, Range).ToString
+        End If
+
+        If destinationType Is GetType(Range) AndAlso TypeOf value Is Range Then
+            Return value
         End If
 
         Return MyBase.ConvertTo([context], [culture], [value], destinationType)
