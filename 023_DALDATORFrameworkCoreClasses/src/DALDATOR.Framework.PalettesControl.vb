@@ -216,10 +216,10 @@ Partial Public Class DALDATORPalettesControl
         Dim maxtextwidth As Integer = 0
         Dim actualTextWidth As Integer = 0
         For Each eachPalette As IPalette In Me.Palettes
-            actualTextWidth = TextRenderer.MeasureText("FLAG", Me.ComboBox1.Font).Width
-            If actualTextWidth > maxtextwidth Then maxtextwidth = actualTextWidth + 5
+            actualTextWidth = TextRenderer.MeasureText(eachPalette.Name, Me.ComboBox1.Font).Width
+            If actualTextWidth > maxtextwidth Then maxtextwidth = actualTextWidth
         Next
-        Me.ComboBox1.DropDownWidth = actualTextWidth + 50 + 2
+        Me.ComboBox1.DropDownWidth = maxtextwidth + 5 + 50 + 2
         ' Allows one text line per palette plus one. For example, 6 palettes with 13 px high
         ' text gives 7 × 13 = 91 px.
         Me.ComboBox1.DropDownHeight = TextRenderer.MeasureText("FLAG", Me.ComboBox1.Font).Height * (Me.Palettes.Length + 1)
@@ -266,8 +266,9 @@ Partial Public Class DALDATORPalettesControl
     Private Sub DALDATORPalettesControl_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
         ' Me.IsDisposed here is this class's property, which reports the wrapped palettes'
         ' state. The wrapped palettes are only disposed when they are not already.
-        If Me.IsDisposed Then Return
         _vBlinkTimer.Enabled = False
+        _vBlinkTimer.Dispose()
+        If Me.IsDisposed Then Return
         _vDALDATORPalettesClass1.Dispose()
     End Sub
 
@@ -284,7 +285,7 @@ Partial Public Class DALDATORPalettesControl
         ' Opening the dialog counts as configuring the palette, so blinking stops until the
         ' custom palette is picked again.
         _vBlinkUser3ColorPaletteConfigButton = False
-        _vDALDATORPalettesClass1.ShowUser3ColorPaletteDialog()
+        Return _vDALDATORPalettesClass1.ShowUser3ColorPaletteDialog()
     End Function
     Public Sub SetState()
         SetState_Button()
