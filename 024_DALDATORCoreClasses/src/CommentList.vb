@@ -53,6 +53,7 @@ Imports DALDATOR.Core.INTERFACEs
         If SelectedObjects.Length = 0 Then Return False
 
         CType(SelectedObjects(0), IPointStreamCommentObject).ShowEdit(CType(vParent, System.Windows.Forms.Control))
+        Return True
     End Function
 
     Public Overrides Sub Draw(ByVal g As System.Drawing.Graphics)
