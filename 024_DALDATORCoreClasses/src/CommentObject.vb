@@ -107,11 +107,10 @@ Public Class CommentObject
     End Function
     Public Shared Function GetLightPen(ByVal color As Color, Optional ByVal width As Integer = 3) As Pen
         If _lightPen Is Nothing Then
-            ' The alpha is forced to 200 only when the pen is first created. Later calls use
-            ' the colour exactly as given.
+            ' The alpha is forced to 200 when the pen is created and on every later call.
             _lightPen = New Pen(Color.FromArgb(200, color), width)
         Else
-            _lightPen.Color = color
+            _lightPen.Color = Color.FromArgb(200, color)
             _lightPen.Width = width
         End If
         Return _lightPen
@@ -284,8 +283,8 @@ Public Class CommentObject
                 frm = DirectCast(drawArea.TopLevelControl, Form)
             End If
             If frm Is Nothing Then Exit Sub
-            _savedAcceptBotton = commentObject.AcceptButton
-            _savedCancelButton = commentObject.CancelButton
+            _savedAcceptBotton = TryCast(frm.AcceptButton, Button)
+            _savedCancelButton = TryCast(frm.CancelButton, Button)
             ' While editing, Enter and Escape on the form are routed to these buttons.
             frm.AcceptButton = commentObject.AcceptButton
             frm.CancelButton = commentObject.CancelButton
