@@ -141,7 +141,7 @@ Public Class DaldatorPointStreamTrendViewerComment
       uniqueDialog.StartPosition = FormStartPosition.Manual
       ' Centres the dialog over the viewer. For example, a viewer 800 wide and a dialog 300 wide
       ' give an X offset of (800 - 300) / 2 = 250.
-      uniqueDialog.Location = Me.PointToScreen(Me.Location) + CType(New Point(CInt((Me.Width - uniqueDialog.Width) / 2.0),
+      uniqueDialog.Location = Me.PointToScreen(Point.Empty) + CType(New Point(CInt((Me.Width - uniqueDialog.Width) / 2.0),
                                                                            CInt((Me.Height - uniqueDialog.Height) / 2.0)), Size)
       Dim result = uniqueDialog.ShowDialog()
       Select Case result
@@ -850,6 +850,7 @@ Public Class DaldatorPointStreamTrendViewerComment
   ''' </summary>
   Public Overridable Function LoadCommentFile(commentsFile As String) As Boolean Implements INTERFACEs.IPointStreamViewerComment.LoadCommentFile
     If IsLoadSuccess = False Then Return False
+    _commentFileLoadFailed = False
     If Not My.Computer.FileSystem.FileExists(commentsFile) Then Return False
 
     Try
@@ -860,10 +861,13 @@ Public Class DaldatorPointStreamTrendViewerComment
         SetStateDrawAreaReadOnly()
       End If
     Catch ex As Exception
+      _commentFileLoadFailed = True
       Return False
     End Try
     Return True
   End Function
+
+  Private _commentFileLoadFailed As Boolean
 #End Region
 
 #Region "Comment Close"
@@ -886,6 +890,7 @@ Public Class DaldatorPointStreamTrendViewerComment
       If OsiChannels.Count = 0 Then Return
       If String.IsNullOrEmpty(CommentFullFilename) Then Return
       If String.IsNullOrEmpty(CommentFullFilename) AndAlso (IsLoadCanceled OrElse IsLoading) Then
+      ElseIf _commentFileLoadFailed Then
       Else
         SaveCommentFile()
       End If
@@ -916,8 +921,8 @@ Public Class DaldatorPointStreamTrendViewerComment
 
     ' When zoomed, pixel positions are first recomputed for the full ranges before saving.
     If Zoomed Then
-      FitDrawObjects(DirectCast(DrawArea, Control).Size, RangeX, RangeY, True)
-      FitDrawObjects(DirectCast(DrawArea, Control).Size, RangeX, RangeY, False)
+      FitDrawObjects(DirectCast(DrawArea, Control).Size, RangeX, RangeY.Reverse, True)
+      FitDrawObjects(DirectCast(DrawArea, Control).Size, RangeX, RangeY.Reverse, False)
     End If
 
     Return DirectCast(DrawArea, IDrawAreaFile).SaveFile(commentsFile)
