@@ -144,7 +144,11 @@ Partial Public Class DaldatorPointStreamTrendViewerDGV
     End Sub
     Private Sub _ViewerControl__RangeYoverridedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles _viewer._RangeYoverridedChanged
         If Me._BlockEvents Then Exit Sub
-        Threading.ThreadPool.QueueUserWorkItem(New Threading.WaitCallback(AddressOf Me.Refresh), Nothing)
+        If Me.InvokeRequired Then
+            Me.BeginInvoke(New Threading.ThreadStart(AddressOf Me.Refresh))
+        Else
+            Me.Refresh()
+        End If
     End Sub
     ''' <summary>
     ''' Only Y-range changes raised by a channel control repaint the grid.
@@ -775,6 +779,7 @@ Partial Public Class DaldatorPointStreamTrendViewerDGV
                     sampleDate = Nothing
                     sampleValue = Nothing
                     sampleIndex = -1
+                    valuePresent = False
                 End If
 
                 Dim row As DataGridViewRow = Nothing
