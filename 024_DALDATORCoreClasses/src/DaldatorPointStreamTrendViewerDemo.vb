@@ -58,6 +58,8 @@ Public Class DaldatorPointStreamTrendViewerDemo
         ' generator's OnlineData.
         _demoGenerator = New PointStreamDemo()
         _isDemo = True
+        _dateSet = False
+        m = Nothing
         _demoGenerator.Open(Me, demoData)
     End Sub
 
