@@ -608,7 +608,7 @@ Public Class DaldatorPointStreamTrendViewerDialog
 
    Private Sub DaldatorPointStreamTrendViewerDialog_Disposed(sender As Object, e As System.EventArgs) Handles Me.Disposed
 
-      If Me.IsDisposed Then
+      If _FileManager Is Nothing Then
          Return
       End If
 
