@@ -275,7 +275,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
                     TablePart_ccBounds.Height = (CType(Me.SelectedViewer, IOsiControl).OsiChannelCount + 1) * (TextRenderer.MeasureText(" ", Me.Font).Height + 1 + Me._table_hight_cc)
                 End If
                 If flag_drawCommtPart AndAlso Not String.IsNullOrEmpty(commentText) Then
-                    CommtPart_ccBounds.Height = Me.measureText(commentText, imageHeight) + 20
+                    CommtPart_ccBounds.Height = Me.measureText(commentText, imageWidth) + 20
                 End If
                 If flag_drawFilenPart AndAlso Not String.IsNullOrEmpty(Me.copyClip_FilenPart_string2draw) Then
                     FilenPart_ccBounds.Height = Me.measureText(Me.copyClip_FilenPart_string2draw, CInt(imageHeight)) + 10
