@@ -185,7 +185,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
         Dim msgRangeXshiftShadow_now As String = "Now"
         Dim msgRangeXshiftShadow_start_OnMouseOverText_Down As String = "Go to the start point"
         Dim msgRangeXshiftShadow_now_OnMouseOverText_Down As String = "Go to now"
-        Dim msgScrollBarHistory_OnMouseOverText_Down As String = "Scroll to the left to view older values§Scroll to the far right to see the current values"
+        Dim msgScrollBarHistory_OnMouseOverText_Down As String = "Scroll to the left to view older values§Scroll to the far right to see the current values".Replace("§", ControlChars.NewLine)
 
         If Language IsNot Nothing Then
             _msgLoading = Language.Get(Translate.Loading, _msgLoading)
