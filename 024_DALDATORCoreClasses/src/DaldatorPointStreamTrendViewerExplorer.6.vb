@@ -448,9 +448,9 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
 
   Public Overridable Overloads Sub SetScalingYvisible(ByVal unique As DALDATOR.Core.Enums.UniqueState, ByVal value As Boolean) Implements INTERFACEs.IPointStreamViewerExplorer.SetScalingYvisible
 
-    ' For B the current value is Left OrElse Right. So asking for True while either side is
-    ' already visible changes nothing.
-    If Me.ScalingYvisible(unique) = value Then Exit Sub
+    ' For B the current value is Left OrElse Right. So B exits early only when both sides
+    ' already match the requested value.
+    If Me.ScalingYvisible(unique) = value AndAlso (unique <> Enums.UniqueState.UniqueStateB OrElse Me._saclingYvisible_Left = Me._saclingYvisible_Rght) Then Exit Sub
 
     ' A drives the left box, C the right, and B both. Any other value changes nothing.
     Select Case unique
