@@ -479,7 +479,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
         SetStateSelectedViewer()
 
         'Memory monitoring
-        If MemoryEx.mApplication(ByteUnit.MB, 2, MidpointRounding.ToEven) > 262144000.0F Then
+        If MemoryEx.mApplication(ByteUnit.MB, 2, MidpointRounding.ToEven) > 250.0F Then
             ' Memory is checked on each tab switch and flushed only above the limit.
             MemoryEx.FlushMemory()
         End If
