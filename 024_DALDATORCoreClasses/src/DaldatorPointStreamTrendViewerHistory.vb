@@ -65,7 +65,14 @@ Public Class DaldatorPointStreamTrendViewerHistory
 
                 End If
 
-                MyBase.LoadFile(loadFileData)
+                Try
+                    MyBase.LoadFile(loadFileData)
+                Catch
+                    If My.Computer.FileSystem.FileExists(tempFullFilename) Then
+                        My.Computer.FileSystem.DeleteFile(tempFullFilename)
+                    End If
+                    Throw
+                End Try
                 If Me.HistoryData IsNot Nothing Then
                     ' The newly loaded history data owns the temp file and deletes it when
                     ' closed.
@@ -150,7 +157,7 @@ Public Class DaldatorPointStreamTrendViewerHistory
             If _sourceOnlineControl.OnlineData Is Nothing Then
                 Throw New ExNullParamException("_sourceOnlineControl.OnlineData")
             End If
-            If _sourceOnlineControl.OnlineData.TabpageSettings Is Nothing Then
+            If _sourceOnlineControl.OnlineData.HistoryTabpageSettings Is Nothing Then
                 Throw New ExNullParamException("_sourceOnlineControl.OnlineData.HistoryTabpageSettings")
             End If
             Return _sourceOnlineControl.OnlineData.HistoryTabpageSettings.Copy()
