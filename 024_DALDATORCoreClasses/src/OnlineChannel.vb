@@ -155,7 +155,7 @@ Public Class OnlineChannel
 
         If String.IsNullOrEmpty(barText) Then Return True
 
-        Dim textWidth As Integer = TextRenderer.MeasureText(barText, Me.Font).Width
+        Dim textWidth As Integer = TextRenderer.MeasureText(barText, barFont).Width
         Dim zoomRangeY As RangeF = Me.RangeYzoom
         Dim textLocation As New Point(CInt(CType(Me.Renderer, CarSystemRenderer).GetPositionX(Me.CarSysBounds, _bar_fixed_rangeX, bulkRangeX.Min)), CInt(CType(Me.Renderer, CarSystemRenderer).GetPositionY(Me.CarSysBounds, zoomRangeY, barRangeY.Max)))
 
@@ -175,7 +175,7 @@ Public Class OnlineChannel
             End If
         End If
 
-        Dim textSize As Size = TextRenderer.MeasureText(barText, Me.Font)
+        Dim textSize As Size = TextRenderer.MeasureText(barText, barFont)
         ' Keeps the whole label within the car system height, from 0 to Height minus text length
         ' minus 1.
         If textLocation.Y < 0 Then
@@ -191,11 +191,13 @@ Public Class OnlineChannel
         Dim penColor As Color = Pen.Color
         Pen.Color = fillColor
 
-        For dx As Integer = -outline To outline
-            For dy As Integer = -outline To outline
-                drawRotatedString(New Rectangle(0, 0, barWidth, 0), barText, barFont, New Point(textLocation.X + dx + outline, textLocation.Y + dy), Pen.Brush)
+        Using haloBrush As Brush = Pen.Brush
+            For dx As Integer = -outline To outline
+                For dy As Integer = -outline To outline
+                    drawRotatedString(New Rectangle(0, 0, barWidth, 0), barText, barFont, New Point(textLocation.X + dx + outline, textLocation.Y + dy), haloBrush)
+                Next
             Next
-        Next
+        End Using
 
         drawRotatedString(New Rectangle(0, 0, barWidth, 0), barText, barFont, New Point(textLocation.X + outline, textLocation.Y), Brushes.White)
 
