@@ -40,6 +40,7 @@ Public Class PointStreamTrendCommentDialog
         If e.Control Then
             ' Keys.Enter and Keys.Return have the same value, so either test alone covers the key.
             If e.KeyCode = Keys.Enter OrElse e.KeyCode = Keys.Return Then
+                e.SuppressKeyPress = True
                 Me.Button_Accept.PerformClick()
             End If
         End If
