@@ -90,7 +90,7 @@ Public Class PointStreamViewerFileManager
 #Region "_FileManager_FileClose"
     Private Sub PointStreamViewerFileManager__FileClose(ByVal sender As Object, ByVal e As Core.EventArgs.FileCancelEventArgs) Handles Me._FileClose
         If Me._viewer IsNot Nothing Then
-            e.Cancel = Me._viewer.Close
+            e.Cancel = Not Me._viewer.Close
         ElseIf Me._explorer IsNot Nothing Then
             e.Cancel = Not Me._explorer.Close
         End If
@@ -140,7 +140,7 @@ Public Class PointStreamViewerFileManager
 
                 ' This is the same fixed size the clipboard copy uses.
                 Dim biSizeAll As Size = New Size(727, 1069)
-                Dim bi As Bitmap = Me._explorer.CopyClip(biSizeAll.Width, biSizeAll.Height, CType(Nothing, Bitmap), String.Empty, PointStreamTrendCopyClipTarget.ViewControl)
+                Using bi As Bitmap = Me._explorer.CopyClip(biSizeAll.Width, biSizeAll.Height, CType(Nothing, Bitmap), String.Empty, PointStreamTrendCopyClipTarget.ViewControl)
 
                 Select Case extension
                     ' Only ".jpg", ".bmp" and ".gif" get past the outer Select, so a ".jpg"
@@ -168,6 +168,7 @@ Public Class PointStreamViewerFileManager
                     Case Else
                         Throw New ExParamNotSupportedException("FileSave")
                 End Select
+                End Using
             Case Else
                 ' The viewer is preferred. An explorer saves through its selected viewer, and
                 ' when there is none the method throws.
@@ -297,7 +298,12 @@ Public Class PointStreamViewerFileManager
                 ' handed to e.
                 e.Cancel = bi Is Nothing
 
-                If e.Cancel Then Return
+                If e.Cancel Then
+                    For Each b As Bitmap In bis
+                        If b IsNot Nothing Then b.Dispose()
+                    Next b
+                    Return
+                End If
             Next bi
 
             e.SetPrintImageArray(bis)
