@@ -172,7 +172,7 @@ Public Class DaldatorParamMaskLabel
                 AndAlso Me.Param.Device.ParamPanel.IsNotNull _
                 AndAlso Me.Param.Device.ParamPanel.LoadRunning,
                 "WAIT..",
-                String.Format("{0} xxx22xxx not supported", Me.Param.ParamText)
+                String.Format("{0} not supported", Me.Param.ParamText)
                 )
         ElseIf Me.Param.LoadRequired Then
             Me.Text = IIf(Me.Param.Device.IsNotNull _
