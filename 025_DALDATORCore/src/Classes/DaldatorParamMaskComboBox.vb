@@ -21,6 +21,10 @@ Namespace Classes
         ''' value back to the parameter.
         ''' </summary>
         Public _bIgnoreEvent As Boolean
+        ''' <summary>
+        ''' The parameter value of each listed item, in the order of Items.
+        ''' </summary>
+        Private _values As New System.Collections.Generic.List(Of Double)
 
 
         Public Sub New()
@@ -62,17 +66,16 @@ Namespace Classes
 
 
             ' For DaldatorParam_ut_ut the visible text itself is the value. For other parameters
-            ' the list index is an offset from the range Min. For example, Min 2 with index 3
-            ' gives value 5.
+            ' the value recorded for the selected item when the list was built is written.
             If TypeOf param Is DaldatorParam_ut_ut Then
                 Me._common.ParamValueWithMsgBoxOnErr = Me.Text
             Else
                 ' Skips the write when the value is unchanged, so no error message can appear for
                 ' a selection that matches the current value.
-                If param.ParamValue = Me.SelectedIndex + param.ParamRangeF.Min Then
+                If param.ParamValue = Me._values(Me.SelectedIndex) Then
                     Return
                 End If
-                Me._common.ParamValueWithMsgBoxOnErr = Me.SelectedIndex + param.ParamRangeF.Min
+                Me._common.ParamValueWithMsgBoxOnErr = Me._values(Me.SelectedIndex)
             End If
         End Sub
 
@@ -90,6 +93,7 @@ Namespace Classes
                 RemoveHandler SelectedIndexChanged, AddressOf ComboBox_SelectedIndexChanged
 
                 Me.Items.Clear()
+                Me._values.Clear()
 
                 ' Only listed entries can be chosen; free text is not allowed.
                 Me.DropDownStyle = ComboBoxStyle.DropDownList
@@ -104,6 +108,7 @@ Namespace Classes
                             text = "<empty>"
                         End If
                         Me.Items.Add(text)
+                        Me._values.Add(param.ParamRangeF.Min)
                         If Me.Items.Count > 0 Then
                             Me.SelectedIndex = 0
                         End If
@@ -139,6 +144,7 @@ Namespace Classes
                             strOld = str
 
                             Me.Items.Add(str)
+                            Me._values.Add(i)
 
                             Dim size As Size = TextRenderer.MeasureText(str, Me.Font)
                             Dim iWidth As Integer = size.Width
