@@ -262,7 +262,7 @@ Public Class DaldatorParamMaskContainer
             ' A container cannot run without a common object, so Nothing is rejected.
             If value Is Nothing Then Throw New ArgumentNullException
             Me._common = value
-            Me.Param = Me.Param
+            Me._param = Me._common.Param
         End Set
     End Property
 
@@ -340,7 +340,7 @@ Public Class DaldatorParamMaskContainer
     End Property
     Public ReadOnly Property HostControlIsMarkTextBox() As Boolean
         <DebuggerNonUserCode()> Get
-            Return TypeOf (Me.HostControl) Is TextBox
+            Return TypeOf (Me.HostControl) Is MarkTextBox
         End Get
     End Property
     Public ReadOnly Property HostControlToMarkTextBox() As MarkTextBox
