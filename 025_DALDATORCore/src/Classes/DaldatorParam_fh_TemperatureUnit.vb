@@ -64,20 +64,20 @@ Namespace Classes
                 e.SetLoadedParam(_fhData.CMD_add)
                 ' nachdem sich die EInheit geändert hat, müssen auch die weiteren Parameter geladen werden!!!
                 If Me.DaldatorDevice.TemperatureTotalRange.ParamSupported Then
-                    response = Me.DaldatorDevice.TemperatureTotalRange.LoadParam
-                    If response.Result = PortRequestResult.SUCCESS Then 'OK
+                    Dim rangeResponse As PortResponse = Me.DaldatorDevice.TemperatureTotalRange.LoadParam
+                    If rangeResponse.Result = PortRequestResult.SUCCESS Then 'OK
                     End If
                 End If
 
                 If Me.DaldatorDevice.TemperatureSubRange.ParamSupported Then
-                    response = Me.DaldatorDevice.TemperatureSubRange.LoadParam
-                    If response.Result = PortRequestResult.SUCCESS Then 'OK
+                    Dim rangeResponse As PortResponse = Me.DaldatorDevice.TemperatureSubRange.LoadParam
+                    If rangeResponse.Result = PortRequestResult.SUCCESS Then 'OK
                     End If
                 End If
 
             End If
-            ' Runs on every path, so a failed upload or a failed range reload reaches this check
-            ' before returning.
+            ' Runs on every path, so a failed upload reaches this check before returning; range
+            ' reload results do not change the upload response.
             CheckParamUploadFailedException(response)
             Return response
         End Function
