@@ -50,8 +50,8 @@ Namespace Classes
                 Me.DaldatorDevice.PORT.Close()
                 ' Up to ten attempts, one second apart: reopen the port and send "ve", stopping at
                 ' the first SUCCESS. Exceptions from Open or SendRequest are swallowed so the next
-                ' attempt still runs. The returned response is the last answer received, so ten
-                ' failures come back as a failed result, not an exception.
+                ' attempt still runs; such an attempt counts as failed. The returned response is the
+                ' last attempt's, so ten failures come back as a failed result, not an exception.
                 For i As Integer = 1 To 10
                     Try
                         Threading.Thread.Sleep(1000)
@@ -60,6 +60,11 @@ Namespace Classes
                         If response.Result = Enums.PortRequestResult.SUCCESS Then Exit For
                         Me.DaldatorDevice.PORT.Close()
                     Catch ex As Exception
+                        response = New PortResponse(ex.Message, Enums.PortRequestResult.FAILED)
+                        Try
+                            Me.DaldatorDevice.PORT.Close()
+                        Catch
+                        End Try
                     End Try
                 Next
             End If
