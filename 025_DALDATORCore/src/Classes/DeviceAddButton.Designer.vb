@@ -5,6 +5,9 @@ Namespace Classes
 
         Protected Overrides Sub Dispose(ByVal disposing As Boolean)
             DeviceManager = Nothing
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
             MyBase.Dispose(disposing)
         End Sub
 
