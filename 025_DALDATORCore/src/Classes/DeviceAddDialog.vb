@@ -43,14 +43,15 @@ Public Class DeviceAddDialog
                     Dim newDevice = CType(Activator.CreateInstance(Me.DeviceManager.DevicesTemplates(ComboBox_device.SelectedIndex).GetType, newPORT), INTERFACEs.IDevice)
                     Me.DeviceManager.FoundDevices.Add(newDevice)
                     Me.DeviceManager.DiscoverAsyncProgress.RaisDeviceAdded(New EventArgs.DiscoverDeviceEventArgs(newDevice, newPORT))
+                    Me.DialogResult = DialogResult.OK
                 Catch ex As Exception
                     DALDATOR.Core.SdkLogger.LogError(ex)
+                    Me.DialogResult = DialogResult.Abort
                 Finally
                     If Not bIsOPEN Then
                         newPORT.Close()
                     End If
                 End Try
-                Me.DialogResult = DialogResult.OK
             ElseIf sender Is Me.Button_cancel Then
                 Me.DialogResult = DialogResult.Cancel
             End If
