@@ -5,6 +5,9 @@ Partial Class DeviceControl
 
     'Das Formular überschreibt den Löschvorgang, um die Komponentenliste zu bereinigen.
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
         MyBase.Dispose(disposing)
 
         If Not Me.DeviceManager Is Nothing Then
