@@ -50,12 +50,14 @@ Namespace Classes
 
 
         ''' <summary>
-        ''' Only the measurement is released here, and only once; the flag is set even when
+        ''' Only the measurement and the Param event handlers are released here, and only once; the flag is set even when
         ''' disposing is False.
         ''' </summary>
         Protected Overridable Sub Dispose(ByVal disposing As Boolean)
             If Not Me._isDisposed Then
                 If disposing Then
+                    RemoveHandler Param.ParamLoadedEx, AddressOf Me.OnParamLoaded
+                    RemoveHandler Param.ParamUploadedEx, AddressOf Me.OnParamUploaded
                     If Not Me.Measurement Is Nothing Then
                         Me.Measurement.Dispose()
                         Me.Measurement = Nothing
