@@ -5,6 +5,9 @@ Partial Class DiscoverButton
 
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         Me.DeviceManager = Nothing
+        If disposing AndAlso components IsNot Nothing Then
+            components.Dispose()
+        End If
         MyBase.Dispose(disposing)
     End Sub
 
