@@ -296,7 +296,7 @@ Partial Public Class DiscoverTreeView
                 End Try
                 Try
 
-                    Me.CheckBoxes = True
+                    Me.CheckBoxes = Not Me.DeviceManager.DiscoverAsyncProgress.Running
                     If Me.ContextMenuStrip IsNot Nothing Then
                         Me.ContextMenuStrip.Enabled = Me.CheckBoxes
                     End If
