@@ -86,6 +86,7 @@ Public Class EtSearch
             lst_sender.AddRange(System.Text.Encoding.ASCII.GetBytes("DALDATOR_Pyro?"))
 
             Dim sendBytes() As Byte = lst_sender.ToArray()
+            udpclient.Client.SetSocketOption(SocketOptionLevel.Socket, SocketOptionName.Broadcast, True)
             udpclient.Send(sendBytes, sendBytes.Length, broadCastToIP, sendPort)
             ' Each Receive waits up to timeout ms, so this is the allowed silence between replies,
             ' not the total duration. The loop ends only when a Receive throws (timeout or any
