@@ -233,6 +233,7 @@ Public Class pi6000WantedTempTrackBar
   End Sub
 
   Private Sub pi6000TrackBar_ValueChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.ValueChanged
+    If _bIgnoreEvent Then Exit Sub
     handle__pi6000TrackBar_ValueChanged()
   End Sub
 
