@@ -4,8 +4,10 @@ Partial Class ParamDialog
 
     'Form überschreibt Dispose, um die Komponentenliste zu bereinigen.
     Protected Overrides Sub Dispose(disposing As Boolean)
-        _paramPanel.ToControl.Parent = Nothing
-        _paramPanel = Nothing
+        If _paramPanel IsNot Nothing Then
+            _paramPanel.ToControl.Parent = Nothing
+            _paramPanel = Nothing
+        End If
         MyBase.Dispose(disposing)
     End Sub
 
