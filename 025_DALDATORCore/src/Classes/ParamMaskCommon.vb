@@ -55,6 +55,15 @@ Public Class ParamMaskCommon
         If Not Me._isDisposed Then
             ' Setting the WithEvents fields to Nothing also detaches their event handlers.
             If disposing Then
+                RemoveHandler DALDATOR.Core.Classes.Param.ParamUploadedEx, AddressOf _measurement_device__onUploaded_ParamUploaded
+                _measurement = Nothing
+                If _errorProvider IsNot Nothing AndAlso _errorProvider.Icon Is _info_icon Then
+                    _errorProvider.Icon = _err_icon
+                End If
+                If _info_icon IsNot Nothing Then
+                    _info_icon.Dispose()
+                    _info_icon = Nothing
+                End If
                 _device = Nothing
                 _param = Nothing
                 _control = Nothing
@@ -197,6 +206,7 @@ Public Class ParamMaskCommon
             If _param Is value Then Exit Property
             If value Is Nothing Then Throw New ArgumentNullException
             _param = value
+            _device = value.Device
             SetState()
         End Set
     End Property
@@ -232,6 +242,12 @@ Public Class ParamMaskCommon
 
             Catch ex As Exception
                 SdkLogger.LogError(ex)
+                If _measurement IsNot Nothing Then
+                    RemoveHandler DALDATOR.Core.Classes.Param.ParamUploadedEx, AddressOf _measurement_device__onUploaded_ParamUploaded
+                    If _measurement.MeasuringPaused Then _measurement.MeasuringStart()
+                    _measurement = Nothing
+                End If
+                Throw
             Finally
                 If closedToOpen = True Then
                     Me.Param.Device.PORT.Close()
