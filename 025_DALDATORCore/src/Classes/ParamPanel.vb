@@ -104,6 +104,8 @@ Partial Public Class ParamPanel
         Dim e As New System.ComponentModel.CancelEventArgs
         RaiseEvent LoadParametersBegin(Me, e)
         If e.Cancel Then
+            _loadingParameterRunning = False
+            setState()
             Return New PortResponse("Cancel", PortRequestResult.FAILED)
         End If
         Me.PictureBox_progressbar.Enabled = False
@@ -127,8 +129,17 @@ Partial Public Class ParamPanel
             ' which leaves the caller's port state unchanged.
             Dim b As Boolean = Not Me.Device.PORT.IsOpen
             If b Then Me.Device.PORT.Open()
-            Dim pr As PortResponse = CType(Me.Device.ToDaldatorDevice.DeviceFirmwareVersion, DaldatorParam).LoadParam
-            If b Then Me.Device.PORT.Close()
+            Try
+                Dim pr As PortResponse = CType(Me.Device.ToDaldatorDevice.DeviceFirmwareVersion, DaldatorParam).LoadParam
+            Catch
+                Me.PictureBox_progressbar.Enabled = True
+                Me.ProgressBar1.Visible = False
+                _loadingParameterRunning = False
+                setState()
+                Throw
+            Finally
+                If b Then Me.Device.PORT.Close()
+            End Try
 
             For Each p In pAr
                 If bShowOnlySupported AndAlso Not p.ParamSupported Then Continue For
@@ -187,6 +198,10 @@ Partial Public Class ParamPanel
                 End If
             End Try
         Else
+            Me.PictureBox_progressbar.Enabled = True
+            Me.ProgressBar1.Visible = False
+            _loadingParameterRunning = False
+            setState()
             Return ret
         End If
     End Function
