@@ -273,22 +273,25 @@ Namespace Classes
 		End Sub
 		Friend _value As Integer
 		Friend _range_intervall As RangeF
+		Private _uploaded As Boolean
 		Protected Overrides Function CreateParamMask() As Control
 			Return CreateParamMask_InputTextBoxValue(0, True)
 		End Function
 
 		Protected Overrides Function doLoadParam(ByVal e As ParamLoadData) As PortResponse
-			' Each load resets the interval to _range_intervall.Min, so an uploaded value does not
-			' survive a reload.
-			_value = _range_intervall.Min
+			' Until a value is uploaded, each load sets the interval to _range_intervall.Min.
+			If Not _uploaded Then _value = _range_intervall.Min
 			e.SetLoadedParam(_value)
 			Return New PortResponse(_value, PortRequestResult.SUCCESS)
 		End Function
 
 		Public Overrides Function doUploadParam(ByVal e As ParamUploadData) As PortResponse
-			' Val reads the leading number, e.g. "250ms" gives 250 and "abc" gives 0. There is no
-			' check against _range_intervall.
-			_value = Val(e.Value)
+			' Val reads the leading number, e.g. "250ms" gives 250 and "abc" gives 0. A negative
+			' value is refused and _value keeps its previous value.
+			Dim v As Double = Val(e.Value)
+			If v < 0 Then Return New PortResponse("Out of range!", PortRequestResult.FAILED)
+			_value = v
+			_uploaded = True
 			e.SetLoadedParam(_value)
 			Return New PortResponse("", PortRequestResult.SUCCESS)
 		End Function
