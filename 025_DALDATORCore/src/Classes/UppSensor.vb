@@ -40,6 +40,7 @@ Namespace Classes
             OrElse TypeOf e.Param Is DaldatorParam_t1sn_Sp1Mode _
             Then
                 If e.Response.Result <> PortRequestResult.SUCCESS Then
+                    Exit Sub
                 End If
                 ' Checked before the reload so that hardware without this parameter sends no "sh"
                 ' query.
