@@ -186,7 +186,7 @@ Namespace Classes
                 If Not s Is Nothing AndAlso s.StartsWith("81") Then 've-Command found
                     _piVersion = SendToPortAndWaitForResponse(pyrometerAddress & "vs" & vbCr)
                     ' Sent as a write command so a "no" reply is treated as a failed attempt and
-                    ' retried.
+                    ' retried; at the deadline it raises pi6000AnswerNoException.
                     SendToPortAndWaitForResponse(piAddress & "fh0" & vbCr, True) 'stop any AvgBuilder measure
                     ReadSettings()
                     ReadPyroParam()
@@ -281,6 +281,7 @@ Namespace Classes
                         WriteToPORT(vbCr)
                         Threading.Thread.Sleep(10)
                     Else
+                        If TypeOf ex Is pi6000AnswerNoException Then Throw
                         Exit Do
                     End If
                 End Try
@@ -401,7 +402,7 @@ Namespace Classes
                 If Not Connected Then Exit Sub
                 'SendToPortAndWaitForResponse ve command does not change the setting of PI6000.
                 'It is ok to check if connected.
-                SendToPortAndWaitForResponse(piAddress & "ve" & vbCr)
+                If String.IsNullOrEmpty(SendToPortAndWaitForResponse(piAddress & "ve" & vbCr)) Then Throw New pi6000LostException
             Catch ex As Exception
                 Throw New pi6000LostException
             End Try
@@ -533,9 +534,9 @@ Namespace Classes
                 ti__in10msAsString & _
                 kpAsString
 
-            ' Sent as a write command, so a "no" reply counts as a failed attempt and is retried.
-            ' ReadSettings then reloads the values as the device holds them, replacing whatever
-            ' was set locally.
+            ' Sent as a write command, so a "no" reply counts as a failed attempt and is retried;
+            ' at the deadline it raises pi6000AnswerNoException. ReadSettings then reloads the
+            ' values as the device holds them, replacing whatever was set locally.
             SendToPortAndWaitForResponse(piAddress & "Xe" & s & vbCr, True)
             ReadSettings()
         End Sub
@@ -693,6 +694,7 @@ Namespace Classes
 
             Dim s As String
             s = SendToPortAndWaitForResponse(piAddress & "Ym" & vbCr)
+            If String.IsNullOrEmpty(s) Then Throw New pi6000LostException
 
             ' The first four hex digits are heating power in tenths of a percent. For example
             ' "01F403E8" gives Ycur 50.0 and 100.0 °C.
