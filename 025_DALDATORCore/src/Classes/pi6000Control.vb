@@ -178,12 +178,14 @@ Public Class pi6000Control
                     ' Accept commits the typed text before Value is read. These boxes have
                     ' accept-on-Enter and accept-on-lost-focus turned off, so only this call takes
                     ' edits.
-                    Me._inputTextBox_Kp.Accept()
-                    Me._inputTextBox_Ti.Accept()
-                    Me._inputTextBox_Ymax.Accept()
-                    Me._pi6000.Kp = Me._inputTextBox_Kp.Value
-                    Me._pi6000.Ti = Me._inputTextBox_Ti.Value
-                    Me._pi6000.Ymax = Me._inputTextBox_Ymax.Value
+                    Me.Invoke(New System.Threading.ThreadStart(Sub()
+                                                                   Me._inputTextBox_Kp.Accept()
+                                                                   Me._inputTextBox_Ti.Accept()
+                                                                   Me._inputTextBox_Ymax.Accept()
+                                                                   Me._pi6000.Kp = Me._inputTextBox_Kp.Value
+                                                                   Me._pi6000.Ti = Me._inputTextBox_Ti.Value
+                                                                   Me._pi6000.Ymax = Me._inputTextBox_Ymax.Value
+                                                               End Sub))
                     SdkLogger.Log(SdkLogTask.adc600Test, "Kp, Ti und Ymax von InputBox's übernommen")
                     Me._pi6000.StartManualOperating()
                     SdkLogger.Log(SdkLogTask.adc600Test, "PI6000 started.")
@@ -321,9 +323,9 @@ Public Class pi6000Control
                 End If
 
                 ' bWasConnected is never reset once set, so after the first connect any failure
-                ' queues a disconnect. This assignment overrides the one made for
-                ' pi6000LostException. bStart is cleared so a failed start is not retried.
-                Me.Pi6000Controlling.bDisconnect = bWasConnected
+                ' queues a disconnect. A disconnect already queued, such as for
+                ' pi6000LostException or a close, is kept. bStart is cleared so a failed start is not retried.
+                Me.Pi6000Controlling.bDisconnect = Me.Pi6000Controlling.bDisconnect OrElse bWasConnected
                 Me.Pi6000Controlling.bStart = False
 
                 If String.IsNullOrEmpty(Caption) = False Then
