@@ -42,7 +42,7 @@ Public Structure EtBroadcastResult
         Catch ex As Exception
             Me.MAC = "fault answer"
             Me.IP = "fault answer"
-            Me.Portnumber = CInt("fault answer")
+            Me.Portnumber = 0
             Me.SubnetMask = "fault answer"
             Me.Gateway = "fault answer"
             Me.Name = "fault answer"
