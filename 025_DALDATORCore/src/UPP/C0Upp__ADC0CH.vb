@@ -12,8 +12,8 @@ Namespace UPP
             Dim ndw As String
             Dim dw2 As Integer
 
-            ' &HFC3F clears bits 6-9 and also every bit above bit 15.
-            dw = dw And &HFC3F
+            ' &HFFFFFC3F clears bits 6-9 and keeps every other bit.
+            dw = dw And &HFFFFFC3FUI
 
             ' Six doublings move the channel code into bits 6-9, so 5 becomes 0x140. Codes above
             ' 15 would reach bit 10 and up.
