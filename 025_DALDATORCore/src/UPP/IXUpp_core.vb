@@ -38,7 +38,7 @@ Namespace UPP
         End Function
         Public Overrides Function ToSend(newValue As Object) As String
             Dim myNewValue As Integer = Val(newValue)
-            Return myNewValue.ToString("0")
+            Return myNewValue.ToString("X8")
         End Function
         Public Overrides ReadOnly Property CMD() As String
             Get
