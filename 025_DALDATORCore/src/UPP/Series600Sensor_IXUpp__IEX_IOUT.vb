@@ -27,8 +27,8 @@ Namespace UPP
             ' bit 4 and up.
             dw = dw Or (2 * CInt(Val(newValue)))
 
-            ' CShort raises an OverflowException when the register value is above 32767.
-            ndw = ToHex(CShort(dw), 8)
+            ' The whole 32-bit register value is passed on for the 8-digit hex string.
+            ndw = UIntegerToHex(dw, 8)
             Return ndw
 
         End Function
