@@ -241,12 +241,11 @@ Public Class DALDATORProtocolClass
         Else
             ' Example: "01WR5" with "5" gives position 4. The position is taken from the suffix,
             ' not from an earlier occurrence.
-            If vProtocol.EndsWith(vAddINF) Then
-                SetSendData(vProtocol, vProtocol.Length - vAddINF.Length)
+            If vProtocol IsNot Nothing AndAlso vProtocol.TrimEnd(ControlChars.Cr).EndsWith(vAddINF) Then
+                SetSendData(vProtocol, vProtocol.TrimEnd(ControlChars.Cr).Length - vAddINF.Length)
             Else
                 ' Example: "01WR" with "12" becomes "01WR12", and AddINF starts at index 4.
-                ' vProtocol must not be Nothing here.
-                SetSendData(vProtocol & vAddINF, vProtocol.Length)
+                SetSendData(vProtocol & vAddINF, Len(vProtocol))
             End If
         End If
     End Sub
