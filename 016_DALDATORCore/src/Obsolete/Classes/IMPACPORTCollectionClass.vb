@@ -103,7 +103,9 @@ Namespace Obsolete.Classes
     Public Overloads Sub AddRange(ByVal collection() As System.Collections.Generic.IEnumerable(Of IPORT)) Implements IPORTCollection.AddRange
 
         For Each vItems As System.Collections.Generic.IEnumerable(Of IPORT) In collection
-            MyBase.AddRange(CType(vItems, System.Collections.Generic.IEnumerable(Of Object)))
+            For Each vPORT As IPORT In vItems
+                Me.Add(vPORT)
+            Next
         Next
     End Sub
 
@@ -196,7 +198,7 @@ Namespace Obsolete.Classes
     Public Sub SelectPORTByType(ByVal vType As PORTtype) Implements IPORTCollection.SelectPORTByType
         Dim vPort As IPORT = GetPORTByEnums(vType)
 
-        If Me.SelectedPORT Is Nothing OrElse vPort.Type <> Me.SelectedPORT.Type Then
+        If Me.SelectedPORT Is Nothing OrElse vPort IsNot Me.SelectedPORT Then
             If IsNotNullOrEmpty(Me.SelectedPORT) = True Then
                 '## change to Port
                 _vSelectedPORT.Close()
