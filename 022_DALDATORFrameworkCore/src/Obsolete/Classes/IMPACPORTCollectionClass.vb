@@ -25,7 +25,9 @@ Namespace Obsolete.Classes
 
         Public Overloads Sub AddRange(ByVal collection() As IEnumerable(Of IPORT)) Implements IPORTCollection.AddRange
             For Each vItems As IEnumerable(Of IPORT) In collection
-                MyBase.AddRange(vItems)
+                For Each lPORT As IPORT In vItems
+                    Me.Add(lPORT)
+                Next
             Next
         End Sub
 
@@ -65,6 +67,7 @@ Namespace Obsolete.Classes
 
         Public Shadows Sub Clear() Implements IPORTCollection.Clear
             MyBase.Clear()
+            _vSelectedPORT = Nothing
         End Sub
 
         Public Sub Close() Implements IPORTCollection.Close
