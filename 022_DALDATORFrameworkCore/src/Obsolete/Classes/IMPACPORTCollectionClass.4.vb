@@ -47,7 +47,9 @@ Namespace Obsolete.Classes
         ''' <remarks>Assign standard values to the parameter</remarks>
         Public Overloads Sub AddRange(ByVal collection() As IEnumerable(Of IPORT))
             For Each vItems As IEnumerable(Of IPORT) In collection
-                MyBase.AddRange(vItems)
+                For Each vPORT As IPORT In vItems
+                    Add(vPORT)
+                Next
             Next
         End Sub
 
