@@ -57,7 +57,7 @@ Public Structure VersionEx
         Try
             If parts.Length = 5 Then
                 Dim buildChar As Char = CChar(Mid$(parts(4), 1, 1))
-                If Not String.IsNullOrEmpty(buildChar) Then build = Convert.ToInt32(buildChar)
+                If Not String.IsNullOrEmpty(buildChar) Then build = Val(buildChar)
 
                 'remove cc
                 version = Nothing
