@@ -314,6 +314,7 @@ Public Class RangeConverter
             Dim r As Range = DirectCast(value, Range)
             r.ToString()
         End If
+        If destinationType Is GetType(Range) AndAlso TypeOf value Is Range Then Return value
         Return MyBase.ConvertTo(context, culture, value, destinationType)
     End Function
     Public Overrides Function ConvertFrom(ByVal context As System.ComponentModel.ITypeDescriptorContext, ByVal culture As System.Globalization.CultureInfo, ByVal value As Object) As Object
