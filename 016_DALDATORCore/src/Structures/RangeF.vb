@@ -304,6 +304,7 @@ Public Class RangeConverterF
             Dim r As RangeF = DirectCast(value, RangeF)
             r.ToString()
         End If
+        If destinationType Is GetType(RangeF) AndAlso TypeOf value Is RangeF Then Return value
         Return MyBase.ConvertTo(context, culture, value, destinationType)
     End Function
     Public Overrides Function ConvertFrom(ByVal context As System.ComponentModel.ITypeDescriptorContext, ByVal culture As System.Globalization.CultureInfo, ByVal value As Object) As Object
