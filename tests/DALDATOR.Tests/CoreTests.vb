@@ -255,6 +255,18 @@ Public Class CoreTests
 
 #End Region
 
+#Region "Device protocol"
+
+    <Test>
+    Public Sub Protocol_ACopyKeepsAWriteCommandThatEndsWithACarriageReturn()
+        Dim sent As New DALDATOR.Core.Obsolete.Classes.DALDATORProtocolClass("01SP250" & vbCr, 4)
+        Dim copy As New DALDATOR.Core.Obsolete.Classes.DALDATORProtocolClass(sent)
+        Assert.AreEqual("01SP250" & vbCr, copy.Protocol)
+        Assert.AreEqual("250", copy.AddINF)
+    End Sub
+
+#End Region
+
 
 #Region "Osi data model"
 
