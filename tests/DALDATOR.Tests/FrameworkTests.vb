@@ -171,7 +171,7 @@ Public Class FrameworkTests
     End Sub
 
     ''' <summary>Shows the palettes' dialog, sets a threshold in it and presses the named button.</summary>
-    Private Shared Function ShowDialogAndPress(p As DALDATOR.Framework.Core.Classes.DALDATORPalettesClass, button As String) As Windows.Forms.DialogResult
+    Private Shared Function ShowDialogAndPress(p As DALDATOR.Core.INTERFACEs.IPalettes, button As String) As Windows.Forms.DialogResult
         Using t As New Windows.Forms.Timer With {.Interval = 50}
             AddHandler t.Tick, Sub()
                                    Dim d = Windows.Forms.Application.OpenForms.OfType(Of DALDATOR.Framework.Core.Classes.User3ColorPaletteDialog)().FirstOrDefault()
@@ -195,6 +195,13 @@ Public Class FrameworkTests
             Assert.AreEqual(Windows.Forms.DialogResult.OK, ShowDialogAndPress(p, "Button_Ok"))
             Assert.AreEqual(New DALDATOR.Core.Structures.Range(2, 8), p.User3ColorPalette.User3ColorPaletteData.ThresholdRange)
             Assert.AreEqual(Drawing.Color.FromArgb(0, 255, 0).ToArgb(), user.Color(60).ToArgb())
+        End Using
+    End Sub
+
+    <Test>
+    Public Sub PalettesControl_GivesTheDialogResultOfTheUserPaletteDialog()
+        Using c As New DALDATOR.Framework.Core.Classes.DALDATORPalettesControl()
+            Assert.AreEqual(Windows.Forms.DialogResult.OK, ShowDialogAndPress(c, "Button_Ok"))
         End Using
     End Sub
 
