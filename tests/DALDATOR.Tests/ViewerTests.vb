@@ -842,4 +842,21 @@ Public Class ViewerTests
         End Using
     End Sub
 
+    <Test>
+    Public Sub ExplorerEx_ClosingAViewerKeepsACommentsFileItCouldNotLoad()
+        Dim f As String = WriteDataLog()
+        Dim comments As String = f & DaldatorPointStreamTrendViewerComment.ConstComment
+        _files.Add(comments)
+        File.WriteAllText(comments, "not a comments file")
+        Dim explorer As New ExplorerEx
+        Using form As Form = ShowOffScreen(explorer)
+            Dim loads As New Runtime.CompilerServices.StrongBox(Of Integer)
+            CountLoads(explorer.Explorer, loads)
+            explorer.LoadFile(f)
+            PumpUntil(Function() loads.Value = 1)
+            Assert.IsTrue(explorer.Explorer.Close())
+        End Using
+        Assert.AreEqual("not a comments file", File.ReadAllText(comments))
+    End Sub
+
 End Class
