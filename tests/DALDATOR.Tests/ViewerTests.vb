@@ -859,4 +859,22 @@ Public Class ViewerTests
         Assert.AreEqual("not a comments file", File.ReadAllText(comments))
     End Sub
 
+    <Test>
+    Public Sub CommentEdit_GivesTheFormItsOwnAcceptAndCancelButtonsBack()
+        Dim area As New DALDATORDrawAreaCommentFile
+        Using form As Form = ShowOffScreen(area)
+            Dim ok As New Button, cancel As New Button
+            form.Controls.AddRange({ok, cancel})
+            form.AcceptButton = ok
+            form.CancelButton = cancel
+            Dim label As New CommentLabel
+            area.AddNewDrawObject(label)
+            label.ShowEdit(area)
+            Assert.AreSame(label.AcceptButton, form.AcceptButton)
+            label.HideEdit()
+            Assert.AreSame(ok, form.AcceptButton)
+            Assert.AreSame(cancel, form.CancelButton)
+        End Using
+    End Sub
+
 End Class
