@@ -517,8 +517,8 @@ Public Class DaldatorPointStreamTrendViewerOffline
     End Sub
 
     Public Overridable Sub CancelLoadingAndWaitForExit() Implements INTERFACEs.IPointStreamViewerOffline.CancelLoadingAndWaitForExit
+        If Me._loadFileThread Is Nothing Then Exit Sub
         Try
-            If Me._loadFileThread Is Nothing Then Exit Sub
             ' _loadFileThread is also set during saves, so this aborts a running save as well as a
             ' load.
             Me._loadFileThread.Abort()
@@ -961,6 +961,8 @@ Public Class DaldatorPointStreamTrendViewerOffline
     End Sub
 
     Protected Overridable Sub setSaveEndSignal(ByVal targetFullFilename As String, ByVal succeed As Boolean, ByVal raisOnLoadEvent As Boolean)
+        ' Only the thread that began the save ends it.
+        If Me._loadFileThread IsNot System.Threading.Thread.CurrentThread Then Exit Sub
         Me._loadFileThread = Nothing
         Me._isSaving = False
         Me._savingFullFilename = Nothing
