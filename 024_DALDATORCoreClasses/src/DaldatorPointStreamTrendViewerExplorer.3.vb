@@ -278,7 +278,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
                     CommtPart_ccBounds.Height = Me.measureText(commentText, imageWidth) + 20
                 End If
                 If flag_drawFilenPart AndAlso Not String.IsNullOrEmpty(Me.copyClip_FilenPart_string2draw) Then
-                    FilenPart_ccBounds.Height = Me.measureText(Me.copyClip_FilenPart_string2draw, CInt(imageHeight)) + 10
+                    FilenPart_ccBounds.Height = Me.measureText(Me.copyClip_FilenPart_string2draw, imageWidth) + 10
                 End If
                 If flag_drawTrendPart Then
                     ' The trend takes whatever height the other parts leave. Example for a 600 px
