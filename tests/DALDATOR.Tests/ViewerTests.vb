@@ -77,6 +77,17 @@ Public Class ViewerTests
     End Sub
 
     <Test>
+    Public Sub FileManager_ClosingTheViewersFileClosesIt()
+        Using viewer As New DaldatorPointStreamTrendViewerOffline
+            viewer.LoadFileAsync(WriteDataLog())
+            PumpUntil(Function() viewer.IsOpen AndAlso Not viewer.IsLoading)
+            Dim fileManager As New PointStreamViewerFileManager(New FileManagerData("", "", "", New String() {}, True, 20), viewer)
+            Assert.AreEqual(FileRequestResult.Ok, fileManager.CloseFile(Nothing, False))
+            Assert.AreEqual(0, viewer.OsiChannelCount)
+        End Using
+    End Sub
+
+    <Test>
     Public Sub DataLog_WrittenFileReadsBackHeaderAndSamples()
         Dim f As String = WriteDataLog()
         Using dl As New DataLogger
