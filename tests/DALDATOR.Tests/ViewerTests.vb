@@ -88,6 +88,21 @@ Public Class ViewerTests
     End Sub
 
     <Test>
+    Public Sub OfflineViewer_ASaveRefusedWhileLoadingLeavesTheLoadRunning()
+        Dim f As String = WriteLongDataLog()
+        Using viewer As New DaldatorPointStreamTrendViewerOffline
+            Dim percentage As Integer
+            AddHandler viewer._LoadProgress, Sub(s, e) percentage = e.ProgressPercentage
+            viewer.LoadFileAsync(f)
+            Threading.SpinWait.SpinUntil(Function() percentage > 0, 20000)
+            Assert.Throws(Of Exception)(Sub() viewer.SaveRamToFile(TempFile(".dl.txt")))
+            ' The running load is still tracked, so it can still be cancelled.
+            Assert.IsTrue(viewer.IsLoading)
+            viewer.CancelLoadingAndWaitForExit()
+        End Using
+    End Sub
+
+    <Test>
     Public Sub DataLog_WrittenFileReadsBackHeaderAndSamples()
         Dim f As String = WriteDataLog()
         Using dl As New DataLogger
@@ -652,9 +667,8 @@ Public Class ViewerTests
         End Using
     End Sub
 
-    <Test>
-    Public Sub OfflineViewer_CancelStopsARunningLoadAsCanceled()
-        ' One channel, long enough to be loading still when the cancel comes.
+    ''' <summary>One channel, long enough to be loading still when the cancel comes.</summary>
+    Private Function WriteLongDataLog() As String
         Dim f As String = TempFile(".dl.txt")
         Using dl As New DataLogger
             dl.OpenStreamWriter(Nothing, f)
@@ -664,6 +678,12 @@ Public Class ViewerTests
             Next
             dl.CloseStreamWriter()
         End Using
+        Return f
+    End Function
+
+    <Test>
+    Public Sub OfflineViewer_CancelStopsARunningLoadAsCanceled()
+        Dim f As String = WriteLongDataLog()
         Using viewer As New DaldatorPointStreamTrendViewerOffline
             Dim percentage As Integer, ended As Boolean
             AddHandler viewer._LoadProgress, Sub(s, e) percentage = e.ProgressPercentage
