@@ -263,6 +263,7 @@ Public Class DaldatorParamMaskContainer
             If value Is Nothing Then Throw New ArgumentNullException
             Me._common = value
             Me._param = Me._common.Param
+            Me._device = Me._param.Device
         End Set
     End Property
 
@@ -281,8 +282,9 @@ Public Class DaldatorParamMaskContainer
             If Me.Param Is value Then Exit Property
             If value Is Nothing Then Throw New ArgumentNullException
             Me._common.Param = value
-            ' Keeping _param in step moves the WithEvents subscription to the new param.
+            ' Keeping _param and _device in step moves the WithEvents subscriptions to the new param.
             Me._param = value
+            Me._device = value.Device
         End Set
     End Property
 #End Region
