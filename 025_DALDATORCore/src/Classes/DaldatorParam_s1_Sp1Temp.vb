@@ -28,6 +28,7 @@ Namespace Classes
           Exit Sub
       End Select
       If e.Response.Result <> Enums.PortRequestResult.SUCCESS Then
+        Exit Sub
       End If
       If Not ParamSupported Then Exit Sub
 
