@@ -49,6 +49,20 @@ Public Class ProgramTests
     End Function
 
     <Test>
+    Public Sub ParamPanel_ShowingTheMasksWithoutLoading_EndsTheLoadingState()
+        Dim dev = OpenDevice() : dev.LoadDeviceHeader(2000) : dev.PORT.Close()
+        Try
+            Dim panel = CType(dev.ParamPanel, ParamPanel)
+            panel.CheckBox_bLoad.Checked = False ' its "load" box unchecked: the masks are shown, not read
+            panel.LoadParameters(0)
+            Assert.IsFalse(panel.LoadRunning)
+            Assert.IsTrue(panel.Button_load.Enabled)
+        Finally
+            dev.Dispose() ' the panel answers the uploads of every device until its device is gone
+        End Try
+    End Sub
+
+    <Test>
     Public Sub Discover_OnTcp_FindsTheDeviceOnItsPort()
         ' Its own stand-in, started just now: on loopback the broadcast reaches only the last
         ' listener bound to UDP 6601, and another run of these tests may have one.
