@@ -63,6 +63,27 @@ Public Class ProgramTests
     End Sub
 
     <Test>
+    Public Sub Pi6000_ThatStopsAnswering_IsReportedLost()
+        Dim link As String = Nothing
+        Dim stub = StartPtyStub("--pi6000", link)
+        Dim pi As New pi6000()
+        Try
+            pi.Connect(link)
+            Process.Start("kill", "-STOP " & stub.Id).WaitForExit() ' the controller falls silent, its port stays open
+            Try
+                Assert.Throws(Of pi6000LostException)(AddressOf pi.ReadCurStates)
+                Assert.Throws(Of pi6000LostException)(AddressOf pi.TryThrowPi6000LostException)
+            Finally
+                Process.Start("kill", "-CONT " & stub.Id).WaitForExit()
+            End Try
+        Finally
+            pi.Disconnect()
+            ReleaseThisThreadsLogFile()
+            StopPtyStub(stub, link)
+        End Try
+    End Sub
+
+    <Test>
     Public Sub Discover_OnTcp_FindsTheDeviceOnItsPort()
         ' Its own stand-in, started just now: on loopback the broadcast reaches only the last
         ' listener bound to UDP 6601, and another run of these tests may have one.
