@@ -12,8 +12,8 @@ Namespace UPP
             Dim ndw As String
             Dim dw2 As UInt32
 
-            ' &HFFCF clears bits 4-5 and also every bit above bit 15.
-            dw = dw And &HFFCF
+            ' &HFFFFFFCF clears bits 4-5 and keeps every other bit.
+            dw = dw And &HFFFFFFCFUI
 
             ' Multiplying by 16 moves the value into bits 4-5, so 3 becomes 0x30. A value above 3
             ' would reach bit 6 and up.
