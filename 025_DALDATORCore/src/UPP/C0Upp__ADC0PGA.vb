@@ -10,9 +10,9 @@ Namespace UPP
             Dim res As UInt32
             Dim ndw As String
 
-            ' And binds tighter than Or, so bits 0-3 and every bit above 15 are cleared first.
+            ' And binds tighter than Or, so bits 0-3 are cleared first.
             ' With n = 0x8254 and code 5 the result is 0x8255.
-            res = n And &HFFF0 Or CInt(Val(newValue))
+            res = n And &HFFFFFFF0UI Or CInt(Val(newValue))
 
             ndw = UIntegerToHex(res, 8)
 
