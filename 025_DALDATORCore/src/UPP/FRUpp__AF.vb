@@ -12,8 +12,8 @@ Namespace UPP
             Dim ndw As String
 
             res = n
-            ' &HC0FF clears the averaging factor in bits 8-13 and also every bit above bit 15.
-            res = res And &HC0FF
+            ' &HFFFFC0FF clears the averaging factor in bits 8-13 and keeps every other bit.
+            res = res And &HFFFFC0FFUI
 
             n2 = Val(newValue)
 
