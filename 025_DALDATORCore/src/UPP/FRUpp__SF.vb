@@ -10,9 +10,9 @@ Namespace UPP
             Dim res As UInt32
             Dim ndw As String
 
-            ' &HFF80 clears bits 0-6 and every bit above 15. The new factor then goes unshifted
+            ' &HFFFFFF80 clears bits 0-6. The new factor then goes unshifted
             ' into the low seven bits, so 127 gives 0x7F.
-            res = n And &HFF80
+            res = n And &HFFFFFF80UI
             res = res Or CInt(Val(newValue))
 
             ndw = UIntegerToHex(res, 8)
