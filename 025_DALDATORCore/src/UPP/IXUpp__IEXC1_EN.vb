@@ -23,8 +23,7 @@ Namespace UPP
                 End If
             End If
 
-            ' CShort raises an OverflowException when the register value is above 32767.
-            ndw = ToHex(CShort(dw), 8)
+            ndw = UIntegerToHex(dw, 8)
 
             Return ndw
         End Function
