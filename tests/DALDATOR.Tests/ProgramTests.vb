@@ -768,4 +768,65 @@ Public Class ProgramTests
         Assert.AreEqual(0, progress.FoundDevices.Count)
     End Sub
 
+    <Test>
+    Public Sub EtSearch_Broadcast_ToTheSubnetBroadcastAddress_FindsTheDevice()
+        Dim udpPort As Integer
+        Dim udpStub = StartStub("--udp", udpPort)
+        Try
+            ' 127.255.255.1 is searched on 127.255.255.255, the broadcast address of 127.0.0.0/8
+            Dim results = EtSearch.Broadcast("127.255.255.1", 6600, 6601, 500)
+            Assert.IsTrue(results.Any(Function(r) r.Portnumber = udpPort))
+        Finally
+            udpStub.Kill()
+        End Try
+    End Sub
+
+    ''' <summary>Sends one bare Series 600 request to the stand-in and returns its reply.</summary>
+    Private Shared Function AskSeries600(ByVal tcpPort As Integer, ByVal request As String) As String
+        Using client As New Net.Sockets.TcpClient("127.0.0.1", tcpPort)
+            Dim bytes = Text.Encoding.ASCII.GetBytes(request & vbCr)
+            client.GetStream().Write(bytes, 0, bytes.Length)
+            Dim reply As New Text.StringBuilder
+            Dim c = client.GetStream().ReadByte()
+            While c >= 0 AndAlso c <> 13
+                reply.Append(ChrW(c)) : c = client.GetStream().ReadByte()
+            End While
+            Return reply.ToString()
+        End Using
+    End Function
+
+    <Test>
+    Public Sub Series600Sensor_ChannelUpload_KeepsTheUpperBitsOfC0()
+        Dim port600 As Integer
+        Dim stub600 = StartStub("--series600", port600)
+        Dim dev As New Series600SensorDevice(New DaldatorTcpPort("127.0.0.1", port600))
+        Try
+            AskSeries600(port600, "C000010000") ' a C0 word with bit 16 set
+            OpenPort(dev.PORT)
+            dev.C0Param__ADC0CH.LoadParam()
+            Assert.AreEqual(PortRequestResult.SUCCESS, dev.C0Param__ADC0CH.UploadParam("5").Result)
+            Assert.AreEqual("00010140", AskSeries600(port600, "C0"))
+        Finally
+            dev.Dispose()
+            stub600.Kill()
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub Series600Sensor_CurrentUpload_WithAnIxWordAboveBit15_IsWritten()
+        Dim port600 As Integer
+        Dim stub600 = StartStub("--series600", port600)
+        Dim dev As New Series600SensorDevice(New DaldatorTcpPort("127.0.0.1", port600))
+        Try
+            AskSeries600(port600, "IX00018000")
+            OpenPort(dev.PORT)
+            dev.IXParam__IEX_IOUT.LoadParam()
+            Assert.AreEqual(PortRequestResult.SUCCESS, dev.IXParam__IEX_IOUT.UploadParam("5").Result)
+            Assert.AreEqual("0001800A", AskSeries600(port600, "IX"))
+        Finally
+            dev.Dispose()
+            stub600.Kill()
+        End Try
+    End Sub
+
 End Class
