@@ -39,7 +39,9 @@ Public Class IMPACPORTCollectionClass
 
     Public Overloads Sub AddRange(ByVal collection() As IEnumerable(Of IPORT))
         For Each vItems As IEnumerable(Of IPORT) In collection
-            MyBase.AddRange(vItems)
+            For Each vPORT As IPORT In vItems
+                Add(vPORT)
+            Next
         Next
     End Sub
 
@@ -161,7 +163,7 @@ Public Class IMPACPORTCollectionClass
         Dim vPORT As IPORT = GetPORTByEnums(vType)
 
         ' Check if we have something to change
-        If SelectedPORT Is Nothing OrElse vPORT.Type <> SelectedPORT.Type Then
+        If SelectedPORT Is Nothing OrElse vPORT IsNot SelectedPORT Then
             ' Close this port
             If IsNotNullOrEmpty(SelectedPORT) Then
                 ' The outgoing port is closed before the switch and before listeners are told.

@@ -27,7 +27,9 @@ Namespace Obsolete.Classes
 
     Public Sub AddRange(ByVal collection As System.Collections.Generic.IEnumerable(Of INTERFACEs.IPORT)()) Implements INTERFACEs.IPORTCollection.AddRange
       For Each vItems As System.Collections.Generic.IEnumerable(Of INTERFACEs.IPORT) In collection
-        MyBase.AddRange(vItems)
+        For Each vPORT As INTERFACEs.IPORT In vItems
+          Add(vPORT)
+        Next
       Next
     End Sub
 
@@ -97,7 +99,7 @@ Namespace Obsolete.Classes
       Dim lSelectedPORT = GetPORTByEnums(vType)
       ' The port already selected is kept as is, so it is not closed and no change event is
       ' raised.
-      If Not (SelectedPORT Is Nothing OrElse lSelectedPORT.Type <> SelectedPORT.Type) Then Exit Sub
+      If Not (SelectedPORT Is Nothing OrElse lSelectedPORT IsNot SelectedPORT) Then Exit Sub
       ' The old port is closed before the reference moves, so at most one selected port stays open
       ' after a switch.
       If Basics.IsNotNullOrEmpty(SelectedPORT) Then _vSelectedPORT.Close()
