@@ -242,11 +242,7 @@ Public Class ParamMaskCommon
 
             Catch ex As Exception
                 SdkLogger.LogError(ex)
-                If _measurement IsNot Nothing Then
-                    RemoveHandler DALDATOR.Core.Classes.Param.ParamUploadedEx, AddressOf _measurement_device__onUploaded_ParamUploaded
-                    If _measurement.MeasuringPaused Then _measurement.MeasuringStart()
-                    _measurement = Nothing
-                End If
+                If _measurement IsNot Nothing Then restartMeasurement()
                 Throw
             Finally
                 If closedToOpen = True Then
@@ -322,7 +318,14 @@ Public Class ParamMaskCommon
         If e.Param IsNot Param Then Exit Sub
         If _measurement Is Nothing Then Exit Sub
         If _measurement.MeasuringPaused = False Then Exit Sub
-        _measurement.MeasuringStart()
+        restartMeasurement()
+    End Sub
+
+    ''' <summary>
+    ''' Starts the paused measurement again and drops the upload subscription.
+    ''' </summary>
+    Private Sub restartMeasurement()
+        If _measurement.MeasuringPaused Then _measurement.MeasuringStart()
         _measurement = Nothing
         RemoveHandler DALDATOR.Core.Classes.Param.ParamUploadedEx, AddressOf _measurement_device__onUploaded_ParamUploaded
     End Sub
