@@ -1,5 +1,5 @@
 #!/usr/bin/env python3
-"""Placeholder resources (DESIGN.md §7): no image or .resx came with the first commit.
+"""Placeholder resources: no image or .resx came with the first commit.
 For every Resources.Designer.vb and every designer ComponentResourceManager, writes a .resx beside it
 with a blank entry of the kind the code reads (Bitmap sized as its name says, 16x16 Icon, empty
 Byte() unless a real one ships beside it), and lists it in the owning project with the manifest name the code asks for.
