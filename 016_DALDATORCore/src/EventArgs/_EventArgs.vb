@@ -767,7 +767,7 @@ Namespace EventArgs
 
     End Class
 
-#If False Then ' DrawObjectEventArgs is built from 016_DALDATORCore/src/EventArgs/SwitchContactEventArgs.2.vb
+#If False Then ' DrawObjectEventArgs is built from 016_DALDATORCore/src/EventArgs/DrawObjectEventArgs.vb
     <System.Diagnostics.DebuggerNonUserCodeAttribute()>
     Public Class DrawObjectEventArgs
         Inherits System.EventArgs
@@ -849,7 +849,7 @@ Namespace EventArgs
         End Property
     End Class
 #End If
-#If False Then ' DrawObjectDeletedEventArgs is built from 016_DALDATORCore/src/EventArgs/SwitchContactEventArgs.2.vb
+#If False Then ' DrawObjectDeletedEventArgs is built from 016_DALDATORCore/src/EventArgs/DrawObjectEventArgs.vb
     Public Class DrawObjectDeletedEventArgs : Inherits DrawObjectEdittedEventArgs
         Public Sub New(vCreatedDrawObjects As INTERFACEs.IDrawObject())
             MyBase.New(vCreatedDrawObjects, Enums.DrawObjectHandlingType.Deleted)
@@ -860,7 +860,7 @@ Namespace EventArgs
     ''' Handlers get the file serialization args, so they can read the draw objects through the same
     ''' formatter and stream the file is using.
     ''' </summary>
-#If False Then ' DrawObjectLoadEventArgs is built from 016_DALDATORCore/src/EventArgs/SwitchContactEventArgs.2.vb
+#If False Then ' DrawObjectLoadEventArgs is built from 016_DALDATORCore/src/EventArgs/DrawObjectEventArgs.vb
     Public Class DrawObjectLoadEventArgs : Inherits DrawObjectEdittedEventArgs
         Private _SerializationEventArgs As FileSerializationEventArgs
         Public Sub New(vCreatedDrawObjects As INTERFACEs.IDrawObject(), vSerializationEventArgs As FileSerializationEventArgs)
@@ -874,14 +874,14 @@ Namespace EventArgs
         End Property
     End Class
 #End If
-#If False Then ' DrawObjectMoveEndEventArgs is built from 016_DALDATORCore/src/EventArgs/SwitchContactEventArgs.2.vb
+#If False Then ' DrawObjectMoveEndEventArgs is built from 016_DALDATORCore/src/EventArgs/DrawObjectEventArgs.vb
     Public Class DrawObjectMoveEndEventArgs : Inherits DrawObjectEdittedEventArgs
         Public Sub New(vCreatedDrawObjects As INTERFACEs.IDrawObject())
             MyBase.New(vCreatedDrawObjects, Enums.DrawObjectHandlingType.Moved)
         End Sub
     End Class
 #End If
-#If False Then ' DrawObjectSelectionChangedEventArgs is built from 016_DALDATORCore/src/EventArgs/SwitchContactEventArgs.2.vb
+#If False Then ' DrawObjectSelectionChangedEventArgs is built from 016_DALDATORCore/src/EventArgs/DrawObjectEventArgs.vb
     Public Class DrawObjectSelectionChangedEventArgs : Inherits DrawObjectEdittedEventArgs
         Public Sub New(vCreatedDrawObjects As INTERFACEs.IDrawObject())
             ' An empty array maps to Unselect and any non-empty array to Select. IIf evaluates
@@ -891,21 +891,21 @@ Namespace EventArgs
         End Sub
     End Class
 #End If
-#If False Then ' DrawObjectResizeEventArgs is built from 016_DALDATORCore/src/EventArgs/SwitchContactEventArgs.2.vb
+#If False Then ' DrawObjectResizeEventArgs is built from 016_DALDATORCore/src/EventArgs/DrawObjectEventArgs.vb
     Public Class DrawObjectResizeEventArgs : Inherits DrawObjectEdittedEventArgs
         Public Sub New(vCreatedDrawObjects As INTERFACEs.IDrawObject())
             MyBase.New(vCreatedDrawObjects, Enums.DrawObjectHandlingType.Resize)
         End Sub
     End Class
 #End If
-#If False Then ' DrawObjectResizeEndEventArgs is built from 016_DALDATORCore/src/EventArgs/SwitchContactEventArgs.2.vb
+#If False Then ' DrawObjectResizeEndEventArgs is built from 016_DALDATORCore/src/EventArgs/DrawObjectEventArgs.vb
     Public Class DrawObjectResizeEndEventArgs : Inherits DrawObjectEdittedEventArgs
         Public Sub New(vCreatedDrawObjects As INTERFACEs.IDrawObject())
             MyBase.New(vCreatedDrawObjects, Enums.DrawObjectHandlingType.Resized)
         End Sub
     End Class
 #End If
-#If False Then ' DrawObjectPaintEventArgs is built from 016_DALDATORCore/src/EventArgs/SwitchContactEventArgs.2.vb
+#If False Then ' DrawObjectPaintEventArgs is built from 016_DALDATORCore/src/EventArgs/DrawObjectEventArgs.vb
     Public Class DrawObjectPaintEventArgs : Inherits DrawObjectEdittedEventArgs
         Private _e As System.Windows.Forms.PaintEventArgs
         Public Sub New(vCreatedDrawObjects As INTERFACEs.IDrawObject(), e As System.Windows.Forms.PaintEventArgs)
@@ -931,14 +931,14 @@ Namespace EventArgs
         End Property
     End Class
 #End If
-#If False Then ' DrawObjectMoveEventArgs is built from 016_DALDATORCore/src/EventArgs/SwitchContactEventArgs.2.vb
+#If False Then ' DrawObjectMoveEventArgs is built from 016_DALDATORCore/src/EventArgs/DrawObjectEventArgs.vb
     Public Class DrawObjectMoveEventArgs : Inherits DrawObjectEdittedEventArgs
         Public Sub New(vCreatedDrawObjects As INTERFACEs.IDrawObject())
             MyBase.New(vCreatedDrawObjects, Enums.DrawObjectHandlingType.Move)
         End Sub
     End Class
 #End If
-#If False Then ' DrawObjectCreatedEventArgs is built from 016_DALDATORCore/src/EventArgs/SwitchContactEventArgs.2.vb
+#If False Then ' DrawObjectCreatedEventArgs is built from 016_DALDATORCore/src/EventArgs/DrawObjectEventArgs.vb
     Public Class DrawObjectCreatedEventArgs : Inherits DrawObjectEdittedEventArgs
         Public Sub New(vCreatedDrawObjects As INTERFACEs.IDrawObject())
             MyBase.New(vCreatedDrawObjects, Enums.DrawObjectHandlingType.Created)
@@ -951,7 +951,7 @@ Namespace EventArgs
     ''' the event is raised are seen by every handler. HandlingType is fixed by the derived class
     ''' that is raised.
     ''' </summary>
-#If False Then ' DrawObjectEdittedEventArgs is built from 016_DALDATORCore/src/EventArgs/SwitchContactEventArgs.2.vb
+#If False Then ' DrawObjectEdittedEventArgs is built from 016_DALDATORCore/src/EventArgs/DrawObjectEventArgs.vb
     Public Class DrawObjectEdittedEventArgs
         Inherits System.EventArgs
         Private _vDrawObjects As INTERFACEs.IDrawObject()
@@ -978,7 +978,7 @@ Namespace EventArgs
     ''' Shares the formatter and stream of the file being saved, so handlers should write in the
     ''' order the matching load reads.
     ''' </summary>
-#If False Then ' DrawObjectSaveEventArgs is built from 016_DALDATORCore/src/EventArgs/SwitchContactEventArgs.2.vb
+#If False Then ' DrawObjectSaveEventArgs is built from 016_DALDATORCore/src/EventArgs/DrawObjectEventArgs.vb
     Public Class DrawObjectSaveEventArgs : Inherits DrawObjectEdittedEventArgs
         Private _SerializationEventArgs As FileSerializationEventArgs
         Public Sub New(vCreatedDrawObjects As INTERFACEs.IDrawObject(), vSerializationEventArgs As FileSerializationEventArgs)
