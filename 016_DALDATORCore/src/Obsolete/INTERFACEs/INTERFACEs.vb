@@ -302,7 +302,7 @@ Namespace Obsolete.INTERFACEs
 
 #Region " _ISendData "
 
-#If False Then ' ISendDataProperty is built from 016_DALDATORCore/src/Obsolete/INTERFACEs/ISendDataProperty.2.vb
+#If False Then ' ISendDataProperty is built from 016_DALDATORCore/src/Obsolete/INTERFACEs/ISendDataProperty.vb
     <TypeConverter(GetType(ExpandableObjectConverter))>
     Public Interface ISendDataProperty
 
