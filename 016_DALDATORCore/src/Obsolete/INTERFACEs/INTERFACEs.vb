@@ -454,7 +454,7 @@ Namespace Obsolete.INTERFACEs
     ''' <summary>
     ''' A terminal raises per-port and port-collection events, plus the begin and end of a send.
     ''' </summary>
-#If False Then ' ITerminalEvent is built from 016_DALDATORCore/src/Obsolete/INTERFACEs/ITerminal.2.vb
+#If False Then ' ITerminalEvent is built from 016_DALDATORCore/src/Obsolete/INTERFACEs/ITerminal.SendAndPorts.vb
     Public Interface ITerminalEvent
         Inherits IPORTCollectionEvent
         Inherits IPORTEvents
@@ -487,7 +487,7 @@ Namespace Obsolete.INTERFACEs
 #Region " _ITerminal "
 
 
-#If False Then ' ITerminal is built from 016_DALDATORCore/src/Obsolete/INTERFACEs/ITerminal.2.vb
+#If False Then ' ITerminal is built from 016_DALDATORCore/src/Obsolete/INTERFACEs/ITerminal.SendAndPorts.vb
     <TypeConverter(GetType(ExpandableObjectConverter))>
     Public Interface ITerminal
         Inherits IBaseClassEx
@@ -565,7 +565,7 @@ Namespace Obsolete.INTERFACEs
 #End Region
 #Region " _ITerminalControl "
 
-#If False Then ' ITerminalControl is built from 016_DALDATORCore/src/Obsolete/INTERFACEs/ITerminal.2.vb
+#If False Then ' ITerminalControl is built from 016_DALDATORCore/src/Obsolete/INTERFACEs/ITerminal.SendAndPorts.vb
     <TypeConverter(GetType(ExpandableObjectConverter))>
     Public Interface ITerminalControl
         Inherits ITerminal
