@@ -18,12 +18,12 @@ Partial Public Class Basics
 
         ' The reply counts as Err only when it is empty or starts with "no" in any case, and
         ' CheckReadAnswer's result converts to False. Every other non-empty reply gives Ok.
-        Dim iOk = CBool(If((Not String.IsNullOrEmpty(vAnswer) AndAlso vAnswer.ToLower.StartsWith(iOkResponse.ToString.ToLower)) = True, True, False)) '"ok"
-        Dim iNo = CBool(If((Not String.IsNullOrEmpty(vAnswer) AndAlso Not vAnswer.ToLower.StartsWith(iNoResponse.ToString.ToLower)) = True, True, False)) '"no"
+        Dim iOk = If((Not String.IsNullOrEmpty(vAnswer) AndAlso vAnswer.ToLower.StartsWith(iOkResponse.ToString.ToLower)) = True, True, False) '"ok"
+        Dim iNo = If((Not String.IsNullOrEmpty(vAnswer) AndAlso Not vAnswer.ToLower.StartsWith(iNoResponse.ToString.ToLower)) = True, True, False) '"no"
 
-        Dim iSuccessHardcodedAnswer = CBool(If(iOk AndAlso vAnswer.EndsWith(vbCr), True, False)) '"ok\r"
+        Dim iSuccessHardcodedAnswer = If(iOk AndAlso vAnswer.EndsWith(vbCr), True, False) '"ok\r"
 
-        Dim iNoAnswer = CBool(CheckReadAnswer(vAnswer))
+        Dim iNoAnswer = CheckReadAnswer(vAnswer)
 
         If iOk Or iNo Or iSuccessHardcodedAnswer Or iNoAnswer Then
             iOkResponse = RESPONSE.None
@@ -42,7 +42,7 @@ Partial Public Class Basics
         Get
             ' Compares the current working directory, not the executable's folder,
             ' case-insensitively. A tool started from another folder reports False.
-            Return CBool(If((Not String.IsNullOrEmpty(CurDir) AndAlso CurDir.ToLower.EndsWith("\debug")) = True, True, False))
+            Return If((Not String.IsNullOrEmpty(CurDir) AndAlso CurDir.ToLower.EndsWith("\debug")) = True, True, False)
         End Get
     End Property
 
@@ -411,9 +411,9 @@ Partial Public Class Basics
     Public Shared Function InitComboBox(ByRef vComboBox As ComboBox, vArray() As Object, value As Object) As ComboBox
         vComboBox.Items.Clear()
         For Each iItem In vArray
-            vComboBox.Items.Add(CObj(iItem))
+            vComboBox.Items.Add(iItem)
         Next
-        vComboBox.SelectedItem = CObj(value)
+        vComboBox.SelectedItem = value
         vComboBox.DropDownStyle = ComboBoxStyle.DropDownList
         Return vComboBox
     End Function
@@ -421,9 +421,9 @@ Partial Public Class Basics
     Public Shared Function InitComboBox(ByRef vComboBox As ToolStripComboBox, vArray() As Object, value As Object) As ToolStripComboBox
         vComboBox.Items.Clear()
         For Each iItem In vArray
-            vComboBox.Items.Add(CObj(iItem))
+            vComboBox.Items.Add(iItem)
         Next
-        vComboBox.SelectedItem = CObj(value)
+        vComboBox.SelectedItem = value
         vComboBox.DropDownStyle = ComboBoxStyle.DropDownList
         Return vComboBox
     End Function
@@ -434,7 +434,7 @@ Partial Public Class Basics
         ' otherwise this throws InvalidCastException.
         vComboBox.Items.AddRange(CType(vEnumerableObject, Object()))
 
-        vComboBox.SelectedItem = CObj(value)
+        vComboBox.SelectedItem = value
         vComboBox.DropDownStyle = ComboBoxStyle.DropDownList
         Return vComboBox
     End Function
@@ -442,7 +442,7 @@ Partial Public Class Basics
     Public Shared Function InitComboBox(ByRef vComboBox As ToolStripComboBox, vEnumerableObject As Generic.IEnumerable(Of Object), value As Object) As ToolStripComboBox
         vComboBox.Items.Clear()
         vComboBox.Items.AddRange(CType(vEnumerableObject, Object()))
-        vComboBox.SelectedItem = CObj(value)
+        vComboBox.SelectedItem = value
         vComboBox.DropDownStyle = ComboBoxStyle.DropDownList
         Return vComboBox
     End Function

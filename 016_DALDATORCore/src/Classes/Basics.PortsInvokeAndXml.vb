@@ -163,7 +163,7 @@ Namespace Classes
                 If vAddress = DALDATOR.Core.Enums.Address.AddNONE Then
                     Return (-1.ToString)
                 Else
-                    Return CStr(CType(vAddress, System.Enum).ToString.ToLower.Replace("add", Nothing))
+                    Return CType(vAddress, System.Enum).ToString.ToLower.Replace("add", Nothing)
                 End If
             Catch ex As Exception
                 Return (-1.ToString)
