@@ -420,21 +420,21 @@ Namespace Classes
             If vControlStart Is Nothing Then Exit Sub
             Select Case vEvent
                 Case "FormClosing"
-                    If TypeOf CType(vControlStart, Control) Is System.Windows.Forms.Form Then
-                        RemoveHandler CType(CType(vControlStart, Control), System.Windows.Forms.Form).FormClosing, _
+                    If TypeOf vControlStart Is System.Windows.Forms.Form Then
+                        RemoveHandler CType(vControlStart, System.Windows.Forms.Form).FormClosing, _
                             AddressOf Control_FormClosing
                         If vBinding = "AddHandler" Then
-                            AddHandler CType(CType(vControlStart, Control), System.Windows.Forms.Form).FormClosing, _
+                            AddHandler CType(vControlStart, System.Windows.Forms.Form).FormClosing, _
                            AddressOf Control_FormClosing
                         End If
                     End If
 
                 Case "FormClosed"
-                    If TypeOf CType(vControlStart, Control) Is System.Windows.Forms.Form Then
-                        RemoveHandler CType(CType(vControlStart, Control), System.Windows.Forms.Form).FormClosed, _
+                    If TypeOf vControlStart Is System.Windows.Forms.Form Then
+                        RemoveHandler CType(vControlStart, System.Windows.Forms.Form).FormClosed, _
                             AddressOf Control_FormClosed
                         If vBinding = "AddHandler" Then
-                            AddHandler CType(CType(vControlStart, Control), System.Windows.Forms.Form).FormClosed, _
+                            AddHandler CType(vControlStart, System.Windows.Forms.Form).FormClosed, _
                             AddressOf Control_FormClosed
                         End If
                     End If
@@ -443,19 +443,19 @@ Namespace Classes
                 Case "Disposing"
 
                 Case "Disposed"
-                    RemoveHandler CType(vControlStart, Control).Disposed, _
+                    RemoveHandler vControlStart.Disposed, _
                         AddressOf Control_Disposed
                     If vBinding = "AddHandler" Then
-                        AddHandler CType(vControlStart, Control).Disposed, _
+                        AddHandler vControlStart.Disposed, _
                             AddressOf Control_Disposed
                     End If
 
                 Case "ParentChanged"
                     If Not IsDALDATORFrameworkCompatible(sender) Then Exit Sub
-                    RemoveHandler CType(vControlStart, Control).ParentChanged, _
+                    RemoveHandler vControlStart.ParentChanged, _
                         AddressOf Control_ParentChanged
                     If vBinding = "AddHandler" Then
-                        AddHandler CType(vControlStart, Control).ParentChanged, _
+                        AddHandler vControlStart.ParentChanged, _
                             AddressOf Control_ParentChanged
                     End If
             End Select
