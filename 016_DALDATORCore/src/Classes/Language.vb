@@ -40,7 +40,7 @@ Public Class Language
 #Region "Operators"
 
     Public Shared Widening Operator CType(ByVal obj As Language) As String
-        Return CType(obj.Name, String)
+        Return obj.Name
     End Operator
 
 #End Region

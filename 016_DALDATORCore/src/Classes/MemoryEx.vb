@@ -369,7 +369,7 @@ Namespace Classes
             Next
             ' Rounds to two decimals with banker's rounding. String.Format uses the current
             ' culture's decimal separator.
-            Return String.Format(_bytesToStringFormat(index), Math.Round(CDbl(result), 2, MidpointRounding.ToEven))
+            Return String.Format(_bytesToStringFormat(index), Math.Round(result, 2, MidpointRounding.ToEven))
         End Function
 
     End Class

@@ -211,7 +211,7 @@ Public Class RegistryEx
                                 reg = Nothing
                                 Return v
                             Case WORK.SubKeyNames
-                                Dim r As String() = DirectCast(reg.GetSubKeyNames(), String())
+                                Dim r As String() = reg.GetSubKeyNames()
                                 reg.Close()
                                 reg = Nothing
                                 Return r
