@@ -152,13 +152,13 @@ Namespace Classes
             S = timeSpan.Seconds
             MS = timeSpan.Milliseconds
 
-            Dim d__2 As String = D.ToString()
+            Dim dayText As String = D.ToString()
             ' Leading zeros appear only when a larger unit is present. For example, 1 h 5 min
             ' 3 s gives "1", "05" and "03".
-            Dim h__3 As String = H.ToString((If(timeSpan.TotalDays >= 1, "00", "")))
-            Dim m__4 As String = M.ToString((If(timeSpan.TotalHours >= 1, "00", "")))
-            Dim s__5 As String = S.ToString((If(timeSpan.TotalMinutes >= 1, "00", "")))
-            Dim ms__6 As String = MS.ToString((If(timeSpan.TotalSeconds >= 1, "000", "")))
+            Dim hourText As String = H.ToString((If(timeSpan.TotalDays >= 1, "00", "")))
+            Dim minuteText As String = M.ToString((If(timeSpan.TotalHours >= 1, "00", "")))
+            Dim secondText As String = S.ToString((If(timeSpan.TotalMinutes >= 1, "00", "")))
+            Dim millisecondText As String = MS.ToString((If(timeSpan.TotalSeconds >= 1, "000", "")))
 
 
             Dim vResult As String
@@ -168,11 +168,11 @@ Namespace Classes
                     ' Abs is used, so a negative grid other than -1 acts like its magnitude.
                     Select Case System.Math.Abs(grid)
                         Case Is < amount * MillisecondProSecond
-                            vResult = String.Format("{0}Y {1}M {2}W {3}d {4}:{5}:{6} {7}", yDif, mDif, wDiff, d__2, h__3, m__4, s__5, _
-                                                    ms__6)
+                            vResult = String.Format("{0}Y {1}M {2}W {3}d {4}:{5}:{6} {7}", yDif, mDif, wDiff, dayText, hourText, minuteText, secondText, _
+                                                    millisecondText)
                             Return vResult
                         Case Is < amount * MillisecondProMinute
-                            vResult = String.Format("{0}Y {1}M {2}W {3}d {4}:{5}:{6}", yDif, mDif, wDiff, d__2, h__3, m__4, s__5)
+                            vResult = String.Format("{0}Y {1}M {2}W {3}d {4}:{5}:{6}", yDif, mDif, wDiff, dayText, hourText, minuteText, secondText)
                             Return vResult
                     End Select
                 End If
@@ -183,13 +183,13 @@ Namespace Classes
                 ElseIf WDif > 0 Then
                     vResult = String.Format("{0}Y {1}W", yDif, wDiff)
                 ElseIf D > 0 Then
-                    vResult = String.Format("{0}Y {1}d", yDif, d__2)
+                    vResult = String.Format("{0}Y {1}d", yDif, dayText)
                 ElseIf timeSpan.Hours > 0 Then
-                    vResult = String.Format("{0}Y {1}h", yDif, h__3)
+                    vResult = String.Format("{0}Y {1}h", yDif, hourText)
                 ElseIf timeSpan.Minutes > 0 Then
-                    vResult = String.Format("{0}Y {1}min", yDif, m__4)
+                    vResult = String.Format("{0}Y {1}min", yDif, minuteText)
                 ElseIf timeSpan.Seconds > 0 Then
-                    vResult = String.Format("{0}Y {1}s", yDif, s__5)
+                    vResult = String.Format("{0}Y {1}s", yDif, secondText)
                 Else
                     vResult = String.Format("{0}Y", yDif)
                 End If
@@ -197,11 +197,11 @@ Namespace Classes
                 If grid <> -1 Then
                     Select Case System.Math.Abs(grid)
                         Case Is < amount * MillisecondProSecond
-                            vResult = String.Format("{0}M {1}W {2}d {3}:{4}:{5} {6}", mDif, wDiff, d__2, h__3, m__4, s__5, _
-                                                    ms__6)
+                            vResult = String.Format("{0}M {1}W {2}d {3}:{4}:{5} {6}", mDif, wDiff, dayText, hourText, minuteText, secondText, _
+                                                    millisecondText)
                             Return vResult
                         Case Is < amount * MillisecondProMinute
-                            vResult = String.Format("{0}M {1}W {2}d {3}:{4}:{5}", mDif, wDiff, d__2, h__3, m__4, s__5)
+                            vResult = String.Format("{0}M {1}W {2}d {3}:{4}:{5}", mDif, wDiff, dayText, hourText, minuteText, secondText)
                             Return vResult
                         Case Else
                     End Select
@@ -209,13 +209,13 @@ Namespace Classes
                 If WDif > 0 Then
                     vResult = String.Format("{0}M {1}W", mDif, wDiff)
                 ElseIf D > 0 Then
-                    vResult = String.Format("{0}M {1}d", mDif, d__2)
+                    vResult = String.Format("{0}M {1}d", mDif, dayText)
                 ElseIf timeSpan.Hours > 0 Then
-                    vResult = String.Format("{0}M {1}h", mDif, h__3)
+                    vResult = String.Format("{0}M {1}h", mDif, hourText)
                 ElseIf timeSpan.Minutes > 0 Then
-                    vResult = String.Format("{0}M {1}min", mDif, m__4)
+                    vResult = String.Format("{0}M {1}min", mDif, minuteText)
                 ElseIf timeSpan.Seconds > 0 Then
-                    vResult = String.Format("{0}M {1}s", mDif, s__5)
+                    vResult = String.Format("{0}M {1}s", mDif, secondText)
                 Else
                     vResult = String.Format("{0}M", mDif)
                 End If
@@ -223,22 +223,22 @@ Namespace Classes
                 If grid <> -1 Then
                     Select Case System.Math.Abs(grid)
                         Case Is < amount * MillisecondProSecond
-                            vResult = String.Format("{0}W {1}d {2}:{3}:{4} {5}", wDiff, d__2, h__3, m__4, s__5, ms__6)
+                            vResult = String.Format("{0}W {1}d {2}:{3}:{4} {5}", wDiff, dayText, hourText, minuteText, secondText, millisecondText)
                             Return vResult
                         Case Is < amount * MillisecondProMinute
-                            vResult = String.Format("{0}W {1}d {2}:{3}:{4}", wDiff, d__2, h__3, m__4, s__5)
+                            vResult = String.Format("{0}W {1}d {2}:{3}:{4}", wDiff, dayText, hourText, minuteText, secondText)
                             Return vResult
                         Case Else
                     End Select
                 End If
                 If D > 0 Then
-                    vResult = String.Format("{0}W {1}d", wDiff, d__2)
+                    vResult = String.Format("{0}W {1}d", wDiff, dayText)
                 ElseIf timeSpan.Hours > 0 Then
-                    vResult = String.Format("{0}W {1}h", wDiff, h__3)
+                    vResult = String.Format("{0}W {1}h", wDiff, hourText)
                 ElseIf timeSpan.Minutes > 0 Then
-                    vResult = String.Format("{0}W {1}min", wDiff, m__4)
+                    vResult = String.Format("{0}W {1}min", wDiff, minuteText)
                 ElseIf timeSpan.Seconds > 0 Then
-                    vResult = String.Format("{0}W {1}s", wDiff, s__5)
+                    vResult = String.Format("{0}W {1}s", wDiff, secondText)
                 Else
                     vResult = String.Format("{0}W", wDiff)
                 End If
@@ -246,10 +246,10 @@ Namespace Classes
                 If grid <> -1 Then
                     Select Case System.Math.Abs(grid)
                         Case Is < amount * MillisecondProSecond
-                            vResult = String.Format("{0}d {1}:{2}:{3} {4}", d__2, h__3, m__4, s__5, ms__6)
+                            vResult = String.Format("{0}d {1}:{2}:{3} {4}", dayText, hourText, minuteText, secondText, millisecondText)
                             Return vResult
                         Case Is < amount * MillisecondProMinute
-                            vResult = String.Format("{0}d {1}:{2}:{3}", d__2, h__3, m__4, s__5)
+                            vResult = String.Format("{0}d {1}:{2}:{3}", dayText, hourText, minuteText, secondText)
                             Return vResult
                         Case Else
                             ' ignore
@@ -257,20 +257,20 @@ Namespace Classes
                 End If
                 ' For example, 1 d 0 h 5 min gives "1d 05min".
                 If timeSpan.Hours > 0 Then
-                    vResult = String.Format("{0}d {1}h", d__2, h__3)
+                    vResult = String.Format("{0}d {1}h", dayText, hourText)
                 ElseIf timeSpan.Minutes > 0 Then
-                    vResult = String.Format("{0}d {1}min", d__2, m__4)
+                    vResult = String.Format("{0}d {1}min", dayText, minuteText)
                 ElseIf timeSpan.Seconds > 0 Then
-                    vResult = String.Format("{0}d {1}s", d__2, s__5)
+                    vResult = String.Format("{0}d {1}s", dayText, secondText)
                 Else
-                    vResult = String.Format("{0}d", d__2)
+                    vResult = String.Format("{0}d", dayText)
                 End If
             ElseIf H >= 1 Then
                 ' >=1 Hour....
                 If grid <> -1 Then
                     Select Case System.Math.Abs(grid)
                         Case Is < amount * MillisecondProSecond
-                            vResult = String.Format("{0}:{1}:{2} {3}", h__3, m__4, s__5, ms__6)
+                            vResult = String.Format("{0}:{1}:{2} {3}", hourText, minuteText, secondText, millisecondText)
                             Return vResult
                         Case Else
                     End Select
@@ -278,41 +278,41 @@ Namespace Classes
                 ' When minutes are zero, seconds are shown instead, e.g. 2 h 0 min 7 s gives
                 ' "2h:07s".
                 If timeSpan.Minutes > 0 Then
-                    vResult = String.Format("{0}h:{1}min", h__3, m__4)
+                    vResult = String.Format("{0}h:{1}min", hourText, minuteText)
                 Else
-                    vResult = String.Format("{0}h:{1}s", h__3, s__5)
+                    vResult = String.Format("{0}h:{1}s", hourText, secondText)
                 End If
             ElseIf M >= 1 Then
                 If grid <> -1 Then
                     Select Case System.Math.Abs(grid)
                         Case Is < amount * MillisecondProSecond
-                            vResult = String.Format("{0}:{1} {2}", m__4, s__5, ms__6)
+                            vResult = String.Format("{0}:{1} {2}", minuteText, secondText, millisecondText)
                             Return vResult
                         Case Else
                     End Select
                 End If
                 ' For example, 3 min 4 s gives "3min:04s".
-                vResult = String.Format("{0}min:{1}s", m__4, s__5)
+                vResult = String.Format("{0}min:{1}s", minuteText, secondText)
             ElseIf S >= 1 Then
                 ' >=1 second
                 If grid <> -1 Then
                     Select Case System.Math.Abs(grid)
                         Case Is < amount * MillisecondProSecond
-                            vResult = String.Format("{0}s:{1}ms", s__5, ms__6)
+                            vResult = String.Format("{0}s:{1}ms", secondText, millisecondText)
                             Return vResult
                         Case Else
                             ' ignore
                     End Select
                 ElseIf timeSpan.TotalMilliseconds < amount * MillisecondProSecond Then
                     ' Without a grid, spans under 5 s show ms, e.g. 2.5 s gives "2s:500ms".
-                    vResult = String.Format("{0}s:{1}ms", s__5, ms__6)
+                    vResult = String.Format("{0}s:{1}ms", secondText, millisecondText)
                     Return vResult
                 End If
                 ' From 5 s up to a minute the minutes show as 0, e.g. 12 s gives "0min:12s".
-                vResult = String.Format("{0}min:{1}s", m__4, s__5)
+                vResult = String.Format("{0}min:{1}s", minuteText, secondText)
             ElseIf MS >= 1 Then
                 ' Under a second there is no padding, e.g. 45 ms gives "0s:45ms".
-                vResult = String.Format("{0}s:{1}ms", s__5, ms__6)
+                vResult = String.Format("{0}s:{1}ms", secondText, millisecondText)
             Else
                 ' Zero and negative spans both end here, since every unit above is 0 or less.
                 vResult = "00s:00ms"
