@@ -66,24 +66,24 @@ Public Class StringEx
         Dim strEncoding As Encoding = Encoding.Unicode
 
         If text2encode Is Nothing Then text2encode = ""
-        Dim strByte_1() As Byte = strEncoding.GetBytes(text2encode)
+        Dim strBytes() As Byte = strEncoding.GetBytes(text2encode)
 
-        Dim lstByte_2 As New List(Of Byte)
+        Dim lstBytes As New List(Of Byte)
 
         Dim randomGenerator As New Random
 
-        For Each vByte As Byte In strByte_1
+        For Each vByte As Byte In strBytes
             ' Random.Next(0, 255) gives 0 to 254. Each data byte is preceded by one filler byte,
             ' which doubles the length. For example, "A" becomes 4 bytes.
-            lstByte_2.Add(CByte(randomGenerator.Next(0, 255)))
-            lstByte_2.Add(vByte)
+            lstBytes.Add(CByte(randomGenerator.Next(0, 255)))
+            lstBytes.Add(vByte)
         Next
-        strByte_1 = lstByte_2.ToArray
+        strBytes = lstBytes.ToArray
 
         ' download sequenz is important and can change a string sequenz
-        Array.Reverse(strByte_1)
+        Array.Reverse(strBytes)
 
-        Return strByte_1
+        Return strBytes
     End Function
 
     ''' <summary>
@@ -95,22 +95,22 @@ Public Class StringEx
         ' Reverse the array to original position
         Array.Reverse(byteArray)
 
-        Dim lstByte_3 As New List(Of Byte)
+        Dim lstDataBytes As New List(Of Byte)
 
         ' Odd indices hold the data bytes. The filler bytes at even indices are dropped.
         For vIndex As Integer = 1 To byteArray.Length Step 2
-            lstByte_3.Add(byteArray(vIndex))
+            lstDataBytes.Add(byteArray(vIndex))
         Next
-        Dim bytes_3() As Byte = lstByte_3.ToArray
+        Dim dataBytes() As Byte = lstDataBytes.ToArray
 
 
         Dim e As Encoding = Encoding.Unicode
-        Dim chars(e.GetCharCount(bytes_3, 0, bytes_3.Length) - 1) As Char
-        e.GetChars(bytes_3, 0, bytes_3.Length, chars, 0)
+        Dim chars(e.GetCharCount(dataBytes, 0, dataBytes.Length) - 1) As Char
+        e.GetChars(dataBytes, 0, dataBytes.Length, chars, 0)
         Dim str As New String(chars)
 
-        lstByte_3 = Nothing
-        bytes_3 = Nothing
+        lstDataBytes = Nothing
+        dataBytes = Nothing
         e = Nothing
         chars = Nothing
 
