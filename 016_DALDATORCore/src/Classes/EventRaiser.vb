@@ -4,8 +4,8 @@ Namespace Classes
 
 Public Class EventRaiser : Implements IRAISEVENT
 
-    Private Invoker1 As Threading.SynchronizationContext
-    Private Delegate1 As [Delegate]
+    Private _Invoker As Threading.SynchronizationContext
+    Private _Delegate As [Delegate]
 
 
     ''' <summary>
@@ -13,32 +13,32 @@ Public Class EventRaiser : Implements IRAISEVENT
     ''' </summary>
     Public Sub New()
         ' Build on the UI thread so Current holds that thread's context.
-        Invoker1 = System.Threading.SynchronizationContext.Current
+        _Invoker = System.Threading.SynchronizationContext.Current
     End Sub
 
     Public Sub New(ByVal vDelegate As System.Threading.SendOrPostCallback)
-        Invoker1 = System.Threading.SynchronizationContext.Current
-        Delegate1 = vDelegate
+        _Invoker = System.Threading.SynchronizationContext.Current
+        _Delegate = vDelegate
     End Sub
 
     Public Sub RaisEvent(ByRef e As Object) Implements IRAISEVENT.RaisEvent
         ' Send blocks the caller until the callback has run on the captured context's thread.
-        Invoker1.Send(CType(Delegate1, System.Threading.SendOrPostCallback), e)
+        _Invoker.Send(CType(_Delegate, System.Threading.SendOrPostCallback), e)
     End Sub
 
     Public Sub RaisEvent(ByVal vDelegate As System.Threading.SendOrPostCallback, ByRef e As Object) Implements IRAISEVENT.RaisEvent
-        Invoker1.Send(vDelegate, e)
+        _Invoker.Send(vDelegate, e)
     End Sub
 
     Public ReadOnly Property Invoker() As System.Threading.SynchronizationContext
         Get
-            Invoker = Invoker1
+            Invoker = _Invoker
         End Get
     End Property
 
     Public ReadOnly Property [Delegate]() As System.Delegate
         Get
-            [Delegate] = Delegate1
+            [Delegate] = _Delegate
         End Get
     End Property
 

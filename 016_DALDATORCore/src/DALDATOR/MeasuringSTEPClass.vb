@@ -32,10 +32,10 @@ Namespace Global.DALDATOR
             _vStartDate = Now
         End If
 
-        Stopwatch1.Start()
+        _vStopwatch.Start()
     End Sub
 
-    Private Stopwatch1 As New Stopwatch
+    Private _vStopwatch As New Stopwatch
 
     Private _vStartDate As DateTime
     Private _vEndDate As DateTime
@@ -50,7 +50,7 @@ Namespace Global.DALDATOR
         ' Each Stop overwrites the end date.
         _vEndDate = Now
 
-        Stopwatch1.Stop()
+        _vStopwatch.Stop()
 
     End Sub
 
@@ -62,7 +62,7 @@ Namespace Global.DALDATOR
     Public Sub Reset() Implements DALDATOR.Core.INTERFACEs.IMeasuringSTEP.Reset
 
         ' After Reset, Duration is 0, so the next Start records a new start date.
-        Stopwatch1.Reset()
+        _vStopwatch.Reset()
 
         _vStartDate = Now
         _vEndDate = Now
@@ -109,7 +109,7 @@ Namespace Global.DALDATOR
     Public Overridable ReadOnly Property SampleStopDate() As DateTime Implements DALDATOR.Core.INTERFACEs.IMeasuringSTEP.SampleStopDate
         Get
             ' While running, the stop date is the current time.
-            If Stopwatch1.IsRunning Then Return Now
+            If _vStopwatch.IsRunning Then Return Now
 
             Return _vEndDate
         End Get
@@ -123,7 +123,7 @@ Namespace Global.DALDATOR
         Get
             ' Whole milliseconds of running time only; pauses between Stop and Start are excluded,
             ' so this can be less than the span between the two dates.
-            Return Stopwatch1.ElapsedMilliseconds
+            Return _vStopwatch.ElapsedMilliseconds
         End Get
     End Property
 
