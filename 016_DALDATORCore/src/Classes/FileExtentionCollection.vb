@@ -85,16 +85,16 @@ Namespace Classes
                 ' Each pass fills {0} and {1} and appends fresh placeholders. Two entries x and y
                 ' give "All (*.x, *.y)|*.x;*.y".
                 Dim strFilterAll As String = "All ({0})|{1}"
-                Dim str0 As String = Nothing
-                Dim str1 As String = Nothing
+                Dim displaySeparator As String = Nothing
+                Dim patternSeparator As String = Nothing
 
                 For i As Integer = 0 To Me.Count - 1
                     If i > 0 Then
-                        str0 = ", "
-                        str1 = ";"
+                        displaySeparator = ", "
+                        patternSeparator = ";"
                     End If
                     Dim vExt As String = Me(i).Extention.ToString
-                    strFilterAll = String.Format(strFilterAll, str0 & "*." & vExt + "{0}", str1 & "*." & vExt + "{1}")
+                    strFilterAll = String.Format(strFilterAll, displaySeparator & "*." & vExt + "{0}", patternSeparator & "*." & vExt + "{1}")
                 Next i
 
                 ' Removes the placeholders left over after the last entry.
