@@ -352,24 +352,15 @@ Namespace Classes
         ''' The result is the button the user pressed. In this OK-only box it is OK.
         ''' </summary>
         Friend Shared Function ShowCriticalException(ex As Exception) As MsgBoxResult
-            Dim li As MsgBoxResult
-            li = MsgBox(GetExceptionMessage(ex), MsgBoxStyle.Critical, Basics.GetTitle())
-
-            Return li
+            Return MsgBox(GetExceptionMessage(ex), MsgBoxStyle.Critical, Basics.GetTitle())
         End Function
 
         Friend Shared Function ShowExclamationException(ex As Exception) As MsgBoxResult
-            Dim li As MsgBoxResult
-            li = MsgBox(GetExceptionMessage(ex), MsgBoxStyle.Exclamation, Basics.GetTitle())
-
-            Return li
+            Return MsgBox(GetExceptionMessage(ex), MsgBoxStyle.Exclamation, Basics.GetTitle())
         End Function
 
         Friend Shared Function ShowInformationException(ex As Exception) As MsgBoxResult
-            Dim li As MsgBoxResult
-            li = MsgBox(GetExceptionMessage(ex), MsgBoxStyle.Information, Basics.GetTitle())
-
-            Return li
+            Return MsgBox(GetExceptionMessage(ex), MsgBoxStyle.Information, Basics.GetTitle())
         End Function
 
         Friend Shared Function GetExceptionMessage(ex As Exception) As String
