@@ -776,8 +776,7 @@ ResetEventSource:
 #Region "overwriten methods/operators"
 
   Public Overrides Function ToString() As String
-    Dim resultString As String = Me.AssemblyName + ".dll v" + Me.AssemblyVersion
-    Return resultString
+    Return Me.AssemblyName + ".dll v" + Me.AssemblyVersion
   End Function
 
 #End Region

@@ -40,8 +40,7 @@ Public Class NameValueCollectionEx
 
     Public Overloads Function [Get](ByVal name As String) As String
         ' A missing key returns Nothing.
-        Dim vValue As String = Me.BaseGet(name)
-        Return vValue
+        Return Me.BaseGet(name)
     End Function
 
     Public Sub [Set](ByVal name As System.Enum, ByVal value As String)

@@ -163,8 +163,7 @@ Public Class RegistryEx
     Shared Function GetValue(path As String, valueName As String) As String
         ' Returns Nothing for a missing key or value. Non-string values go through CStr, and any
         ' value CStr cannot convert also gives Nothing.
-        Dim v As String = DirectCast(Registry(path, WORK.Value, valueName), String)
-        Return v
+        Return DirectCast(Registry(path, WORK.Value, valueName), String)
     End Function
     ''' <summary>
     ''' The default kind is DWord. Pass the kind for strings. A value that does not fit the kind, or
@@ -177,8 +176,7 @@ Public Class RegistryEx
     ''' The caller owns the returned key and must dispose it.
     ''' </summary>
     Shared Function GetSubReg(path As String) As RegistryKey
-        Dim r As RegistryKey = DirectCast(Registry(path, WORK.SubReg), RegistryKey)
-        Return r
+        Return DirectCast(Registry(path, WORK.SubReg), RegistryKey)
     End Function
 
 #End Region

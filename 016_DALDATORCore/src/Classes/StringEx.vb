@@ -128,8 +128,7 @@ Public Class StringEx
     End Function
 
     Public Shared Function FromByteArray(byteArray() As Byte) As String
-        Dim str As String = FromByteArray(byteArray, Encoding.Unicode)
-        Return str
+        Return FromByteArray(byteArray, Encoding.Unicode)
     End Function
     Public Shared Function FromByteArray(byteArray() As Byte, encoding As Encoding) As String
         ' Every byte is decoded with the given encoding. An empty array gives "".

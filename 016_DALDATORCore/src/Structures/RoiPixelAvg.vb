@@ -12,8 +12,7 @@ Public Structure RoiPixelAvg
     End Sub
 
     Public Shared Operator =(obj1 As RoiPixelAvg, obj2 As RoiPixelAvg) As Boolean
-        Dim val As Boolean = False
-        Return val
+        Return False
     End Operator
 
     Public Shared Operator <>(obj1 As RoiPixelAvg, obj2 As RoiPixelAvg) As Boolean

@@ -202,8 +202,7 @@ Namespace Structures
         End Function
 
         Public Function ToPoint() As Point
-            Dim reply As Point = New Point(Me.S, Me.T)
-            Return reply
+            Return New Point(Me.S, Me.T)
         End Function
 
     End Structure
@@ -226,8 +225,7 @@ Namespace Structures
         End Function
 
         Public Function ToPointF() As PointF
-            Dim reply As PointF = New PointF(CSng(Me.S), CSng(Me.T))
-            Return reply
+            Return New PointF(CSng(Me.S), CSng(Me.T))
         End Function
 
         Public Function IsValid() As Boolean

@@ -27,16 +27,14 @@ Namespace Classes.Pyrom
         ''' </summary>
         Protected Overrides ReadOnly Property DoAvailable() As Boolean
             Get
-                Dim _DoAvailable As Boolean = True
-                Return _DoAvailable
+                Return True
             End Get
         End Property
         ''' <summary>
         ''' A unit has no range, so an empty Range is returned. DoWriteRange ignores its value.
         ''' </summary>
         Protected Overrides Function DoReadRange() As Structures.Range
-            Dim _range = New Structures.Range
-            Return _range
+            Return New Structures.Range
         End Function
         Protected Overrides Function DoReadValue() As Object
             Dim p = Send("fh")

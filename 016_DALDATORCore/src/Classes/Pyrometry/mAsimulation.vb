@@ -16,9 +16,7 @@ Namespace Classes.Pyrometry
         ''' </summary>
         Public Shared Function GetFixed_mAsimulationMode_Supported(ByVal vDevice As Devices) As Boolean
 
-            Dim retVal As Boolean = True
-
-            Return retVal
+            Return True
 
         End Function
 

@@ -160,9 +160,7 @@ Namespace Obsolete.Classes
         ''' Terminal cannot be reached.
         ''' </summary>
         Protected Function Send(vProtocol As String) As INTERFACEs.IProtocol Implements INTERFACEs.IPARAM.Send
-            Dim vProtocol_ = DeviceImpl.Terminal.Send(DeviceImpl.Address & vProtocol)
-
-            Return vProtocol_
+            Return DeviceImpl.Terminal.Send(DeviceImpl.Address & vProtocol)
         End Function
 
 #End Region
