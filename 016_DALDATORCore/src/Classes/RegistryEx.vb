@@ -47,7 +47,7 @@ Public Class RegistryEx
         Dim vRegistryKey As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey(vDescription + "\shell\open\command")
         ' The result looks like "C:\Windows\notepad.exe" "%1". The quotes keep paths with spaces as
         ' one argument.
-        vRegistryKey.SetValue("", Chr(34) + vStartAppPath + Chr(34) + " " + Chr(34) + "%1" + Chr(34))
+        vRegistryKey.SetValue("", ControlChars.Quote + vStartAppPath + ControlChars.Quote + " " + ControlChars.Quote + "%1" + ControlChars.Quote)
         vRegistryKey.Close()
     End Sub
 
@@ -68,7 +68,7 @@ Public Class RegistryEx
 
         '' Create the icon, example: def_auto_file\DefaultIcon
         Dim vRegistryKey As Microsoft.Win32.RegistryKey = My.Computer.Registry.ClassesRoot.CreateSubKey(vDescription + "\DefaultIcon")
-        vRegistryKey.SetValue("", Chr(34) + vFileIconPath + Chr(34))
+        vRegistryKey.SetValue("", ControlChars.Quote + vFileIconPath + ControlChars.Quote)
         vRegistryKey.Close()
         vRegistryKey = Nothing
     End Sub

@@ -17,7 +17,7 @@ Namespace Classes
             AsCiiEnc = New ASCIIEncoding
 
             Dim antetZip As String = "PK" & Chr(5) & Chr(6)
-            antetZip = antetZip.PadRight(22, Chr(0)) 'pad up to 22 characters with null
+            antetZip = antetZip.PadRight(22, ControlChars.NullChar) 'pad up to 22 characters with null
 
             ' Add bytes to file. 
             ByteC = AsCiiEnc.GetBytes(antetZip)

@@ -56,8 +56,8 @@ Namespace Helper
         ''' Both replies end with carriage return Chr(13), so a reply must keep its trailing CR to
         ''' compare equal.
         ''' </summary>
-        Public ReadOnly no As String = "no" & Chr(13)
-        Public ReadOnly ok As String = "ok" & Chr(13)
+        Public ReadOnly no As String = "no" & ControlChars.Cr
+        Public ReadOnly ok As String = "ok" & ControlChars.Cr
 
         Public ReadOnly DefaultWaitTime As Integer = 700
         Public ReadOnly DefaultAddress As String = "99"
@@ -333,7 +333,7 @@ Namespace Helper
 
                 ' Carriage returns are shown as ■ after the lengths are taken, so "ok" followed by
                 ' a CR counts as Length 3 and shows as "ok■".
-                ProtocolAnswerStringBuilder = ProtocolAnswerStringBuilder.Replace(Chr(13), "■")
+                ProtocolAnswerStringBuilder = ProtocolAnswerStringBuilder.Replace(ControlChars.Cr, "■")
                 ' ". -" becomes "." followed by a line break and "-", so each part sits on its own
                 ' line.
                 ProtocolAnswerStringBuilder = ProtocolAnswerStringBuilder.Replace(". -", ". -".Replace(" ", vbNewLine))
