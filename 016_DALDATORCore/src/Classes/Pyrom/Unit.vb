@@ -83,8 +83,7 @@ Namespace Classes.Pyrom
 
         Property IsC() As Boolean Implements Obsolete.INTERFACEs.IUnit.IsC
             Get
-                Dim p As Boolean
-                Return p
+                Return False
             End Get
             Set(ByVal value As Boolean)
 
@@ -93,8 +92,7 @@ Namespace Classes.Pyrom
 
         Property IsF() As Boolean Implements Obsolete.INTERFACEs.IUnit.IsF
             Get
-                Dim p As Boolean
-                Return p
+                Return False
             End Get
             Set(ByVal value As Boolean)
 

@@ -43,9 +43,7 @@ Namespace Obsolete.Classes.Pyrom
         ''' OnValueChanged.
         ''' </summary>
         Protected Overrides Function DoReadValue() As Object
-            Dim vResult As Object = Nothing
-
-            Return vResult
+            Return Nothing
         End Function
 
         Protected Overrides Sub DoWriteRange(value As Structures.Range)
@@ -63,39 +61,29 @@ Namespace Obsolete.Classes.Pyrom
         ''' </summary>
         Public ReadOnly Property Address As String Implements Ipa.Address
             Get
-                Dim vResult As String = Nothing
-
-                Return vResult
+                Return Nothing
             End Get
         End Property
 
         Public ReadOnly Property Baudrate As String Implements Ipa.Baudrate
             Get
-                Dim vResult As String = Nothing
-
-                Return vResult
+                Return Nothing
             End Get
         End Property
         Public ReadOnly Property T90 As String Implements Ipa.T90
             Get
-                Dim vResult As String = Nothing
-
-                Return vResult
+                Return Nothing
             End Get
         End Property
         Public ReadOnly Property Tcl As String Implements Ipa.Tcl
             Get
-                Dim vResult As String = Nothing
-
-                Return vResult
+                Return Nothing
             End Get
         End Property
 
         Public ReadOnly Property Value As String Implements Ipa.Value
             Get
-                Dim vResult As String = Nothing
-
-                Return vResult
+                Return Nothing
             End Get
         End Property
 
