@@ -16,10 +16,7 @@ Namespace Classes
         Friend WithEvents _ToolStripSeparator As ToolStripSeparator
 
         Protected Overridable Function CreateToolStripSeparator() As ToolStripSeparator
-            Dim value As ToolStripSeparator
-
-            value = New ToolStripSeparator
-            Return value
+            Return New ToolStripSeparator
         End Function
 
         ''' <summary>
