@@ -36,7 +36,7 @@ Namespace Classes
         ''' Shared state handed from each Write method to DoWriteLine. Every public writer must
         ''' set it immediately before calling DoWriteLine.
         ''' </summary>
-        <ThreadStatic> Private Shared DebugMsgType1 As DebugMsgType
+        <ThreadStatic> Private Shared _currentMsgType As DebugMsgType
 
 #End Region
 
@@ -55,19 +55,19 @@ Namespace Classes
         End Sub
 
         Public Shared Sub WriteWarning(sender As Object, value As String)
-            DebugMsgType1 = DebugMsgType.WARNING
+            _currentMsgType = DebugMsgType.WARNING
             ' The time is appended in the current culture's long time format. INFO lines get
             ' no timestamp.
             DoWriteLine(sender, " ****** WARNING ****** ", value + " @ " + System.DateTime.Now.ToLongTimeString())
         End Sub
 
         Public Shared Sub WriteError(sender As Object, value As String)
-            DebugMsgType1 = DebugMsgType.ERROR
+            _currentMsgType = DebugMsgType.ERROR
             DoWriteLine(sender, " ****** ERROR ****** ", value + " @ " + System.DateTime.Now.ToLongTimeString())
         End Sub
 
         Public Shared Sub WriteLine(sender As Object, value As String)
-            DebugMsgType1 = DebugMsgType.INFO
+            _currentMsgType = DebugMsgType.INFO
             DoWriteLine(sender, " ****** INFO ****** ", value)
         End Sub
 #End Region
@@ -88,10 +88,10 @@ Namespace Classes
             ' When disabled, INFO returns here. ERROR beeps only while debug mode is running.
             ' WARNING and ERROR then continue and are written anyway.
             If Not Debug.Enabled Then
-                If DebugMsgType1 = DebugMsgType.INFO Then
+                If _currentMsgType = DebugMsgType.INFO Then
                     Exit Sub
                 Else
-                    If DebugMsgType1 = DebugMsgType.ERROR Then
+                    If _currentMsgType = DebugMsgType.ERROR Then
                         If Basics.IsDebugModeRunning Then
                             Console.Beep()
                         End If
@@ -107,7 +107,7 @@ Namespace Classes
 
             ' Only errors carry the sender path. For other types Temp_Sendrootstr stays
             ' Nothing, and the concatenation below treats it as empty.
-            If DebugMsgType1 = DebugMsgType.ERROR Then
+            If _currentMsgType = DebugMsgType.ERROR Then
                 Temp_Sendrootstr = Debug.GetSenderRoot(sender, Temp_Sendrootstr)
                 If String.IsNullOrEmpty(Temp_Sendrootstr) Then
                     Temp_Sendrootstr = "Unknown sender"
@@ -129,7 +129,7 @@ Namespace Classes
 
                     Console.WriteLine(valueLine)
 
-                    RaiseEvent _EWritten(sender, New DebugEventArgs(value, valueLine, DebugMsgType1))
+                    RaiseEvent _EWritten(sender, New DebugEventArgs(value, valueLine, _currentMsgType))
 
             End Select
 
