@@ -50,7 +50,7 @@ Namespace Classes
 
     End Sub
 
-    Private Sub _vDALDATORBaseClass1__EError(ByVal sender As Object, ByVal e As EventArgs.ErrorEventArgs) Handles _vBaseClass._EError
+    Private Sub _vBaseClass__EError(ByVal sender As Object, ByVal e As EventArgs.ErrorEventArgs) Handles _vBaseClass._EError
 
     End Sub
 
