@@ -25,7 +25,7 @@ Public Class AvgBuilder
         Dim ret As Boolean = (_avgMode <> value)
         _avgMode = value
         ' A new filter is always built and the old one disposed, even when the mode is unchanged.
-        If Not _filterClass Is Nothing Then Call DirectCast(_filterClass, IDisposable).Dispose()
+        If Not _filterClass Is Nothing Then Call _filterClass.Dispose()
         _filterClass = New DALDATORFilterClass(value)
         Return ret
     End Function
@@ -165,7 +165,7 @@ Public Class AvgBuilder
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         If Not _isDisposed Then
             If disposing Then
-                If Not _filterClass Is Nothing Then DirectCast(_filterClass, IDisposable).Dispose() : _filterClass = Nothing
+                If Not _filterClass Is Nothing Then _filterClass.Dispose() : _filterClass = Nothing
                 Clear()
                 _disly__values = Nothing
                 _sampl__values = Nothing

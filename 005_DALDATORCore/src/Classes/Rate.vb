@@ -49,7 +49,7 @@ Public Class Rate
     Protected Overridable Sub Dispose(ByVal disposing As Boolean)
         If Not _vIsDisposed Then
             If disposing Then
-                If Not _avgBuilder Is Nothing Then DirectCast(_avgBuilder, IDisposable).Dispose()
+                If Not _avgBuilder Is Nothing Then _avgBuilder.Dispose()
                 _avgBuilder = Nothing
             End If
         End If
