@@ -183,7 +183,7 @@ Public Class DALDATORPalettesClass
 
 		' The User3Color palette must be the last array entry, as the constructor adds it; an
 		' array passed to SetPalettes has to keep that order.
-		CType(_vArrayOfPalette(_vArrayOfPalette.Length - 1), DALDATORPaletteClass).SetColorByteArray(CType(DALDATOR.Core.Enums.Palettes.USER, Palettes), User3Palette)
+		CType(_vArrayOfPalette(_vArrayOfPalette.Length - 1), DALDATORPaletteClass).SetColorByteArray(DALDATOR.Core.Enums.Palettes.USER, User3Palette)
 
 		PerformSelectedPaletteChanged()
 
@@ -193,7 +193,7 @@ Public Class DALDATORPalettesClass
 
 		' For the user palette, the dialog's current data string is stored on the palette
 		' before listeners are notified.
-		If _vSelected_DALDATORPaletteClass1.Name = CType(DALDATOR.Core.Enums.Palettes.USER, Palettes).ToString() Then _
+		If _vSelected_DALDATORPaletteClass1.Name = DALDATOR.Core.Enums.Palettes.USER.ToString() Then _
 																														 _vSelected_DALDATORPaletteClass1._vUser3ColorPaletteDataString = _vUser3ColorPaletteDialog.User3ColorPalette.User3ColorPaletteData.ToString()
 
 		OnSelectedPaletteChanged(New PaletteChangedEventArgs(_vSelected_DALDATORPaletteClass1))
@@ -282,7 +282,7 @@ Public Class DALDATORPalettesClass
 
 	Public ReadOnly Property SelectedPalette As IPalette Implements IPalettes.SelectedPalette
 		Get
-			Return CType(_vSelected_DALDATORPaletteClass1, IPalette)
+			Return _vSelected_DALDATORPaletteClass1
 		End Get
 	End Property
 
