@@ -31,8 +31,6 @@ Namespace Classes
 
         Sub New(ByVal vWidth As Integer, ByVal vHeight As Integer, ByVal vBottomTop As Boolean)
 
-            Dim vOFFSET As Boolean = True
-
             Dim vIndex As Integer = 0
             Select Case vBottomTop
                 Case False ' TopBottom
@@ -43,9 +41,8 @@ Namespace Classes
                             vIndex = vIndex + 3
                         Next
                     Next
-                ' vOFFSET is True, so this branch handles vBottomTop = True. Rows are added from
-                ' last to first.
-                Case vOFFSET ' BottomTop
+                ' Rows are added from last to first.
+                Case True ' BottomTop
                     Dim vStep As Integer = 3
                     For vY As Integer = vHeight - 1 To 0 Step -1
                         vIndex = vY * vWidth * vStep
