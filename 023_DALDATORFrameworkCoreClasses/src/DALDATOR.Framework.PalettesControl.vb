@@ -248,7 +248,7 @@ Partial Public Class DALDATORPalettesControl
     ''' OnSelectedPaletteChanged. The tags keep these updates from feeding back into
     ''' SelectPaletteByRef or SetInverted.
     ''' </summary>
-    Private Sub _vDALDATORPalettesClass1__EPaletteChanged(ByVal sender As Object, ByVal e As DALDATOR.Core.EventArgs.PaletteChangedEventArgs) Handles Me._ESelectedPaletteChanged
+    Private Sub DALDATORPalettesControl__ESelectedPaletteChanged(ByVal sender As Object, ByVal e As DALDATOR.Core.EventArgs.PaletteChangedEventArgs) Handles Me._ESelectedPaletteChanged
         Me.PictureBoxEx1.Image = e.Image
         ComboBox1.Tag = "FLAG_IgnoreEvent"
         Me.ComboBox1.SelectedItem = e.PaletteImpl
@@ -257,7 +257,7 @@ Partial Public Class DALDATORPalettesControl
         CheckBox1.Checked = e.Inverted
         CheckBox1.Tag = Nothing
     End Sub
-    Private Sub _vDALDATORPalettesClass1__EPaletteDisposed(ByVal sender As Object, ByVal e As DALDATOR.Core.EventArgs.PaletteChangedEventArgs) Handles Me._ESelectedPaletteDisposed
+    Private Sub DALDATORPalettesControl__ESelectedPaletteDisposed(ByVal sender As Object, ByVal e As DALDATOR.Core.EventArgs.PaletteChangedEventArgs) Handles Me._ESelectedPaletteDisposed
         Me.PictureBoxEx1.Image = Nothing
     End Sub
     Private Sub Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button_User3ColorPaletteConfig.Click
