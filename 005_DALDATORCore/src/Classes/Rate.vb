@@ -25,7 +25,7 @@ Public Class Rate
     Public Function GetRate() As Double
         _counter += 1
         If _date = Helper.Constants.EmptyDate OrElse Date.Now > _date Then
-            _date = Date.Now.AddMilliseconds(1000)
+            _date = Date.Now.AddMilliseconds(Helper.Constants.MillisecondProSecond)
             _rate = _counter
             _counter = 0
         End If

@@ -15,7 +15,7 @@ Public Class t90Builder
     ''' For the first second after construction, the timed overload returns the raw sample. Reset
     ''' does not restart this delay.
     ''' </summary>
-    Private _init_delay As Date = Date.Now.AddMilliseconds(1000)
+    Private _init_delay As Date = Date.Now.AddMilliseconds(Helper.Constants.MillisecondProSecond)
 
     Public Sub New()
     End Sub
