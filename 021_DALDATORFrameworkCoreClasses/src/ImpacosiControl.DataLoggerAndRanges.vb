@@ -197,7 +197,7 @@ Namespace DALDATOR.Framework.Core.Classes
         ''' <summary>
         ''' Setzt beim Closed die Zähler zurück
         ''' </summary>
-        ''' <remarks>EVT_1701: Sicherheitshalber, da onOpened_DataLogger_autoSave auch gecalled
+        ''' <remarks>Sicherheitshalber, da onOpened_DataLogger_autoSave auch gecalled
         ''' wird beim closed sehe ich gerade keine nachteile </remarks>
         Private Sub onClosed_DataLogger_autoSave()
             _autoSave_missedCounter = 0
@@ -260,7 +260,6 @@ Namespace DALDATOR.Framework.Core.Classes
                 ' deshalb nach Loop noch einmal writestreamHeader ausführen
                 CType(_dataLogger, IPointStreamWriter).WriteStreamHeader(Me, OnlineData, _sampleCounter, startDate, endDate)
                 ' auto_missedCounter auf Null, damit er sich für das Closed eines Kanals merkt.
-                ' BugRem:2181
                 _autoSave_missedCounter = 0
                 ' Shifting is done while the arrays are unblocked. They are blocked again
                 ' afterwards, as they were on entry.
