@@ -92,7 +92,7 @@ Partial Public Class ImpacosiControl
         ' Catching here matters because an unhandled exception on a thread pool thread ends the
         ' process.
         Try
-            Me.SaveRamToFile(CStr(fullFilename))
+            Me.SaveRamToFile(fullFilename)
 
         Catch ex As Exception
 
