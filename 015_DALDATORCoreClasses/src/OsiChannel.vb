@@ -321,7 +321,7 @@ remvaAll:
             SetAutoSize(False)
 
             ' Bounds use the last pixel index: 800 x 600 gives Rectangle(0, 0, 799, 599).
-            SetCarSysBounds(New Rectangle(0, 0, CInt(imageWidth - 1), CInt(imageHeight - 1)))
+            SetCarSysBounds(New Rectangle(0, 0, imageWidth - 1, imageHeight - 1))
 
             ' Zoom is reset to the full range only when zoomed, and restored only in that
             ' case.
