@@ -606,7 +606,6 @@ Namespace DALDATOR.Framework.Core.Classes
                 ' same-scaling channels. Example: 4 channels give 7 entries.
                 Dim lst As New List(Of RangeF)
                 For i As Integer = 0 To Me.OsiChannelCount - 1
-                    Dim channel As IOsiChannel = OsiChannel(i)
                     lst.Add(CType(OsiChannel(i), IZoomControl).RangeYbase)
                 Next
                 lst.Add(CType(Me.SameScalingChannel(UniqueState.Left), IZoomControl).RangeYbase)

@@ -19,8 +19,7 @@ Namespace DALDATOR.Framework.Core.Classes
 #Region "methods"
 
     Protected Overridable Function CreateHistoryViewer() As IOsiControl Implements IOsiControl.CreateHistoryViewer
-      Dim historyviewer As New ImpacosiControl
-      Return historyviewer
+      Return New ImpacosiControl
     End Function
 
 #End Region
