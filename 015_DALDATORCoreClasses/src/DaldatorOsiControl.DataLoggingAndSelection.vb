@@ -301,7 +301,7 @@ Partial Public Class DaldatorOsiControl
 
         ' The caller's Paused state is kept so the Finally restores it, rather than always
         ' unpausing.
-        Dim psed As Boolean = Paused
+        Dim wasPaused As Boolean = Paused
         Dim sampleCounter As Integer
         Try
             ' Pausing and blocking keep the points from moving while they are walked by index.
@@ -352,7 +352,7 @@ Partial Public Class DaldatorOsiControl
             Return True
         Finally
             Me.UnBlockPointArrays()
-            Me.Paused = psed
+            Me.Paused = wasPaused
         End Try
     End Function
 
@@ -458,8 +458,8 @@ Partial Public Class DaldatorOsiControl
                     If cancelled Then Return
 
                     Me.SameScalingChannel(unique).SetSelected(ochn Is Me.SameScalingChannel(unique))
-                    For Each or1 As INTERFACEs.IOsiChannel In Me.OsiChannels(unique)
-                        or1.SetSelected(or1 Is ochn)
+                    For Each channelItem As INTERFACEs.IOsiChannel In Me.OsiChannels(unique)
+                        channelItem.SetSelected(channelItem Is ochn)
                     Next
                     oldChannel = Nothing
                 Finally
@@ -711,9 +711,9 @@ Partial Public Class DaldatorOsiControl
                 ' sender, so all channels follow the same mouse input without echoing it back
                 ' to its source.
                 If sender IsNot Me Then WndProcEx(e.Message)
-                For Each or1 As OsiChannel In Me.OsiChannels
-                    If or1 Is sender Then Continue For
-                    or1.WndProcEx(e.Message)
+                For Each channelItem As OsiChannel In Me.OsiChannels
+                    If channelItem Is sender Then Continue For
+                    channelItem.WndProcEx(e.Message)
                 Next
         End Select
     End Sub

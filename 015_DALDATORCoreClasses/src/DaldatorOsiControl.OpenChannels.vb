@@ -308,18 +308,18 @@ Partial Public Class DaldatorOsiControl
         Get
             ' The sentinel marks that no channel has been read yet. For a group without
             ' channels the result is empty. Once units differ, the result stays empty.
-            Dim ctr As String = "..ctr"
-            Dim unit As String = ctr
+            Dim noUnitYet As String = "..ctr"
+            Dim unit As String = noUnitYet
             For Each ch As IOsiChannel In OsiChannels(unique)
-                If unit = ctr Then
+                If unit = noUnitYet Then
                     unit = ch.RangeYunit
                 ElseIf unit <> ch.RangeYunit Then
                     unit = String.Empty
                 End If
             Next
-            If unit = ctr Then unit = String.Empty
+            If unit = noUnitYet Then unit = String.Empty
             Dim result As String = unit
-            ctr = Nothing
+            noUnitYet = Nothing
             unit = Nothing
             Return result
         End Get
