@@ -2466,13 +2466,13 @@ Partial Public Class CarSystemRenderer
                 minO = minO.AddMilliseconds(rangeCarSys.Min)
 
                 Dim iLive As Date = minO
-                If grid > 1 Then iLive = iLive.AddMilliseconds(-minO.Millisecond)
-                If grid > 1000 Then iLive = iLive.AddSeconds(-minO.Second)
-                If grid > 60000 Then iLive = iLive.AddMinutes(-minO.Minute)
-                If grid > 3600000 Then iLive = iLive.AddHours(-minO.Hour)
+                If grid > msProMS Then iLive = iLive.AddMilliseconds(-minO.Millisecond)
+                If grid > msProSS Then iLive = iLive.AddSeconds(-minO.Second)
+                If grid > msProMM Then iLive = iLive.AddMinutes(-minO.Minute)
+                If grid > msProHH Then iLive = iLive.AddHours(-minO.Hour)
                 ' Subtracting Day lands on the last day of the previous month; 15 March becomes
                 ' the last day of February.
-                If grid > 86400000 Then iLive = iLive.AddDays(-minO.Day)
+                If grid > msProDD Then iLive = iLive.AddDays(-minO.Day)
                 rSt = (minO - iLive).TotalMilliseconds
 
                 gridCopy.Min -= rSt
@@ -3229,7 +3229,7 @@ nxi:
             Case Is < 2
                 gridDiff = rangeCarSys.Diff
         End Select
-        gridIsSmall = gridIsSmall OrElse gridDiff < 1000
+        gridIsSmall = gridIsSmall OrElse gridDiff < msProSS
 
         '' ############################################################################ ''
         ''   {time}
