@@ -168,7 +168,7 @@ Partial Public Class DaldatorOsiControl
         ' The header is refreshed at most once a second, and only after the last channel's
         ' sample. A next update date of Nothing (Date.MinValue) makes the first check pass.
         If Date.Now > _nextUpdateDate AndAlso ichn = OsiChannelCount Then
-            _nextUpdateDate = Date.Now.AddMilliseconds(1000)
+            _nextUpdateDate = Date.Now.AddMilliseconds(Constants.MillisecondProSecond)
             _dataLogger.WriteStreamHeader(Me, OnlineData, _sampleCounter, tstart, tend)
         End If
     End Sub

@@ -161,7 +161,7 @@ Namespace DALDATOR.Framework.Core.Classes
       ' so a rewritten header always follows a complete row.
       If Date.Now > _nextUpdateDate Then
         If i = OsiChannelCount Then
-          _nextUpdateDate = Date.Now.AddMilliseconds(1000)
+          _nextUpdateDate = Date.Now.AddMilliseconds(DateEx.MillisecondProSecond)
           _dataLogger.WriteStreamHeader(Me, OnlineData, _sampleCounter, startDate, endDate)
         End If
       End If
