@@ -798,8 +798,7 @@ Public Class CarSystemClass : Inherits Classes.DALDATORBaseClassEx : Implements 
         Get
             ' The snapshot passes RangeX twice and reports a grid count and user step of 0 while
             ' automatic grids are on. The fore colour is the shared CarSysForeColor.
-            Dim d As Core.Structures.ScalingData = New Core.Structures.ScalingData(0, Me.RangeX, Me.RangeX, Me.RangeXunit, Me.RangeXgridCount, Me.RangeXgridUserStep, Me.RangeXforeColor, Me.RangeXbackColor, Me.RangeXstartDate, Me.RangeXreversed, Me.RangeXtextAlign, Me.RangeXticksOption, Me.RangeXtext, Me.RangeXdisplayFormat, False)
-            Return d
+            Return New Core.Structures.ScalingData(0, Me.RangeX, Me.RangeX, Me.RangeXunit, Me.RangeXgridCount, Me.RangeXgridUserStep, Me.RangeXforeColor, Me.RangeXbackColor, Me.RangeXstartDate, Me.RangeXreversed, Me.RangeXtextAlign, Me.RangeXticksOption, Me.RangeXtext, Me.RangeXdisplayFormat, False)
         End Get
     End Property
     Public Overloads Sub SetRangeXdata(ByVal value As Core.Structures.ScalingData) Implements Core.INTERFACEs.ICarSystem.SetRangeXdata
@@ -815,8 +814,7 @@ Public Class CarSystemClass : Inherits Classes.DALDATORBaseClassEx : Implements 
         Get
             ' The snapshot uses the effective, possibly reversed RangeY, and a count and step of 0
             ' under automatic grids.
-            Dim d As Core.Structures.ScalingData = New Core.Structures.ScalingData(0, Me.RangeY, Me.RangeY, Me.RangeYunit, Me.RangeYgridCount, Me.RangeYgridUserStep, Me.RangeYforeColor, Me.RangeYbackColor, Me.RangeYstartDate, Me.RangeYreversed, Me.RangeYtextAlign, Me.RangeYticksOption, Me.RangeYtext, Me.RangeYdisplayFormat, False)
-            Return d
+            Return New Core.Structures.ScalingData(0, Me.RangeY, Me.RangeY, Me.RangeYunit, Me.RangeYgridCount, Me.RangeYgridUserStep, Me.RangeYforeColor, Me.RangeYbackColor, Me.RangeYstartDate, Me.RangeYreversed, Me.RangeYtextAlign, Me.RangeYticksOption, Me.RangeYtext, Me.RangeYdisplayFormat, False)
         End Get
     End Property
 
