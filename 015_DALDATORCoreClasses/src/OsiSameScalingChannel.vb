@@ -237,8 +237,7 @@ Friend Class OsiSameScalingChannel : Inherits OsiChannel : Implements IOsiSameSc
     Return result
   End Function
   Friend Function deSyncChannel(ByVal channel As IOsiChannel) As Boolean
-    Dim result As Boolean = channel.SetRangeYoverrided(False, Nothing)
-    Return result
+    Return channel.SetRangeYoverrided(False, Nothing)
   End Function
 #End Region
 
