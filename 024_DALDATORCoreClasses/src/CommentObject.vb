@@ -67,7 +67,7 @@ Public Class CommentObject
                 Select Case commentObject.DrawType
                     Case DrawToolType.CommentLabel
                         If commentObject.Selected Then
-                            Dim pen = DirectCast(GetPen(brush.Color), Pen)
+                            Dim pen = GetPen(brush.Color)
                             ' The dash style stays on the shared pen for later callers.
                             pen.DashStyle = DashStyle.DashDotDot
                             Dim rect = commentObject.TextBounds
@@ -82,7 +82,7 @@ Public Class CommentObject
                         ' filled. A read-only ReferencePoint draws nothing, because neither
                         ' type check matches it.
                         If commentObject.ReadOnly Then
-                            Dim pen = DirectCast(GetLightPen(brush.Color), Pen)
+                            Dim pen = GetLightPen(brush.Color)
                             pen.DashStyle = DashStyle.DashDotDot
                             If TypeOf (commentObject) Is CommentRectangle Then
                                 g.DrawRectangle(pen, commentObject.Bounds)

@@ -306,7 +306,7 @@ Public Class DaldatorPointStreamTrendViewerOnline
                         ' Den Kanal zeichnen
                         With CType(channel, IOnlineChannel)
                             ' The active selected channel is never drawn with the light pen.
-                            If CBool(channel Is selectedChannel) Then
+                            If channel Is selectedChannel Then
                                 .DrawChannel(.PointMarked, False)
                             Else
                                 .DrawChannel(.PointMarked, useLightPen)

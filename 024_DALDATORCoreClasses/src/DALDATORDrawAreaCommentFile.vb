@@ -62,7 +62,7 @@ Public Class DALDATORDrawAreaCommentFile
         If Me.ActiveTool > DrawToolType._Unknow Then
             ' The event args must actually be DrawObjectEdittedEventArgs, or the cast throws.
             For Each vCmt In CType(e, Core.EventArgs.DrawObjectEdittedEventArgs).DrawObjects
-                DrawObjectComment = CType(vCmt, IPointStreamCommentObject)
+                DrawObjectComment = vCmt
                 DrawObjectComment.Unique = Unique
             Next
         End If

@@ -585,9 +585,9 @@ Public Class DaldatorPointStreamTrendViewerComment
     _drawAreaBounds = bounds
     With _DrawArea
       .Dock = DockStyle.None
-      .Anchor = DirectCast((((AnchorStyles.Top Or AnchorStyles.Bottom) _
+      .Anchor = (((AnchorStyles.Top Or AnchorStyles.Bottom) _
                   Or AnchorStyles.Left) _
-                  Or AnchorStyles.Right), AnchorStyles)
+                  Or AnchorStyles.Right)
       .Location = New Point(bounds.Left, bounds.Top)
       .Size = New Size(bounds.Width, bounds.Height)
     End With

@@ -1156,7 +1156,7 @@ Partial Public Class DaldatorPointStreamTrendViewerDGV
 
                 Call Me.SetDefaultProperties()
 
-                With DirectCast(Me._viewer, IPointStreamViewerOffline)
+                With Me._viewer
 
                     Dim openData As OsiOpenData = Nothing
                     Select Case DirectCast(Me._viewer, IOsiControl).OpenMode
