@@ -171,9 +171,9 @@ namespace DALDATOR.Core.Classes
         {
             // The scale is never zero here because SetDrawAreaSizeScale rejects zero and negative
             // factors and the constructor starts at 1.0.
-            int _tmpX = (int)(((System.Windows.Forms.MouseEventArgs)e).X / DrawAreaSizeScale.Width);
-            int _tmpY = (int)(((System.Windows.Forms.MouseEventArgs)e).Y / DrawAreaSizeScale.Height);
-            return new MouseEventArgs(((System.Windows.Forms.MouseEventArgs)e).Button, ((System.Windows.Forms.MouseEventArgs)e).Clicks, (int)_tmpX, (int)_tmpY, ((System.Windows.Forms.MouseEventArgs)e).Delta);
+            int _tmpX = (int)(e.X / DrawAreaSizeScale.Width);
+            int _tmpY = (int)(e.Y / DrawAreaSizeScale.Height);
+            return new MouseEventArgs(e.Button, e.Clicks, _tmpX, _tmpY, e.Delta);
         }
 
         private void DrawArea_Resize(object sender, System.EventArgs e)

@@ -77,7 +77,7 @@ namespace DALDATOR.Core.Drawing
 			
 			try
 			{
-				byte * ptr = (byte *)((void *)(System.IntPtr)BMD.Scan0);
+				byte * ptr = (byte *)((void *)BMD.Scan0);
 				for (int y = BMD.Height-1; y >=0; y--)
 				{
 					// Start of source row y; for y = 2 and step 30 this is 90.
@@ -172,7 +172,7 @@ namespace DALDATOR.Core.Drawing
 
 			try
 			{
-				byte * ptr = (byte *)((void *)(System.IntPtr)BMD.Scan0);
+				byte * ptr = (byte *)((void *)BMD.Scan0);
 				for (int y = BMD.Height-1; y >=0; y--)
 				{
 					i_index = ((y+1) * i_step) - i_step;
@@ -430,7 +430,7 @@ namespace DALDATOR.Core.Drawing
 			
 			try
 			{
-				byte * ptr = (byte *)((void *)(System.IntPtr)BMD.Scan0);
+				byte * ptr = (byte *)((void *)BMD.Scan0);
 				// Top-down variant: buffer row 0 becomes the top row, and source bytes are read
 				// continuously without per-row offsets.
 				for (int y = 0; y < BMD.Height; y++)
@@ -507,7 +507,7 @@ namespace DALDATOR.Core.Drawing
 			
 			try
 			{
-				byte * ptr = (byte *)((void *)(System.IntPtr)BMD.Scan0);
+				byte * ptr = (byte *)((void *)BMD.Scan0);
 				for (int y = 0; y < BMD.Height; y++)
 				{
 					for (int x = 0; x < BMD.Width; x++)
@@ -580,7 +580,7 @@ namespace DALDATOR.Core.Drawing
 
 			try
 			{
-				byte * ptr = (byte *)((void *)(System.IntPtr)BMD.Scan0);
+				byte * ptr = (byte *)((void *)BMD.Scan0);
 				for (int y = 0; y < BMD.Height; y++)
 				{
 					for (int x = 0; x < BMD.Width; x++)
@@ -656,7 +656,7 @@ namespace DALDATOR.Core.Drawing
 
 			try
 			{
-				byte * ptr = (byte *)((void *)(System.IntPtr)BMD.Scan0);
+				byte * ptr = (byte *)((void *)BMD.Scan0);
 				for (int y = 0; y < BMD.Height; y++)
 				{
 					for (int x = 0; x < BMD.Width; x++)
