@@ -484,8 +484,7 @@ Partial Public Class i12Reader
                 End If
             End If
         End If
-        Dim sampleData As New i12SampleData(HiResTemperature, ccAsc, xDate, ptr)
-        Return sampleData
+        Return New i12SampleData(HiResTemperature, ccAsc, xDate, ptr)
     End Function
 
 #End Region 'Read & Write
@@ -521,8 +520,7 @@ Partial Public Class i12Reader
     Public Function FormMeasuringTimeToShortTime(ByVal measuringTime As Integer) As String Implements Ii12Reader.FormMeasuringTimeToShortTime
         ' measuringTime is milliseconds since midnight, and only whole seconds are turned into
         ' a fraction of a day. 45,296,789 ms gives 45,296 s, shown as 12:34:56.
-        Dim x = Date.FromOADate(Int(measuringTime / 1000) / 86400)
-        Return x.ToLongTimeString
+        Return Date.FromOADate(Int(measuringTime / 1000) / 86400).ToLongTimeString
     End Function
     Public Function FormMeasuringTimeToShortDate(ByVal relativeDate As Integer) As String Implements Ii12Reader.FormMeasuringTimeToShortDate
         Return ReadStartDate.AddDays(relativeDate).ToShortDateString
