@@ -224,10 +224,10 @@ Public Class DaldatorPointStreamTrendViewerOnline
         Dim _Zoomed As Boolean = Zoomed
 
         ' Messen der eigentlichen Breite der Kanalbenennung!
-        Dim v As SizeF = g.MeasureString(" ", Font)
+        Dim spaceSize As SizeF = g.MeasureString(" ", Font)
         ' Each bar is one text line wide so the sideways value fits. CType rounds, so 13.6 gives
         ' 14.
-        Dim channelHeightText As Integer = CType(v.Height, Integer)
+        Dim channelHeightText As Integer = CType(spaceSize.Height, Integer)
 
         Dim barsWidth As Integer = 0
         Dim channelsSpacing As Integer = 0

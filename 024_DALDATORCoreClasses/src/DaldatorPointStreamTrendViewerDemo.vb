@@ -59,7 +59,7 @@ Public Class DaldatorPointStreamTrendViewerDemo
         _demoGenerator = New PointStreamDemo()
         _isDemo = True
         _dateSet = False
-        m = Nothing
+        _pendingSamples = Nothing
         _demoGenerator.Open(Me, demoData)
     End Sub
 
@@ -153,11 +153,11 @@ Public Class DaldatorPointStreamTrendViewerDemo
     ''' Buffers one sample per device until the last device arrives. With 4 channels, devices 1
     ''' to 3 are buffered and device 4 pushes all four, then the buffer is cleared.
     ''' </summary>
-    Private m As List(Of OsiDateSample)
+    Private _pendingSamples As List(Of OsiDateSample)
     Private Sub progress_multiSamples(ByVal e As EventArgs.PointStreamViewerDemoProgressEventArgs)
         Dim value As Single
-        If m Is Nothing Then
-            m = New List(Of OsiDateSample)
+        If _pendingSamples Is Nothing Then
+            _pendingSamples = New List(Of OsiDateSample)
         End If
         value = e.SampleValue
 
@@ -167,7 +167,7 @@ Public Class DaldatorPointStreamTrendViewerDemo
             value = Single.NaN
         End If
 
-        m.Add(New OsiDateSample(Date.Now, value))
+        _pendingSamples.Add(New OsiDateSample(Date.Now, value))
 
         If e.DeviceNr < OsiChannelCount Then
             Return
@@ -175,13 +175,13 @@ Public Class DaldatorPointStreamTrendViewerDemo
 
         Select Case DemoData.SamplingMode
             Case OsiSamplingMode.SingleSamplesComplete
-                SetSamples(m.ToArray)
+                SetSamples(_pendingSamples.ToArray)
 
             Case OsiSamplingMode.SpreadSamplesComplete
-                SpreadSamples(m.ToArray)
+                SpreadSamples(_pendingSamples.ToArray)
 
         End Select
-        m.Clear()
+        _pendingSamples.Clear()
 
     End Sub
 

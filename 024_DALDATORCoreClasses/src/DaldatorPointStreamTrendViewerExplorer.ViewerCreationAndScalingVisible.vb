@@ -277,16 +277,16 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
   Protected Overridable Function OnViewerClosing(ByVal sender As Object, ByVal e As OsiControlCancelEventArgs) As Boolean
 
     ' convert args
-    Dim OsiException As New PointStreamViewerOfflineCancelEventArgs(CType(e.OsiControl, INTERFACEs.IPointStreamViewerOffline))
+    Dim viewerCancelArgs As New PointStreamViewerOfflineCancelEventArgs(CType(e.OsiControl, INTERFACEs.IPointStreamViewerOffline))
 
     ' raise event
-    RaiseEvent _ViewerClosing(Me, OsiException)
+    RaiseEvent _ViewerClosing(Me, viewerCancelArgs)
 
     ' redirect
-    e.Cancel = OsiException.Cancel
+    e.Cancel = viewerCancelArgs.Cancel
 
     ' return value
-    Return OsiException.Cancel
+    Return viewerCancelArgs.Cancel
 
   End Function
 

@@ -150,16 +150,16 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
 
             '---
             'Tabpage ebenfalls setzen.
-            Dim tabpage2 As DaldatorTabPage = getViewerTabPage(SelectedViewer)
+            Dim viewerTabPage As DaldatorTabPage = getViewerTabPage(SelectedViewer)
             ' Handlers are detached while the tab is set so that SelectingTabPage does not hide
             ' the viewer that was just made visible, and SelectedTabPageChanged does not call
             ' SelectViewer again through SetStateSelectedViewer.
-            If tabpage2 IsNot Nothing AndAlso _TabPagesControl.SelectedTabPage IsNot tabpage2 Then
+            If viewerTabPage IsNot Nothing AndAlso _TabPagesControl.SelectedTabPage IsNot viewerTabPage Then
                 'unregister events
                 RemoveHandler _TabPagesControl._SelectedTabPageChanged, AddressOf _TabPagesControl__SelectedTabPageChanged
                 RemoveHandler _TabPagesControl._SelectingTabPage, AddressOf _TabPagesControl__SelectingTabPage
 
-                _TabPagesControl.SelectedTabPage = tabpage2
+                _TabPagesControl.SelectedTabPage = viewerTabPage
 
                 'register events
                 AddHandler _TabPagesControl._SelectedTabPageChanged, AddressOf _TabPagesControl__SelectedTabPageChanged

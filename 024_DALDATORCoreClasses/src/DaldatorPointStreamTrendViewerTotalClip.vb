@@ -139,7 +139,7 @@ Partial Public Class DaldatorPointStreamTrendViewerTotalClip
     Private Function createTotalClipImage() As Boolean
         Dim image As Bitmap
         If Me.Viewer.PointTotalClipVisible Then
-            Dim bk As Boolean = Me._viewer.PointMarked
+            Dim pointMarkedBackup As Boolean = Me._viewer.PointMarked
             ' Point markers are switched off on every channel before copying, so they do not
             ' appear in the overview.
             For Each ch As IOsiChannel In Me._viewer.OsiChannels(Me.Unique)
@@ -153,7 +153,7 @@ Partial Public Class DaldatorPointStreamTrendViewerTotalClip
                 ' Each channel gets the viewer-level PointMarked value read before the copy, even
                 ' if the copy failed.
                 For Each ch As IOsiChannel In Me._viewer.OsiChannels(Me.Unique)
-                    ch.SetPointMarked(bk)
+                    ch.SetPointMarked(pointMarkedBackup)
                 Next
             End Try
 
@@ -364,16 +364,16 @@ Partial Public Class DaldatorPointStreamTrendViewerTotalClip
     End Sub
 
     Private Sub drawZoomView(ByVal e As PaintEventArgs)
-        Dim v As IOsiControl = Nothing
+        Dim viewer As IOsiControl = Nothing
         Dim ch As IOsiChannel = Nothing
-        Dim p As Pen = Nothing
-        Dim s As Pen = Nothing
+        Dim lightPen As Pen = Nothing
+        Dim channelPen As Pen = Nothing
         Dim rangeX As RangeF = Nothing
         Dim rangeY As RangeF = Nothing
         Try
 
-            v = Me._viewer
-            If v Is Nothing Then
+            viewer = Me._viewer
+            If viewer Is Nothing Then
                 Exit Sub
             End If
 
@@ -384,15 +384,15 @@ Partial Public Class DaldatorPointStreamTrendViewerTotalClip
                 Exit Sub
             End If
 
-            p = ch.LightPen
-            s = ch.Pen
+            lightPen = ch.LightPen
+            channelPen = ch.Pen
 
         Finally
             ' Drawing sits in Finally so it still happens if reading the pens throws. It needs
             ' both a viewer and a selected channel.
-            If Not v Is Nothing AndAlso Not ch Is Nothing Then
-                If Not p Is Nothing Then
-                    Dim rect As Rectangle = Me.DrawView(p.Brush)
+            If Not viewer Is Nothing AndAlso Not ch Is Nothing Then
+                If Not lightPen Is Nothing Then
+                    Dim rect As Rectangle = Me.DrawView(lightPen.Brush)
 
                     ' A view rectangle that has collapsed to zero width or height is widened to at
                     ' least one pixel and outlined in black, so it stays visible. For example, 0×5
@@ -410,7 +410,7 @@ Partial Public Class DaldatorPointStreamTrendViewerTotalClip
 
                 End If
 
-                If v.Zoomed Then
+                If viewer.Zoomed Then
                     Me.DrawRectangle(rangeX, rangeY, Pens.Black)
                 End If
 
@@ -422,12 +422,12 @@ Partial Public Class DaldatorPointStreamTrendViewerTotalClip
                 End If
 
             End If
-            v = Nothing
+            viewer = Nothing
             ch = Nothing
             rangeX = Nothing
             rangeY = Nothing
-            p = Nothing
-            s = Nothing
+            lightPen = Nothing
+            channelPen = Nothing
         End Try
     End Sub
 

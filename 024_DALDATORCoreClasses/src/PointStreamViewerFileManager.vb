@@ -240,14 +240,14 @@ Public Class PointStreamViewerFileManager
         Dim w As Integer = e.PageSettings.Bounds.Width - (e.PageSettings.Margins.Left + e.PageSettings.Margins.Right)
         Dim h As Integer = e.PageSettings.Bounds.Height - (e.PageSettings.Margins.Top + e.PageSettings.Margins.Bottom)
 
-        Dim dn As String = Nothing
+        Dim documentName As String = Nothing
         If Me._viewer IsNot Nothing Then
-            dn = CType(Me._viewer, Core.INTERFACEs.ICarSystemControl).CopyClipDocumentName
+            documentName = CType(Me._viewer, Core.INTERFACEs.ICarSystemControl).CopyClipDocumentName
         ElseIf Me._explorer IsNot Nothing AndAlso Me._explorer.SelectedViewer IsNot Nothing Then
-            dn = CType(Me._explorer.SelectedViewer, Core.INTERFACEs.ICarSystemControl).CopyClipDocumentName
+            documentName = CType(Me._explorer.SelectedViewer, Core.INTERFACEs.ICarSystemControl).CopyClipDocumentName
         End If
 
-        If Not String.IsNullOrEmpty(dn) Then e.PrintDocument.DocumentName = dn
+        If Not String.IsNullOrEmpty(documentName) Then e.PrintDocument.DocumentName = documentName
 
         If Me._viewer IsNot Nothing Then
             ' A page narrower or shorter than 100 makes w or h negative, and then CUShort
