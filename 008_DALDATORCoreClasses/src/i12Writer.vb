@@ -137,16 +137,16 @@ Partial Public Class i12Writer
     ' Each device owns 30 bytes starting at 22: Maximum 22, Minimum 26, T90 30, TCL 38, Unit 46
     ' and Address 47. So device 2's Maximum sits at 52.
     If deviceNr = 3 AndAlso IsPI6000() Then Return
-    Dim a As Int16
+    Dim addressValue As Int16
     ' An address containing "C" is read as hexadecimal, so "1C" gives 28. Any other address is
     ' read as decimal. Values outside the Int16 range throw.
     If Not address Is Nothing AndAlso address.Length > 0 AndAlso address.IndexOf("C") <> -1 Then
-      a = CType(Val("&H" & address), Int16)
+      addressValue = CType(Val("&H" & address), Int16)
     Else
-      a = CType(Val(address), Int16)
+      addressValue = CType(Val(address), Int16)
     End If
     Seek(_FileNr, 47 + 30 * (deviceNr - 1))
-    FilePut(_FileNr, a)
+    FilePut(_FileNr, addressValue)
   End Sub
   Public Sub WriteMaximum(ByVal deviceNr As Integer, ByVal maximum As Single) Implements Global.DALDATOR.Core.INTERFACEs.Ii12Writer.WriteMaximum
     If deviceNr = 3 AndAlso IsPI6000() Then Return
@@ -212,13 +212,13 @@ Partial Public Class i12Writer
     ' deviceNr = 3 is tested before IsPI6000 rewrites it to 2, so device 3 is still skipped in
     ' PI6000 mode.
     If deviceNr = 3 And IsPI6000(devicesNrs, deviceNr) Then Return
-    Dim date1 As String = Chr(sampleData.RelativeDate)
+    Dim relativeDate As String = Chr(sampleData.RelativeDate)
     Dim temperature As Single = sampleData.Temperature
     Dim measureTime As Integer = sampleData.MeasuringTime
     Dim emissivity As Short = sampleData.Emissivity
     Dim pos As Long = CType(100 + devicesNrs * 11 * (measuringNr - 1) + (deviceNr - 1) * 11, Long)
     Seek(_FileNr, pos)
-    FilePut(_FileNr, date1, StringIsFixedLength:=False) : FilePut(_FileNr, temperature) : FilePut(_FileNr, measureTime) : FilePut(_FileNr, emissivity)
+    FilePut(_FileNr, relativeDate, StringIsFixedLength:=False) : FilePut(_FileNr, temperature) : FilePut(_FileNr, measureTime) : FilePut(_FileNr, emissivity)
   End Sub
 #End Region
 
