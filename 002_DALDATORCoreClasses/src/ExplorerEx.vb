@@ -65,9 +65,9 @@ Public Class ExplorerEx
         ' Open the key and add a SubKey to the InProcServer32 Key
         Dim k As RegistryKey = Registry.ClassesRoot.OpenSubKey(sb.ToString(), True)
         ' add a subkey named 'Control'
-        Dim goshdarnkey As RegistryKey = k.CreateSubKey("Control")
+        Dim controlKey As RegistryKey = k.CreateSubKey("Control")
         ' Only the key's presence matters, so it is closed without values.
-        goshdarnkey.Close()
+        controlKey.Close()
         ' InprocServer32 must already exist under the key; OpenSubKey returns Nothing if it does
         ' not.
         Dim ctrl As RegistryKey = k.OpenSubKey("InprocServer32", True)
