@@ -171,9 +171,9 @@ namespace DALDATOR.Core.Classes
         {
             // The scale is never zero here because SetDrawAreaSizeScale rejects zero and negative
             // factors and the constructor starts at 1.0.
-            int _tmpX = (int)(e.X / DrawAreaSizeScale.Width);
-            int _tmpY = (int)(e.Y / DrawAreaSizeScale.Height);
-            return new MouseEventArgs(e.Button, e.Clicks, _tmpX, _tmpY, e.Delta);
+            int scaledX = (int)(e.X / DrawAreaSizeScale.Width);
+            int scaledY = (int)(e.Y / DrawAreaSizeScale.Height);
+            return new MouseEventArgs(e.Button, e.Clicks, scaledX, scaledY, e.Delta);
         }
 
         private void DrawArea_Resize(object sender, System.EventArgs e)
