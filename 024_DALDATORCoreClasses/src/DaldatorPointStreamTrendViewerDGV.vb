@@ -357,7 +357,7 @@ Partial Public Class DaldatorPointStreamTrendViewerDGV
             Case Me._msgCommentOff
                 ' -1 stands for "off". The code below and _DrawAreaFile__ActiveToolChanged
                 ' treat it like Pointer.
-                tool = -1
+                tool = DrawToolType.None
             Case Me._msgAddCommentPointer
                 tool = DrawToolType.Pointer
             Case Me._msgAddCommentPoint
@@ -390,7 +390,7 @@ Partial Public Class DaldatorPointStreamTrendViewerDGV
         ' Off or Pointer resets every row to the active tool. A drawing tool instead goes
         ' through SetState_Comment_Sync.
         Select Case tool
-            Case -1, DrawToolType.Pointer
+            Case DrawToolType.None, DrawToolType.Pointer
                 Me.SetState_Comment_Rows()
             Case Else
                 Me.SetState_Comment_Sync()
@@ -433,7 +433,7 @@ Partial Public Class DaldatorPointStreamTrendViewerDGV
         If Me.ViewerComment Is Nothing Then Exit Sub
 
         Select Case Me.ViewerComment.ActiveTool
-            Case -1, DrawToolType.Pointer
+            Case DrawToolType.None, DrawToolType.Pointer
                 Me.SetState_Comment_Rows()
             Case Else
                 Me.SetState_Comment_Sync()
@@ -742,7 +742,7 @@ Partial Public Class DaldatorPointStreamTrendViewerDGV
 
             ' While a clip is being copied, each channel keeps showing the sample saved when
             ' copying began, rather than the one now under the mouse.
-            Dim considerCopyingMode As Boolean = Me._viewer.CopyingClip OrElse (Me._explorer IsNot Nothing AndAlso Me._explorer.CopingMode > 0)
+            Dim considerCopyingMode As Boolean = Me._viewer.CopyingClip OrElse (Me._explorer IsNot Nothing AndAlso Me._explorer.CopingMode > PointStreamTrendCopingMode.None)
             Dim isvalid As Boolean = (considerCopyingMode AndAlso
                 channel.BackupCopyClipMousePointSampleAvailable)
             Dim sampleIndex As Integer

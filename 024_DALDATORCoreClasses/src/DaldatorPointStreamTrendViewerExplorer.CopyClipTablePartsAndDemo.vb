@@ -99,7 +99,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
                 Catch ex As Exception
                     ' Every unparsable column maps to the same value -1, so once one is kept,
                     ' every other unparsable column also passes the Contains check below.
-                    listOfSpecialColumnNames.Add(CType(-1, Enums.PointStreamTrendDataGridViewSpecialColumnName))
+                    listOfSpecialColumnNames.Add(CType(_constUnknownColumn, Enums.PointStreamTrendDataGridViewSpecialColumnName))
                 End Try
             Next
             ' The header line passes the same filter as the data lines, so header and data cells
@@ -111,7 +111,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
                 Try
                     _specialColType = CType(Enums.PointStreamTrendDataGridViewSpecialColumnName.Parse(GetType(Enums.PointStreamTrendDataGridViewSpecialColumnName), _dgvc.DataPropertyName), Enums.PointStreamTrendDataGridViewSpecialColumnName)
                 Catch ex As Exception
-                    _specialColType = CType(-1, Enums.PointStreamTrendDataGridViewSpecialColumnName)
+                    _specialColType = CType(_constUnknownColumn, Enums.PointStreamTrendDataGridViewSpecialColumnName)
                 End Try
                 '-----------
                 If listOfSpecialColumnNames.Contains(_specialColType) Then
@@ -135,7 +135,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
                         ' taken from _DataGridViewRows must share its column order.
                         _specialColType = CType(Enums.PointStreamTrendDataGridViewSpecialColumnName.Parse(GetType(Enums.PointStreamTrendDataGridViewSpecialColumnName), _DGVTrend.Columns(_dgvc.ColumnIndex).DataPropertyName), Enums.PointStreamTrendDataGridViewSpecialColumnName)
                     Catch ex As Exception
-                        _specialColType = CType(-1, Enums.PointStreamTrendDataGridViewSpecialColumnName)
+                        _specialColType = CType(_constUnknownColumn, Enums.PointStreamTrendDataGridViewSpecialColumnName)
                     End Try
                     '---------
                     If listOfSpecialColumnNames.Contains(_specialColType) Then
