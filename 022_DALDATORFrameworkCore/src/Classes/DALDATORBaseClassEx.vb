@@ -105,7 +105,7 @@ Public Class DALDATORBaseClassEx
     ''' <summary>
     ''' Errors from the inner base class are not forwarded, so _EError fires only through OnError.
     ''' </summary>
-    Private Sub _vDALDATORBaseClass1__EError(ByVal sender As Object, ByVal e As ErrorEventArgs) _
+    Private Sub _vBaseClass__EError(ByVal sender As Object, ByVal e As ErrorEventArgs) _
             Handles _vBaseClass._EError
     End Sub
 

@@ -26,7 +26,7 @@ Namespace Classes
         ''' Carries the type of the current message from the Write methods into DoWriteLine. It is
         ''' set just before each call.
         ''' </summary>
-        <ThreadStatic> Private Shared DebugMsgType1 As DebugMsgType
+        <ThreadStatic> Private Shared _currentMsgType As DebugMsgType
         Private Shared _vUniqueSenderType As Type
 
 #Region " Delegate "
@@ -49,18 +49,18 @@ Namespace Classes
         End Sub
 
         Public Shared Sub WriteWarning(ByVal sender As Object, ByVal value As String)
-            DebugMsgType1 = DebugMsgType.WARNING
+            _currentMsgType = DebugMsgType.WARNING
             ' Warnings and errors get the time appended. Info lines do not.
             DoWriteLine(sender, " ****** WARNING ****** ", value & " @ " & Now.ToLongTimeString)
         End Sub
 
         Public Shared Sub WriteError(ByVal sender As Object, ByVal value As String)
-            DebugMsgType1 = DebugMsgType.ERROR
+            _currentMsgType = DebugMsgType.ERROR
             DoWriteLine(sender, " ****** ERROR ****** ", value & " @ " & Now.ToLongTimeString)
         End Sub
 
         Public Shared Sub WriteLine(ByVal sender As Object, ByVal value As String)
-            DebugMsgType1 = DebugMsgType.INFO
+            _currentMsgType = DebugMsgType.INFO
             DoWriteLine(sender, " ****** INFO ****** ", value)
         End Sub
 
@@ -78,8 +78,8 @@ Namespace Classes
             ' When logging is disabled, only INFO is dropped, so warnings and errors are always
             ' written. Errors also beep while IsDebugModeRunning.
             If Enabled = False Then
-                If DebugMsgType1 = DebugMsgType.INFO Then Return
-                If DebugMsgType1 = DebugMsgType.ERROR Then
+                If _currentMsgType = DebugMsgType.INFO Then Return
+                If _currentMsgType = DebugMsgType.ERROR Then
                     If IsDebugModeRunning = True Then
                         Console.Beep()
                     End If
@@ -89,7 +89,7 @@ Namespace Classes
 
             Dim vSenderRoot As String = Nothing
             ' Only errors carry the sender path. An empty path becomes "Unknown sender".
-            If DebugMsgType1 = DebugMsgType.ERROR Then
+            If _currentMsgType = DebugMsgType.ERROR Then
                 vSenderRoot = GetSenderRoot(sender, vSenderRoot)
                 If String.IsNullOrEmpty(vSenderRoot) = True Then
                     vSenderRoot = "Unknown sender"
@@ -107,7 +107,7 @@ Namespace Classes
                     Console.WriteLine(AllInfo)
                     ' Handlers receive the bare value and the formatted text separately. The event
                     ' runs on the thread that wrote the message.
-                    RaiseEvent _EWritten(sender, New EventArgs.DebugEventArgs(value, AllInfo, DebugMsgType1))
+                    RaiseEvent _EWritten(sender, New EventArgs.DebugEventArgs(value, AllInfo, _currentMsgType))
             End Select
 
         End Sub

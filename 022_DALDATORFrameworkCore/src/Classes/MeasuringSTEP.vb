@@ -13,7 +13,7 @@ Public Class MeasuringSTEP
     Implements IMeasuringSTEP
 
 
-    Private Stopwatch1 As New Stopwatch
+    Private _vStopwatch As New Stopwatch
 
     Private _vStartDate As Date
     Private _vEndDate As Date
@@ -30,20 +30,20 @@ Public Class MeasuringSTEP
         ' The start date is taken only while Duration is 0. Resuming after Stop keeps the first
         ' start date, but a restart within the first millisecond replaces it.
         If Duration = 0 Then _vStartDate = Now
-        Stopwatch1.Start()
+        _vStopwatch.Start()
 
     End Sub
 
     Overridable Sub [Stop]() Implements IMeasuringSTEPFunction.Stop
         ' Each Stop overwrites the end date, even when the stopwatch is not running.
         _vEndDate = Now
-        Stopwatch1.Stop()
+        _vStopwatch.Stop()
     End Sub
 
     Sub Reset() Implements IMeasuringSTEPFunction.Reset
 
         ' Both dates are set to now, so the start and stop dates match until the next Stop.
-        Stopwatch1.Reset()
+        _vStopwatch.Reset()
         _vStartDate = Now
         _vEndDate = Now
 
@@ -75,7 +75,7 @@ Public Class MeasuringSTEP
 
     Overridable ReadOnly Property SampleStopDate As Date Implements IMeasuringSTEPProperty.SampleStopDate
         Get
-            If Stopwatch1.IsRunning Then Return Now
+            If _vStopwatch.IsRunning Then Return Now
             Return _vEndDate
         End Get
 
@@ -83,7 +83,7 @@ Public Class MeasuringSTEP
 
     Overridable ReadOnly Property Duration As Long Implements IMeasuringSTEPProperty.Duration
         Get
-            Return Stopwatch1.ElapsedMilliseconds
+            Return _vStopwatch.ElapsedMilliseconds
         End Get
 
     End Property
