@@ -196,7 +196,7 @@ Partial Public MustInherit Class T
 	Public Sub New(ByVal deviceManager As INTERFACEs.IDeviceManager)
 		_deviceManager = deviceManager
 		If deviceManager IsNot Nothing Then
-			_invokableControl = CType(deviceManager, INTERFACEs.IT).InvokableControl
+			_invokableControl = deviceManager.InvokableControl
 		End If
 		Dim topNode As Enums.TNotifyOwner
 		' Each owner gets one node. USB driver and hardware detail owners share a top node; for
@@ -249,7 +249,7 @@ Partial Public MustInherit Class T
 			For Each notify As INTERFACEs.IUserNotify In SupportedNotifies
 				' Only notifies that implement ITNotifyData receive the language.
 				If TypeOf notify Is INTERFACEs.ITNotifyData Then
-					CType(CType(notify, INTERFACEs.ITNotifyData), INTERFACEs.ILanguageProperty).SetLanguage(CType(DeviceManager, INTERFACEs.ILanguageProperty).Language)
+					CType(notify, INTERFACEs.ITNotifyData).SetLanguage(DeviceManager.Language)
 				End If
 			Next
 		End If
@@ -734,8 +734,8 @@ restartDispose:
 				' Otherwise Nothing is returned, and the next call tries again.
 				If Not System.Threading.Thread.CurrentThread.IsBackground AndAlso Not System.Threading.Thread.CurrentThread.IsThreadPoolThread Then
 					_notifyScreen = createInfoScreen(Me)
-				ElseIf DeviceManager IsNot Nothing AndAlso CType(DeviceManager, INTERFACEs.IT).InvokableControl IsNot Nothing AndAlso CType(DeviceManager, INTERFACEs.IT).InvokableControl.IsHandleCreated Then
-					_notifyScreen = CType(CType(DeviceManager, INTERFACEs.IT).InvokableControl.Invoke(New Func(Of TInfoScreen)(Function() createInfoScreen(Me))), TInfoScreen)
+				ElseIf DeviceManager IsNot Nothing AndAlso DeviceManager.InvokableControl IsNot Nothing AndAlso DeviceManager.InvokableControl.IsHandleCreated Then
+					_notifyScreen = CType(DeviceManager.InvokableControl.Invoke(New Func(Of TInfoScreen)(Function() createInfoScreen(Me))), TInfoScreen)
 				End If
 			End If
 			Return _notifyScreen

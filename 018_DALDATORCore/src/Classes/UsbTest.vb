@@ -74,8 +74,8 @@ Public MustInherit Class UsbTest
         Exit Sub
       End If
 
-      If DirectCast(DeviceManager, INTERFACEs.IT).InvokableControl.InvokeRequired Then
-        DirectCast(DeviceManager, INTERFACEs.IT).InvokableControl.Invoke(Sub() startProcessAndWait(filename, args))
+      If DeviceManager.InvokableControl.InvokeRequired Then
+        DeviceManager.InvokableControl.Invoke(Sub() startProcessAndWait(filename, args))
       Else
         startProcessAndWait(filename, args)
       End If
