@@ -39,12 +39,12 @@ Namespace Classes
             If response.Result = PortRequestResult.SUCCESS Then
                 ' The total range is loaded before this value because ParamRangeF reads its data.
                 If Me.DaldatorDevice.TemperatureTotalRange.LoadRequired Then
-                    response = DirectCast(Me.DaldatorDevice.TemperatureTotalRange, DaldatorParam).LoadParam
+                    response = Me.DaldatorDevice.TemperatureTotalRange.LoadParam
                 End If
             End If
             If response.Result = PortRequestResult.SUCCESS Then
                 If Me.DaldatorDevice.TemperatureUnit.LoadRequired Then
-                    response = DirectCast(Me.DaldatorDevice.TemperatureUnit, DaldatorParam).LoadParam
+                    response = Me.DaldatorDevice.TemperatureUnit.LoadParam
                 End If
             End If
             If response.Result = PortRequestResult.SUCCESS Then

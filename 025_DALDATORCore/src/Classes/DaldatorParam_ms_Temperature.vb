@@ -39,7 +39,7 @@ Namespace Classes
             If Not Me.ParamSupported Then Exit Sub
             ' Only devices on the same port, matched by DisplayText, react.
             If Not Me.Device.PORT.DisplayText = e.Param.Device.PORT.DisplayText Then Exit Sub
-            e.Response = DirectCast(Me, DaldatorParam).LoadParam
+            e.Response = Me.LoadParam
         End Sub
 
         ''' <summary>
@@ -51,12 +51,12 @@ Namespace Classes
             If response.Result = PortRequestResult.SUCCESS Then
                 ' Unsupported dependencies are skipped instead of being loaded.
                 If Me.DaldatorDevice.TemperatureSubRange.LoadRequired AndAlso Me.DaldatorDevice.TemperatureSubRange.ParamSupported Then
-                    response = DirectCast(Me.DaldatorDevice.TemperatureSubRange, DaldatorParam).LoadParam
+                    response = Me.DaldatorDevice.TemperatureSubRange.LoadParam
                 End If
             End If
             If response.Result = PortRequestResult.SUCCESS Then
                 If Me.DaldatorDevice.TemperatureUnit.LoadRequired AndAlso Me.DaldatorDevice.TemperatureUnit.ParamSupported Then
-                    response = DirectCast(Me.DaldatorDevice.TemperatureUnit, DaldatorParam).LoadParam
+                    response = Me.DaldatorDevice.TemperatureUnit.LoadParam
                 End If
             End If
             If response.Result = PortRequestResult.SUCCESS Then response = doLoadParam(e, False)

@@ -130,7 +130,7 @@ Partial Public Class ParamPanel
             Dim b As Boolean = Not Me.Device.PORT.IsOpen
             If b Then Me.Device.PORT.Open()
             Try
-                Dim pr As PortResponse = CType(Me.Device.ToDaldatorDevice.DeviceFirmwareVersion, DaldatorParam).LoadParam
+                Dim pr As PortResponse = Me.Device.ToDaldatorDevice.DeviceFirmwareVersion.LoadParam
             Catch
                 Me.PictureBox_progressbar.Enabled = True
                 Me.ProgressBar1.Visible = False

@@ -21,7 +21,7 @@ Public MustInherit Class DaldatorParam
                 ' itself is skipped to avoid recursing.
                 If Me Is Me.DaldatorDevice.DeviceID = False Then
                     If Me.DaldatorDevice.DeviceID.LoadRequired Then
-                        Dim xResp = DirectCast(Me.DaldatorDevice.DeviceID, DaldatorParam).LoadParam
+                        Dim xResp = Me.DaldatorDevice.DeviceID.LoadParam
                         If xResp.Result = Core.Enums.PortRequestResult.FAILED Then
                             Return xResp
                         End If
