@@ -12,7 +12,7 @@ Namespace Classes
     Public Sub New(ByVal device As DaldatorDevice, ByVal nSP1 As Integer)
       MyBase.New(device, New DALDATOR.Core.UPP.hlData(nSP1))
       __nOUTPUT = nSP1
-      ParamText = CStr("SP1 /HYST")
+      ParamText = "SP1 /HYST"
     End Sub
 
     ''' <summary>

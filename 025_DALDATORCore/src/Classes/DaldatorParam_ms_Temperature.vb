@@ -92,7 +92,7 @@ Namespace Classes
                         text = "0"
                         Return text
                     Else
-                        fValue = CSng(fValue / __factor)
+                        fValue = fValue / __factor
                     End If
                 ElseIf TypeOf value Is Double Then
                     fValue = CSng(value)

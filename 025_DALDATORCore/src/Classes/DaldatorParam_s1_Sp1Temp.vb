@@ -12,7 +12,7 @@ Namespace Classes
     Public Sub New(ByVal device As DaldatorDevice, ByVal nSP1 As Integer)
       MyBase.New(device, New DALDATOR.Core.UPP.s1Data(nSP1))
       __nOUTPUT = nSP1
-      ParamText = CStr("SP1 /TEMP")
+      ParamText = "SP1 /TEMP"
     End Sub
 
     Protected Overrides Sub OnDeviceParamUploaded(ByVal sender As Object, ByVal e As DALDATOR.Core.EventArgs.ParamLoadEventArgs)

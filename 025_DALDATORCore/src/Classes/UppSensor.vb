@@ -801,7 +801,7 @@ Namespace UPP
         ''' return 0.
         ''' </summary>
         Protected Friend Overrides Function doParse(ByVal answer As String, ByVal sLength As Integer) As Object
-            SP1_STATE = CInt(Integer.Parse(answer))
+            SP1_STATE = Integer.Parse(answer)
             Return SP1_STATE
         End Function
 
