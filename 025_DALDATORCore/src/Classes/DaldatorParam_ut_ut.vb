@@ -61,8 +61,7 @@ Public Class DaldatorParam_ut_ut : Inherits DaldatorParam__commonUpLoad
     Public Overrides ReadOnly Property ParamValueIsReadOnly As Boolean
         Get
             ' The value is read-only while the device state machine is uploading.
-            Dim s = Me.DaldatorDevice.Statemachine.DeviceStateIsUpload
-            Return s
+            Return Me.DaldatorDevice.Statemachine.DeviceStateIsUpload
         End Get
     End Property
 

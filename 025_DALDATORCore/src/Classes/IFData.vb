@@ -27,8 +27,7 @@ Namespace Classes
         Public Overrides Function ToSend(newValue As Object) As String
             ' The value is rounded to a whole number without decimals. For example 1.6 gives "2",
             ' and "abc" gives "0".
-            Dim send As String = CInt(Val(newValue)).ToString("0")
-            Return send
+            Return CInt(Val(newValue)).ToString("0")
         End Function
     End Class
 End Namespace

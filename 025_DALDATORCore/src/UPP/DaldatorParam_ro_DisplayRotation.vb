@@ -63,8 +63,7 @@ Namespace UPP
         Protected Overrides Function GetValueMaskObject(ByVal value As Object) As Object
             ' There is no Math.Abs here, so a negative number stays negative and falls through to
             ' the not-supported text. The conversion rounds a fractional value.
-            Dim _v = CType(Val(value), Param600DisplayRotation)
-            Return _v
+            Return CType(Val(value), Param600DisplayRotation)
         End Function
 
         Protected Overrides Function GetValueDisplayText(ByVal value As Object) As String
