@@ -316,10 +316,10 @@ Namespace Classes
                 Else
                     ' Each collection is refreshed on its own line, so all three refresh even when an
                     ' earlier one reports a change.
-                    Dim flag As Boolean = Me.DriverPackages__setup.Refresh
-                    Dim flag2 As Boolean = Me.DriverPackages__installed.Refresh
-                    Dim flag3 As Boolean = Me.USBs.Refresh
-                    Dim flag4 = flag OrElse flag2 OrElse flag3
+                    Dim setupChanged As Boolean = Me.DriverPackages__setup.Refresh
+                    Dim installedChanged As Boolean = Me.DriverPackages__installed.Refresh
+                    Dim usbsChanged As Boolean = Me.USBs.Refresh
+                    Dim anyChanged = setupChanged OrElse installedChanged OrElse usbsChanged
                     ' Properties are refreshed before notifies, and both run before the state cache
                     ' and the Refreshed event, so handlers see the finished state.
                     Call Me.RefreshProperties()
@@ -339,9 +339,9 @@ Namespace Classes
                         ' Or, not OrElse, so the extra pass always runs even when something already
                         ' changed. Each pass may request another one, so refreshes repeat while
                         ' monitor events keep arriving.
-                        flag4 = flag4 Or Me.Refresh
+                        anyChanged = anyChanged Or Me.Refresh
                     End If
-                    Return flag4
+                    Return anyChanged
                 End If
             Finally
                 If Not released Then

@@ -164,14 +164,14 @@ Friend Class DeviceManagerNotifyWindow__WaitSignal__FindSolution__selection
             treeNode.SelectedImageIndex = _imageIndex
 
             Dim clrOddNodeBackgroundColor As Color = Color.LightBlue
-            Dim foo As Color
+            Dim rowTint As Color
             ' Rows numbered 1, 3, 5 get the tint. With incrementor -2 the colour is (239, 245,
             ' 255).
             If _counter Mod 2 = 0 Then
                 Dim incrementor As Integer = -2
-                foo = Color.FromArgb(237 - incrementor, 243 - incrementor, 253 - incrementor)
+                rowTint = Color.FromArgb(237 - incrementor, 243 - incrementor, 253 - incrementor)
 
-                treeNode.BackColor = foo
+                treeNode.BackColor = rowTint
             End If
             TreeView1.Nodes.Add(treeNode)
             _counter += 1

@@ -131,8 +131,8 @@ Friend Class DeviceManagerNotifyWindow__WaitSignal__Wrapper
     Public Overrides Sub OnShowing()
         Call MyBase.OnShowing()
         Dim item As String = Nothing
-        Dim he_or_it As String = "Please wait"
-        If Me._deviceManager IsNot Nothing AndAlso Me._deviceManager.Language IsNot Nothing Then he_or_it = Me._deviceManager.Language.Get(TranslateDeviceManager.PleaseWait, he_or_it)
+        Dim pleaseWaitText As String = "Please wait"
+        If Me._deviceManager IsNot Nothing AndAlso Me._deviceManager.Language IsNot Nothing Then pleaseWaitText = Me._deviceManager.Language.Get(TranslateDeviceManager.PleaseWait, pleaseWaitText)
         ' The item name comes from _e.T. When T is Nothing, a translated default for the wrapper
         ' type is used instead.
         If Me._e.T IsNot Nothing Then
@@ -155,7 +155,7 @@ Friend Class DeviceManagerNotifyWindow__WaitSignal__Wrapper
                 End If
         End Select
         ' Example result: Restarting "USB device". Please wait..
-        Me._label.Text = String.Format("{0} ""{1}"". {2}..", Me._commandText, item, he_or_it)
+        Me._label.Text = String.Format("{0} ""{1}"". {2}..", Me._commandText, item, pleaseWaitText)
     End Sub
     Public Overrides Sub OnHiding()
         Call MyBase.OnHiding()

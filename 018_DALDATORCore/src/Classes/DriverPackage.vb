@@ -678,25 +678,25 @@ Namespace Classes
         End Property
         Public Overrides ReadOnly Property ToolTipText As String
             Get
-                Dim ttt = MyBase.ToolTipText
+                Dim tipText = MyBase.ToolTipText
                 Dim dfCount = 0
                 ' The base tooltip wins, and the file list is built only when it is empty.
-                If String.IsNullOrEmpty(ttt) Then
+                If String.IsNullOrEmpty(tipText) Then
                     For Each item In DriverFiles
                         dfCount += 1
-                        If String.IsNullOrEmpty(ttt) = False Then ttt &= vbNewLine
+                        If String.IsNullOrEmpty(tipText) = False Then tipText &= vbNewLine
                         If DriverFiles.Count = 1 Then
-                            ttt &= String.Format("Driver path ""{1}""", dfCount, item.infFilefullname)
+                            tipText &= String.Format("Driver path ""{1}""", dfCount, item.infFilefullname)
                         Else
                             ' With several files, each line is numbered from 1.
-                            ttt &= String.Format("{0} driver path ""{1}""", dfCount, item.infFilefullname)
+                            tipText &= String.Format("{0} driver path ""{1}""", dfCount, item.infFilefullname)
                         End If
                     Next
                     ' The replace is case-sensitive. With current folder C:\App, C:\App\drv\a.inf
                     ' becomes .\drv\a.inf, but a path spelled with other casing stays unchanged.
-                    If ttt IsNot Nothing Then ttt = ttt.Replace(CurDir(), ".")
+                    If tipText IsNot Nothing Then tipText = tipText.Replace(CurDir(), ".")
                 End If
-                Return ttt
+                Return tipText
             End Get
         End Property
 #End Region

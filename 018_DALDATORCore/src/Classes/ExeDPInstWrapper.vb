@@ -117,17 +117,17 @@ cont:
     ''' </summary>
     Public Overrides ReadOnly Property CommandFormattedLine(ByVal cmd As Integer) As String
         Get
-            Dim cmdd As ExeDPInstCommand = cmd
-            If Not IsSupported(cmdd) Then
-                Return DALDATOR.Core.Common.DeviceManager.Functions.DeviceManger.ThrowCommandNotSupported(Me, cmdd.ToString)
+            Dim dpInstCommand As ExeDPInstCommand = cmd
+            If Not IsSupported(dpInstCommand) Then
+                Return DALDATOR.Core.Common.DeviceManager.Functions.DeviceManger.ThrowCommandNotSupported(Me, dpInstCommand.ToString)
             End If
-            Select Case cmdd
+            Select Case dpInstCommand
                 Case ExeDPInstCommand.Remove
                     Return "/U {0} /S"
                 Case ExeDPInstCommand.Install
                     Return "/PATH ""{0}"" /SW"
                 Case Else
-                    Return DALDATOR.Core.Common.DeviceManager.Functions.DeviceManger.ThrowCommandNotSupported(Me, cmdd.ToString)
+                    Return DALDATOR.Core.Common.DeviceManager.Functions.DeviceManger.ThrowCommandNotSupported(Me, dpInstCommand.ToString)
             End Select
         End Get
     End Property

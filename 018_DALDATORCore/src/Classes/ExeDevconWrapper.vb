@@ -171,15 +171,15 @@ Public Class ExeDevconWrapper
 
     Public Overrides ReadOnly Property CommandFormattedLine(ByVal cmd As Integer) As String
         Get
-            Dim cc As Enums.ExeDevconCommand = cmd
+            Dim devconCommand As Enums.ExeDevconCommand = cmd
 
-            If Not Me.IsSupported(cc) Then
-                Return Common.DeviceManager.Functions.DeviceManger.ThrowCommandNotSupported(Me, cc.ToString)
+            If Not Me.IsSupported(devconCommand) Then
+                Return Common.DeviceManager.Functions.DeviceManger.ThrowCommandNotSupported(Me, devconCommand.ToString)
             End If
 
             ' The "{1}" is left as a literal placeholder for a later String.Format. For example,
             ' Enable gives "Enable {1}".
-            Return String.Format("{0} {1}", cc.ToString, "{1}")
+            Return String.Format("{0} {1}", devconCommand.ToString, "{1}")
         End Get
     End Property
 

@@ -505,7 +505,7 @@ Namespace Classes
         Public Overrides Function Refresh() As Boolean
             ' The previous busy flag is saved and restored in Finally, so a nested Refresh leaves
             ' an outer refresh still marked busy.
-            Dim tmp As Boolean = _isBusy__refreshing
+            Dim previousRefreshing As Boolean = _isBusy__refreshing
 
             Try
                 _isBusy__refreshing = True
@@ -521,7 +521,7 @@ Namespace Classes
 
                 Return MyBase.Refresh()
             Finally
-                _isBusy__refreshing = tmp
+                _isBusy__refreshing = previousRefreshing
             End Try
         End Function
 
@@ -722,13 +722,13 @@ Namespace Classes
 
         Public Overrides ReadOnly Property ToolTipText As String
             Get
-                Dim tt = MyBase.ToolTipText
+                Dim tipText = MyBase.ToolTipText
                 ' An empty base tooltip means no notification text, so the device is shown as
                 ' correctly installed.
-                If String.IsNullOrEmpty(tt) Then
-                    tt = "USB device is correctly installed"
+                If String.IsNullOrEmpty(tipText) Then
+                    tipText = "USB device is correctly installed"
                 End If
-                Return tt
+                Return tipText
             End Get
         End Property
         Public Overridable ReadOnly Property PortName As String Implements IUSB.PortName
