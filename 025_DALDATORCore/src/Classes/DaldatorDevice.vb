@@ -227,9 +227,9 @@ Namespace Classes
 								' Each found device gets a new port of the same type as mainPort,
 								' built from its IP and port number. That type needs such a
 								' constructor and must be a TcpPort, or this line throws.
-								Dim velaa1 = DirectCast(Activator.CreateInstance(mainPort.GetType, item.IP, item.Portnumber), TcpPort)
-								list.Add(velaa1)
-								velaa1.Devices = devices
+								Dim foundPort = DirectCast(Activator.CreateInstance(mainPort.GetType, item.IP, item.Portnumber), TcpPort)
+								list.Add(foundPort)
+								foundPort.Devices = devices
 							End If
 							' Cancelling returns the ports found so far. Leaving with Return still
 							' releases the lock.
