@@ -32,7 +32,7 @@ Public Class drvInstallerDialog
       Exit Sub
     End If
     Me.Text = String.Format("{0}   {1} {2}",
-    CType(Me.DeviceManager.Language, INTERFACEs.ILanguageGet).Get(Enums.TranslateDeviceManager.drvInstaller, Title),
+    Me.DeviceManager.Language.Get(Enums.TranslateDeviceManager.drvInstaller, Title),
                             My.Application.Info.Version.ToString, state)
   End Sub
 

@@ -101,19 +101,19 @@ Friend Class DeviceManagerNotifyWindow__drvInstaller
     Dim _DirNotFound As String = "Der Treiber-Installationsassistent kann das Verzeichniss {0} nicht finden"
 
     If _deviceManager IsNot Nothing AndAlso _deviceManager.Language IsNot Nothing Then
-      _DriverInstallation = DirectCast(_deviceManager.Language, ILanguageGet).Get(Enums.TranslateDeviceManager.Install, _DriverInstallation)
-      _Close = DirectCast(_deviceManager.Language, ILanguageGet).Get(Enums.TranslateDeviceManager.menu_Exit, _Close)
-      _Driver = DirectCast(_deviceManager.Language, ILanguageGet).Get(Enums.TranslateDeviceManager.Driver, _Driver)
-      _USBsSuccInst = DirectCast(_deviceManager.Language, ILanguageGet).Get(Enums.TranslateDeviceManager.UsbDvcsSuccInst, _USBsSuccInst)
-      _USBSuccInst = DirectCast(_deviceManager.Language, ILanguageGet).Get(Enums.TranslateDeviceManager.UsbDvcSuccInst, _USBSuccInst)
-      _USBsFailedInst = DirectCast(_deviceManager.Language, ILanguageGet).Get(Enums.TranslateDeviceManager.UsbDvcsFailedInst, _USBsFailedInst)
-      _USBFailedInst = DirectCast(_deviceManager.Language, ILanguageGet).Get(Enums.TranslateDeviceManager.UsbDvcFailedInst, _USBFailedInst)
-      _noUSBFound2Inst = DirectCast(_deviceManager.Language, ILanguageGet).Get(Enums.TranslateDeviceManager.NoConnectedUsbFound2Inst, _noUSBFound2Inst)
-      _Retry = DirectCast(_deviceManager.Language, ILanguageGet).Get(Enums.TranslateDeviceManager.Retry, _Retry)
-      _ConnectUsbToInstall = DirectCast(_deviceManager.Language, ILanguageGet).Get(Enums.TranslateDeviceManager.ConnectUsbToInstall, _ConnectUsbToInstall)
-      _AdminRightsRequired = DirectCast(_deviceManager.Language, ILanguageGet).Get(Enums.TranslateDeviceManager.notify_AdminRightsRequired, _AdminRightsRequired)
-      _gt_continue = DirectCast(_deviceManager.Language, ILanguageGet).Get(Enums.TranslateDeviceManager.Msg_Continue, _gt_continue)
-      _DirNotFound = DirectCast(_deviceManager.Language, ILanguageGet).Get(Enums.TranslateDeviceManager.DirNotFoundBydrvInstaller, _DirNotFound)
+      _DriverInstallation = _deviceManager.Language.Get(Enums.TranslateDeviceManager.Install, _DriverInstallation)
+      _Close = _deviceManager.Language.Get(Enums.TranslateDeviceManager.menu_Exit, _Close)
+      _Driver = _deviceManager.Language.Get(Enums.TranslateDeviceManager.Driver, _Driver)
+      _USBsSuccInst = _deviceManager.Language.Get(Enums.TranslateDeviceManager.UsbDvcsSuccInst, _USBsSuccInst)
+      _USBSuccInst = _deviceManager.Language.Get(Enums.TranslateDeviceManager.UsbDvcSuccInst, _USBSuccInst)
+      _USBsFailedInst = _deviceManager.Language.Get(Enums.TranslateDeviceManager.UsbDvcsFailedInst, _USBsFailedInst)
+      _USBFailedInst = _deviceManager.Language.Get(Enums.TranslateDeviceManager.UsbDvcFailedInst, _USBFailedInst)
+      _noUSBFound2Inst = _deviceManager.Language.Get(Enums.TranslateDeviceManager.NoConnectedUsbFound2Inst, _noUSBFound2Inst)
+      _Retry = _deviceManager.Language.Get(Enums.TranslateDeviceManager.Retry, _Retry)
+      _ConnectUsbToInstall = _deviceManager.Language.Get(Enums.TranslateDeviceManager.ConnectUsbToInstall, _ConnectUsbToInstall)
+      _AdminRightsRequired = _deviceManager.Language.Get(Enums.TranslateDeviceManager.notify_AdminRightsRequired, _AdminRightsRequired)
+      _gt_continue = _deviceManager.Language.Get(Enums.TranslateDeviceManager.Msg_Continue, _gt_continue)
+      _DirNotFound = _deviceManager.Language.Get(Enums.TranslateDeviceManager.DirNotFoundBydrvInstaller, _DirNotFound)
     End If
 
     ' {0} receives a line break and {1} receives the quoted Install caption.
@@ -306,8 +306,8 @@ Exit_Finally:
     Dim _waitForInstallation As String = "Please wait"
     Dim _InstallationIsRunning As String = "Installing running"
     If _deviceManager IsNot Nothing AndAlso _deviceManager.Language IsNot Nothing Then
-      _waitForInstallation = DirectCast(_deviceManager.Language, ILanguageGet).Get(Enums.TranslateDeviceManager.PleaseWait, _waitForInstallation)
-      _InstallationIsRunning = DirectCast(_deviceManager.Language, ILanguageGet).Get(Enums.TranslateDeviceManager.InstallingRunning, _InstallationIsRunning)
+      _waitForInstallation = _deviceManager.Language.Get(Enums.TranslateDeviceManager.PleaseWait, _waitForInstallation)
+      _InstallationIsRunning = _deviceManager.Language.Get(Enums.TranslateDeviceManager.InstallingRunning, _InstallationIsRunning)
     End If
 
     If _installingRunning Then

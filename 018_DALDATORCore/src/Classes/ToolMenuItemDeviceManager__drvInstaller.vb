@@ -23,8 +23,8 @@ Public Class ToolMenuItemDeviceManager__drvInstaller
     Dim _ToolTip As String = "Driver Installation Wizard"
 
     If Not e.Language Is Nothing Then
-      _text = DirectCast(e.Language, INTERFACEs.ILanguageGet).Get(Enums.TranslateDeviceManager.drvInstaller, _text)
-      _ToolTip = DirectCast(e.Language, INTERFACEs.ILanguageGet).Get(Enums.TranslateDeviceManager.drvInstaller_ToolTipText, _ToolTip)
+      _text = e.Language.Get(Enums.TranslateDeviceManager.drvInstaller, _text)
+      _ToolTip = e.Language.Get(Enums.TranslateDeviceManager.drvInstaller_ToolTipText, _ToolTip)
     End If
     Text = _text
     Me.SetToolTipText(_ToolTip)

@@ -58,7 +58,7 @@ Namespace Common.DeviceManager.Notify.DeviceManager
                 ' language is set and the fallback passed to Get.
                 _message = "Reboot is required"
                 If Me.Language IsNot Nothing Then
-                    _message = CType(Me.Language, ILanguageGet).Get([ENUMs].TranslateDeviceManager.notify_RebootRequired, _message)
+                    _message = Me.Language.Get([ENUMs].TranslateDeviceManager.notify_RebootRequired, _message)
                 End If
             End Sub
         End Class
@@ -86,7 +86,7 @@ Namespace Common.DeviceManager.Notify.DeviceManager
                 MyBase.OnLanguageChanged(e)
                 _message = "Windows update installer is busy"
                 If Me.Language IsNot Nothing Then
-                    _message = CType(Me.Language, ILanguageGet).Get([ENUMs].TranslateDeviceManager.notify_WindowsupdateInstallerBusy, _message)
+                    _message = Me.Language.Get([ENUMs].TranslateDeviceManager.notify_WindowsupdateInstallerBusy, _message)
                 End If
             End Sub
         End Class
@@ -114,7 +114,7 @@ Namespace Common.DeviceManager.Notify.DeviceManager
                 MyBase.OnLanguageChanged(e)
                 _message = "Administrative rights required"
                 If Me.Language IsNot Nothing Then
-                    _message = CType(Me.Language, ILanguageGet).Get([ENUMs].TranslateDeviceManager.notify_AdminRightsRequired, _message)
+                    _message = Me.Language.Get([ENUMs].TranslateDeviceManager.notify_AdminRightsRequired, _message)
                 End If
             End Sub
         End Class
