@@ -49,7 +49,7 @@ Public Class ComPort
     End Sub
 
     Public Sub New(ByVal portname As String)
-        MyClass.New(portname, CType(19200, Baudrate))
+        MyClass.New(portname, Enums.Baudrate.Bd19200)
     End Sub
 
     Public Sub New(ByVal portname As String, ByVal baudrate As Baudrate)
@@ -364,7 +364,7 @@ Public Class ComPort
     ''' Combox_Baudrate parses this text back with Enum.Parse, which accepts a numeric string as the
     ''' underlying value. The name with "Bd" removed must therefore equal the enum's number.
     ''' </summary>
-    Public Shared Sub InitComboBox_Baudrate(ByVal combobox As ComboBox, Optional ByVal defaultBaudrate As Baudrate = CType(19200, Baudrate))
+    Public Shared Sub InitComboBox_Baudrate(ByVal combobox As ComboBox, Optional ByVal defaultBaudrate As Baudrate = Enums.Baudrate.Bd19200)
         combobox.DropDownStyle = ComboBoxStyle.DropDownList
         combobox.Items.Clear()
         combobox.SelectedIndex = -1
