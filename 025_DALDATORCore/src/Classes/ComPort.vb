@@ -141,15 +141,15 @@ Public Class ComPort
     ''' the caller. ReadTimeout stays set on the port for later reads.
     ''' </summary>
     Public Overrides Function ReadTo(ByVal str As String, ByVal timeout As Integer) As String
-        Dim _temp As String = Nothing
+        Dim received As String = Nothing
         If String.IsNullOrEmpty(str) Then Throw New ExNullParamException("str")
         CheckReadExceptions(timeout)
         _serialPort.ReadTimeout = timeout
         Try
-            _temp = _serialPort.ReadTo(str)
+            received = _serialPort.ReadTo(str)
         Finally
         End Try
-        Return _temp
+        Return received
     End Function
 
     ''' <summary>

@@ -24,7 +24,7 @@ Partial Public MustInherit Class Param
         Dim valueUnit As String = Nothing
 
         Dim Range As String = Nothing
-        Dim Tmp As String = String.Format("#{0}: ", Sensornumber)
+        Dim sensorPrefix As String = String.Format("#{0}: ", Sensornumber)
 
         ' Empty or missing text is shown as "<EmptyParamText>" rather than left blank.
         If String.IsNullOrEmpty(value) Then value = "<EmptyParamText>"
@@ -53,7 +53,7 @@ Partial Public MustInherit Class Param
             End If
         End If
 
-        Return String.Format("{0}{1}{2}{3}", Tmp, value, valueUnit, Range)
+        Return String.Format("{0}{1}{2}{3}", sensorPrefix, value, valueUnit, Range)
 
     End Function
 #End Region
