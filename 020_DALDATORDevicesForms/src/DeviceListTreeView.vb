@@ -948,7 +948,7 @@ Partial Public Class DeviceListTreeView
                     ParameterHeader.ToStringCommand = "ParameterName" 'bei Print nur ShortName ausgeben
                 End If
 
-                'Sensor Serial ergänzen refs #4764
+                'Sensor Serial ergänzen
                 Dim sensorSerial As String = ""
                 If IsSensorNode Then
                     With DirectCast(_obj, Py)
