@@ -599,14 +599,14 @@ Partial Public Class DeviceCollection : Inherits PyCollection(Of Device) : Imple
         If Me.LoadFromStreamRunning Then
             ' Read only during a stream load. The default "1" applies when the key is absent. A
             ' non-numeric stored value makes CInt throw.
-            Me._pyrdialogfilterindex = CInt(DirectCast(e, FileStreamLoadEventArgs).Load("pyrdialogfilterindex", "1"))
+            Me._pyrdialogfilterindex = CInt(e.Load("pyrdialogfilterindex", "1"))
         End If
     End Sub
 
     Private Sub DeviceCollection_FileStreamSaving(ByVal sender As Object, ByVal e As FileStreamSavingEventArgs) Handles Me.FileStreamSaving
         If Me.SaveToStreamRunning Then
             ' Written as text so the load handler can read it back with CInt.
-            DirectCast(e, FileStreamSaveEventArgs).Save("pyrdialogfilterindex", Me._pyrdialogfilterindex.ToString())
+            e.Save("pyrdialogfilterindex", Me._pyrdialogfilterindex.ToString())
         End If
     End Sub
 

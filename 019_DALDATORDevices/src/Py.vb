@@ -111,7 +111,7 @@ Partial Public MustInherit Class Py
         Case "devbaud"
           Me.Settings.Baudrate = CInt(e.ParameterReadValue)
         Case "devadr"
-          Me.Settings.DeviceAddress = CStr(e.ParameterReadValue)
+          Me.Settings.DeviceAddress = e.ParameterReadValue
         Case Else
       End Select
 
