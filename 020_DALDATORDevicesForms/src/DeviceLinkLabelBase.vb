@@ -42,7 +42,7 @@ Public MustInherit Class DeviceLinkLabelBase
         Get
             ' Nothing when there is no presentation or its ToolSettings is not a
             ' DevicePresentationSettings.
-            Return TryCast(Presentation?.ToolSettings, Settings.DevicePresentationSettings)
+            Return Presentation?.ToolSettings
         End Get
         Set(value As Settings.DevicePresentationSettings)
             ' When there is no presentation the value is dropped without an event.

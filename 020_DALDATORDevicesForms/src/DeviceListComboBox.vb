@@ -280,7 +280,7 @@ Namespace DALDATOR.Devices.Forms
                 Else
                     ' Settings of any other type read as Nothing.
                     If TypeOf Me.Presentation.ToolSettings Is DevicePresentationSettings Then
-                        Return CType(Me.Presentation.ToolSettings, DevicePresentationSettings)
+                        Return Me.Presentation.ToolSettings
                     Else
                         Return Nothing
                     End If

@@ -39,7 +39,7 @@ Namespace DALDATOR.Devices.Forms
                 If (Presentation Is Nothing) Then Return Nothing
                 ' ToolSettings of any other type are reported as Nothing.
                 If Not (TypeOf (Presentation.ToolSettings) Is Settings.DevicePresentationSettings) Then Return Nothing
-                Return CType(Presentation.ToolSettings, Settings.DevicePresentationSettings)
+                Return Presentation.ToolSettings
             End Get
             Set(value As Settings.DevicePresentationSettings)
                 If (Presentation Is Nothing) Then Exit Property

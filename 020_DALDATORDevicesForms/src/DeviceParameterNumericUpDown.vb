@@ -202,7 +202,7 @@ Public Class DeviceParameterNumericUpDown
       If Presentation Is Nothing Then Return Nothing
       ' Settings of any other type read as Nothing.
       If Not TypeOf Presentation.ToolSettings Is DevicePresentationSettings Then Return Nothing
-      Return CType(Presentation.ToolSettings, DevicePresentationSettings)
+      Return Presentation.ToolSettings
     End Get
     Set(ByVal value As DevicePresentationSettings)
       If Presentation Is Nothing Then Exit Property

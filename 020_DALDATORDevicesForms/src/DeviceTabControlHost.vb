@@ -42,7 +42,7 @@ Public MustInherit Class DeviceTabControlHost
             ' type.
             If Presentation Is Nothing Then Return Nothing
             If Not TypeOf Presentation.ToolSettings Is DevicePresentationSettings Then Return Nothing
-            Return CType(Presentation.ToolSettings, DevicePresentationSettings)
+            Return Presentation.ToolSettings
         End Get
         Set(value As DevicePresentationSettings)
             If Not Presentation Is Nothing Then

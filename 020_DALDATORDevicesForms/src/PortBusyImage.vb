@@ -180,7 +180,7 @@ Public Class PortBusyImage
     ''' keeps the last port data, so OnPaint still walks the ports and draws every one as free.
     ''' </summary>
     Protected Overridable Sub _presentation_SourceObjectRaisingEvent(e As RaiseEventArgs) Handles _presentation.SourceObjectRaisingEvent
-        Select Case CType(e.EventName, Enums.EventName)
+        Select Case e.EventName
             Case EventName.PortBlocked
                 _e = e.e
                 _bl = True
