@@ -26,10 +26,10 @@ Namespace DALDATOR.Devices.Forms
         ''' The casts to Py route both overloads to the Py constructor.
         ''' </summary>
         Public Sub New(dev As Device)
-            Me.New(CType(DirectCast(dev, DALDATOR.Devices.Py), DALDATOR.Devices.Py))
+            Me.New(DirectCast(dev, DALDATOR.Devices.Py))
         End Sub
         Public Sub New(sen As Sensor)
-            Me.New(CType(DirectCast(sen, DALDATOR.Devices.Py), DALDATOR.Devices.Py))
+            Me.New(DirectCast(sen, DALDATOR.Devices.Py))
         End Sub
 
 
@@ -402,12 +402,12 @@ Namespace DALDATOR.Devices.Forms
         ''' </summary>
         Private Sub _presentation_DeviceCollectionCreated(e As DeviceCollectionCreatedEventArgs)
             Dim obj = CType(PresentedObject, DALDATOR.Devices.Interfaces.IDisposable)
-            PresentedObject = CType(e, DeviceCollectionEventArgs).DeviceCollection
+            PresentedObject = e.DeviceCollection
             If Not obj Is Nothing Then
                 If TypeOf obj Is DeviceCollection Then
                     AddHandler CType(obj, DeviceCollection).Disposed, AddressOf presen_obj_Disposed
                 ElseIf TypeOf obj Is Device Then
-                    AddHandler CType(CType(obj, Device), Py).Disposed, AddressOf presen_obj_Disposed
+                    AddHandler CType(obj, Device).Disposed, AddressOf presen_obj_Disposed
                 End If
                 If Not obj.DisposeAsync Then
                     presen_obj_Disposed(obj, EventArgs.Empty)
@@ -422,7 +422,7 @@ Namespace DALDATOR.Devices.Forms
             If TypeOf sender Is DeviceCollection Then
                 RemoveHandler CType(sender, DeviceCollection).Disposed, AddressOf presen_obj_Disposed
             ElseIf TypeOf sender Is Device Then
-                RemoveHandler CType(CType(sender, Device), Py).Disposed, AddressOf presen_obj_Disposed
+                RemoveHandler CType(sender, Device).Disposed, AddressOf presen_obj_Disposed
             End If
 
             DirectCast(sender, DALDATOR.Devices.Interfaces.IDisposable).Dispose()

@@ -390,7 +390,7 @@ Namespace DALDATOR.Devices.Forms
                         Else
                             ' During connecting, parameter nodes appear one by one as each
                             ' supported parameter is reported.
-                            Me.AddParameterNode(CType(cpe.SupportedParameterData, ParameterHeader))
+                            Me.AddParameterNode(cpe.SupportedParameterData)
                         End If
                 End Select
                 Exit Sub
@@ -428,7 +428,7 @@ Namespace DALDATOR.Devices.Forms
                 If node IsNot Nothing Then
                     ' The check mark mirrors SelectedNumber > 0. The node must be a TreeNode, or
                     ' the cast throws.
-                    CType(node, System.Windows.Forms.TreeNode).Checked = (CType(e2.ParameterData, ParameterHeader).SelectedNumber > 0)
+                    CType(node, System.Windows.Forms.TreeNode).Checked = (e2.ParameterData.SelectedNumber > 0)
                 End If
                 Exit Sub
 

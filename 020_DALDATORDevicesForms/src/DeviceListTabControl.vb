@@ -61,11 +61,11 @@ Shared __ctrcounter As Integer = 0
     Protected Overridable Sub _presentation_FileStreamLoading(ByVal e As FileStreamLoadingEventArgs)
       ' The key is the runtime type name plus "_selectedindex" and must match the one written when
       ' saving. Text that is not a whole number makes the conversion throw.
-      Me.SelectedIndex = CType(DirectCast(e, FileStreamLoadEventArgs).Load(String.Format("{0}_selectedindex", Me.GetType.Name), CStr(Me.SelectedIndex)), Integer)
+      Me.SelectedIndex = CType(e.Load(String.Format("{0}_selectedindex", Me.GetType.Name), CStr(Me.SelectedIndex)), Integer)
     End Sub
     Protected Overridable Sub _presentation_FileStreamSaving(ByVal e As FileStreamSavingEventArgs)
       ' Stored as text; keep this key in step with the loading handler.
-      DirectCast(e, FileStreamSaveEventArgs).Save(String.Format("{0}_selectedindex", Me.GetType.Name), CStr(Me.SelectedIndex))
+      e.Save(String.Format("{0}_selectedindex", Me.GetType.Name), CStr(Me.SelectedIndex))
     End Sub
     Protected Overridable Sub _presentation_SourceObjectRaisingEvent(ByVal e As DALDATOR.Devices.RaiseEventArgs) Handles _presentation.SourceObjectRaisingEvent
       If Me.InvokeRequired Then

@@ -156,7 +156,7 @@ Partial Public Class DeviceListTreeView
     ''' ByRef arguments: the new node into _newnode, permission into _canaddparameter.
     ''' </summary>
     Private Sub _presentation_Required_NewPortNodeRequired(ByVal e As SourceObjectEventArgs) Handles _presentation.Required_NewPortNodeRequired
-        _presentation._newnode = Me.CreateTreeNodeEx(Me._selectednodes, CType(e.SourceObject.ToDevice, Py).Settings.PortName)
+        _presentation._newnode = Me.CreateTreeNodeEx(Me._selectednodes, e.SourceObject.ToDevice.Settings.PortName)
     End Sub
 
     Protected Overridable Sub _presentation_SourceObjectRaisingEvent(ByVal e As RaiseEventArgs) Handles _presentation.SourceObjectRaisingEvent
@@ -803,7 +803,7 @@ Partial Public Class DeviceListTreeView
         ''' other nodes on the same device are ignored.
         ''' </summary>
         Private Sub _pahd_py_ReadParameterCompleted(ByVal sender As Object, ByVal e As ReadParameterCompletedEventArgs) Handles _pahd_py.ReadParameterCompleted
-            If _padt Is Nothing = False AndAlso e.ParameterSupported AndAlso e.ParameterName = CType(_padt, ParameterHeader).ShortName AndAlso e.ParameterProperty = DALDATOR.API.Parameter.Parameter.ParameterProperty.Value AndAlso e.SourceObject Is Me._pahd_py AndAlso e.ParameterReadValueMasked = e.ParameterData.Masked AndAlso Not e.ParameterHeader.Measurable Then
+            If _padt Is Nothing = False AndAlso e.ParameterSupported AndAlso e.ParameterName = _padt.ShortName AndAlso e.ParameterProperty = DALDATOR.API.Parameter.Parameter.ParameterProperty.Value AndAlso e.SourceObject Is Me._pahd_py AndAlso e.ParameterReadValueMasked = e.ParameterData.Masked AndAlso Not e.ParameterHeader.Measurable Then
                 ' Once a value is shown, a re-read that returns the same string is dropped without
                 ' redrawing. _lastreadvalue changes only on this path.
                 If Not Me.ReadParameterValueRequired Then
@@ -1225,15 +1225,15 @@ Partial Public Class DeviceListTreeView
         Public ReadOnly Property PortSettings() As DALDATOR.Devices.Settings Implements IDeviceListToolElement.PortSettings
             Get
                 If Me.IsDeviceNode Then
-                    Return CType(Me.SourceObject.ToDevice, Py).Settings
+                    Return Me.SourceObject.ToDevice.Settings
                 ElseIf Me.IsSensorNode Then
-                    Return CType(Me.SourceObject.ToSensor.Device, Py).Settings
+                    Return Me.SourceObject.ToSensor.Device.Settings
                 ElseIf Me.IsParameterNode AndAlso Me.ParameterHeader.SourceObject Is Nothing Then
                     Return Nothing
                 ElseIf Me.IsParameterNode AndAlso Me.ParameterHeader.SourceObject.IsDevice Then
-                    Return CType(Me.ParameterHeader.SourceObject.ToDevice, Py).Settings
+                    Return Me.ParameterHeader.SourceObject.ToDevice.Settings
                 ElseIf Me.IsParameterNode AndAlso Me.ParameterHeader.SourceObject.IsSensor Then
-                    Return CType(Me.ParameterHeader.SourceObject.ToSensor.Device, Py).Settings
+                    Return Me.ParameterHeader.SourceObject.ToSensor.Device.Settings
                 ElseIf Me.IsPortNode Then
                     Return CType(Me._obj, DALDATOR.Devices.Settings)
                 Else

@@ -67,12 +67,12 @@ Public Class DeviceParameterDisplaysWithMenu
     Friend WithEvents _presentation As DevicePresentation
     Overridable Property PresentedObject As Object Implements IDevicePresentationTool.PresentedObject
         Get
-            If Not (_disps Is Nothing) Then Return CType(_disps, DeviceContainerDAQ).PresentedObject Else Return Nothing
+            If Not (_disps Is Nothing) Then Return _disps.PresentedObject Else Return Nothing
         End Get
 
 
         Set(value As Object)
-            If Not (_disps Is Nothing) Then CType(_disps, DeviceContainerDAQ).PresentedObject = value
+            If Not (_disps Is Nothing) Then _disps.PresentedObject = value
         End Set
     End Property
 
@@ -141,14 +141,14 @@ Public Class DeviceParameterDisplaysWithMenu
 
     Public Overridable ReadOnly Property PresentedParameters As ParameterHeader()
         Get
-            If _disps Is Nothing Then Return Nothing Else Return CType(_disps, DeviceContainerDAQ).PresentedParameters
+            If _disps Is Nothing Then Return Nothing Else Return _disps.PresentedParameters
 
         End Get
     End Property
 
     Overridable ReadOnly Property CanPresentParameters As Boolean
         Get
-            If _disps Is Nothing Then Return False Else Return CType(_disps, DeviceContainerDAQ).CanPresentParameters
+            If _disps Is Nothing Then Return False Else Return _disps.CanPresentParameters
         End Get
     End Property
     Overridable Property InsertControlMode As DeviceContainerHostInsertControlMode

@@ -1580,7 +1580,7 @@ Public Class DevicePresentation
         ElseIf DeviceCollection IsNot Nothing Then
             DeviceCollection.SelectParameters(padt_array)
         ElseIf PresentedDevice IsNot Nothing Then
-            CType(PresentedDevice, Py).SelectParameters(padt_array)
+            PresentedDevice.SelectParameters(padt_array)
         End If
     End Sub
     Public Overridable Sub Helper_DeselectParameters(padt_array() As ParameterData)
@@ -1589,7 +1589,7 @@ Public Class DevicePresentation
         ElseIf DeviceCollection IsNot Nothing Then
             DeviceCollection.DeselectParameters(padt_array)
         ElseIf PresentedDevice IsNot Nothing Then
-            CType(PresentedDevice, Py).DeselectParameters(padt_array)
+            PresentedDevice.DeselectParameters(padt_array)
         End If
     End Sub
     Public Overridable ReadOnly Property SelectParametersRunning As Boolean
@@ -1599,7 +1599,7 @@ Public Class DevicePresentation
             ElseIf DeviceCollection IsNot Nothing Then
                 Return DeviceCollection.SelectParametersRunning
             ElseIf PresentedDevice IsNot Nothing Then
-                Return CType(PresentedDevice, Py).SelectParametersRunning
+                Return PresentedDevice.SelectParametersRunning
             Else
             End If
             Return False
@@ -1612,7 +1612,7 @@ Public Class DevicePresentation
             ElseIf DeviceCollection IsNot Nothing Then
                 Return DeviceCollection.DeselectParametersRunning
             ElseIf PresentedDevice IsNot Nothing Then
-                Return CType(PresentedDevice, Py).DeselectParametersRunning
+                Return PresentedDevice.DeselectParametersRunning
             Else
             End If
             Return False
