@@ -387,7 +387,7 @@ Partial Public Class DeviceCollection : Inherits PyCollection(Of Device) : Imple
 
     Public Overloads ReadOnly Property TotalSensorCount(Optional ByVal bincludemaster As Boolean = True) As Integer
         Get
-            Dim tmp As Integer = 0
+            Dim count As Integer = 0
             If Not Me.Devices Is Nothing Then
                 Dim device As Device
                 For Each device In Me.Devices
@@ -397,13 +397,13 @@ Partial Public Class DeviceCollection : Inherits PyCollection(Of Device) : Imple
                         ' connected sensors plus a disconnected one give 6 with the master
                         ' included, 4 without.
                         If device.IsConnected Then
-                            If bincludemaster Then tmp += 1
+                            If bincludemaster Then count += 1
                             If Not device.Sensors Is Nothing Then
                                 Dim sensor As Sensor
                                 For Each sensor In device.Sensors
                                     If Not sensor Is Nothing Then
                                         If sensor.IsConnected Then
-                                            tmp += 1
+                                            count += 1
                                         End If
                                     End If
                                 Next
@@ -412,7 +412,7 @@ Partial Public Class DeviceCollection : Inherits PyCollection(Of Device) : Imple
                     End If
                 Next
             End If
-            Return tmp
+            Return count
         End Get
     End Property
 
