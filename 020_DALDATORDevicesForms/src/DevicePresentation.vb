@@ -1752,16 +1752,16 @@ Public Class DevicePresentation
     ''' as go-ahead. An answer of "False" hides the parent and returns False.
     ''' </summary>
     Public Function SetParentVisibleByIsVisibleEvent(ByVal e As EventArgs) As Boolean
-        Dim val1 As String = Nothing
+        Dim answer As String = Nothing
         If Me.DesignMode Then
-            val1 = True
+            answer = True
         Else
-            RaiseEvent SetVisible(val1, e)
+            RaiseEvent SetVisible(answer, e)
         End If
-        Dim val2 As Boolean
-        If val1 IsNot Nothing AndAlso Boolean.TryParse(val1, val2) Then
-            SetParentVisible(val2)
-            Return val2
+        Dim visible As Boolean
+        If answer IsNot Nothing AndAlso Boolean.TryParse(answer, visible) Then
+            SetParentVisible(visible)
+            Return visible
         Else
             Return True
         End If
