@@ -183,13 +183,13 @@ Public Class PortBusyImage
         Select Case e.EventName
             Case EventName.PortBlocked
                 _e = e.e
-                _bl = True
+                _portblocked = True
             Case EventName.PortReleased
-                _bl = False
+                _portblocked = False
         End Select
     End Sub
     Private _e As PortDataEventArgs
-    Private _bl As Boolean
+    Private _portblocked As Boolean
     Protected Overrides Sub Dispose(disposing As Boolean)
         ' Stop the timer first so no tick can refresh a control being disposed.
         If _timer IsNot Nothing Then
@@ -201,9 +201,9 @@ Public Class PortBusyImage
         ' The busy flag is kept here as text and compared with the current flag on every tick.
         ' Refresh runs only when the flag has changed since the last repaint, so a steady state
         ' causes no repainting.
-        Static oldbl As String = False.ToString
-        If oldbl <> _bl Then
-            oldbl = _bl.ToString
+        Static oldportblocked As String = False.ToString
+        If oldportblocked <> _portblocked Then
+            oldportblocked = _portblocked.ToString
             Me.Refresh()
         End If
     End Sub
@@ -239,7 +239,7 @@ Public Class PortBusyImage
                     Next
 
                     'Jestli nedošlo k odpojení zařízení požádám o vykreslení na vnitřní zobrazovací objekt
-                    DrawPortBusy(pe, e, portbusy, _bl AndAlso devport = e.PortData.PortName, _
+                    DrawPortBusy(pe, e, portbusy, _portblocked AndAlso devport = e.PortData.PortName, _
                                  New Drawing.Rectangle(0, r * _on.Height + 0, _on.Width, _on.Height))
                     r += 1
                 Next
