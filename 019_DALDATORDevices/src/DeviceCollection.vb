@@ -90,7 +90,7 @@ Partial Public Class DeviceCollection
     ''' lock before the work item is queued, so a second call made before the worker starts
     ''' still sees it and throws instead of queuing a parallel discovery.
     ''' </summary>
-    Public Overridable Sub DiscoverAsync(Optional keepportsopened As Boolean = False, Optional ByVal autoselectsourceobject As Boolean = False, Optional ByVal autoselectparameter As Boolean = False, Optional bconnect As Boolean = True, Optional ByVal devmax As Integer = 32, Optional discport As String = "", Optional porttype As API.Port.Port.PORT_TYPE = Nothing, Optional brefreshSensorCount As Integer = 1, Optional b7BITS As Boolean = False, Optional discAdr As String = "99", Optional discbaud As Integer = -1)
+    Public Overridable Sub DiscoverAsync(Optional keepportsopened As Boolean = False, Optional ByVal autoselectsourceobject As Boolean = False, Optional ByVal autoselectparameter As Boolean = False, Optional bconnect As Boolean = True, Optional ByVal devmax As Integer = API.Cons.Cons.DISC_DEVMAX, Optional discport As String = "", Optional porttype As API.Port.Port.PORT_TYPE = Nothing, Optional brefreshSensorCount As Integer = 1, Optional b7BITS As Boolean = False, Optional discAdr As String = API.Cons.Cons.DISC_ADR_BROADCAST_STR, Optional discbaud As Integer = API.Cons.Cons.DISC_BAUD_ALL)
         SyncLock Me
 
             If DiscoverRunning OrElse _discoverpending Then
@@ -131,8 +131,8 @@ Partial Public Class DeviceCollection
     ''' <param name="autoselectsourceobject">True to select the first found source object.</param>
     ''' <param name="autoselectparameter">True to select the parameter names map of the source up to the selected parameter.</param>
     Public Overridable Function Discover(Optional ByVal keepportsopened As Boolean = False, Optional ByVal autoselectsourceobject As Boolean = False, Optional ByVal autoselectparameter As Boolean = False, Optional ByVal bconnect As Boolean = True,
-                                         Optional ByVal devmax As Integer = 32, Optional ByVal discport As String = "", Optional ByVal porttype As API.Port.Port.PORT_TYPE = Nothing, Optional brefreshSensorCount As Integer = 1,
-                                         Optional b7BITS As Boolean = False, Optional ByVal discAdr As String = "99", Optional discbaud As Integer = -1) As Device()
+                                         Optional ByVal devmax As Integer = API.Cons.Cons.DISC_DEVMAX, Optional ByVal discport As String = "", Optional ByVal porttype As API.Port.Port.PORT_TYPE = Nothing, Optional brefreshSensorCount As Integer = 1,
+                                         Optional b7BITS As Boolean = False, Optional ByVal discAdr As String = API.Cons.Cons.DISC_ADR_BROADCAST_STR, Optional discbaud As Integer = API.Cons.Cons.DISC_BAUD_ALL) As Device()
 
         ' The caller's connect choice applies only for this run. The previous value is saved
         ' here and put back after the static Discover returns.

@@ -297,7 +297,7 @@ Public MustInherit Class DeviceProgressBar
                     ' Settings still at 32, "", -1 and "99" are left out, and only differing ones
                     ' are listed. For example, DiscDevMax = 16 and DiscBaud = 9600 give " (max=16,
                     ' baud=9600)".
-                    If .DiscoverSettings.DiscDevMax <> 32 Then
+                    If .DiscoverSettings.DiscDevMax <> API.Cons.Cons.DISC_DEVMAX Then
                         If Not String.IsNullOrEmpty(s2) Then
                             s2 += ", "
                         End If
@@ -309,13 +309,13 @@ Public MustInherit Class DeviceProgressBar
                         End If
                         s2 += String.Format("port={0}", .DiscoverSettings.DiscPort)
                     End If
-                    If .DiscoverSettings.DiscBaud <> -1 Then
+                    If .DiscoverSettings.DiscBaud <> API.Cons.Cons.DISC_BAUD_ALL Then
                         If Not String.IsNullOrEmpty(s2) Then
                             s2 += ", "
                         End If
                         s2 += String.Format("baud={0}", .DiscoverSettings.DiscBaud)
                     End If
-                    If .DiscoverSettings.DiscAdr <> "99" Then
+                    If .DiscoverSettings.DiscAdr <> API.Cons.Cons.DISC_ADR_BROADCAST_STR Then
                         If Not String.IsNullOrEmpty(s2) Then
                             s2 += ", "
                         End If

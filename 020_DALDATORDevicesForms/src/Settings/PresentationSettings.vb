@@ -28,13 +28,13 @@ Namespace DALDATOR.Devices.Forms.Settings
     Private _bkeepportopened As Boolean
     Private _bautoselectsourceobject As Boolean
     Private _bautoselectparameter As Boolean
-    Private _discdevmax As Integer = 32
+    Private _discdevmax As Integer = API.Cons.Cons.DISC_DEVMAX
     Private _discport As String
     Private _discporttype As API.Port.Port.PORT_TYPE
     Private _brefreshsensorcount As Boolean = True
     Private _b7bits As Boolean
-    Private _discadr As String = "99"
-    Private _discbaud As Integer = -1
+    Private _discadr As String = API.Cons.Cons.DISC_ADR_BROADCAST_STR
+    Private _discbaud As Integer = API.Cons.Cons.DISC_BAUD_ALL
     Private _bmenustripvisible As Boolean = True
     Private _parentactivitateproperty As DevicePresentationParentActivateProperty
     Private _name As String
