@@ -615,8 +615,8 @@ Namespace DALDATOR.Devices.Forms.Settings
       MyBase.New(presentedparameter, presentedparameterproperty, daq, masked, showpresentedinfo)
       ' Both hysteresis values start at 1 while the hot and cold values stay 0. Because 1 differs
       ' from the field default 0, both setters raise a change event during construction.
-      ThresholdUserHotHyst = 1
-      ThresholdUserCldHyst = 1
+      ThresholdUserHotHyst = DefaultThresholdHysteresis
+      ThresholdUserCldHyst = DefaultThresholdHysteresis
     End Sub
 
 
