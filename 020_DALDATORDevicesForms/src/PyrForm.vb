@@ -17,8 +17,8 @@ Public Class DevicePyrForm
   Implements Interfaces.IDeviceDesignModeProperty
 
   Friend _rect As Rectangle
-  Private Shared l As Point
-  Private Shared s As Size
+  Private Shared _lastlocation As Point
+  Private Shared _lastsize As Size
   Private _autoresetevent As AutoResetEvent
   Private _bcancel As Boolean
   Sub New()
@@ -136,9 +136,9 @@ Public Class DevicePyrForm
   End Sub
 
   Overloads Sub ShowDialog(ByVal presenobj As Object, ByRef bexpandthelist As Boolean, ByRef bdontshowmsgboxagain As Boolean, ByVal font As Font, Optional ByVal autoresetevent As AutoResetEvent = Nothing)
-    ' l and s are Shared and passed ByRef, so the last position and size are kept for every dialog
-    ' opened through this overload.
-    ShowDialog(l, s, presenobj, bexpandthelist, bdontshowmsgboxagain, font, autoresetevent)
+    ' _lastlocation and _lastsize are Shared and passed ByRef, so the last position and size are
+    ' kept for every dialog opened through this overload.
+    ShowDialog(_lastlocation, _lastsize, presenobj, bexpandthelist, bdontshowmsgboxagain, font, autoresetevent)
   End Sub
   Overloads Sub ShowDialog(ByRef loc As Point, ByRef size As Size, ByVal presenobj As Object, ByRef bexpandthelist As Boolean, ByRef bdontshowmsgboxagain As Boolean, ByVal font As Font, Optional ByVal autoresetevent As AutoResetEvent = Nothing)
     Me.Font = font
