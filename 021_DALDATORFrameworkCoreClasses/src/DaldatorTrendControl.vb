@@ -151,7 +151,7 @@ Namespace DALDATOR.Framework.Core.Classes
         Public Overrides Function SetSelectedChannelFocused(ByVal value As Boolean) As Boolean
             Dim success As Boolean = MyBase.SetSelectedChannelFocused(value)
 
-            '*** Neu Zeichnen #539 ***
+            '*** Neu Zeichnen ***
             Me._invalidateTotImage = True
 
             Return success
@@ -512,7 +512,7 @@ Namespace DALDATOR.Framework.Core.Classes
 
         '-----------------------------------------------------------------------
 
-        '#121 Threading Safe Refresh
+        'Threading Safe Refresh
         Public Overrides Sub Refresh()
             If Me.IsClosing Then Return
 
