@@ -641,4 +641,27 @@ Public Class DeviceManagerTests
         Return {parent}.Concat(parent.Controls.Cast(Of Control).SelectMany(Function(c) allControls(c)))
     End Function
 
+    ''' <summary>devcon's wrapper with its message boxes recorded instead of shown.</summary>
+    Private Class RecordingDevconWrapper : Inherits ExeDevconWrapper
+        Public ReadOnly Shown As New List(Of MsgBoxStyle)
+        Public Sub New()
+            MyBase.New(Nothing)
+        End Sub
+        Protected Overrides Function ShowMessage(sender As IT, message As String, style As MsgBoxStyle) As DialogResult
+            Shown.Add(style)
+            Return DialogResult.OK
+        End Function
+    End Class
+
+    <Test>
+    Public Sub DevconFailure_ShowsNoErrorBox_WhenTheCallerSuppressesIt()
+        Using devcon As New RecordingDevconWrapper
+            ' devcon's exit code 2: the command failed
+            Dim failed As New ExeResponse("rescan", Nothing, Nothing, 2, DALDATOR.Core.Enums.ExeWrapperType.Devcon)
+
+            Assert.IsFalse(devcon.TryShowMessage(failed, True))
+            CollectionAssert.IsEmpty(devcon.Shown)
+        End Using
+    End Sub
+
 End Class

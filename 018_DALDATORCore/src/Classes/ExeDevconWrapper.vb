@@ -116,7 +116,7 @@ Public Class ExeDevconWrapper
 
     ''' <summary>
     ''' Checks run in order: reboot first, then errors (error text or a positive exit code), then
-    ''' info. suppressCriticalMsgBox suppresses only the information box. Errors are still shown.
+    ''' info. suppressCriticalMsgBox suppresses both the error box and the information box.
     ''' </summary>
     Protected Overrides Function TryShowMessage(sender As IT, sError As String, sInfo As String, response As Structures.ExeResponse, suppressCriticalMsgBox As Boolean) As Boolean
 
@@ -145,7 +145,7 @@ Public Class ExeDevconWrapper
                     sError = String.Format("{0}{1}{2}", sError, vbNewLine, s)
                 End If
             End If
-            If Not String.IsNullOrEmpty(sError) Then
+            If Not String.IsNullOrEmpty(sError) AndAlso Not suppressCriticalMsgBox Then
                 Me.ShowMessage(sender, sError, MsgBoxStyle.Critical)
                 Return True
             End If
