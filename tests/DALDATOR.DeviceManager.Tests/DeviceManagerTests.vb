@@ -664,4 +664,20 @@ Public Class DeviceManagerTests
         End Using
     End Sub
 
+    ''' <summary>
+    ''' A tool that writes more than a pipe holds (seq as the wrapper's tool) ends within the
+    ''' wrapper's time limit, and its whole output comes back.
+    ''' </summary>
+    <Test>
+    Public Sub ToolWritingMoreThanAPipeHolds_EndsAndHandsOnAllItsOutput()
+        Using devcon As New ExeDevconWrapper(Nothing)
+            devcon.StartInfo.FileName = "/usr/bin/seq"
+
+            Dim response = CType(devcon, IExeWrapper).RunCommand("100000", 10000)
+
+            Assert.IsTrue(response.IsSuccess, response.ToString)
+            StringAssert.EndsWith(vbLf & "100000" & vbLf, response.StandardOutputReadToEnd)
+        End Using
+    End Sub
+
 End Class

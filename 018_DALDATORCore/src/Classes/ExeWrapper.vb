@@ -27,6 +27,11 @@ Partial Public MustInherit Class ExeWrapper
 
     Private _isBusy As Boolean
     Private _runCommandIsRunning As Boolean
+    ''' <summary>
+    ''' Standard output and error of the last run, read while it ran; Response hands these on.
+    ''' </summary>
+    Private _standardOutput As IO.StreamReader
+    Private _standardError As IO.StreamReader
 
 #End Region
 
@@ -114,13 +119,13 @@ Partial Public MustInherit Class ExeWrapper
     Protected Sub debugResponses()
         Dim sTemp As String
 
-        sTemp = Me.StandardOutput.ReadToEnd()
+        sTemp = Me._standardOutput.ReadToEnd()
         If Not String.IsNullOrEmpty(sTemp) Then
             Console.WriteLine("OUTPUT::")
             Console.WriteLine(sTemp)
         End If
 
-        sTemp = Me.StandardError.ReadToEnd()
+        sTemp = Me._standardError.ReadToEnd()
         If Not String.IsNullOrEmpty(sTemp) Then
             Console.WriteLine("ERROR::")
             Console.WriteLine(sTemp)
@@ -202,6 +207,9 @@ Partial Public MustInherit Class ExeWrapper
         sw.Start()
         Me.StartInfo.Arguments = argument
         Me.Start()
+        ' Both streams are read while the tool runs, so output larger than a pipe cannot block it.
+        Dim output As Task(Of String) = Me.StandardOutput.ReadToEndAsync()
+        Dim [error] As Task(Of String) = Me.StandardError.ReadToEndAsync()
         Try
             Me._isBusy = True
             ' A positive timeout bounds the wait in milliseconds.
@@ -216,6 +224,8 @@ Partial Public MustInherit Class ExeWrapper
         Finally
             Me._isBusy = False
         End Try
+        Me._standardOutput = New IO.StreamReader(New IO.MemoryStream(System.Text.Encoding.UTF8.GetBytes(output.Result)))
+        Me._standardError = New IO.StreamReader(New IO.MemoryStream(System.Text.Encoding.UTF8.GetBytes([error].Result)))
 
         Dim s As String = argument
         ' Shortens the logged path by replacing the "usb drivers" folder and the current directory
@@ -261,7 +271,7 @@ Partial Public MustInherit Class ExeWrapper
         Get
             ' Every access builds a new ExeResponse from the current arguments, streams, exit code
             ' and wrapper type.
-            Return New DALDATOR.Core.Structures.ExeResponse(Me.StartInfo.Arguments, Me.StandardOutput, Me.StandardError, Me.ExitCode, Me.Type)
+            Return New DALDATOR.Core.Structures.ExeResponse(Me.StartInfo.Arguments, Me._standardOutput, Me._standardError, Me.ExitCode, Me.Type)
         End Get
     End Property
 
