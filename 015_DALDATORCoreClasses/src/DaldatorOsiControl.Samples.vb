@@ -106,10 +106,9 @@ Partial Public Class DaldatorOsiControl : Inherits DaldatorZoomControl
 
     ''' <summary>moves the rangeX to the right side to leave space for last samples</summary>
     Private Sub spreadRangeX()
-        ' walcotts is computed only for the channel at index 0 and is not reset in the loop,
-        ' so every later channel receives the same spread. Example: possibleDiff 5000 and 3990
-        ' ms elapsed give piow 4000 and walcotts 1000, so the spread becomes (0, -1000). With
-        ' 6000 ms elapsed walcotts is negative and becomes 0.
+        ' walcotts is computed for each channel from its own X range and start date. Example:
+        ' possibleDiff 5000 and 3990 ms elapsed give piow 4000 and walcotts 1000, so the spread
+        ' becomes (0, -1000). With 6000 ms elapsed walcotts is negative and becomes 0.
         Dim interruptedChannel_index As Integer = 0
         Dim possibleRangeXTotal As Double
         Dim possibleDiff As Double
@@ -147,6 +146,7 @@ Partial Public Class DaldatorOsiControl : Inherits DaldatorZoomControl
             End If
 
             channel.SetRangeXspread(New RangeF(0, walcotts * -1))
+            interruptedChannel_index += 1
 
         Next
 

@@ -494,8 +494,7 @@ Namespace DALDATOR.Framework.Core.Classes
       Dim rangeMODIF As RangeF
       Dim voltOhneNull As Double
 
-      ' Only OsiChannel(0) computes the spread because imp stays 0, so every channel receives the
-      ' value computed from the first channel.
+      ' Each channel computes its own spread from its own X range and start date.
       For Each e As IOsiChannel In OsiChannels
         '* die sample auf RangeX.Max ausrichten  wie beim Counter
 
@@ -530,6 +529,7 @@ Namespace DALDATOR.Framework.Core.Classes
 
         End If
         e.SetRangeXspread(New RangeF(0 / 1000, -1 * voltOhneNull))
+        imp += 1
       Next
     End Sub
 

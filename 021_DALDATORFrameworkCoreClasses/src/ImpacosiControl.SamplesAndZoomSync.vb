@@ -358,6 +358,7 @@ Namespace DALDATOR.Framework.Core.Classes
         End If
         spreadWidth = If(spreadWidth > 0, spreadWidth, 0)
         DirectCast(oC, ICarSystem).SetRangeXspread(New RangeF(0, -1 * spreadWidth))
+        i += 1
       Next
     End Sub
 

@@ -519,6 +519,23 @@ Public Class FrameworkTests
         End Using
     End Sub
 
+    ''' <summary>With the X ranges not synchronized, a spread sample fits each channel's spread to its own X range.</summary>
+    <Test>
+    Public Sub ImpacosiControl_SpreadsEachChannelOverItsOwnXrange()
+        Dim ranges As DALDATOR.Core.Structures.RangeF() = {New DALDATOR.Core.Structures.RangeF(0, 100), New DALDATOR.Core.Structures.RangeF(0, 100)}
+        Using c As New DALDATOR.Framework.Core.Classes.ImpacosiControl() With {.Size = New Drawing.Size(300, 200)}
+            Using data As New DALDATOR.Core.Classes.OsiOnlineData(2, 1000, ranges)
+                c.Open(data)
+                c.SetRangeXsynchronized(False)
+                Dim second As DALDATOR.Core.INTERFACEs.ICarSystem = DirectCast(c.OsiChannel(1), DALDATOR.Core.INTERFACEs.ICarSystem)
+                second.SetRangeX(New DALDATOR.Core.Structures.RangeF(0, 60000))
+                c.SpreadSample(0, Date.Now, 42)
+                ' The spread takes back all of the range that has not yet elapsed since the channel's start.
+                Assert.Less(second.RangeX.Max, 1000)
+            End Using
+        End Using
+    End Sub
+
     ''' <summary>Each pixel takes three bytes (B, G, R), so the offsets step by three in both row orders.</summary>
     <Test>
     Public Sub BitmapPixelIndArray_StepsThreeBytesPerPixelInBothRowOrders()
