@@ -543,7 +543,7 @@ Namespace DALDATOR.Framework.Core.Classes
                         If _osiChannelCollection_left Is Nothing Then Throw New ExParamNotSupportedException(GetType(OsiChannelUniqueCollection).Name)
                         Return _osiChannelCollection_left
                     Case Else
-                        Return OsiChannels
+                        Return _osiChannelCollection
                 End Select
             End Get
         End Property
