@@ -27,9 +27,11 @@ Public Class OsiChannelAllCollection
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         If IsDisposed Then Return
         ' Setting the WithEvents fields to Nothing unhooks the handlers, so the chart no
-        ' longer rebuilds a disposed collection.
+        ' longer rebuilds a disposed collection. The list is then emptied, so the base disposes
+        ' none of the chart's channels and shared-scaling channels listed here.
         _OsiControl_ctrl = Nothing
         _OsiChannels = Nothing
+        Clear()
         MyBase.Dispose(disposing)
     End Sub
 

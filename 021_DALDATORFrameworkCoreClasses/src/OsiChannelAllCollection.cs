@@ -56,10 +56,11 @@ namespace DALDATOR.Framework.Core.Classes
             if (this.IsDisposed)
                 return;
 
-            // Handlers are detached before the base disposes the channels, so removing their
-            // controls cannot trigger a rebuild on a half-disposed list.
+            // Handlers are detached and the list emptied before the base disposal, so no rebuild
+            // runs and the base disposes none of the channels the control owns.
             this._OsiControl_ctrl = null;
             this._OsiChannels = null;
+            this.Clear();
             base.Dispose(disposing);
         }
 

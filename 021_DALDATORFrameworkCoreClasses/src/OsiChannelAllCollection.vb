@@ -31,6 +31,8 @@ Namespace DALDATOR.Framework.Core.Classes
 
             Me._OsiControl_ctrl = Nothing
             Me._OsiChannels = Nothing
+            ' Emptied first, so the base disposes none of the channels the control owns.
+            Me.Clear()
 
             MyBase.Dispose(disposing)
         End Sub

@@ -33,6 +33,8 @@ Namespace DALDATOR.Framework.Core.Classes
             ' Setting WithEvents fields to Nothing detaches their event handlers.
             Me._OsiControl_ctrl = Nothing
             Me._OsiChannels = Nothing
+            ' Emptied first, so the base disposes none of the channels the control owns.
+            Me.Clear()
 
             MyBase.Dispose(disposing)
 

@@ -536,6 +536,22 @@ Public Class FrameworkTests
         End Using
     End Sub
 
+    ''' <summary>Disposing the all-channels list lets go of its entries: the channels and shared scales it lists stay with the control.</summary>
+    <Test>
+    Public Sub ImpacosiControl_DisposingItsAllChannelsListLeavesTheChannelsAlive()
+        Dim ranges As DALDATOR.Core.Structures.RangeF() = {New DALDATOR.Core.Structures.RangeF(0, 100), New DALDATOR.Core.Structures.RangeF(0, 100)}
+        Using c As New DALDATOR.Framework.Core.Classes.ImpacosiControl() With {.Size = New Drawing.Size(300, 200)}
+            Using data As New DALDATOR.Core.Classes.OsiOnlineData(2, 1000, ranges)
+                c.Open(data)
+                Dim first As Windows.Forms.Control = DirectCast(c.OsiChannel(0), Windows.Forms.Control)
+                c.AllOsiChannels.Dispose()
+                Assert.IsFalse(first.IsDisposed)
+                Assert.IsFalse(DirectCast(c.SameScalingChannel(DALDATOR.Core.Enums.UniqueState.All), Windows.Forms.Control).IsDisposed)
+                Assert.AreEqual(2, c.OsiChannelCount)
+            End Using
+        End Using
+    End Sub
+
     ''' <summary>Each pixel takes three bytes (B, G, R), so the offsets step by three in both row orders.</summary>
     <Test>
     Public Sub BitmapPixelIndArray_StepsThreeBytesPerPixelInBothRowOrders()
