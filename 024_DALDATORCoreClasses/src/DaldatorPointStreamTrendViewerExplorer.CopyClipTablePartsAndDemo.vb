@@ -149,9 +149,9 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
                 Next
                 listOfRow_cc.Add(_rowCC)
                 '-------------
-                If TypeOf _dgvr.Tag Is IOsiChannel Then
-                    listOfOsiChannel.Add(CType(_dgvr.Tag, IOsiChannel))
-                End If
+                ' One entry per data row, Nothing for a row whose tag is not a channel, so the
+                ' entries stay aligned with listOfRow_cc.
+                listOfOsiChannel.Add(TryCast(_dgvr.Tag, IOsiChannel))
                 '------------
                 If TypeOf _dgvr.Tag Is IOsiChannel Then
                     Dim _idxChl As Integer = SelectedViewer.OsiChannels(UniqueState.unique).IndexOf(CType(_dgvr.Tag, IOsiChannel))
@@ -218,7 +218,7 @@ Partial Public Class DaldatorPointStreamTrendViewerExplorer
         Dim cellsBoundArray_cc As Rectangle() = calCellsBounds(imageBounds, widestText2draw.ToArray, listOfSpecialColumnNames.ToArray)
         For _lineNr_cc As Integer = 0 To listOfRow_cc.Count - 1
             Dim textPen As Pen = Pens.Black
-            If _lineNr_cc > 0 Then
+            If _lineNr_cc > 0 AndAlso listOfOsiChannel(_lineNr_cc - 1) IsNot Nothing Then
                 textPen = listOfOsiChannel(_lineNr_cc - 1).Pen
             End If
             printLine(g, imageBounds, _lineNr_cc, textPen, listOfRow_cc(_lineNr_cc).ToArray, cellsBoundArray_cc, listOfSpecialColumnNames.ToArray, listOfSymbol.ToArray, symbolArray(0))

@@ -591,6 +591,20 @@ Public Class ViewerTests
     End Sub
 
     <Test>
+    Public Sub ViewerDialog_CopyClipOfASortedTableWithItsNewRowDrawsEveryRow()
+        Using dialog As DaldatorPointStreamTrendViewerDialog = OpenInViewerDialog(WriteDataLog(), New Runtime.CompilerServices.StrongBox(Of Integer))
+            ' The table's new row has no channel; sorted, the dialog hands the table's rows to the copy.
+            Dim table = DirectCast(dialog.DataGridView, DataGridView)
+            table.AllowUserToAddRows = True
+            table.Sort(table.Columns("ChannelName"), ComponentModel.ListSortDirection.Ascending)
+            PumpUntil(Function() True)
+            Using image As Bitmap = dialog.Explorer.CopyClip(727, 1069, Nothing, "", PointStreamTrendCopyClipTarget.Table)
+                Assert.AreEqual(New Size(727, 1069), image.Size)
+            End Using
+        End Using
+    End Sub
+
+    <Test>
     Public Sub ExplorerEx_DemoOfAnI12FileReplaysItAsLiveData()
         Dim explorer As New ExplorerEx
         Using form As Form = ShowOffScreen(explorer)
