@@ -20,6 +20,11 @@ Public Class DaldatorPointStreamTrendViewerOffline
     ''' </summary>
     ''' <remarks></remarks>
     Protected _loadFileRequired As Boolean
+    ''' <summary>
+    ''' Set by SaveRamToFileAsync: the next SaveRamToFile is the queued save, which takes over the
+    ''' mark set for it in _loadFileRequired.
+    ''' </summary>
+    Private _saveRamToFileAsyncRequired As Boolean
 
     Private _refreshInterval As Integer
 
@@ -991,15 +996,22 @@ Public Class DaldatorPointStreamTrendViewerOffline
     End Property
 
     ''' <summary>
-    ''' Marks the control as loading before the base class starts the asynchronous save.
+    ''' Marks the control as loading before the base class starts the asynchronous save. The save
+    ''' takes the mark over when it starts.
     ''' </summary>
     Public Overrides Sub SaveRamToFileAsync(ByVal fullFilename As String)
         Me._loadFileRequired = True
+        Me._saveRamToFileAsyncRequired = True
         MyBase.SaveRamToFileAsync(fullFilename)
     End Sub
 
     Public Overrides Function SaveRamToFile(ByVal fullFilename As String) As Boolean
         Dim succeed As Boolean = False
+        ' The queued save's own mark neither refuses it nor stays set after it.
+        If Me._saveRamToFileAsyncRequired Then
+            Me._saveRamToFileAsyncRequired = False
+            Me._loadFileRequired = False
+        End If
         Try
 
             '!raise events

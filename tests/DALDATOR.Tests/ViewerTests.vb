@@ -103,6 +103,20 @@ Public Class ViewerTests
     End Sub
 
     <Test>
+    Public Sub OfflineViewer_AnAsynchronousRamSaveSucceedsAndLeavesTheViewerIdle()
+        Using viewer As New DaldatorPointStreamTrendViewerOffline
+            viewer.LoadFileAsync(WriteDataLog())
+            PumpUntil(Function() viewer.IsOpen AndAlso Not viewer.IsLoading)
+            Dim saved As Boolean? = Nothing
+            AddHandler viewer._SaveEnd, Sub(s, e) saved = e.SaveSuccess
+            viewer.SaveRamToFileAsync(TempFile(".dl.txt"))
+            PumpUntil(Function() saved.HasValue)
+            Assert.AreEqual(True, saved)
+            Assert.IsFalse(viewer.IsLoading)
+        End Using
+    End Sub
+
+    <Test>
     Public Sub DataLog_WrittenFileReadsBackHeaderAndSamples()
         Dim f As String = WriteDataLog()
         Using dl As New DataLogger
