@@ -253,6 +253,15 @@ Public Class CoreTests
         End Using
     End Sub
 
+    <Test>
+    Public Sub SwitchContacts_ACollectionIsBuiltFromATypedListOfContacts()
+        Dim list As New List(Of DALDATORSwitchContact) From {New DALDATORSwitchContact("cold", 0, Color.Blue), New DALDATORSwitchContact("hot", 20, Color.Red)}
+        Using contacts As New DALDATORSwitchContactCollection(list)
+            Assert.AreEqual(2, contacts.Count)
+            Assert.AreEqual("hot", contacts.Find(25).Name)
+        End Using
+    End Sub
+
 #End Region
 
 #Region "Device protocol"

@@ -260,7 +260,7 @@ Namespace Classes
         End Sub
 
         Public Sub New(ByVal vCollection As ICollection(Of DALDATORSwitchContact))
-            MyBase.New(DirectCast(vCollection, ICollection(Of Object)), DirectCast(GetType(DALDATORSwitchContactCollection), IBaseClassEx))
+            MyBase.New(New List(Of Object)(vCollection))
         End Sub
 
 #End Region

@@ -175,7 +175,7 @@ Namespace Classes
         End Sub
         'This is a copy Constructor and not a costructor for Classes that inherith from this.
         Public Sub New(ByVal vCollection As System.Collections.Generic.ICollection(Of DALDATORSwitchContact))
-            MyBase.New(vCollection, GetType(DALDATORSwitchContactCollection))
+            MyBase.New(New List(Of Object)(vCollection))
         End Sub
 
         Public Overrides Sub Dispose()

@@ -15,7 +15,7 @@ Namespace Classes
         End Sub
 
         Public Sub New(ByVal vCollection As ICollection(Of DALDATORSwitchContact))
-            MyBase.New(vCollection, GetType(DALDATORSwitchContactCollection))
+            MyBase.New(New List(Of Object)(vCollection))
         End Sub
 
         ''' <summary>

@@ -27,7 +27,7 @@ Namespace Classes
         ''' constructor instead.
         ''' </summary>
         Public Sub New(vCollection As ICollection(Of DALDATORSwitchContact))
-            MyBase.New(vCollection, GetType(DALDATORSwitchContactCollection))
+            MyBase.New(New List(Of Object)(vCollection))
         End Sub
 #Region "- Methods -"
 
