@@ -113,6 +113,12 @@ Public Class CoreTests
     End Sub
 
     <Test>
+    Public Sub Temperature_AFractionalReadingIsRoundedLikeItsFlag()
+        Assert.AreEqual(812, Temperature.GetTemperature("812.4"))
+        Assert.AreEqual(900, Temperature.GetTemperature("899.6", New Range(600, 1400)))
+    End Sub
+
+    <Test>
     Public Sub Temperature_RangeGivesOverLowAndBadRange()
         Dim range As New Range(600, 1400)
         Assert.AreEqual(TemperatureFlag.OVER, Temperature.GetTemperatureFlag("1500", range))

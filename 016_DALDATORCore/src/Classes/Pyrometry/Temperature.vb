@@ -139,8 +139,8 @@ Public Class Temperature
   End Function
 
   ''' <summary>
-  ''' Flag codes return the enum's underlying value. Other text must be a whole number, because
-  ''' Integer.Parse rejects "25.3" with a FormatException even though IsNumeric accepted it.
+  ''' Flag codes return the enum's underlying value. Other text is rounded as the flag lookup
+  ''' rounds it, so "25.3" gives 25.
   ''' </summary>
   Public Shared Function GetTemperature(value As String, range As Structures.Range) As Integer
     Dim flag As TemperatureFlag = GetTemperatureFlag(value, range)
@@ -156,7 +156,7 @@ Public Class Temperature
            TemperatureFlag.WAIT2
         Return flag
       Case Else
-        Return Integer.Parse(value)
+        Return CInt(value)
     End Select
   End Function
 
@@ -177,7 +177,7 @@ Public Class Temperature
            TemperatureFlag.WAIT2
         Return flag
       Case Else
-        Return Integer.Parse(value)
+        Return CInt(value)
     End Select
   End Function
 

@@ -144,9 +144,8 @@ Namespace Classes.Pyrometry
                     Return CInt(flag)
             End Select
 
-            ' The value must be an integer string here. Integer.Parse rejects a fraction such as
-            ' "12.5", even though IsNumeric and CInt accept it.
-            Return Integer.Parse(value)
+            ' A fraction such as "12.7" is rounded as the flag lookup rounds it, giving 13.
+            Return CInt(value)
         End Function
         Public Shared Function GetTemperature(ByVal value As String) As Integer
 
@@ -165,7 +164,7 @@ Namespace Classes.Pyrometry
                     Return CInt(flag)
             End Select
 
-            Return Integer.Parse(value)
+            Return CInt(value)
         End Function
         Public Shared Function GetTemperatureFlag(value As String) As TemperatureFlag
             ' With the range ignored, only the fixed code values are reported. Out-of-range
