@@ -629,6 +629,16 @@ Public Class CoreTests
         End Using
     End Sub
 
+    <Test>
+    Public Sub TextBoxInput_AcceptButtonIsEnabledOnlyWhileAnEditIsPending()
+        Using box As New TextBoxInput(), ok As New TextBoxInputAcceptButton()
+            box.SetAcceptButton(ok)
+            Assert.IsFalse(ok.Enabled)
+            DirectCast(box, TextBox).Text = "20"
+            Assert.IsTrue(ok.Enabled)
+        End Using
+    End Sub
+
 
     <Test>
     Public Sub CheckMessageBox_ReturnsTheAnswerAndTheDontShowAgainMark()

@@ -915,9 +915,6 @@ Namespace Classes
     <System.ComponentModel.DesignerSerializationVisibility(System.ComponentModel.DesignerSerializationVisibility.Hidden)> _
     Public Overridable Shadows ReadOnly Property Enabled() As Boolean Implements INTERFACEs.IToolEnabledProperty.Enabled
       Get
-        ' Unless the current directory ends with the path tested here, the button is always
-        ' enabled, and the mode rules below apply only there.
-        If CurDir().ToLower.EndsWith("framework\thermostreamcontrol") = False Then Return True
         ' An unlinked button is disabled.
         If Me._TextBoxInput Is Nothing Then Return False
         Select Case Me.ButtonMode
