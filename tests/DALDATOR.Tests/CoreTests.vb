@@ -639,6 +639,19 @@ Public Class CoreTests
         End Using
     End Sub
 
+    <Test>
+    Public Sub TextBoxMark_RaisesLeaveWhenTabbedInAndOutWithoutAClick()
+        Using f As New Form(), mark As New TextBoxMark(), other As New TextBox()
+            f.Controls.AddRange({other, mark})
+            Dim left As Boolean = False
+            AddHandler mark.Leave, Sub() left = True
+            f.Show()
+            mark.Select()
+            other.Select()
+            Assert.IsTrue(left)
+        End Using
+    End Sub
+
 
     <Test>
     Public Sub CheckMessageBox_ReturnsTheAnswerAndTheDontShowAgainMark()

@@ -92,7 +92,6 @@ Namespace Classes
         End Sub
         Protected Overrides Sub OnLeave(ByVal e As System.EventArgs)
             Try
-                If _TextBoxEnter Then Exit Sub
                 MyBase.OnLeave(e)
                 _Focused = False
                 _TextBoxEnter = False
