@@ -349,17 +349,20 @@ Public Class ThreadExCollection : Inherits ObjectCollection
     ''' Names must be unique within the collection, because a repeated name is counted only once.
     ''' </summary>
     Private Sub ThreadEx__EDoWorkEndAutoReset(sender As Object, e As System.ComponentModel.DoWorkEventArgs)
-        If _vFinishedThreadNames Is Nothing Then
-            _vFinishedThreadNames = New List(Of String)
-        End If
-        If Not _vFinishedThreadNames.Contains(CType(sender, IThreadEx).Name) Then
-            _vFinishedThreadNames.Add(CType(sender, IThreadEx).Name)
-        End If
+        ' Threads end at about the same time on their own threads, so the list is used under a lock.
+        SyncLock _vDoWorkEndAutoReset
+            If _vFinishedThreadNames Is Nothing Then
+                _vFinishedThreadNames = New List(Of String)
+            End If
+            If Not _vFinishedThreadNames.Contains(CType(sender, IThreadEx).Name) Then
+                _vFinishedThreadNames.Add(CType(sender, IThreadEx).Name)
+            End If
 
-        If _vFinishedThreadNames.Count = Count Then
-            _vFinishedThreadNames.Clear()
-            _vDoWorkEndAutoReset.Set()
-        End If
+            If _vFinishedThreadNames.Count = Count Then
+                _vFinishedThreadNames.Clear()
+                _vDoWorkEndAutoReset.Set()
+            End If
+        End SyncLock
     End Sub
 
     Private Sub ThreadEx__ERunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs)
