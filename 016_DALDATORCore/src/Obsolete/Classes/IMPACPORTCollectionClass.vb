@@ -242,10 +242,10 @@ Namespace Obsolete.Classes
 #End Region
 
 
-    Public Shadows Function ToArray() As IProtocol()
-        Dim arr As New List(Of DALDATORProtocolClass)
+    Public Shadows Function ToArray() As IPORT()
+        Dim arr As New List(Of IPORT)
         For Each item As Object In Me
-            arr.Add(CType(item, DALDATORProtocolClass))
+            arr.Add(CType(item, IPORT))
         Next
         Return arr.ToArray
     End Function

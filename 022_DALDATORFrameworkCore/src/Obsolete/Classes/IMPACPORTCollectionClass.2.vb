@@ -304,12 +304,12 @@ Public Class IMPACPORTCollectionClass
 
 #End Region
 
-    Public Function ToArray() As IProtocol()
+    Public Function ToArray() As IPORT()
 
-        Dim vCol As New List(Of DALDATORProtocolClass)
+        Dim vCol As New List(Of IPORT)
 
         For Each oData As Object In Me
-            vCol.Add(CType(oData, DALDATORProtocolClass))
+            vCol.Add(CType(oData, IPORT))
         Next
 
         Return vCol.ToArray

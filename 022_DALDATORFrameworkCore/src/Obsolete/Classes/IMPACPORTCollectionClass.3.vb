@@ -195,10 +195,10 @@ Namespace Obsolete.Classes
       Return MyBase.ToString
     End Function
 
-    Public Function ToArray() As [INTERFACEs].[IProtocol]() Implements [INTERFACEs].[IPORTCollection].ToArray
-      Dim lList As New System.Collections.Generic.List(Of DALDATORProtocolClass)
+    Public Function ToArray() As [INTERFACEs].[IPORT]() Implements [INTERFACEs].[IPORTCollection].ToArray
+      Dim lList As New System.Collections.Generic.List(Of [INTERFACEs].[IPORT])
       For Each lObj In Me
-        lList.Add(DirectCast(lObj, DALDATORProtocolClass))
+        lList.Add(DirectCast(lObj, [INTERFACEs].[IPORT]))
       Next
       Return lList.ToArray
     End Function

@@ -296,12 +296,12 @@ Namespace Obsolete.Classes
             Return MyBase.ToString
         End Function
 
-        Public Function ToArray() As IProtocol()
+        Public Function ToArray() As IPORT()
 
-            Dim listOf As New List(Of DALDATORProtocolClass)
+            Dim listOf As New List(Of IPORT)
 
             For Each item In Me
-                listOf.Add(DirectCast(item, DALDATORProtocolClass))
+                listOf.Add(DirectCast(item, IPORT))
             Next
 
             Return listOf.ToArray

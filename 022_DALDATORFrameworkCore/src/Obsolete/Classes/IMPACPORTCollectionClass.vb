@@ -258,12 +258,12 @@ Namespace Obsolete.Classes
 
 #End Region
 
-        Public Shadows Function ToArray() As IProtocol()
+        Public Shadows Function ToArray() As IPORT()
 
-            Dim Collection As New List(Of DALDATORProtocolClass)
+            Dim Collection As New List(Of IPORT)
 
             For Each obj As Object In Me
-                Collection.Add(DirectCast(obj, DALDATORProtocolClass))
+                Collection.Add(DirectCast(obj, IPORT))
             Next
 
             Return Collection.ToArray
