@@ -109,7 +109,7 @@ namespace DALDATOR.Core.Classes
                 OnLoadStart(System.EventArgs.Empty);
                 using (System.IO.Stream SerializationStream = new System.IO.FileStream(vFullFilename, System.IO.FileMode.Open, System.IO.FileAccess.Read))
                 {
-                    System.Runtime.Serialization.IFormatter Formatter = new System.Runtime.Serialization.Formatters.Binary.BinaryFormatter();
+                    System.Runtime.Serialization.IFormatter Formatter = new System.Runtime.Serialization.Formatters.Binary.BinaryFormatter { Binder = new DrawFileBinder() };
                     DALDATOR.Core.EventArgs.FileSerializationEventArgs e = new DALDATOR.Core.EventArgs.FileSerializationEventArgs(Formatter, SerializationStream, vFullFilename);
                     LoadFromFilecore(e);
                     e = null;
@@ -308,6 +308,23 @@ namespace DALDATOR.Core.Classes
 			throw new ExFileSaveException("Save file failed " + e.FileName, ex);
 		}
 		#endregion
+
+		/// <summary>
+		/// Admits only the types SaveFile writes: the draw list, or a list derived from it, and the
+		/// System.Drawing values its shapes store. Any other type in the file is refused before it
+		/// is created.
+		/// </summary>
+		private sealed class DrawFileBinder : System.Runtime.Serialization.SerializationBinder
+		{
+			public override Type BindToType(string assemblyName, string typeName)
+			{
+				Type type = Type.GetType(typeName + ", " + assemblyName, false);
+				if (type != null && (typeof(DrawList).IsAssignableFrom(type) || type == typeof(System.Drawing.Point) || type == typeof(System.Drawing.PointF)
+					|| type == typeof(System.Drawing.Size) || type == typeof(System.Drawing.Rectangle)))
+					return type;
+				throw new System.Runtime.Serialization.SerializationException("Type not allowed in a drawing file: " + typeName);
+			}
+		}
 
 		#endregion
 

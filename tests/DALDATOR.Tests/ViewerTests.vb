@@ -902,6 +902,24 @@ Public Class ViewerTests
     End Sub
 
     <Test>
+    Public Sub DrawArea_OpensItsSavedDrawingButRefusesAFileHoldingAnotherType()
+        Dim area As New DALDATORDrawAreaFile
+        Using form As Form = ShowOffScreen(area)
+            area.AddNewDrawObject(New DrawRectangle(10, 10, 30, 30))
+            Dim saved As String = TempFile(".drw")
+            Assert.IsTrue(area.SaveFile(saved))
+            Assert.IsTrue(area.LoadFromFile(saved))
+            Assert.IsTrue(area.DrawList.Items.Cast(Of IDrawObject)().Single().PointInObject(15, 15))
+            Dim foreign As String = TempFile(".drw")
+            Using fs As New FileStream(foreign, FileMode.Create)
+                Call New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Serialize(fs, New Hashtable)
+            End Using
+            Dim ex = Assert.Throws(Of ExFileOpenException)(Sub() area.LoadFromFile(foreign))
+            Assert.IsInstanceOf(Of Runtime.Serialization.SerializationException)(ex.InnerException)
+        End Using
+    End Sub
+
+    <Test>
     Public Sub ExplorerEx_ClosingAViewerKeepsACommentsFileItCouldNotLoad()
         Dim f As String = WriteDataLog()
         Dim comments As String = f & DaldatorPointStreamTrendViewerComment.ConstComment
