@@ -52,7 +52,7 @@ Partial Public Class DeviceCollection
 			StopAllDoEvents()
 			RaiseEvent FileLoadBegin(Nothing, New FileLoadBeginEventArgs(LoadFileName))
 			Using fs As New FileStream(file, FileMode.Open, FileAccess.Read)
-				Dim formatter As New BinaryFormatter
+				Dim formatter As New BinaryFormatter With {.Binder = New ConfigurationFileBinder}
 				Dim devcoll As DeviceCollection = CType(formatter.Deserialize(fs), DeviceCollection)
 				devcoll._savefilename = file
 				Return devcoll
@@ -69,6 +69,17 @@ Partial Public Class DeviceCollection
 		End Try
 
 	End Function
+
+	'''<summary>Admits only the type SaveToFile writes, the collection itself (its values are strings
+	'''and primitives). Any other type in the file is refused before it is created.</summary>
+	Private NotInheritable Class ConfigurationFileBinder
+		Inherits System.Runtime.Serialization.SerializationBinder
+		Public Overrides Function BindToType(ByVal assemblyName As String, ByVal typeName As String) As Type
+			Dim type As Type = System.Type.GetType(typeName & ", " & assemblyName, False)
+			If type IsNot Nothing AndAlso GetType(DeviceCollection).IsAssignableFrom(type) Then Return type
+			Throw New System.Runtime.Serialization.SerializationException("Type not allowed in a configuration file: " & typeName)
+		End Function
+	End Class
 
 	Public Sub SaveToFileAsync(Optional ByVal file As String = Nothing,
 														 Optional ByVal reason As FileSaveReason = FileSaveReason.SaveToFile)

@@ -287,6 +287,20 @@ Public Class DevicesTests
     End Sub
 
     <Test>
+    Public Sub LoadFromFile_RefusesAFileHoldingAnotherType()
+        Dim file As String = IO.Path.GetTempFileName()
+        Try
+            Using fs As New IO.FileStream(file, IO.FileMode.Create)
+                Call New Runtime.Serialization.Formatters.Binary.BinaryFormatter().Serialize(fs, New Hashtable)
+            End Using
+            Assert.IsNull(DeviceCollection.LoadFromFile(file))
+            Assert.IsInstanceOf(Of Runtime.Serialization.SerializationException)(_errors.Single())
+        Finally
+            IO.File.Delete(file)
+        End Try
+    End Sub
+
+    <Test>
     Public Sub ToolBoxDeviceListCombobox_ListsTheDevicesAndSensorsTheCollectionFinds()
         Dim done As New Threading.ManualResetEvent(False)
         AddHandler _devs.DiscoverCompleted, Sub(sender, e) done.Set()
