@@ -574,7 +574,7 @@ Public Class DoEventsGenerator
                 Me._doeventsthread = Nothing
             End If
 
-            If RunningThreads.Contains(_doeventsthread) Then RunningThreads.Remove(_doeventsthread)
+            If RunningThreads.Contains(Thread.CurrentThread) Then RunningThreads.Remove(Thread.CurrentThread)
             RaiseEvent Stopped(Me, EventArgs.Empty)
 
             Me.DebugLine("DoEventThread() STOPPED!")

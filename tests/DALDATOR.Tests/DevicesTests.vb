@@ -153,6 +153,23 @@ Public Class DevicesTests
         Assert.IsTrue(Single.Parse(read.ParameterReadValue.Replace(",", "."), Globalization.CultureInfo.InvariantCulture) > 0)
     End Sub
 
+    <Test>
+    Public Sub DoEventThread_TakesItsThreadOffTheRunningThreadsWhenItEnds()
+        Dim dev As New Device("COM8")
+        Dim gen As New DoEventsGenerator(dev)
+        Dim listed As Boolean = True
+        Dim stopped As New Threading.ManualResetEvent(False)
+        AddHandler gen.Started, Sub(s, e) gen.StopDoEventThread()
+        AddHandler gen.Stopped, Sub(s, e)
+                                    listed = DoEventsGenerator.RunningThreads.Contains(Threading.Thread.CurrentThread)
+                                    stopped.Set()
+                                End Sub
+        gen.TryRunDoEventThread()
+        Assert.IsTrue(stopped.WaitOne(5000))
+        Assert.IsFalse(listed)
+        dev.Dispose()
+    End Sub
+
     ''' <summary>Disposes itself when its pass asks IsDisposed, as a discovery or a close on another
     ''' thread can dispose it right after the pass has found its queue set. Its port is one no other
     ''' test uses, so no other collection blocks it, and nothing is queued, so no loop of its own starts.</summary>
