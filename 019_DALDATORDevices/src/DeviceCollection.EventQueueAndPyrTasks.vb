@@ -287,9 +287,9 @@ Partial Public Class DeviceCollection : Inherits PyCollection(Of Device) : Imple
 
     Public Overridable Sub SelectParameters()
         For Each device As Device In Me
-            Me.SelectParameters()
+            Me.SelectParameters(device.SupportedParameterHeaders)
             For Each sensor As Sensor In device.Sensors
-                Me.SelectParameters()
+                Me.SelectParameters(sensor.SupportedParameterHeaders)
             Next
         Next
     End Sub

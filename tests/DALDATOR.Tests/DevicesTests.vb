@@ -170,6 +170,14 @@ Public Class DevicesTests
         dev.Dispose()
     End Sub
 
+    <Test>
+    Public Sub SelectParameters_NumbersEverySupportedParameterOfTheDevicesAndTheirSensorsOnce()
+        _devs.Discover()
+        _devs.SelectParameters()
+        Dim numbers As Integer() = _devs.AllSupportedParameters.Select(Function(p) CInt(p.SelectedNumber)).ToArray()
+        CollectionAssert.AreEquivalent(Enumerable.Range(1, numbers.Length), numbers)
+    End Sub
+
     ''' <summary>Disposes itself when its pass asks IsDisposed, as a discovery or a close on another
     ''' thread can dispose it right after the pass has found its queue set. Its port is one no other
     ''' test uses, so no other collection blocks it, and nothing is queued, so no loop of its own starts.</summary>
