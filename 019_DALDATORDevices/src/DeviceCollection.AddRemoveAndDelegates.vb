@@ -125,9 +125,6 @@ Partial Public Class DeviceCollection
     Public Overridable Overloads Function Add(ByVal devset As Settings, Optional ByVal [async] As Boolean = False, Optional ByVal checkifexist As Boolean = False, Optional ByVal andTryToConnectIt As Boolean = True, Optional ByVal throwExceptionOnFailedConnection As Boolean = False) As Device
         Dim dev As Device
         If [async] Then
-            ' Tells the worker call that no caller is waiting for an exception, so it must report
-            ' errors through HandleException.
-            _baddasync = True
             ' The array order must match the unpacking in AddBySettings(obj): settings,
             ' checkifexist, andTryToConnectIt, throwExceptionOnFailedConnection.
             ThreadPool.QueueUserWorkItem(New WaitCallback(AddressOf AddBySettings), New Object() {devset, checkifexist, andTryToConnectIt, throwExceptionOnFailedConnection})
@@ -142,6 +139,9 @@ Partial Public Class DeviceCollection
     ''' Thread-pool entry point; obj must be the four-element array built in Add.
     ''' </summary>
     Protected Overridable Function AddBySettings(ByVal obj As Object) As Device
+        ' Tells the worker call that no caller is waiting for an exception, so it must report
+        ' errors through HandleException. The flag is per thread, so no other add reads it.
+        _baddasync = True
         Return AddBySettings(CType(obj(0), Settings), CBool(obj(1)), CBool(obj(2)), CBool(obj(3)))
     End Function
 
@@ -157,8 +157,8 @@ Partial Public Class DeviceCollection
                 Return MyBase.Item(IndexOf(devset))
             End If
         End If
-        ' Read and cleared in one place, so only the first add after an async request counts as
-        ' async.
+        ' Read and cleared in one place, so only the add made by the thread-pool entry point
+        ' counts as async.
         Dim wasasync As Boolean = _baddasync
         _baddasync = False
         ' A device with the same settings counts as a duplicate: a synchronous caller gets an

@@ -78,7 +78,7 @@ Partial Public Class DeviceCollection
     Private _tag As Object
     Private _site As Object
     Private _name As String
-    Private _baddasync As Boolean
+    <ThreadStatic()> Private Shared _baddasync As Boolean
 
 #End Region
 

@@ -178,6 +178,46 @@ Public Class DevicesTests
         CollectionAssert.AreEquivalent(Enumerable.Range(1, numbers.Length), numbers)
     End Sub
 
+    ''' <summary>Holds its pool worker until Go is set, so a synchronous add runs while an
+    ''' asynchronous one is still queued.</summary>
+    Private Class HeldAsyncAdds : Inherits DeviceCollection
+        Public ReadOnly Go As New Threading.ManualResetEvent(False)
+        Public ReadOnly Done As New Threading.ManualResetEvent(False)
+        Public Thrown As Exception
+        Public Sub New()
+            MyBase.New(False)
+        End Sub
+        Protected Overrides Function AddBySettings(obj As Object) As Device
+            Go.WaitOne()
+            Try
+                Return MyBase.AddBySettings(obj)
+            Catch ex As Exception
+                Thrown = ex
+                Return Nothing
+            Finally
+                Done.Set()
+            End Try
+        End Function
+    End Class
+
+    <Test>
+    Public Sub Add_SynchronousWhileAnAsynchronousOneIsQueued_ThrowsToItsCallerAndTheQueuedOneReportsItsError()
+        Dim devs As New HeldAsyncAdds
+        AddHandler devs.Exception, AddressOf OnError
+        Try
+            devs.Add("COM8", andTryToConnectIt:=False)
+            devs.Add("COM8", [async]:=True, andTryToConnectIt:=False)
+            Assert.Throws(Of Exception)(Sub() devs.Add("COM8", andTryToConnectIt:=False))
+            devs.Go.Set()
+            Assert.IsTrue(devs.Done.WaitOne(5000))
+            Assert.IsNull(devs.Thrown)
+            Assert.AreEqual("Device already exists", _errors.Single().Message)
+        Finally
+            devs.Go.Set()
+            devs.Dispose()
+        End Try
+    End Sub
+
     ''' <summary>Disposes itself when its pass asks IsDisposed, as a discovery or a close on another
     ''' thread can dispose it right after the pass has found its queue set. Its port is one no other
     ''' test uses, so no other collection blocks it, and nothing is queued, so no loop of its own starts.</summary>
