@@ -829,4 +829,40 @@ Public Class ProgramTests
         End Try
     End Sub
 
+    <Test>
+    Public Sub TcpPort_FromAStreamingDevice_EachReadGetsNewData()
+        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        listener.Start()
+        Dim device As New Threading.Thread(Sub()
+                                               Using client = listener.AcceptSocket()
+                                                   Dim n = 0
+                                                   Try
+                                                       Do ' 150 numbered readings every 50 ms
+                                                           Dim burst As New Text.StringBuilder
+                                                           For k = 1 To 150
+                                                               n += 1 : burst.Append(n.ToString("000000") & vbCr)
+                                                           Next
+                                                           client.Send(Text.Encoding.ASCII.GetBytes(burst.ToString()))
+                                                           Threading.Thread.Sleep(50)
+                                                       Loop
+                                                   Catch ex As Exception ' the port closed
+                                                   End Try
+                                               End Using
+                                           End Sub) With {.IsBackground = True}
+        device.Start()
+        Dim port As New TcpPort("127.0.0.1", CType(listener.LocalEndpoint, Net.IPEndPoint).Port)
+        Try
+            OpenPort(port)
+            Dim last As String = Nothing
+            For i = 1 To 300
+                Dim read = port.ReadExisting(1000)
+                Assert.AreNotEqual(last, read, "read {0} returned the one before again", i)
+                last = read
+            Next
+        Finally
+            port.Close()
+            listener.Stop()
+        End Try
+    End Sub
+
 End Class

@@ -226,6 +226,8 @@ Public Class TcpPort
             _bytesToRead = 0
 
             _socket.ReceiveBufferSize = _receiveBuffer.Length()
+            ' Set before BeginReceive: its callback clears the flag and may run before BeginReceive returns.
+            _bBeginnNewReceive = True
             _socket.BeginReceive(_receiveBuffer, _
                            0, _
                            _receiveBuffer.Length(), _
@@ -233,10 +235,9 @@ Public Class TcpPort
                            AddressOf _socket_onDataReceived, _
                            _socket)
             _socket.ReceiveBufferSize = _receiveBuffer.Length()
-            'Asynchrones Empfangen eingeleitet
-            _bBeginnNewReceive = True
 
         Catch ex As Exception
+            _bBeginnNewReceive = False
             _unhandledAsyncException = ex
 
         End Try
