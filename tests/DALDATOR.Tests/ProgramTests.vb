@@ -830,6 +830,20 @@ Public Class ProgramTests
     End Sub
 
     <Test>
+    Public Sub ComPort_Open_KeepsItsBaudrate()
+        Dim link As String = Nothing
+        Dim stub = StartPtyStub("", link)
+        Dim port As New ComPort(link)
+        Try
+            port.Open()
+            Assert.AreEqual(19200, CInt(port.Baudrate))
+        Finally
+            port.Close()
+            StopPtyStub(stub, link)
+        End Try
+    End Sub
+
+    <Test>
     Public Sub TcpPort_FromAStreamingDevice_EachReadGetsNewData()
         Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
         listener.Start()

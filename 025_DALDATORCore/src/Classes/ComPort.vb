@@ -84,8 +84,8 @@ Public Class ComPort
 #Region " CONNECT / DISCONNECT "
 
     ''' <summary>
-    ''' Open always sets 9600 baud, one stop bit and DTR on. A rate given to the constructor or
-    ''' Baudrate does not reach the opened port, and Baudrate then reports 9600.
+    ''' Open sets one stop bit and DTR on, and opens at the rate given to the constructor or
+    ''' Baudrate.
     ''' </summary>
     Public Overrides Sub Open()
         '### new stepping (single stop bit / port wirft fehler, falls bereits offen)
@@ -100,7 +100,6 @@ Public Class ComPort
         ' one byte, which the burst length check relies on.
         _serialPort.Encoding = System.Text.Encoding.ASCII '7-bit
 
-        _serialPort.BaudRate = 9600
         _serialPort.Open()
     End Sub
 

@@ -92,6 +92,8 @@ Namespace Classes
 		''' </summary>
 		Public Overrides Sub doDiscover(ByVal asyncProgress As DiscoverAsyncProgress, ByVal port As IPORT)
 			Dim resp As String
+			' Open keeps the port's own rate, so a COM port is probed at this device's rate.
+			If port.IsCOM Then port.ToCOM.Baudrate = DeviceBaudrate
 			For i As Integer = 1 To 3
 				Thread.Sleep(10)
 				port.Write("R0" + vbCr)
