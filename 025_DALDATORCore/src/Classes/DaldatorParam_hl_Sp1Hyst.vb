@@ -111,7 +111,7 @@ Namespace Classes
         Return Me.DaldatorDevice.TemperatureUnit.TemperatureUnit
       End Get
     End Property
-    Public ReadOnly Property UppData_s1() As DALDATOR.Core.UPP.s1Data
+    Public ReadOnly Property UppData_s1() As DALDATOR.Core.UPP.hlData
       Get
         Return UppData
       End Get

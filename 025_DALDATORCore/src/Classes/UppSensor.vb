@@ -143,9 +143,9 @@ Namespace Classes
             End Get
         End Property
 
-        Public ReadOnly Property UppData_sh() As s1Data
+        Public ReadOnly Property UppData_sh() As shData
             Get
-                Return DirectCast(Me.UppData, DALDATOR.Core.UPP.s1Data)
+                Return DirectCast(Me.UppData, DALDATOR.Core.UPP.shData)
             End Get
         End Property
 
