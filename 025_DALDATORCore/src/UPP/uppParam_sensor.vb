@@ -193,7 +193,7 @@ Namespace UPP
         Return ""
       End Get
     End Property
-    Public ReadOnly Property UppData_AD() As AAData
+    Public ReadOnly Property UppData_AD() As ADData
       Get
         Return UppData
       End Get
