@@ -722,7 +722,7 @@ Public Class ExplorerEx
             Throw New ExNullParamException("viewer")
         End If
 
-        CType(viewer, IOsiControl).Refresh()
+        _explorer.CloseViewer(viewer)
 
     End Sub
 

@@ -954,4 +954,19 @@ Public Class ViewerTests
         End Using
     End Sub
 
+    <Test>
+    Public Sub ExplorerEx_CloseViewerClosesTheViewer()
+        Dim explorer As New ExplorerEx
+        Using form As Form = ShowOffScreen(explorer)
+            Dim loads As New Runtime.CompilerServices.StrongBox(Of Integer)
+            CountLoads(explorer.Explorer, loads)
+            Dim viewer = explorer.LoadFile(WriteDataLog())
+            PumpUntil(Function() loads.Value = 1)
+            explorer.CloseViewer(viewer)
+            PumpUntil(Function() viewer.IsDisposed)
+            Assert.IsTrue(viewer.IsDisposed)
+            Assert.AreEqual(0, explorer.Explorer.Viewers.Count)
+        End Using
+    End Sub
+
 End Class
