@@ -220,7 +220,9 @@ namespace DALDATOR.Core.Classes
 
         public DrawListPropertiesDefault(DrawListProperties vDefaultProperties, DrawListProperties vCur) : base()
         {
+            // Writes the defaults into vDefaultProperties and into this instance.
             SetDefault(vDefaultProperties, vCur);
+            SetDefault(this, vCur);
         }
 
         /// <summary>
