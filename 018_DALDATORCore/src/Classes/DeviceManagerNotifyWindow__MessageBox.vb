@@ -94,7 +94,7 @@ Partial Friend Class DeviceManagerNotifyWindow__MessageBox
         If _deviceManager Is Nothing OrElse _deviceManager.InvokableControl Is Nothing Then
             Exit Sub
         ElseIf _deviceManager.InvokableControl.Visible = False Then
-            Dim icon As MessageBoxIcon = -1
+            Dim icon As MessageBoxIcon = MessageBoxIcon.None
             Select Case e.Style
                 Case MsgBoxStyle.Critical : icon = MessageBoxIcon.Error
                 Case MsgBoxStyle.Exclamation : icon = MessageBoxIcon.Exclamation
