@@ -680,4 +680,44 @@ Public Class DeviceManagerTests
         End Using
     End Sub
 
+    ''' <summary>A manager whose troubleshooting run is going on while Searching is set: it answers unforced messages itself.</summary>
+    Private Class SearchingDeviceManager : Inherits DeviceManager
+        Public Searching As Boolean
+        Public Sub New(ByVal host As Control)
+            MyBase.New(host)
+        End Sub
+        Public Overrides ReadOnly Property IsBusyFindSolution As Boolean
+            Get
+                Return Searching
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>
+    ''' A message asked from a foreground thread (as the window's own thread asks) returns the answer
+    ''' given, and a forced one reaches the answer during a troubleshooting run too.
+    ''' </summary>
+    <Test>
+    Public Sub MessagesAskedFromAForegroundThread_ReturnTheAnswerGiven()
+        Using host As New Control
+            host.CreateControl()
+            Dim manager As New SearchingDeviceManager(host) With {.Monitored = False}
+            Try
+                AddHandler manager._ShowMessageRequired, Sub(s, e) e.DialogResult = DialogResult.No
+                Dim answers As New List(Of DialogResult)
+                Dim asker As New Threading.Thread(Sub()
+                                                      answers.Add(manager.ShowMessage("Continue?", MsgBoxStyle.Question))
+                                                      manager.Searching = True
+                                                      answers.Add(manager.ForceShowMessage("Reboot PC now?", MsgBoxStyle.Question))
+                                                  End Sub)
+                asker.Start()
+
+                Assert.IsTrue(asker.Join(30000))
+                Assert.AreEqual({DialogResult.No, DialogResult.No}, answers)
+            Finally
+                manager.Dispose()
+            End Try
+        End Using
+    End Sub
+
 End Class

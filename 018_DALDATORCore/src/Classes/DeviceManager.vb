@@ -190,11 +190,19 @@ Namespace Classes
             OrElse System.Threading.Thread.CurrentThread.IsThreadPoolThread Then
                 Return Me.OnShowMessageRequired(e)
             Else
-                ' On a foreground thread the handler runs later on a pool thread, so the value
-                ' returned here comes from the queueing call (CInt of a Boolean, so -1 when
-                ' queued) and never from the user's choice. Callers on such a thread must not
-                ' branch on the result.
-                Return CInt(System.Threading.ThreadPool.QueueUserWorkItem(Sub() Me.OnShowMessageRequired(e)))
+                ' On a foreground thread the handler runs on a pool thread (the message panel
+                ' waits there for its button), while this thread keeps its window messages going
+                ' until the answer is in. A forcing caller's flag stays set until then.
+                Dim answered As New System.Threading.ManualResetEvent(False)
+                Dim result As System.Windows.Forms.DialogResult
+                System.Threading.ThreadPool.QueueUserWorkItem(Sub()
+                                                                  result = Me.OnShowMessageRequired(e)
+                                                                  answered.Set()
+                                                              End Sub)
+                Do Until answered.WaitOne(10)
+                    System.Windows.Forms.Application.DoEvents()
+                Loop
+                Return result
             End If
         End Function
 
