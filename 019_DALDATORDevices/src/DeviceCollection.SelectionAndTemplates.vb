@@ -90,7 +90,11 @@ Partial Public Class DeviceCollection
 	End Sub
 
 	Friend Sub SaveToFileMethod(ByVal obj As Object)
-		SaveToFile(obj(0), obj(1))
+		Try
+			SaveToFile(obj(0), obj(1))
+		Catch ex As Exception
+			Me.HandleException(ex)
+		End Try
 	End Sub
 
 	Public Sub SaveToFile(Optional ByVal reason As FileSaveReason = FileSaveReason.SaveToFile)

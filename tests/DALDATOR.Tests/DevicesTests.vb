@@ -972,4 +972,18 @@ Public Class DevicesTests
         End Using
     End Sub
 
+    <Test, Timeout(30000)>
+    Public Sub SaveToFileAsync_IntoAFolderThatIsNotThere_ReportsTheErrorToTheCollection()
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "devicestests_nofolder", "devicestests.cfg")
+        Dim reported As Exception = Nothing
+        Dim done As New Threading.ManualResetEvent(False)
+        AddHandler _devs.Exception, Sub(s, e)
+                                        reported = e.Exception
+                                        done.Set()
+                                    End Sub
+        _devs.SaveToFileAsync(file)
+        Assert.IsTrue(done.WaitOne(20000))
+        Assert.IsInstanceOf(Of IO.DirectoryNotFoundException)(reported)
+    End Sub
+
 End Class
