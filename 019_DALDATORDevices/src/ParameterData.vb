@@ -231,13 +231,13 @@ Public Class ParameterData : Inherits ParameterHeader
     Public ReadOnly Property EditRequired As Boolean
         Get
             ' Editing is required only for a supported, visible, enabled, writable parameter
-            ' whose single item equals Text. Items must be set here.
+            ' whose single item equals Text. No items count as 0.
             If Not Supported Then Return False
             If Not Visible Then Return False
             If Not Enabled Then Return False
             If [ReadOnly] Then Return False
 
-            Return Items.Length = 1 AndAlso Items(0) = Text
+            Return If(Items?.Length, 0) = 1 AndAlso Items(0) = Text
         End Get
     End Property
 
@@ -289,10 +289,10 @@ Public Class ParameterData : Inherits ParameterHeader
             Dim result = ""
             Dim prefix = " ({0} .. {1})"
 
-            ' Items must be set. With 0 or 1 item, Minimum "0" and Maximum "10" give " (0 ..
+            ' No items count as 0. With 0 or 1 item, Minimum "0" and Maximum "10" give " (0 ..
             ' 10)" with a leading space. With 2 to 49 items, each item is listed zero-based on
             ' its own line, as "0: Off". With 50 or more, the text falls back to the range.
-            Select Case Items.Length
+            Select Case If(Items?.Length, 0)
                 Case 0, 1
                     If Minimum = "" Then
                         result = ""

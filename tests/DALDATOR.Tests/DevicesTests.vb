@@ -986,4 +986,17 @@ Public Class DevicesTests
         Assert.IsInstanceOf(Of IO.DirectoryNotFoundException)(reported)
     End Sub
 
+    <Test>
+    Public Sub SetPresentedData_WithoutItems_GivesTheRangeOfItsBounds()
+        Dim dev As New Device("COM8")
+        Try
+            Dim data As New ParameterData(Nothing, dev)
+            data.SetPresentedData(Nothing, "emi", "Emissivity", "", "True", "True", "True", "False", "False", "0.100", "1.000", "0.950", "", Nothing, "0.950", "3", "1", "False", "FLT", "950", "100", "1000", "")
+            Assert.AreEqual(" (0.100 .. 1.000)", data.RangeText)
+            Assert.IsFalse(data.EditRequired)
+        Finally
+            dev.Dispose()
+        End Try
+    End Sub
+
 End Class
