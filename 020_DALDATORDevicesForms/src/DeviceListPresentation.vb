@@ -231,10 +231,10 @@ Namespace DALDATOR.Devices.Forms
 
 
     Friend Sub _parent_SelectedItemChanged(sender As Object, e As EventArgs)
+        ' The shared flag stops re-entry across all instances while the collection's selection
+        ' is being set from the tree; a call it stops leaves both flags to the call that set them.
+        If _parent_SelectedItemChanged_busy_shared Then Return
         Try
-            ' The shared flag stops re-entry across all instances while the collection's selection
-            ' is being set from the tree.
-            If _parent_SelectedItemChanged_busy_shared Then Return
             If Not CType(Me.ParentTreeView, Control).Visible Then Return
             If Me.LoadFromFileRunning Then
             ElseIf Me.DiscoverRunning Then

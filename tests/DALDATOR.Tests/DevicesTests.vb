@@ -999,4 +999,34 @@ Public Class DevicesTests
         End Try
     End Sub
 
+    ''' <summary>A change of the tree's selection while the tree still hands its last one to the
+    ''' collection (here made by a handler of the collection, twice) is left out: the collection
+    ''' keeps the selection the tree handed on.</summary>
+    <Test, Timeout(60000)>
+    Public Sub DeviceListTreeView_SelectionsChangedWhileItHandsOnItsSelection_AreLeftOut()
+        _devs.Discover()
+        Using form As New Windows.Forms.Form()
+            Dim tv As New DALDATOR.Devices.Forms.DeviceListTreeView()
+            form.Controls.Add(tv)
+            form.Show()
+            tv.PresentedObject = _devs
+            Dim nodes As DALDATOR.Devices.Forms.DeviceListTreeView.TreeNodeEx() = {}
+            Dim until As DateTime = DateTime.Now.AddSeconds(20)
+            Do
+                Windows.Forms.Application.DoEvents()
+                nodes = ShownNodes(tv).Where(Function(n) TypeOf n.Object Is Device).ToArray()
+            Loop Until nodes.Length >= 3 OrElse DateTime.Now > until
+            Dim moved As Boolean = False
+            AddHandler _devs.SelectedSourceObjectChanged, Sub(s, e)
+                                                              If moved Then Return
+                                                              moved = True
+                                                              tv.SelectedNode = nodes(1)
+                                                              tv.SelectedNode = nodes(2)
+                                                          End Sub
+            tv.SelectedNode = nodes(0)
+            Assert.IsTrue(moved)
+            Assert.AreSame(nodes(0).Object, _devs.SelectedSourceObject, String.Join(vbLf, _errors))
+        End Using
+    End Sub
+
 End Class
