@@ -372,7 +372,7 @@ Namespace DALDATOR.Devices.Forms
                 Dim label As String = CType(Me.ParentTreeView, Control).Name
                 Select Case e.EventName
                     Case Enums.EventName.FileLoadCompleted
-                        For Each dev As Device In Me.PresentedDeviceCollection
+                        For Each dev As Device In Me.DeviceArray
                             UpdateNodesText(dev)
                             For Each sen As Sensor In dev.Sensors
                                 UpdateNodesText(sen)

@@ -1029,4 +1029,25 @@ Public Class DevicesTests
         End Using
     End Sub
 
+    <Test, Timeout(60000)>
+    Public Sub DeviceListTreeView_OfOneDevice_TakesTheEndOfAConfigurationLoad()
+        Dim file As String = IO.Path.Combine(IO.Path.GetTempPath(), "devicestests_one.cfg")
+        _devs.SaveToFile(file, FileSaveReason.SaveToFile)
+        Dim dev As New Device("COM8")
+        Try
+            Using form As New Windows.Forms.Form()
+                form.Controls.Add(New DALDATOR.Devices.Forms.DeviceListTreeView(dev))
+                form.Show()
+                DeviceCollection.LoadFromFile(file).Dispose()
+                Windows.Forms.Application.DoEvents()
+                ' Every presentation takes the shared file events, also those that earlier tests left:
+                ' only an error of this list counts.
+                Assert.IsEmpty(_errors.OfType(Of NullReferenceException)(), String.Join(vbLf, _errors))
+            End Using
+        Finally
+            dev.Dispose()
+            IO.File.Delete(file)
+        End Try
+    End Sub
+
 End Class
