@@ -980,4 +980,21 @@ Public Class CoreTests
 
 #End Region
 
+#Region "Busy flag, thread collections and input buttons"
+
+    <Test>
+    Public Sub StopwatchID_StopWithTheStartingIDClearsTheCallersBusyFlag()
+        Dim watch As New StopwatchID()
+        Dim busy As Boolean = False
+        watch.Start("Sample", busy)
+        Assert.IsTrue(busy)
+        watch.Stop("Other", busy)
+        Assert.IsTrue(busy)
+        watch.Stop("Sample", busy)
+        Assert.IsFalse(busy)
+        Assert.IsFalse(watch.IsRunning)
+    End Sub
+
+#End Region
+
 End Class

@@ -209,6 +209,15 @@ Namespace Classes
             Return ElapsedMilliseconds()
         End Function
 
+        ''' <summary>
+        ''' Takes the flag that Start set: it is cleared once this ID stops the stopwatch.
+        ''' </summary>
+        Public Overloads Function [Stop](vID As String, ByRef vIsBusyRef As Boolean) As Long Implements IStopwatchID.Stop
+            Dim vElapsed As Long = [Stop](vID)
+            vIsBusyRef = _vIsBusyRef
+            Return vElapsed
+        End Function
+
         Public ReadOnly Property LockID As String Implements IStopwatchID.LockID
             Get
                 Return _vLockID

@@ -6,7 +6,7 @@ Public Interface IStopwatchID
 
     ''' <summary>
     ''' vIsBusyRef is passed ByRef, so the implementation can write a value back into the caller's
-    ''' variable.
+    ''' variable; the Stop that takes it clears it again.
     ''' </summary>
     Overloads Sub Start(ByVal vID As String, ByRef vIsBusyRef As Boolean)
     Overloads Sub Start(ByVal vID As String)
@@ -14,6 +14,7 @@ Public Interface IStopwatchID
 
     Function ForceStop() As Long
     Overloads Function [Stop](ByVal vID As String) As Long
+    Overloads Function [Stop](ByVal vID As String, ByRef vIsBusyRef As Boolean) As Long
 
 
     ReadOnly Property LockID() As String

@@ -76,6 +76,15 @@ Namespace Classes
             End If
         End Function
 
+        ''' <summary>
+        ''' Takes the flag that Start set: it is cleared once this ID stops the watch.
+        ''' </summary>
+        Public Overloads Function [Stop](ByVal vID As String, ByRef vIsBusyRef As Boolean) As Long
+            Dim vElapsed As Long = [Stop](vID)
+            vIsBusyRef = _vIsBusyRef
+            Return vElapsed
+        End Function
+
         Public ReadOnly Property LockID As String
             Get
                 Return _vLockID
