@@ -995,6 +995,31 @@ Public Class CoreTests
         Assert.IsFalse(watch.IsRunning)
     End Sub
 
+    <Test>
+    Public Sub ThreadExCollections_CancelSyncReturnsWhenAWorkerWasNeverStarted()
+        Dim owner As New DALDATORBaseClass(False)
+        For Each threads As DALDATOR.Core.INTERFACEs.IThreadExCollection In New DALDATOR.Core.INTERFACEs.IThreadExCollection() {
+                New _vThreadExCollection(owner), New ThreadExCollection(owner), New DALDATORThreadExCollection(owner)}
+            Dim started As New Threading.ManualResetEvent(False)
+            Dim running As New ThreadEx(owner,
+                                        Sub(sender, e)
+                                            started.Set()
+                                            Do Until DirectCast(sender, ThreadEx).CancellationPending
+                                                Threading.Thread.Sleep(5)
+                                            Loop
+                                        End Sub,
+                                        Nothing, Nothing)
+            threads.Add(running)
+            threads.Add(New ThreadEx(owner))
+            running.RunWorkerAsync(True)
+            Assert.IsTrue(started.WaitOne(10000))
+            ' The second worker never runs, so it never reports an end of work.
+            Dim cancel As New Threading.Thread(AddressOf threads.CancelSync) With {.IsBackground = True}
+            cancel.Start()
+            Assert.IsTrue(cancel.Join(10000), threads.GetType.Name)
+        Next
+    End Sub
+
 #End Region
 
 End Class

@@ -344,9 +344,11 @@ Public Class ThreadExCollection : Inherits ObjectCollection
     Dim _vDoWorkEndAutoReset As New System.Threading.AutoResetEvent(False)
     Dim _vFinishedThreadNames As List(Of String)
     ''' <summary>
-    ''' Counts distinct names of threads whose work has ended; once that count equals Count, the
-    ''' event releases CancelSync. Example: with three threads, the third distinct name sets it.
-    ''' Names must be unique within the collection, because a repeated name is counted only once.
+    ''' Counts distinct names of threads whose work has ended; once every busy thread has ended,
+    ''' the event releases CancelSync. Example: with three running threads, the third distinct name
+    ''' sets it; a thread that is not running, e.g. one never started, reports nothing and counts
+    ''' as ended. Names must be unique within the collection, because a repeated name is counted
+    ''' only once.
     ''' </summary>
     Private Sub ThreadEx__EDoWorkEndAutoReset(sender As Object, e As System.ComponentModel.DoWorkEventArgs)
         ' Threads end at about the same time on their own threads, so the list is used under a lock.
@@ -358,7 +360,7 @@ Public Class ThreadExCollection : Inherits ObjectCollection
                 _vFinishedThreadNames.Add(CType(sender, IThreadEx).Name)
             End If
 
-            If _vFinishedThreadNames.Count = Count Then
+            If Items.All(Function(vThreadEx) Not vThreadEx.IsBusy OrElse _vFinishedThreadNames.Contains(vThreadEx.Name)) Then
                 _vFinishedThreadNames.Clear()
                 _vDoWorkEndAutoReset.Set()
             End If
@@ -436,8 +438,8 @@ Public Class ThreadExCollection : Inherits ObjectCollection
             For Each vThreadEx As DALDATOR.Core.INTERFACEs.IThreadEx In Me
                 vThreadEx.CancelAsync()
             Next
-            ' Blocks with no timeout until every thread has reported the end of its work; if all
-            ' threads have already stopped, the wait is skipped.
+            ' Blocks with no timeout until every running thread has reported the end of its work;
+            ' if all threads have already stopped, the wait is skipped.
             If IsBusy Then
                 _vDoWorkEndAutoReset.WaitOne()
             End If
@@ -450,11 +452,15 @@ Public Class ThreadExCollection : Inherits ObjectCollection
     End Sub
 
     Public Overridable Overloads Sub RunWorkerAsync() Implements IThreadExCollection.RunWorkerAsync
-        _vDoWorkEndAutoReset.Reset()
-        For Each vThreadEx As IThreadEx In Me
-            ' Every item must also implement IThreadExFunction, or CType throws.
-            CType(vThreadEx, IThreadExFunction).RunWorkerAsync(True)
-        Next
+        ' Under the count's lock, so a thread that ends at once is not taken for the last one while
+        ' the others are still being started.
+        SyncLock _vDoWorkEndAutoReset
+            _vDoWorkEndAutoReset.Reset()
+            For Each vThreadEx As IThreadEx In Me
+                ' Every item must also implement IThreadExFunction, or CType throws.
+                CType(vThreadEx, IThreadExFunction).RunWorkerAsync(True)
+            Next
+        End SyncLock
     End Sub
 
     Private Overloads Sub WriteLine(ByVal value As String)

@@ -29,8 +29,9 @@ Namespace Classes
 
         ''' <summary>
         ''' Each worker reports the end of its work here. Members are counted by Name, so two
-        ''' members with the same Name count once. The wait in CancelSync is released only when the
-        ''' number of distinct names reaches Count.
+        ''' members with the same Name count once. The wait in CancelSync is released only when
+        ''' every busy member has reported; a member that is not running, e.g. one never started,
+        ''' reports nothing and counts as ended.
         ''' </summary>
         Private Sub ThreadEx__EDoWorkEndAutoReset(ByVal sender As Object, ByVal e As DoWorkEventArgs)
 
@@ -45,8 +46,8 @@ Namespace Classes
                 End If
 
                 ' The list is cleared before Set so the next cancel round counts from zero. For
-                ' example, with 3 members the third distinct name sets the event.
-                If Me._vDoWorkEndNames.Count = Me.Count Then
+                ' example, with 3 running members the third distinct name sets the event.
+                If Me.Items.All(Function(vThreadEx) Not vThreadEx.IsBusy OrElse Me._vDoWorkEndNames.Contains(vThreadEx.Name)) Then
                     Me._vDoWorkEndNames.Clear()
                     Me._vDoWorkEndAutoReset.Set()
                 End If
@@ -104,7 +105,7 @@ Namespace Classes
 #Region " Write "
 
         ''' <summary>
-        ''' Blocks the caller until every worker has reported the end of its work. It returns at
+        ''' Blocks the caller until every busy worker has reported the end of its work. It returns at
         ''' once when nothing is busy or a cancel is already pending, so a second call does not wait
         ''' again.
         ''' </summary>
@@ -224,11 +225,15 @@ Namespace Classes
         ''' </summary>
         Public Overridable Sub RunWorkerAsync() Implements INTERFACEs.IThreadExCollection.RunWorkerAsync
 
-            ' A signal left over from an earlier run must not release a later CancelSync.
-            Me._vDoWorkEndAutoReset.Reset()
-            For Each vThreadEx As IThreadEx In Me
-                vThreadEx.RunWorkerAsync(True)
-            Next
+            ' Under the count's lock, so a worker that ends at once is not taken for the last one
+            ' while the others are still being started.
+            SyncLock Me._vDoWorkEndLock
+                ' A signal left over from an earlier run must not release a later CancelSync.
+                Me._vDoWorkEndAutoReset.Reset()
+                For Each vThreadEx As IThreadEx In Me
+                    vThreadEx.RunWorkerAsync(True)
+                Next
+            End SyncLock
 
         End Sub
 

@@ -173,9 +173,10 @@ Namespace Classes
         Private _vDoWorkEndAutoReset As New AutoResetEvent(False)
         Private ReadOnly _vDoWorkEndLock As New Object
         ''' <summary>
-        ''' Collects the names of workers whose DoWork has ended. Once every item has reported, it
-        ''' releases the single waiter in CancelSync. Workers are counted by Name, so each one needs
-        ''' a distinct name for the count to reach Count.
+        ''' Collects the names of workers whose DoWork has ended. Once every busy item has reported,
+        ''' it releases the single waiter in CancelSync; an item that is not running, e.g. one never
+        ''' started, reports nothing and counts as ended. Workers are counted by Name, so each one
+        ''' needs a distinct name.
         ''' </summary>
         Private Sub ThreadEx__EDoWorkEndAutoReset(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
             SyncLock _vDoWorkEndLock
@@ -187,7 +188,7 @@ Namespace Classes
                     al.Add(CType(sender, IThreadEx).Name)
                 End If
 
-                If (al.Count = Me.Count) Then
+                If Me.Items.All(Function(vItem) Not vItem.IsBusy OrElse al.Contains(vItem.Name)) Then
                     ' The list is reset so the next cancellation starts counting from zero.
                     al.Clear()
 
@@ -253,7 +254,7 @@ Namespace Classes
 #Region "IBaseClass"
 
         ''' <summary>
-        ''' Blocks the caller until all workers have signalled the end of their work. It does
+        ''' Blocks the caller until all busy workers have signalled the end of their work. It does
         ''' nothing when no worker is busy or a cancellation is already pending, so calling it again
         ''' cannot start a second wait.
         ''' </summary>
@@ -287,11 +288,15 @@ Namespace Classes
         ''' Each worker is started on its own; this call does not wait for any of them.
         ''' </summary>
         Public Overridable Sub RunWorkerAsync() Implements INTERFACEs.IThreadExCollectionFunction.RunWorkerAsync
-            ' A signal left over from an earlier run must not release a later CancelSync.
-            _vDoWorkEndAutoReset.Reset()
-            For Each vItem As IThreadEx In Me
-                vItem.RunWorkerAsync(True)
-            Next
+            ' Under the count's lock, so a worker that ends at once is not taken for the last one
+            ' while the others are still being started.
+            SyncLock _vDoWorkEndLock
+                ' A signal left over from an earlier run must not release a later CancelSync.
+                _vDoWorkEndAutoReset.Reset()
+                For Each vItem As IThreadEx In Me
+                    vItem.RunWorkerAsync(True)
+                Next
+            End SyncLock
         End Sub
 
         Private Sub SetThreadExCollection(ByVal value As INTERFACEs.IThreadExCollection) Implements INTERFACEs.IThreadExCollection.SetThreadExCollection

@@ -205,11 +205,12 @@ Namespace Classes
 #Region "        INTERNAL"
 
         ''' <summary>
-        ''' Records each thread that reports the end of its work by Name. Once the number of
-        ''' distinct names equals Count, the list is emptied and the wait in CancelSync is released.
-        ''' Example: with threads A, B and C, reports from A and C leave 2 of 3, and B's report
-        ''' makes 3, which sets the event. A thread that reports twice counts once, and two threads
-        ''' with the same Name also count once.
+        ''' Records each thread that reports the end of its work by Name. Once every busy thread has
+        ''' reported, the list is emptied and the wait in CancelSync is released; a thread that is
+        ''' not running, e.g. one never started, reports nothing and counts as ended.
+        ''' Example: with running threads A, B and C, reports from A and C leave B, and B's report
+        ''' sets the event. A thread that reports twice counts once, and two threads with the same
+        ''' Name also count once.
         ''' </summary>
         Private Sub ThreadEx__EDoWorkEndAutoReset(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs)
             ' Threads end at the same time on different threads, so the list is used under a lock.
@@ -220,10 +221,10 @@ Namespace Classes
                     vLocalResetList.Add(DirectCast(sender, INTERFACEs.IThreadEx).Name)
                 End If
 
-                If vLocalResetList.Count = Count Then
+                If Items.All(Function(vThreadEx) Not vThreadEx.IsBusy OrElse vLocalResetList.Contains(vThreadEx.Name)) Then
                     vLocalResetList.Clear()
 
-                    'All Thread(s) into the Inner-Collection were completed.
+                    'All running Thread(s) into the Inner-Collection were completed.
 
                     _vDoWorkEndAutoReset.Set()
                 End If
@@ -290,7 +291,7 @@ Namespace Classes
         End Sub
 
         ''' <summary>
-        ''' Blocks the caller until every thread has reported the end of its work. A second call
+        ''' Blocks the caller until every busy thread has reported the end of its work. A second call
         ''' while cancellation is already pending returns at once without waiting.
         ''' </summary>
         Public Overridable Sub CancelSync()
@@ -336,11 +337,15 @@ Namespace Classes
         ''' IThreadExFunction, or the cast throws.
         ''' </summary>
         Public Overridable Sub RunWorkerAsync()
-            ' A signal left over from an earlier run must not release a later CancelSync.
-            _vDoWorkEndAutoReset.Reset()
-            For Each vThreadEx As INTERFACEs.IThreadEx In Me
-                DirectCast(vThreadEx, INTERFACEs.IThreadExFunction).RunWorkerAsync(True)
-            Next
+            ' Under the count's lock, so a thread that ends at once is not taken for the last one
+            ' while the others are still being started.
+            SyncLock _vDoWorkEndLock
+                ' A signal left over from an earlier run must not release a later CancelSync.
+                _vDoWorkEndAutoReset.Reset()
+                For Each vThreadEx As INTERFACEs.IThreadEx In Me
+                    DirectCast(vThreadEx, INTERFACEs.IThreadExFunction).RunWorkerAsync(True)
+                Next
+            End SyncLock
         End Sub
 
         ''' <summary>
