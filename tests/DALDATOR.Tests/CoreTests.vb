@@ -1020,6 +1020,16 @@ Public Class CoreTests
         Next
     End Sub
 
+    <Test>
+    Public Sub TextBoxInputAcceptButton_AClickWithNoBoxReportsTheMissingBox()
+        ' The error goes on to the base click handler, which shows it, instead of a null reference.
+        Using ok As New TextBoxInputAcceptButton()
+            Dim clicked As Reflection.MethodInfo = GetType(TextBoxInputButton).GetMethod("Clicked", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+            Dim ex = Assert.Throws(Of Reflection.TargetInvocationException)(Sub() clicked.Invoke(ok, {ok, System.EventArgs.Empty}))
+            Assert.IsInstanceOf(Of ExNullParamException)(ex.InnerException)
+        End Using
+    End Sub
+
 #End Region
 
 End Class

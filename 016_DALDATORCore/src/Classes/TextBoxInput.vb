@@ -793,7 +793,7 @@ Namespace Classes
 
     ''' <summary>
     ''' The action of the concrete button; exceptions are routed to the linked box's
-    ''' HandleException.
+    ''' HandleException, or with no box linked to the base click handler.
     ''' </summary>
     Protected MustOverride Sub FunctionToDo()
 
@@ -828,7 +828,7 @@ Namespace Classes
     Protected Overrides Sub Clicked(ByVal sender As Object, ByVal e As System.EventArgs)
       Try
         Me.FunctionToDo()
-      Catch ex As Exception
+      Catch ex As Exception When Me._TextBoxInput IsNot Nothing
         Me._TextBoxInput.HandleException(Me, ex)
       End Try
     End Sub

@@ -37,9 +37,9 @@ Public MustInherit Class TextBoxInputButton
     Protected Overrides Sub Clicked(ByVal sender As Object, ByVal e As System.EventArgs)
         Try
             FunctionToDo()
-        Catch ex As Exception
+        Catch ex As Exception When _TextBoxInput IsNot Nothing
             ' Click errors are handed to the linked box, which restores its accepted value and
-            ' reports them.
+            ' reports them. With no box linked they go on to the base click handler.
             _TextBoxInput.HandleException(Me, ex)
         End Try
     End Sub
