@@ -1021,6 +1021,29 @@ Public Class CoreTests
     End Sub
 
     <Test>
+    Public Sub ThreadExCollection_HearsTheEndOfWorkersAddedAsARange()
+        Dim owner As New DALDATORBaseClass(False)
+        Dim started As New Threading.ManualResetEvent(False), completed As New Threading.ManualResetEvent(False)
+        Dim worker As New ThreadEx(owner,
+                                   Sub(sender, e)
+                                       started.Set()
+                                       Do Until DirectCast(sender, ThreadEx).CancellationPending
+                                           Threading.Thread.Sleep(5)
+                                       Loop
+                                   End Sub,
+                                   Nothing, Nothing)
+        Dim threads As New ThreadExCollection(owner)
+        AddHandler threads._ERunWorkerCompleted, Sub(sender, e) completed.Set()
+        threads.AddRange(New DALDATOR.Core.INTERFACEs.IThreadEx() {worker})
+        threads.RunWorkerAsync()
+        Assert.IsTrue(started.WaitOne(10000))
+        Dim cancel As New Threading.Thread(AddressOf threads.CancelSync) With {.IsBackground = True}
+        cancel.Start()
+        Assert.IsTrue(cancel.Join(10000))
+        Assert.IsTrue(completed.WaitOne(10000))
+    End Sub
+
+    <Test>
     Public Sub TextBoxInputAcceptButton_AClickWithNoBoxReportsTheMissingBox()
         ' The error goes on to the base click handler, which shows it, instead of a null reference.
         Using ok As New TextBoxInputAcceptButton()

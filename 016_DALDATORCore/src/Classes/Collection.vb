@@ -231,10 +231,16 @@ Public Class ThreadExCollection : Inherits ObjectCollection
 
     Public Overridable Overloads Sub AddRange(ByVal collection As System.Collections.Generic.IEnumerable(Of DALDATOR.Core.INTERFACEs.IThreadEx)) Implements DALDATOR.Core.INTERFACEs.IThreadExCollection.AddRange
         MyBase.AddRange(collection)
+        For Each vThreadEx As DALDATOR.Core.INTERFACEs.IThreadEx In collection
+            Call [AddHandler](vThreadEx)
+        Next
     End Sub
 
     Public Overridable Overloads Sub SetRange(collection As IEnumerable(Of IThreadEx)) Implements IThreadExCollection.SetRange
         MyBase.SetRange(collection)
+        For Each vThreadEx As IThreadEx In collection
+            Call [AddHandler](vThreadEx)
+        Next
     End Sub
 
     Public Overridable Overloads Function Contains(vItem As IThreadEx) As Boolean Implements IThreadExCollection.Contains
