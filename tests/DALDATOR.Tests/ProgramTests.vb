@@ -879,4 +879,13 @@ Public Class ProgramTests
         End Try
     End Sub
 
+    <Test>
+    Public Sub DaldatorDevice_SettingsChangedHandler_ReadsTheNewSetting()
+        Dim dev As New DaldatorDevice()
+        Dim seen As String = Nothing
+        AddHandler dev.SettingsChanged, Sub(s, e) seen = dev.DeviceAddress
+        dev.DeviceAddress = "05"
+        Assert.AreEqual("05", seen)
+    End Sub
+
 End Class

@@ -288,13 +288,13 @@ Partial Public MustInherit Class Device
     ''' <param name="newValue">The value which to set</param>
     ''' <returns>True if the setting has changed</returns>
     ''' <remarks></remarks>
-    Protected Function SetNewSetting(ByRef curValue As Object, ByVal newValue As Object) As Boolean
+    Protected Function SetNewSetting(Of T)(ByRef curValue As T, ByVal newValue As T) As Boolean
         ' Object.Equals treats two Nothing values as equal and compares boxed values by value, so
         ' an unchanged value never raises SettingsChanged.
         If Object.Equals(curValue, newValue) Then Return False
 
-        ' When a field of another type is passed ByRef As Object, VB copies the value back only
-        ' after return. SettingsChanged handlers may then still read the old value.
+        ' The field is passed by reference with its own type, so it already holds the new value
+        ' when SettingsChanged handlers read it.
         curValue = newValue
         OnSettingsChanged(System.EventArgs.Empty)
         Return True
