@@ -888,4 +888,59 @@ Public Class ProgramTests
         Assert.AreEqual("05", seen)
     End Sub
 
+    <Test>
+    Public Sub TcpPort_ReadTo_FindsATerminatorAtAnOddOffset()
+        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        listener.Start()
+        Dim device As New Threading.Thread(Sub()
+                                               Using client = listener.AcceptSocket()
+                                                   Try
+                                                       Do While client.Receive(New Byte(63) {}) > 0 ' each request is answered "abc" CR LF
+                                                           client.Send(Text.Encoding.ASCII.GetBytes("abc" & vbCrLf))
+                                                       Loop
+                                                   Catch ex As Exception ' the port closed
+                                                   End Try
+                                               End Using
+                                           End Sub) With {.IsBackground = True}
+        device.Start()
+        Dim port As New TcpPort("127.0.0.1", CType(listener.LocalEndpoint, Net.IPEndPoint).Port)
+        Try
+            OpenPort(port)
+            Dim response = port.SendRequest("x" & vbCr, vbCrLf, 1000) ' the two-character terminator starts at offset 3
+            Assert.AreEqual(PortRequestResult.SUCCESS, response.Result, response.Answer)
+            Assert.AreEqual("abc", response.Answer)
+        Finally
+            port.Close()
+            listener.Stop()
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub TcpPort_ReadExistingAfterABurst_GetsNewData()
+        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        listener.Start()
+        Dim device As New Threading.Thread(Sub()
+                                               Using client = listener.AcceptSocket()
+                                                   Dim n = 0
+                                                   Try
+                                                       Do ' a numbered reading every 50 ms
+                                                           n += 1 : client.Send(Text.Encoding.ASCII.GetBytes(n.ToString("000000") & vbCr))
+                                                           Threading.Thread.Sleep(50)
+                                                       Loop
+                                                   Catch ex As Exception ' the port closed
+                                                   End Try
+                                               End Using
+                                           End Sub) With {.IsBackground = True}
+        device.Start()
+        Dim port As New TcpPort("127.0.0.1", CType(listener.LocalEndpoint, Net.IPEndPoint).Port)
+        Try
+            OpenPort(port)
+            Dim burst = port.ReadBurst(512, Nothing, 1000)
+            Assert.AreNotEqual(burst, port.ReadExisting(1000), "the read after the burst returned the burst again")
+        Finally
+            port.Close()
+            listener.Stop()
+        End Try
+    End Sub
+
 End Class

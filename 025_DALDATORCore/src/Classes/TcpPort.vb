@@ -305,10 +305,9 @@ Public Class TcpPort
     End Sub
 
     ''' <summary>
-    ''' Reads one chunk through ReadExisting and compares str only at offsets that are multiples of
-    ''' str.Length. It returns the text before the match, without str, and drops everything after
-    ''' it. With str "ok" and data "xok", offsets 0 and 2 are checked and no match is found. No
-    ''' match in the chunk throws TimeoutException, even if time remains.
+    ''' Reads one chunk through ReadExisting and compares str at every offset. It returns the text
+    ''' before the first match, without str, and drops everything after it. No match in the chunk
+    ''' throws TimeoutException, even if time remains.
     ''' </summary>
     Public Overrides Function ReadTo(ByVal str As String, ByVal timeout As Integer) As String
 
@@ -329,7 +328,7 @@ Public Class TcpPort
             strLastTry = ""
             strCurRead = ""
 
-            For startIndex As Integer = 0 To strRead.Length() - 1 Step str.Length()
+            For startIndex As Integer = 0 To strRead.Length() - 1
 
                 If (startIndex + str.Length()) <= strRead.Length() Then
 
@@ -344,7 +343,7 @@ Public Class TcpPort
                         Exit For
 
                     Else
-                        strLastTry &= strCurRead
+                        strLastTry &= strRead(startIndex)
                     End If
 
                 End If
@@ -601,8 +600,9 @@ Public Class TcpPort
 
     ''' <summary>
     ''' The receive is started with bufferSize before burst mode is set, so the reads inside do not
-    ''' restart receiving. Burst mode is cleared again even on exceptions. An empty readTo returns
-    ''' the raw chunk.
+    ''' restart receiving. Burst mode is cleared again even on exceptions, and then the next receive
+    ''' starts, so a later read does not return this chunk again. An empty readTo returns the raw
+    ''' chunk.
     ''' </summary>
     Public Overrides Function ReadBurst(ByVal bufferSize As Integer, ByVal readTo As String, ByVal timeout As Integer) As String
 
@@ -623,6 +623,7 @@ Public Class TcpPort
 
         Finally
             Me._bBurst = False
+            Me._socket_beginNewReceive()
         End Try
 
     End Function
