@@ -943,4 +943,102 @@ Public Class ProgramTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The PI6000 stand-in on a pty, as a PI6000 that refuses ("no") a start with Ymax above 100 %
+    ''' and from then on leaves its settings unanswered.
+    ''' </summary>
+    Private Shared Function StartRefusingPi6000Stub(ByRef link As String) As Process
+        If Not If(Environment.GetEnvironmentVariable("LD_PRELOAD"), "").Contains("ptyshim") Then
+            Assert.Ignore("serial pty test: needs LD_PRELOAD=bin/ptyshim.so (gcc -shared -fPIC -o bin/ptyshim.so stubs/upp/ptyshim.c -ldl)")
+        End If
+        Dim wrapper = IO.Path.Combine(IO.Path.GetTempPath(), "upp_refusing_pi6000.py")
+        IO.File.WriteAllText(wrapper, String.Join(vbLf, {
+            "import sys; sys.path.insert(0, sys.argv.pop(1)); import upp_stub",
+            "answer = upp_stub.Device._pi6000",
+            "def refusing(self, req):",
+            "    if req[:3] == 'Xe1' and int(req[7:11], 16) > 1000:",
+            "        self.refused = True",
+            "        return 'no'",
+            "    return None if req == 'Xe' and getattr(self, 'refused', False) else answer(self, req)",
+            "upp_stub.Device._pi6000 = refusing",
+            "upp_stub.main()"}))
+        link = IO.Path.Combine(IO.Path.GetTempPath(), "ttyUPP" & Guid.NewGuid().ToString("N"))
+        Dim stubs = IO.Path.Combine(TestContext.CurrentContext.TestDirectory, "..", "stubs", "upp")
+        Dim p = Process.Start(New ProcessStartInfo("python3", String.Format("""{0}"" ""{1}"" --pty ""{2}"" --pi6000", wrapper, stubs, link)) With {.UseShellExecute = False, .RedirectStandardOutput = True})
+        p.StandardOutput.ReadLine() ' "UPP stand-in ready"
+        Dim until = Date.Now.AddSeconds(5)
+        While Not IO.File.Exists(link) AndAlso Date.Now < until
+            Threading.Thread.Sleep(20)
+        End While
+        Return p
+    End Function
+
+    Private Shared Function ThisThreadsLog() As Microsoft.VisualBasic.Logging.Log
+        Dim app = GetType(pi6000).Assembly.GetType("DALDATOR.Core.My.MyProject").GetProperty("Application", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+        Return CType(app.GetType().GetProperty("Log").GetValue(app), Microsoft.VisualBasic.Logging.Log)
+    End Function
+
+    <Test>
+    Public Sub Pi6000ManualOperating_StartsWithTheTypedSettings_AndARefusedStartKeepsItsWorker()
+        ' Nothing in the program creates pi6000ManualOperating: it is hosted here as a caller would.
+        Dim link As String = Nothing
+        Dim stub = StartRefusingPi6000Stub(link)
+        Dim messages As New List(Of String), logs As New HashSet(Of Microsoft.VisualBasic.Logging.Log)
+        Dim started As New Threading.ManualResetEvent(False), stopped As New Threading.ManualResetEvent(False), closed As New Threading.ManualResetEvent(False)
+        Try
+            Using host As New Form, control As New pi6000ManualOperating, guard As New Timer With {.Interval = 100}
+                Dim find = Function(name As String) control.Controls.Find(name, True)(0)
+                AddHandler guard.Tick, Sub() ' notes and closes its message boxes, as in Pi6000Control_…
+                                           For Each f In Application.OpenForms.Cast(Of Form).Where(Function(x) x IsNot host AndAlso x.Visible).ToList()
+                                               messages.Add(CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)?.GetValue(f)))
+                                               f.Close()
+                                           Next
+                                       End Sub
+                ' asked on its Load and, on its worker, after connecting (that worker's log is closed at the end)
+                AddHandler control._LoadMySettingsRequired, Sub(s, e)
+                                                                 control.LoadMySettings(Nothing, "99", 19200, link, 2, 1000, 80)
+                                                                 SyncLock logs : logs.Add(ThisThreadsLog()) : End SyncLock
+                                                             End Sub
+                AddHandler control._ManualOperatingStarted, Sub(s, e) started.Set()
+                AddHandler control._ManualOperatingStopped, Sub(s, e) stopped.Set()
+                AddHandler control._Closed, Sub(s, e) closed.Set()
+                guard.Start()
+                host.Controls.Add(control)
+                host.Show()
+                Try
+                    Dim ports = CType(find("_comboBox_comport"), ComboBox)
+                    ports.SelectedIndex = ports.Items.Add(link) ' Mono lists no pty
+                    Dim connection = CType(find("_button_connection"), Button), startStop = CType(find("_button_startStop"), Button)
+                    Click(connection)
+                    Assert.IsTrue(PumpUntil(Function() control.pi6000.Connected AndAlso connection.Enabled, 10000), String.Join("; ", messages))
+                    ' values typed while stopped are kept over the refresh that the aiming light brings
+                    find("_textBox_Kp").Text = "4" : find("_textBox_Ti").Text = "2000" : find("_textBox_Ymax").Text = "60"
+                    Dim aimingLight = CType(find("_button_pilotLicht"), Button)
+                    Click(aimingLight)
+                    Assert.IsTrue(PumpUntil(Function() aimingLight.Enabled, 10000))
+                    Click(startStop)
+                    Assert.IsTrue(PumpUntil(started, 10000), String.Join("; ", messages))
+                    Assert.AreEqual({4.0, 2000, 60.0}, {control.pi6000.Kp, control.pi6000.Ti, control.pi6000.Ymax}) ' as the controller took them
+                    Click(startStop)
+                    Assert.IsTrue(PumpUntil(stopped, 10000), String.Join("; ", messages))
+                    ' refused, and then the read-back of its settings fails: both are shown, and its worker goes on
+                    find("_textBox_Ymax").Text = "150"
+                    Click(startStop)
+                    PumpUntil(Function() messages.Count >= 2 OrElse closed.WaitOne(0), 20000)
+                    Assert.IsFalse(closed.WaitOne(0), "its worker ended: " & String.Join("; ", messages))
+                    Assert.AreEqual(2, messages.Count, String.Join("; ", messages))
+                    StringAssert.Contains("Ymax = 150", messages(0))
+                Finally
+                    control.ClosePi6000Operating()
+                    Assert.IsTrue(PumpUntil(closed, 15000))
+                End Try
+            End Using
+        Finally
+            For Each log In logs
+                log.DefaultFileLogWriter.Close()
+            Next
+            StopPtyStub(stub, link)
+        End Try
+    End Sub
+
 End Class

@@ -306,8 +306,13 @@ Public Class pi6000ManualOperating
                         Me.Invoke(Sub() Me.setstate__connected_disconnected_start_stop())
                         Me.Invoke(Sub() MsgBox(message, MsgBoxStyle.Information))
                         ' Invoke is synchronous, so the settings are read back only after the user
-                        ' has closed the message box.
-                        Me._pi6000.ReadSettings()
+                        ' has closed the message box. A failed read-back is shown like a failed
+                        ' command, and the loop goes on.
+                        Try
+                            Me._pi6000.ReadSettings()
+                        Catch exRead As Exception
+                            Me.Invoke(Sub() MsgBox(exRead.Message, MsgBoxStyle.Critical))
+                        End Try
                     Else
                         Me.Invoke(Sub() MsgBox(ex.Message, MsgBoxStyle.Critical))
                     End If
@@ -441,12 +446,13 @@ Public Class pi6000ManualOperating
             Me._panel_connection.Enabled = False
             ' Settings can be edited only while regulation is stopped.
             Me._panel_settings.Enabled = Not Me._pi6000.Running
-            ' Setting these texts fires the TextChanged handlers, so _sKp, _sTi and _sYmax are
-            ' overwritten with the stored settings on every refresh. Clearing the boxes on
-            ' disconnect leaves those strings empty.
-            Me._textBox_Kp.Text = Me.MySettings_Kp
-            Me._textBox_Ti.Text = Me.MySettings_Ti
-            Me._textBox_Ymax.Text = Me.MySettings_Ymax
+            ' Setting these texts fires the TextChanged handlers, so _sKp, _sTi and _sYmax follow.
+            ' Only an empty box, as after connecting, takes the stored setting, so values typed
+            ' while stopped survive a refresh. Clearing the boxes on disconnect leaves those
+            ' strings empty.
+            If Me._textBox_Kp.Text = "" Then Me._textBox_Kp.Text = Me.MySettings_Kp
+            If Me._textBox_Ti.Text = "" Then Me._textBox_Ti.Text = Me.MySettings_Ti
+            If Me._textBox_Ymax.Text = "" Then Me._textBox_Ymax.Text = Me.MySettings_Ymax
             Me._label_pi6000_vs.Text = "vs " & Me._pi6000.piVersion
             Me._label_pyroName.Text = Me._pi6000.PyroName
             Me._label_pi6000_vs.Visible = True
