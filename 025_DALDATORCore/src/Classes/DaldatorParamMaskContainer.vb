@@ -56,7 +56,7 @@ Public Class DaldatorParamMaskContainer
 
         Try
             ' Late-bound: the host control must expose a Common property of type ParamMaskCommon.
-            ' Any failure here is swallowed.
+            ' A failure here is thrown as an ArgumentException that carries its cause.
             Me._common = CType(CObj(Me.HostControl).Common, ParamMaskCommon)
             ' An upload handler already set by the host is kept; only when none exists does the
             ' accept click become the upload action.
@@ -64,6 +64,7 @@ Public Class DaldatorParamMaskContainer
                 Me._common._control_ElementUploadEvent = New ParamMaskCommon.ElementUploadEvent(AddressOf Button_accept_Click)
             End If
         Catch ex As Exception
+            Throw New ArgumentException("The host control has no usable Common property.", "hostControl", ex)
         End Try
         ' Assigning the WithEvents fields hooks the param and device event handlers below.
         Me._param = Me._common._param
