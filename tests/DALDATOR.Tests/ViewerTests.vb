@@ -642,13 +642,15 @@ Public Class ViewerTests
             Dim demo = viewer.DemoGenerator
             AddHandler demo._End, Sub(s, e) ended = True
             Assert.AreEqual(2, viewer.OsiChannelCount)
-            PumpUntil(Function() viewer.OsiChannel(1).PointCount >= 4)
+            ' The replay posts a refresh for every sample without pause, so no DoEvents runs while it plays:
+            ' Mono's would serve that flood for good. The playback thread adds the samples itself.
+            Assert.IsTrue(Threading.SpinWait.SpinUntil(Function() viewer.OsiChannel(1).PointCount >= 4, 20000))
             ' Paused between samples, the channel is read while the playback thread trims nothing.
             demo.SetPaused(True)
-            PumpUntil(Function() demo.Paused)
+            Assert.IsTrue(Threading.SpinWait.SpinUntil(Function() demo.Paused, 20000))
             Dim values() As Single = viewer.OsiChannel(1).PointArray.Select(Function(p) p.Y).ToArray()
             ' The recording's values of channel 2 (12, 22, 32), replayed in a loop without pause: samples
-            ' older than the 10 s window have scrolled out when pumping took that long.
+            ' older than the 10 s window have scrolled out when the replay ran that long.
             Assert.AreEqual({12.0F, 22.0F, 32.0F, 12.0F}, values.SkipWhile(Function(v) v <> 12.0F).Take(4).ToArray())
             ' Closed while paused, the playback thread is stopped and the demo ends.
             Assert.IsTrue(viewer.Close())
