@@ -42,6 +42,22 @@ Public Class ProgramTests
         Threading.Thread.Sleep(200)
     End Sub
 
+    ''' <summary>A device on a loopback TCP port: serve talks to the one client until the port closes.</summary>
+    Private Shared Function StartTcpDevice(ByVal serve As Action(Of Net.Sockets.Socket)) As Net.Sockets.TcpListener
+        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        listener.Start()
+        Dim device As New Threading.Thread(Sub()
+                                               Using client = listener.AcceptSocket()
+                                                   Try
+                                                       serve(client)
+                                                   Catch ex As Exception ' the port closed
+                                                   End Try
+                                               End Using
+                                           End Sub) With {.IsBackground = True}
+        device.Start()
+        Return listener
+    End Function
+
     Private Function OpenDevice() As DaldatorDevice
         Dim dev As New DaldatorDevice(New DaldatorTcpPort("127.0.0.1", _tcpPort), "00", 19200)
         OpenPort(dev.PORT)
@@ -845,25 +861,17 @@ Public Class ProgramTests
 
     <Test>
     Public Sub TcpPort_FromAStreamingDevice_EachReadGetsNewData()
-        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        listener.Start()
-        Dim device As New Threading.Thread(Sub()
-                                               Using client = listener.AcceptSocket()
-                                                   Dim n = 0
-                                                   Try
-                                                       Do ' 150 numbered readings every 50 ms
-                                                           Dim burst As New Text.StringBuilder
-                                                           For k = 1 To 150
-                                                               n += 1 : burst.Append(n.ToString("000000") & vbCr)
-                                                           Next
-                                                           client.Send(Text.Encoding.ASCII.GetBytes(burst.ToString()))
-                                                           Threading.Thread.Sleep(50)
-                                                       Loop
-                                                   Catch ex As Exception ' the port closed
-                                                   End Try
-                                               End Using
-                                           End Sub) With {.IsBackground = True}
-        device.Start()
+        Dim listener = StartTcpDevice(Sub(client)
+                                          Dim n = 0
+                                          Do ' 150 numbered readings every 50 ms
+                                              Dim burst As New Text.StringBuilder
+                                              For k = 1 To 150
+                                                  n += 1 : burst.Append(n.ToString("000000") & vbCr)
+                                              Next
+                                              client.Send(Text.Encoding.ASCII.GetBytes(burst.ToString()))
+                                              Threading.Thread.Sleep(50)
+                                          Loop
+                                      End Sub)
         Dim port As New TcpPort("127.0.0.1", CType(listener.LocalEndpoint, Net.IPEndPoint).Port)
         Try
             OpenPort(port)
@@ -890,19 +898,11 @@ Public Class ProgramTests
 
     <Test>
     Public Sub TcpPort_ReadTo_FindsATerminatorAtAnOddOffset()
-        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        listener.Start()
-        Dim device As New Threading.Thread(Sub()
-                                               Using client = listener.AcceptSocket()
-                                                   Try
-                                                       Do While client.Receive(New Byte(63) {}) > 0 ' each request is answered "abc" CR LF
-                                                           client.Send(Text.Encoding.ASCII.GetBytes("abc" & vbCrLf))
-                                                       Loop
-                                                   Catch ex As Exception ' the port closed
-                                                   End Try
-                                               End Using
-                                           End Sub) With {.IsBackground = True}
-        device.Start()
+        Dim listener = StartTcpDevice(Sub(client)
+                                          Do While client.Receive(New Byte(63) {}) > 0 ' each request is answered "abc" CR LF
+                                              client.Send(Text.Encoding.ASCII.GetBytes("abc" & vbCrLf))
+                                          Loop
+                                      End Sub)
         Dim port As New TcpPort("127.0.0.1", CType(listener.LocalEndpoint, Net.IPEndPoint).Port)
         Try
             OpenPort(port)
@@ -917,21 +917,13 @@ Public Class ProgramTests
 
     <Test>
     Public Sub TcpPort_ReadExistingAfterABurst_GetsNewData()
-        Dim listener As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
-        listener.Start()
-        Dim device As New Threading.Thread(Sub()
-                                               Using client = listener.AcceptSocket()
-                                                   Dim n = 0
-                                                   Try
-                                                       Do ' a numbered reading every 50 ms
-                                                           n += 1 : client.Send(Text.Encoding.ASCII.GetBytes(n.ToString("000000") & vbCr))
-                                                           Threading.Thread.Sleep(50)
-                                                       Loop
-                                                   Catch ex As Exception ' the port closed
-                                                   End Try
-                                               End Using
-                                           End Sub) With {.IsBackground = True}
-        device.Start()
+        Dim listener = StartTcpDevice(Sub(client)
+                                          Dim n = 0
+                                          Do ' a numbered reading every 50 ms
+                                              n += 1 : client.Send(Text.Encoding.ASCII.GetBytes(n.ToString("000000") & vbCr))
+                                              Threading.Thread.Sleep(50)
+                                          Loop
+                                      End Sub)
         Dim port As New TcpPort("127.0.0.1", CType(listener.LocalEndpoint, Net.IPEndPoint).Port)
         Try
             OpenPort(port)
