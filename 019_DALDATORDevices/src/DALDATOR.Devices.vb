@@ -818,14 +818,12 @@ Public Class DoEventQueueCollection
             ' its type.
             If If(Me.Item(index)._queuetype = queuetype, True, queuetype = -1) Then
 
-                ' RunFunction entries match on name alone, and arguments are not compared. A
-                ' RunFunction entry with a different name can still match through the
-                ' parameter fields below.
-                If queuetype = DoEventQueueType.RunFunction AndAlso Me.Item(index).RunFunctionName = runfunctionname Then
+                ' RunFunction entries match on name alone, and arguments are not compared.
+                If Me.Item(index).RunFunctionRequired AndAlso Me.Item(index).RunFunctionName = runfunctionname Then
 
                     Return index
 
-                ElseIf Me.Item(index).ParameterName = paramname AndAlso Me.Item(index).ParameterProperty = paramproperty AndAlso Me.Item(index).NewValue = newvalue Then
+                ElseIf Not Me.Item(index).RunFunctionRequired AndAlso Me.Item(index).ParameterName = paramname AndAlso Me.Item(index).ParameterProperty = paramproperty AndAlso Me.Item(index).NewValue = newvalue Then
                     Return index
 
                 End If
@@ -840,16 +838,18 @@ Public Class DoEventQueueCollection
 
         ' Removes the first Nothing or invalid entry and restarts the scan, since removal
         ' shifts the indices. Recursion depth equals the number of such entries, and the
-        ' result is True if anything was removed.
-        For index As Integer = 0 To Me.Count - 1 Step 1
-            If Me.Item(index) Is Nothing OrElse Me.Item(index).Valid = False Then
-                ' List.Remove matches by reference here, not by the overloaded = operator.
-                MyBase.Remove(Me.Item(index))
-                CleanUp()
-                Return True
-            End If
+        ' result is True if anything was removed. Takes the lock Add takes.
+        SyncLock Me
+            For index As Integer = 0 To Me.Count - 1 Step 1
+                If Me.Item(index) Is Nothing OrElse Me.Item(index).Valid = False Then
+                    ' List.Remove matches by reference here, not by the overloaded = operator.
+                    MyBase.Remove(Me.Item(index))
+                    CleanUp()
+                    Return True
+                End If
 
-        Next
+            Next
+        End SyncLock
 
         Return False
 

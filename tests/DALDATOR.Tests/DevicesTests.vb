@@ -170,6 +170,16 @@ Public Class DevicesTests
         dev.Dispose()
     End Sub
 
+    ''' <summary>Function entries are queued as RunFunction queues them: by name, with empty parameter fields.</summary>
+    <Test>
+    Public Sub DoEventQueueCollection_RemoveByFunctionName_TakesOnlyThatFunction()
+        Dim queue As New DoEventQueueCollection
+        queue.Add(DoEventQueueType.RunFunction, Nothing, API.Parameter.Parameter.ParameterProperty.None, Nothing, "A")
+        queue.Add(DoEventQueueType.RunFunction, Nothing, API.Parameter.Parameter.ParameterProperty.None, Nothing, "B")
+        Assert.IsTrue(queue.Remove(Nothing, API.Parameter.Parameter.ParameterProperty.None, False, Nothing, "B"))
+        Assert.AreEqual({"A"}, queue.Where(Function(q) q.Valid).Select(Function(q) q.RunFunctionName).ToArray())
+    End Sub
+
     <Test>
     Public Sub SelectParameters_NumbersEverySupportedParameterOfTheDevicesAndTheirSensorsOnce()
         _devs.Discover()
