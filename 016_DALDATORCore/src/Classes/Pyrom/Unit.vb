@@ -55,15 +55,15 @@ Namespace Classes.Pyrom
         End Sub
         Protected Overrides Sub DoWriteValue(ByVal value As Object)
 
-            ' Fahrenheit sends "fh1" and every other unit sends "fh0". The result is checked, but
-            ' neither outcome has an effect here.
+            ' Fahrenheit sends "fh1" and every other unit sends "fh0". An Err answer throws, so the
+            ' base keeps the old value and reports the error.
             Dim p As Obsolete.INTERFACEs.IProtocol = Send("fh" & IIf(value = Enums.TempUnit.F, "1", "0"))
 
             Select Case p.Result
                 Case Enums.CHECKRESULT.Ok
 
                 Case Enums.CHECKRESULT.Err
-
+                    Throw New Exception("Error writing value")
             End Select
 
         End Sub

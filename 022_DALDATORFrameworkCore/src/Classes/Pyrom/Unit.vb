@@ -48,14 +48,14 @@ Namespace Classes.Pyrom
         End Sub
 
         Protected Overrides Sub DoWriteValue(value As Object)
-            ' Sends "fh1" for TempUnit.F and "fh0" for any other value. Every result, including
-            ' Err, is ignored.
+            ' Sends "fh1" for TempUnit.F and "fh0" for any other value. An Err answer throws, so
+            ' the base keeps the old value and reports the error.
             Dim vProtocol As IProtocol = Send("fh" & IIf(value = TempUnit.F, "1", "0"))
             Select Case vProtocol.Result
                 Case CHECKRESULT.Ok
                     'do nothing
                 Case CHECKRESULT.Err
-                    'do nothing
+                    Throw New Exception("Error writing value")
                 Case Else
                     'do nothing
             End Select

@@ -476,8 +476,8 @@ Public Class DALDATORProtocolClass
     End Property
 
     ''' <summary>
-    ''' Setting this parses the text again with the current AddINF, which clears the answer and
-    ''' stamps SendDate; answer, dates and duration set before it are lost.
+    ''' Setting this parses the text again with the current AddINF, which clears the answer; a
+    ''' SendDate already set is kept. Answer and duration set before it are lost.
     ''' </summary>
     <System.ComponentModel.Category("Xml")> _
     Public Overridable Property XmlProtocol As String
@@ -485,7 +485,9 @@ Public Class DALDATORProtocolClass
             Return Protocol
         End Get
         Set(ByVal value As String)
+            Dim vSendDate As Date = SendDate
             SetSendData(value, AddINF)
+            If vSendDate <> Nothing Then SetSendDate(vSendDate)
         End Set
     End Property
 
@@ -498,7 +500,9 @@ Public Class DALDATORProtocolClass
             Return AddINF
         End Get
         Set(ByVal value As String)
+            Dim vSendDate As Date = SendDate
             SetSendData(Protocol, value)
+            If vSendDate <> Nothing Then SetSendDate(vSendDate)
         End Set
     End Property
 
@@ -513,8 +517,8 @@ Public Class DALDATORProtocolClass
     End Property
 
     ''' <summary>
-    ''' Keeps the current array but stamps RecievedDate with Now and recomputes Duration and Result,
-    ''' so XmlRecievedDate and XmlDuration only hold if set after this.
+    ''' Keeps the current array and a RecievedDate already set, and recomputes Duration and
+    ''' Result, so XmlDuration only holds if set after this.
     ''' </summary>
     <System.ComponentModel.Category("Xml")> _
     Public Property XmlAnswer As String
@@ -522,7 +526,9 @@ Public Class DALDATORProtocolClass
             Return Answer
         End Get
         Set(ByVal value As String)
+            Dim vRecievedDate As Date = RecievedDate
             SetRecievedData(value, AnswerRecievedArray)
+            If vRecievedDate <> Nothing Then SetRecievedDate(vRecievedDate)
         End Set
     End Property
 
@@ -535,7 +541,9 @@ Public Class DALDATORProtocolClass
             Return AnswerRecievedArray
         End Get
         Set(ByVal value As String())
+            Dim vRecievedDate As Date = RecievedDate
             SetRecievedData(Answer, value)
+            If vRecievedDate <> Nothing Then SetRecievedDate(vRecievedDate)
         End Set
     End Property
 
