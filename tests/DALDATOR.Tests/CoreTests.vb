@@ -156,42 +156,6 @@ Public Class CoreTests
         Assert.AreEqual("--", Pyrometry.Basics.FromEmissivityToText(-2))
     End Sub
 
-    ''' <summary>Answers an interface's calls with a function of the member's name and arguments.</summary>
-    Private Class Answering
-        Inherits Runtime.Remoting.Proxies.RealProxy
-        Private ReadOnly _answer As Func(Of String, Object(), Object)
-        Public Sub New(type As Type, answer As Func(Of String, Object(), Object))
-            MyBase.New(type)
-            _answer = answer
-        End Sub
-        Public Overrides Function Invoke(msg As Runtime.Remoting.Messaging.IMessage) As Runtime.Remoting.Messaging.IMessage
-            Dim c As Runtime.Remoting.Messaging.IMethodCallMessage = CType(msg, Runtime.Remoting.Messaging.IMethodCallMessage)
-            Return New Runtime.Remoting.Messaging.ReturnMessage(_answer(c.MethodName, c.Args), Nothing, 0, c.LogicalCallContext, c)
-        End Function
-    End Class
-
-    ''' <summary>A pyrometer at address 01 (the old device interface) whose terminal answers every command with reply.</summary>
-    Private Shared Function Pyrometer(reply As String) As DALDATOR.Core.Obsolete.INTERFACEs.IDevice
-        Dim terminal As Object = New Answering(GetType(DALDATOR.Core.Obsolete.INTERFACEs.ITerminal),
-            Function(name, args)
-                Dim protocol As New DALDATOR.Core.Obsolete.Classes.DALDATORProtocolClass(CStr(args(0)))
-                protocol.SetRecievedData(reply)
-                Return protocol
-            End Function).GetTransparentProxy()
-        Return CType(New Answering(GetType(DALDATOR.Core.Obsolete.INTERFACEs.IDevice),
-            Function(name, args) If(name = "get_Terminal", terminal, If(name = "get_Address", CObj("01"), Nothing))).GetTransparentProxy(), DALDATOR.Core.Obsolete.INTERFACEs.IDevice)
-    End Function
-
-    <Test>
-    Public Sub PyromUnit_AWriteTheDeviceRefusesFailsAndAnAcceptedOneDoesNot()
-        Using unit As New Pyrom.Unit(Pyrometer("no"))
-            Assert.Catch(Sub() unit.Value = TempUnit.F)
-        End Using
-        Using unit As New Pyrom.Unit(Pyrometer("ok"))
-            Assert.DoesNotThrow(Sub() unit.Value = TempUnit.F)
-        End Using
-    End Sub
-
     <Test>
     Public Sub DeviceValues_AreDecodedFromAndEncodedIntoAnswers()
         Assert.AreEqual(950, CInt(DALDATOR.Core.Classes.Basics.DecodeValue("09500100", New Position(1, 4), CODING.Dec, 1, FLAGs.None, "0")))

@@ -356,6 +356,16 @@ Public Class FrameworkTests
         Assert.AreEqual(0, sent.Count)
     End Sub
 
+    <Test>
+    Public Sub PyromUnit_AWriteTheDeviceRefusesFailsAndAnAcceptedOneDoesNot()
+        Using unit As New DALDATOR.Core.Classes.Pyrom.Unit(Pyrometer("no", New List(Of String)))
+            Assert.Catch(Sub() unit.Value = DALDATOR.Core.Enums.TempUnit.F)
+        End Using
+        Using unit As New DALDATOR.Core.Classes.Pyrom.Unit(Pyrometer("ok", New List(Of String)))
+            Assert.DoesNotThrow(Sub() unit.Value = DALDATOR.Core.Enums.TempUnit.F)
+        End Using
+    End Sub
+
     ''' <summary>Types key into a numeric text box; True when the box refused it.</summary>
     Private Shared Function Refused(box As DALDATOR.Core.Classes.TextBoxNum, key As Char) As Boolean
         Dim e As New Windows.Forms.KeyPressEventArgs(key)
