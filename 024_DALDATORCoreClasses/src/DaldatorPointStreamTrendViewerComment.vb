@@ -554,27 +554,37 @@ Public Class DaldatorPointStreamTrendViewerComment
   End Function
 
   ''' <summary>
-  ''' Both conversions go through the renderer using the chart bounds captured at the last paint.
-  ''' Before the first paint these bounds are an empty rectangle.
+  ''' Both conversions go through the renderer. For the overlay's own size they use the chart bounds
+  ''' captured at the last paint; before the first paint these bounds are an empty rectangle. Any
+  ''' other size is an image of that size, whose chart area lies where CopyClip draws it.
   ''' </summary>
   Protected Function PointToDrawArea(carSystemPoint As PointF, _
                                      carSystemRangeXzoom As Structures.RangeF, carSystemRangeYzoom As Structures.RangeF, _
                                      drawAreaSize As Size) As Point
     Dim result As Point
-    result.X = CInt(DirectCast(Me.Renderer, CarSystemRenderer).GetPositionX(_drawAreaBounds, carSystemRangeXzoom, carSystemPoint.X))
-    result.Y = CInt(DirectCast(Me.Renderer, CarSystemRenderer).GetPositionY(_drawAreaBounds, carSystemRangeYzoom.Reverse, carSystemPoint.Y))
+    result.X = CInt(DirectCast(Me.Renderer, CarSystemRenderer).GetPositionX(drawAreaBoundsOf(drawAreaSize), carSystemRangeXzoom, carSystemPoint.X))
+    result.Y = CInt(DirectCast(Me.Renderer, CarSystemRenderer).GetPositionY(drawAreaBoundsOf(drawAreaSize), carSystemRangeYzoom.Reverse, carSystemPoint.Y))
     Return result
   End Function
 
   Protected Function PointToCarSystem(drawAreaPoint As Point, drawAreaSize As Size, _
                                       carSystemRangeXzoom As Structures.RangeF, carSystemRangeYzoom As Structures.RangeF) As PointF
     Dim result As PointF
-    result.X = CSng(DirectCast(Me.Renderer, CarSystemRenderer).GetCarSysX(_drawAreaBounds, carSystemRangeXzoom, drawAreaPoint.X, False))
-    result.Y = CSng(DirectCast(Me.Renderer, CarSystemRenderer).GetCarSysY(_drawAreaBounds, carSystemRangeYzoom.Reverse, drawAreaPoint.Y, False))
+    result.X = CSng(DirectCast(Me.Renderer, CarSystemRenderer).GetCarSysX(drawAreaBoundsOf(drawAreaSize), carSystemRangeXzoom, drawAreaPoint.X, False))
+    result.Y = CSng(DirectCast(Me.Renderer, CarSystemRenderer).GetCarSysY(drawAreaBoundsOf(drawAreaSize), carSystemRangeYzoom.Reverse, drawAreaPoint.Y, False))
     Return result
   End Function
 
   Private _drawAreaBounds As Rectangle
+
+  ''' <summary>
+  ''' Like CopyClip, an image of 200 x 100 gives the padded Rectangle(0, 0, 199, 99).
+  ''' </summary>
+  Private Function drawAreaBoundsOf(drawAreaSize As Size) As Rectangle
+    If drawAreaSize = DirectCast(DrawArea, Control).Size Then Return _drawAreaBounds
+    Return DirectCast(Me.Renderer, CarSystemRenderer).GetRectangleFromPadding(New Rectangle(0, 0, drawAreaSize.Width - 1, drawAreaSize.Height - 1), CarSysPadding)
+  End Function
+
   ''' <summary>
   ''' Keeps the overlay exactly over the chart area. It works only when the bounds changed, and
   ''' refits the comments after moving the overlay.

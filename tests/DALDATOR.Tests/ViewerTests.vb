@@ -971,4 +971,28 @@ Public Class ViewerTests
         End Using
     End Sub
 
+    <Test>
+    Public Sub ExplorerEx_CommentsFittedToAnImageOfAnotherSizeLieOnItsChartArea()
+        Dim explorer As New ExplorerEx
+        Using form As Form = ShowOffScreen(explorer)
+            Dim loads As New Runtime.CompilerServices.StrongBox(Of Integer)
+            CountLoads(explorer.Explorer, loads)
+            Dim viewer = DirectCast(explorer.LoadFile(WriteDataLog()), DaldatorPointStreamTrendViewerComment)
+            PumpUntil(Function() loads.Value = 1)
+            ' A rectangle on the unique channels' scale (channel 2), as the comment tools draw one.
+            viewer.SelectChannel(viewer.OsiChannel(1))
+            Dim rectangle As New CommentRectangle With {.Unique = True}
+            viewer.DrawArea.AddNewDrawObject(rectangle)
+            DirectCast(rectangle, IDrawObject).Move(New Point(100, 50))
+            DirectCast(rectangle, IDrawObject).MoveHandleTo(New Point(200, 150), 5)
+            viewer.FitCommentBounds()
+            ' Fitted as CopyClipComment fits them to an image twice the chart's size, whose chart spans
+            ' (0, 0) to its last pixel: the rectangle lies at twice its place.
+            Dim chart = viewer.CarSysBounds
+            viewer.FitDrawObjects(New Size(2 * chart.Width + 1, 2 * chart.Height + 1), True)
+            Assert.AreEqual(New Point(200, 100), rectangle.GetHandleLocation(1))
+            Assert.AreEqual(New Point(400, 300), rectangle.GetHandleLocation(5))
+        End Using
+    End Sub
+
 End Class
