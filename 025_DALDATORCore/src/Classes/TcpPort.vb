@@ -599,10 +599,12 @@ Public Class TcpPort
 
 
     ''' <summary>
-    ''' The receive is started with bufferSize before burst mode is set, so the reads inside do not
-    ''' restart receiving. Burst mode is cleared again even on exceptions, and then the next receive
-    ''' starts, so a later read does not return this chunk again. An empty readTo returns the raw
-    ''' chunk.
+    ''' The receive is started before burst mode is set, so the reads inside do not restart
+    ''' receiving. Its buffer, made at Open, may be smaller than bufferSize, also when the receive
+    ''' was already pending: its chunk is then awaited, and the buffer grows to bufferSize and takes
+    ''' what else has arrived, as a receive with bufferSize would. Burst mode is cleared again even
+    ''' on exceptions, and then the next receive starts, so a later read does not return this chunk
+    ''' again. An empty readTo returns the raw chunk.
     ''' </summary>
     Public Overrides Function ReadBurst(ByVal bufferSize As Integer, ByVal readTo As String, ByVal timeout As Integer) As String
 
@@ -610,6 +612,11 @@ Public Class TcpPort
             'Empfangspuffergröße
             Me._socket_beginNewReceive(bufferSize)
             Me._bBurst = True
+            If _receiveBuffer.Length < bufferSize Then
+                ReadExisting(timeout)
+                Array.Resize(_receiveBuffer, bufferSize)
+                If _socket.Available > 0 Then _bytesToRead += _socket.Receive(_receiveBuffer, _bytesToRead, Math.Min(_socket.Available, bufferSize - _bytesToRead), SocketFlags.None)
+            End If
             'Jetzt ReadTo Inkl. Exceptionzureichen!
             'wenn readTo =Nothing, gibt ReadExisting zurück.
 
