@@ -306,19 +306,23 @@ Public Class ProgramTests
         Assert.AreEqual(0, progress.FoundDevices.Count)
     End Sub
 
-    <Test>
-    Public Sub DeviceAddDialog_AddsAnUppDeviceByHand_AndLoadsItsHeader()
+    <TestCase("9600", 9600), TestCase(Nothing, 19200)>
+    Public Sub DeviceAddDialog_AddsAnUppDeviceByHand_AndLoadsItsHeader(ByVal baudrateAnswer As String, ByVal baudrate As Integer)
         Dim manager As New DeviceManager()
         Dim port As New DaldatorTcpPort("127.0.0.1", _tcpPort)
         manager.FoundPorts.Add(port)
         Dim added As DaldatorDevice = Nothing
         AddHandler manager.DiscoverAsyncProgress.DeviceAdded, Sub(s, e) added = TryCast(e.Device, DaldatorDevice)
         ' DaldatorDevice's port constructor asks address and baud rate through two InputBoxes
-        ' (modal forms): a timer answers each one as a user would.
-        Dim answers As New Dictionary(Of String, String) From {{"Address", "00"}, {"Baudrate", "9600"}}
+        ' (modal forms): a timer answers each one as a user would, and cancels one it has no answer for.
+        Dim answers As New Dictionary(Of String, String) From {{"Address", "00"}}
+        If baudrateAnswer IsNot Nothing Then answers.Add("Baudrate", baudrateAnswer)
         Dim asked As New List(Of String)
         Using dialog As New DeviceAddDialog With {.DeviceManager = manager}, answer As New Timer With {.Interval = 100}
             AddHandler answer.Tick, Sub()
+                                        For Each box In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.Modal AndAlso f.Text <> "New Daldator Device").ToList()
+                                            box.Close() ' the error box of a failed add
+                                        Next
                                         For Each box In Application.OpenForms.Cast(Of Form).Where(Function(f) f.Visible AndAlso f.Text = "New Daldator Device").ToList()
                                             Dim prompt = box.Controls.OfType(Of Label).First().Text
                                             If asked.Contains(prompt) Then Continue For ' answered, closing
@@ -338,7 +342,7 @@ Public Class ProgramTests
         CollectionAssert.AreEqual({"Address", "Baudrate"}, asked)
         Assert.IsNotNull(added)
         Assert.AreSame(port, added.PORT)
-        Assert.AreEqual(9600, CInt(added.DeviceBaudrate))
+        Assert.AreEqual(baudrate, CInt(added.DeviceBaudrate))
         Assert.IsTrue(added.DeviceHeaderLoaded) ' loaded while the dialog held the port open
         Assert.AreEqual(25, added.ID)
         CollectionAssert.Contains(manager.FoundDevices, added)
@@ -929,6 +933,23 @@ Public Class ProgramTests
             OpenPort(port)
             Dim burst = port.ReadBurst(512, Nothing, 1000)
             Assert.AreNotEqual(burst, port.ReadExisting(1000), "the read after the burst returned the burst again")
+        Finally
+            port.Close()
+            listener.Stop()
+        End Try
+    End Sub
+
+    <Test>
+    Public Sub TcpPort_ReadBurstWhileTheReceiveFromOpenIsPending_TakesTheWholeBufferSize()
+        Dim listener = StartTcpDevice(Sub(client)
+                                          Threading.Thread.Sleep(500) ' one 2000-byte burst, once the read waits
+                                          client.Send(Text.Encoding.ASCII.GetBytes(New String("x"c, 2000)))
+                                          client.Receive(New Byte(0) {})
+                                      End Sub)
+        Dim port As New TcpPort("127.0.0.1", CType(listener.LocalEndpoint, Net.IPEndPoint).Port)
+        Try
+            OpenPort(port)
+            Assert.AreEqual(2000, port.ReadBurst(2000, Nothing, 2000).Length)
         Finally
             port.Close()
             listener.Stop()

@@ -73,10 +73,15 @@ Namespace Classes
 		End Sub
 
 		Public Sub New(port As INTERFACEs.IPORT)
-			' Cancelling the baud rate prompt returns an empty string, which cannot convert to
-			' Integer and throws.
-			Me.New(port, InputBox("Address", "New Daldator Device", "00"), InputBox("Baudrate", "New Daldator Device", "19200"))
+			' Cancelling the baud rate prompt returns an empty string; that, or any answer that is not
+			' a whole number, keeps the offered 19200.
+			Me.New(port, InputBox("Address", "New Daldator Device", "00"), BaudrateOrDefault(InputBox("Baudrate", "New Daldator Device", "19200")))
 		End Sub
+
+		Private Shared Function BaudrateOrDefault(answer As String) As Integer
+			Dim baudrate As Integer
+			Return If(Integer.TryParse(answer, baudrate), baudrate, 19200)
+		End Function
 
 		Public Sub New(port As INTERFACEs.IPORT, deviceAddress As String, deviceBaudrate As Integer)
 			MyBase.New(port)
