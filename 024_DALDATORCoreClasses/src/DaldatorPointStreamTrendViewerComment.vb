@@ -562,16 +562,18 @@ Public Class DaldatorPointStreamTrendViewerComment
                                      carSystemRangeXzoom As Structures.RangeF, carSystemRangeYzoom As Structures.RangeF, _
                                      drawAreaSize As Size) As Point
     Dim result As Point
-    result.X = CInt(DirectCast(Me.Renderer, CarSystemRenderer).GetPositionX(drawAreaBoundsOf(drawAreaSize), carSystemRangeXzoom, carSystemPoint.X))
-    result.Y = CInt(DirectCast(Me.Renderer, CarSystemRenderer).GetPositionY(drawAreaBoundsOf(drawAreaSize), carSystemRangeYzoom.Reverse, carSystemPoint.Y))
+    Dim bounds = drawAreaBoundsOf(drawAreaSize)
+    result.X = CInt(DirectCast(Me.Renderer, CarSystemRenderer).GetPositionX(bounds, carSystemRangeXzoom, carSystemPoint.X))
+    result.Y = CInt(DirectCast(Me.Renderer, CarSystemRenderer).GetPositionY(bounds, carSystemRangeYzoom.Reverse, carSystemPoint.Y))
     Return result
   End Function
 
   Protected Function PointToCarSystem(drawAreaPoint As Point, drawAreaSize As Size, _
                                       carSystemRangeXzoom As Structures.RangeF, carSystemRangeYzoom As Structures.RangeF) As PointF
     Dim result As PointF
-    result.X = CSng(DirectCast(Me.Renderer, CarSystemRenderer).GetCarSysX(drawAreaBoundsOf(drawAreaSize), carSystemRangeXzoom, drawAreaPoint.X, False))
-    result.Y = CSng(DirectCast(Me.Renderer, CarSystemRenderer).GetCarSysY(drawAreaBoundsOf(drawAreaSize), carSystemRangeYzoom.Reverse, drawAreaPoint.Y, False))
+    Dim bounds = drawAreaBoundsOf(drawAreaSize)
+    result.X = CSng(DirectCast(Me.Renderer, CarSystemRenderer).GetCarSysX(bounds, carSystemRangeXzoom, drawAreaPoint.X, False))
+    result.Y = CSng(DirectCast(Me.Renderer, CarSystemRenderer).GetCarSysY(bounds, carSystemRangeYzoom.Reverse, drawAreaPoint.Y, False))
     Return result
   End Function
 
